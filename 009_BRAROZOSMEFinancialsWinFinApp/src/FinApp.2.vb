@@ -1,0 +1,167 @@
+Imports BRAROZO.SME.Financials.Win.Events
+Imports BRAROZO.SME.Financials.Win.WinManager
+Imports BRAROZO.SME.UI.Win
+
+Partial Public Class FinApp
+    Inherits System.Windows.Forms.Form
+
+#Region " Windows Form Designer generated code "
+
+    ''' <summary>
+    ''' Windows Forms needs a single-threaded apartment for clipboard, drag-and-drop and common
+    ''' dialogs.
+    ''' </summary>
+    <STAThread()> _
+    Public Shared Sub Main()
+        ' This blocks until the main window closes, and the process then leaves Main.
+        Application.Run(New FinApp)
+    End Sub
+
+#Region "Properties"
+
+    ''' <summary>
+    ''' This one is Shared so it can be read before any FinApp instance exists. Like the other
+    ''' settings below, it reads the configuration file again on every access, and nothing is
+    ''' cached.
+    ''' </summary>
+    Private Shared ReadOnly Property UpgradeDatabase() As Boolean
+        Get
+            Dim c As BRAROZO.SME.Functions.ConfigReaderWriter = New BRAROZO.SME.Functions.ConfigReaderWriter
+            Dim result As Boolean = c.ConvertToBoolean(c.ReadXMLData("UserPreferences", "UpgradeCentralDB", BRAROZO.SME.Functions.ConfigReaderWriter.ConfigFileType.Application))
+            c = Nothing
+            Return result
+        End Get
+    End Property 'UpgradeDatabase
+
+    Private ReadOnly Property IsAutoUpdateEnabled() As Boolean
+        Get
+            Dim c As BRAROZO.SME.Functions.ConfigReaderWriter = New BRAROZO.SME.Functions.ConfigReaderWriter
+            Dim result As Boolean = c.ConvertToBoolean(c.ReadXMLData("UserPreferences", "AutoUpdate", BRAROZO.SME.Functions.ConfigReaderWriter.ConfigFileType.Application))
+            c = Nothing
+            Return result
+        End Get
+    End Property 'IsAutoUpdateEnabled
+
+    Private ReadOnly Property AutoUpdateRSSUrl() As String
+        Get
+            Dim c As BRAROZO.SME.Functions.ConfigReaderWriter = New BRAROZO.SME.Functions.ConfigReaderWriter
+            ' The URL is returned exactly as stored, with no conversion or checking.
+            Return c.ReadXMLData("UserPreferences", "AutoUpdateRSSUrl", BRAROZO.SME.Functions.ConfigReaderWriter.ConfigFileType.Application)
+        End Get
+    End Property 'AutoUpdateRSSUrl
+
+    Private ReadOnly Property AutoUpdateInstallerUrl() As String
+        Get
+            Dim c As BRAROZO.SME.Functions.ConfigReaderWriter = New BRAROZO.SME.Functions.ConfigReaderWriter
+            Return c.ReadXMLData("UserPreferences", "AutoUpdateInstallerUrl", BRAROZO.SME.Functions.ConfigReaderWriter.ConfigFileType.Application)
+        End Get
+    End Property 'AutoUpdateInstallerUrl
+
+    Private ReadOnly Property LoggingToFileEnabled() As Boolean
+        Get
+            Dim c As BRAROZO.SME.Functions.ConfigReaderWriter = New BRAROZO.SME.Functions.ConfigReaderWriter
+            Dim result As Boolean = c.ConvertToBoolean(c.ReadXMLData("UserPreferences", "LoggingEnabled", BRAROZO.SME.Functions.ConfigReaderWriter.ConfigFileType.Application))
+            c = Nothing
+            Return result
+        End Get
+    End Property 'LoggingToFileEnabled
+
+    ''' <summary>
+    ''' The size is returned as text just as it is stored, so callers must parse it and handle empty
+    ''' or non-numeric values.
+    ''' </summary>
+    Private ReadOnly Property LogFileSize() As String
+        Get
+            Dim c As BRAROZO.SME.Functions.ConfigReaderWriter = New BRAROZO.SME.Functions.ConfigReaderWriter
+            Dim result As String = c.ReadXMLData("UserPreferences", "LogFileSize", BRAROZO.SME.Functions.ConfigReaderWriter.ConfigFileType.Application)
+            c = Nothing
+            Return result
+        End Get
+    End Property 'LogFileSize
+
+    Private ReadOnly Property LogFilePath() As String
+        Get
+            ' Application.CompanyName comes from the assembly's company attribute, so changing
+            ' that attribute moves the log folder.
+            Dim sCompanyName As String = "\" & Application.CompanyName
+            Dim c As BRAROZO.SME.Functions.ConfigReaderWriter
+            Dim sAppPath As String = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) & sCompanyName
+            c = New BRAROZO.SME.Functions.ConfigReaderWriter
+            ' The log path is the local application data folder, then the company name, then
+            ' LogFileName. For example, "<LocalAppData>\<CompanyName>\app.log". If LogFileName is
+            ' empty, the result ends in a backslash and names a folder rather than a file.
+            Dim sLogPath As String = sAppPath & "\"
+            sLogPath = sLogPath & c.ReadXMLData("UserPreferences", "LogFileName", BRAROZO.SME.Functions.ConfigReaderWriter.ConfigFileType.Application)
+            c = Nothing
+            Return sLogPath
+        End Get
+    End Property 'LogFilePath
+
+    ''' <summary>
+    ''' Any control, including Nothing, is stored without checks.
+    ''' </summary>
+    Public Property OverviewUserControl() As System.Windows.Forms.Control
+        Get
+            Return m_UserControl
+        End Get
+        Set(ByVal Value As System.Windows.Forms.Control)
+            m_UserControl = Value
+        End Set
+    End Property
+
+#End Region
+
+    ''' <summary>
+    ''' With WithEvents fields, any Handles clauses attach when a field is assigned and detach when
+    ''' it is reassigned or set to Nothing.
+    ''' </summary>
+    Private WithEvents usbImagesPanel As Infragistics.Win.UltraWinStatusBar.UltraStatusPanel
+    Private WithEvents usbGenPanel As Infragistics.Win.UltraWinStatusBar.UltraStatusPanel
+    Private WithEvents usbClientSyncModePanel As Infragistics.Win.UltraWinStatusBar.UltraStatusPanel
+    Private WithEvents usbRunDatePanel As Infragistics.Win.UltraWinStatusBar.UltraStatusPanel
+
+    Private WithEvents appFinancials As BRAROZO.SME.Financials.BusinessLogic.appEngine
+    Private WithEvents ugrdCustList As Infragistics.Win.UltraWinGrid.UltraGrid
+    Private WithEvents ugrdSuppList As Infragistics.Win.UltraWinGrid.UltraGrid
+    Private WithEvents m_Events As BRAROZO.SME.Financials.Win.Events.Events
+    Private WithEvents m_oForms As BRAROZO.SME.Financials.Win.WinManager.finWindowsManager
+    Private WithEvents btNewButton As Infragistics.Win.UltraWinToolbars.ButtonTool
+    Private WithEvents btNewOption1 As Infragistics.Win.UltraWinToolbars.ButtonTool
+    Private WithEvents btNewOption2 As Infragistics.Win.UltraWinToolbars.ButtonTool
+    Private WithEvents btNewOption3 As Infragistics.Win.UltraWinToolbars.ButtonTool
+    Private WithEvents btNewOption4 As Infragistics.Win.UltraWinToolbars.ButtonTool
+
+    Private WithEvents FileMenuCreateNewCompany As Infragistics.Win.UltraWinToolbars.ButtonTool
+    Private WithEvents FileMenuOpenCompany As Infragistics.Win.UltraWinToolbars.ButtonTool
+    Private WithEvents FileMenuMigrateCompany As Infragistics.Win.UltraWinToolbars.ButtonTool
+
+    Private WithEvents FileMenuBackupDatabase As Infragistics.Win.UltraWinToolbars.ButtonTool
+    Private WithEvents FileMenuRestoreDatabase As Infragistics.Win.UltraWinToolbars.ButtonTool
+    Private WithEvents FileMenuDisasterRecovery As Infragistics.Win.UltraWinToolbars.ButtonTool
+
+    Private WithEvents FileMenuExitApp As Infragistics.Win.UltraWinToolbars.ButtonTool
+    Private WithEvents FileMenuOption4 As Infragistics.Win.UltraWinToolbars.ButtonTool
+    Private WithEvents FileMenuOption5 As Infragistics.Win.UltraWinToolbars.ButtonTool
+    Private WithEvents FileMenuOption6 As Infragistics.Win.UltraWinToolbars.ButtonTool
+    Private WithEvents FileMenuOption7 As Infragistics.Win.UltraWinToolbars.ButtonTool
+    Private WithEvents FileMenuOption8 As Infragistics.Win.UltraWinToolbars.ButtonTool
+    Private WithEvents FileMenuOption9 As Infragistics.Win.UltraWinToolbars.ButtonTool
+
+    Private WithEvents CompanyMenuListFAssets As Infragistics.Win.UltraWinToolbars.ButtonTool
+    Private WithEvents CompanyMenuCreateNewFAsset As Infragistics.Win.UltraWinToolbars.ButtonTool
+    Private WithEvents CompanyMenuListPartners As Infragistics.Win.UltraWinToolbars.ButtonTool
+    Private WithEvents CompanyMenuCreatePartner As Infragistics.Win.UltraWinToolbars.ButtonTool
+    Private WithEvents CompanyMenuVatReport As Infragistics.Win.UltraWinToolbars.ButtonTool
+    Private WithEvents CompanyMenuVatStats As Infragistics.Win.UltraWinToolbars.ButtonTool
+    Private WithEvents CompanyMenuVatPeriodEnd As Infragistics.Win.UltraWinToolbars.ButtonTool
+
+    Private WithEvents CustomerMenuListCustomers As Infragistics.Win.UltraWinToolbars.ButtonTool
+    Private WithEvents CustomerMenuNewCustomer As Infragistics.Win.UltraWinToolbars.ButtonTool
+    Private WithEvents CustomerMenuRaiseSalesInv As Infragistics.Win.UltraWinToolbars.ButtonTool
+    Private WithEvents CustomerMenuListInvoices As Infragistics.Win.UltraWinToolbars.ButtonTool
+
+
+#End Region
+
+
+End Class

@@ -1,0 +1,3 @@
+#Region "Imports Statements"
+
+#End Region '"Imports Statements"
