@@ -35,7 +35,9 @@ namespace BRAROZO.Torlator.AutoUpdate
 			{
 				int Desc;
 				// The description flags are not used; only the return value matters.
-				return InternetGetConnectedState(out Desc,0);
+				// Where there is no wininet (Mono on Linux) the framework's own check stands in.
+				try { return InternetGetConnectedState(out Desc,0); }
+				catch (DllNotFoundException) { return System.Net.NetworkInformation.NetworkInterface.GetIsNetworkAvailable(); }
 			}
 		}
 
