@@ -9,7 +9,7 @@ namespace PVPROPBROWSERLib
     /// significant. DispIds serve late-bound callers.
     /// </summary>
     [ComImport, TypeLibType(TypeLibTypeFlags.FDispatchable | TypeLibTypeFlags.FDual), Guid("EB9F160D-8ABD-11D3-ABB6-00A0CC3A278C")]
-    public interface IPVPropertyBrowser
+    public partial interface IPVPropertyBrowser
     {
         /// <summary>
         /// DispId -512 is the standard OLE font property, so hosts that set fonts by that dispatch
@@ -158,7 +158,7 @@ namespace PVPROPBROWSERLib
     /// below serve.
     /// </summary>
     [ComImport, Guid("EB9F160E-8ABD-11D3-ABB6-00A0CC3A278C"), ComSourceInterfaces(typeof(PVPROPBROWSERLib._IPVPropertyBrowserEvents)), TypeLibType(TypeLibTypeFlags.FCanCreate), ClassInterface(ClassInterfaceType.None)]
-    public class PVPropertyBrowserClass : IPVPropertyBrowser, PVPropertyBrowser, _IPVPropertyBrowserEvents_Event
+    public partial class PVPropertyBrowserClass : IPVPropertyBrowser, PVPropertyBrowser, _IPVPropertyBrowserEvents_Event
     {
         [DispId(1)]
         [return: MarshalAs(UnmanagedType.Interface)]

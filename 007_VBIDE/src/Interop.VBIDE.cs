@@ -187,7 +187,6 @@ namespace VBIDE
     /// library.
     /// </summary>
     [ComVisible(false)]
-    [TypeLibType(TypeLibTypeFlags.FHidden)]
     public delegate void MenuLineEvents_AfterClickEventHandler();
     
     /// <summary>
@@ -246,19 +245,15 @@ namespace VBIDE
     }
     
     [ComVisible(false)]
-    [TypeLibType(TypeLibTypeFlags.FHidden)]
     public delegate void ProjectTemplateEvents_CheckInEventHandler();
     
     [ComVisible(false)]
-    [TypeLibType(TypeLibTypeFlags.FHidden)]
     public delegate void ProjectTemplateEvents_CheckOutEventHandler();
     
     [ComVisible(false)]
-    [TypeLibType(TypeLibTypeFlags.FHidden)]
     public delegate void ProjectTemplateEvents_FetchEventHandler();
     
     [ComVisible(false)]
-    [TypeLibType(TypeLibTypeFlags.FHidden)]
     public delegate void ProjectTemplateEvents_UncheckOutEventHandler();
     
     /// <summary>
