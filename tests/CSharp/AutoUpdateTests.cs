@@ -29,6 +29,7 @@ namespace FinApp.Tests
                 else
                 {
                     byte[] body = Encoding.UTF8.GetBytes(rss);
+                    ctx.Response.KeepAlive = false;
                     ctx.Response.ContentLength64 = body.Length;
                     ctx.Response.OutputStream.Write(body, 0, body.Length);
                 }
