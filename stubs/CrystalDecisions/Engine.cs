@@ -1,0 +1,675 @@
+// Stand-in for CrystalDecisions.CrystalReports.Engine (Crystal Reports runtime). No .rpt layout can
+// be read, so a document keeps what the code gives it: the file or resource it names, the
+// parameter values, the record selection formula, the data source (as DataTables), the opened
+// subreports, the log-on information and the print options. The viewer shows these, and
+// PrintToPrinter prints them as plain text through a PrintDocument.
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.ComponentModel;
+using System.Data;
+using System.Drawing;
+using System.Drawing.Printing;
+using System.IO;
+using System.Text;
+using System.Windows.Forms;
+using CrystalDecisions.Shared;
+
+namespace CrystalDecisions.CrystalReports.Engine
+{
+	public class ReportDocument : Component
+	{
+		private string filePath = "";
+		private bool isLoaded;
+		private string recordSelectionFormula = "";
+		private readonly List<KeyValuePair<string, object>> parameterValues = new List<KeyValuePair<string, object>>();
+		private readonly List<ReportDocument> subreports = new List<ReportDocument>();
+		private string subreportName;
+		private Database database = new Database();
+		private PrintOptions printOptions = new PrintOptions();
+		private ReportDefinition reportDefinition = new ReportDefinition();
+		private DataDefinition dataDefinition = new DataDefinition();
+
+		/// <summary>
+		/// Records the layout file. A missing file is no error: no layout is read either way.
+		/// </summary>
+		public void Load(string filename)
+		{
+			Clear();
+			filePath = filename ?? "";
+			isLoaded = true;
+		}
+
+		public string FilePath
+		{
+			get { return filePath; }
+		}
+
+		public bool IsLoaded
+		{
+			get { return isLoaded; }
+		}
+
+		/// <summary>A layout saved with data is never read, so there is none.</summary>
+		public bool HasSavedData
+		{
+			get { return false; }
+		}
+
+		public string RecordSelectionFormula
+		{
+			get { return recordSelectionFormula; }
+			set { recordSelectionFormula = value ?? ""; }
+		}
+
+		public Database Database
+		{
+			get { return database; }
+		}
+
+		public PrintOptions PrintOptions
+		{
+			get { return printOptions; }
+		}
+
+		public ReportDefinition ReportDefinition
+		{
+			get { return reportDefinition; }
+		}
+
+		public DataDefinition DataDefinition
+		{
+			get { return dataDefinition; }
+		}
+
+		/// <summary>A value set again under the same name replaces the earlier one.</summary>
+		public void SetParameterValue(string name, object val)
+		{
+			int index = parameterValues.FindIndex(p => string.Equals(p.Key, name, StringComparison.OrdinalIgnoreCase));
+			if (index >= 0)
+				parameterValues[index] = new KeyValuePair<string, object>(name, val);
+			else
+				parameterValues.Add(new KeyValuePair<string, object>(name, val));
+			dataDefinition.ParameterFields.Named(name);
+		}
+
+		/// <summary>
+		/// Takes a DataSet, a DataTable or DataView, or a list of objects (one column per public
+		/// property); the rows are copied, as the report reads them at this point.
+		/// </summary>
+		public void SetDataSource(object dataSource)
+		{
+			List<DataTable> tables = new List<DataTable>();
+			if (dataSource is DataSet)
+			{
+				foreach (DataTable table in ((DataSet)dataSource).Tables)
+					tables.Add(table.Copy());
+			}
+			else if (dataSource is DataTable)
+				tables.Add(((DataTable)dataSource).Copy());
+			else if (dataSource is DataView)
+				tables.Add(((DataView)dataSource).ToTable());
+			else if (dataSource is IEnumerable)
+				tables.Add(TableFromList((IEnumerable)dataSource));
+			else
+				throw new ArgumentException("Unsupported data source: " + (dataSource == null ? "null" : dataSource.GetType().FullName));
+			database = new Database(tables);
+		}
+
+		private static DataTable TableFromList(IEnumerable list)
+		{
+			PropertyDescriptorCollection properties = ListBindingHelper.GetListItemProperties(list);
+			DataTable table = new DataTable(ListBindingHelper.GetListItemType(list).Name);
+			foreach (PropertyDescriptor property in properties)
+			{
+				Type type = Nullable.GetUnderlyingType(property.PropertyType) ?? property.PropertyType;
+				table.Columns.Add(property.Name, type.IsEnum ? typeof(string) : type);
+			}
+			foreach (object item in list)
+			{
+				DataRow row = table.NewRow();
+				foreach (PropertyDescriptor property in properties)
+				{
+					object value = property.GetValue(item);
+					row[property.Name] = value == null ? DBNull.Value : (value is Enum ? value.ToString() : value);
+				}
+				table.Rows.Add(row);
+			}
+			return table;
+		}
+
+		/// <summary>The same name gives the same subreport document.</summary>
+		public ReportDocument OpenSubreport(string subreportName)
+		{
+			foreach (ReportDocument open in subreports)
+				if (string.Equals(open.subreportName, subreportName, StringComparison.OrdinalIgnoreCase))
+					return open;
+			ReportDocument subreport = new ReportDocument();
+			subreport.subreportName = subreportName;
+			subreport.filePath = filePath;
+			subreport.isLoaded = true;
+			subreports.Add(subreport);
+			return subreport;
+		}
+
+		/// <summary>
+		/// Prints the report's content as text; start and end page 0 print every page. With no
+		/// printer installed the pages are drawn on A4-sized bitmaps and dropped.
+		/// </summary>
+		public void PrintToPrinter(int nCopies, bool collated, int startPageN, int endPageN)
+		{
+			string[] lines = ToText().Split('\n');
+			int fromPage = Math.Max(1, startPageN);
+			int toPage = endPageN > 0 ? endPageN : int.MaxValue;
+			int next = 0;
+			int page = 1;
+			using (Font font = new Font(FontFamily.GenericMonospace, 8f))
+			using (PrintDocument document = new PrintDocument())
+			{
+				PrintPageEventHandler printPage = (sender, e) =>
+				{
+					float lineHeight = font.GetHeight(e.Graphics);
+					int perPage = Math.Max(1, (int)(e.MarginBounds.Height / lineHeight));
+					for (; page < fromPage && next < lines.Length; page++)
+						next += perPage;
+					float y = e.MarginBounds.Top;
+					for (int i = 0; i < perPage && next < lines.Length; i++, next++)
+					{
+						e.Graphics.DrawString(lines[next], font, Brushes.Black, e.MarginBounds.Left, y);
+						y += lineHeight;
+					}
+					e.HasMorePages = next < lines.Length && page < toPage;
+					page++;
+				};
+				if (document.PrinterSettings.IsValid)
+				{
+					document.DocumentName = DisplayName;
+					document.PrinterSettings.Copies = (short)Math.Max(1, nCopies);
+					document.PrinterSettings.Collate = collated;
+					printOptions.ApplyTo(document);
+					document.PrintPage += printPage;
+					document.Print();
+					return;
+				}
+				Rectangle pageBounds = new Rectangle(0, 0, 827, 1169);
+				PageMargins margins = printOptions.PageMargins;
+				Rectangle marginBounds = Rectangle.FromLTRB(margins.leftMargin * 100 / 1440, margins.topMargin * 100 / 1440,
+					pageBounds.Width - margins.rightMargin * 100 / 1440, pageBounds.Height - margins.bottomMargin * 100 / 1440);
+				PrintPageEventArgs args;
+				do
+				{
+					using (Bitmap bitmap = new Bitmap(pageBounds.Width, pageBounds.Height))
+					using (Graphics graphics = Graphics.FromImage(bitmap))
+					{
+						args = new PrintPageEventArgs(graphics, marginBounds, pageBounds, null);
+						printPage(this, args);
+					}
+				} while (args.HasMorePages);
+			}
+		}
+
+		/// <summary>Forgets the layout, values, data and subreports.</summary>
+		private void Clear()
+		{
+			filePath = "";
+			isLoaded = false;
+			recordSelectionFormula = "";
+			parameterValues.Clear();
+			subreports.Clear();
+			database = new Database();
+			printOptions = new PrintOptions();
+			reportDefinition = new ReportDefinition();
+			dataDefinition = new DataDefinition();
+		}
+
+		internal virtual string DisplayName
+		{
+			get
+			{
+				if (subreportName != null)
+					return subreportName;
+				return filePath.Length > 0 ? Path.GetFileName(filePath.Replace('\\', '/')) : GetType().Name;
+			}
+		}
+
+		internal IList<KeyValuePair<string, object>> ParameterValues
+		{
+			get { return parameterValues; }
+		}
+
+		/// <summary>The table's rows in the order of the report's groups and sort fields.</summary>
+		internal DataView SortedView(DataTable table)
+		{
+			DataView view = new DataView(table);
+			view.Sort = dataDefinition.SortExpression(table);
+			return view;
+		}
+
+		internal IList<ReportDocument> Subreports
+		{
+			get { return subreports; }
+		}
+
+		/// <summary>The content as text: name, parameters, selection formula, then each table.</summary>
+		internal string ToText()
+		{
+			StringBuilder text = new StringBuilder();
+			AppendText(text);
+			return text.ToString();
+		}
+
+		private void AppendText(StringBuilder text)
+		{
+			text.Append(DisplayName).Append('\n');
+			foreach (KeyValuePair<string, object> parameter in parameterValues)
+				text.Append(parameter.Key).Append(" = ").Append(Convert.ToString(parameter.Value)).Append('\n');
+			if (recordSelectionFormula.Length > 0)
+				text.Append("Record selection: ").Append(recordSelectionFormula).Append('\n');
+			foreach (Table table in database.Tables)
+			{
+				DataTable data = table.Data;
+				if (data.Columns.Count == 0)
+					continue;
+				text.Append('\n').Append(data.TableName).Append('\n');
+				List<string> cells = new List<string>();
+				foreach (DataColumn column in data.Columns)
+					cells.Add(column.ColumnName);
+				text.Append(string.Join("\t", cells.ToArray())).Append('\n');
+				foreach (DataRowView row in SortedView(data))
+				{
+					cells.Clear();
+					foreach (object value in row.Row.ItemArray)
+						cells.Add(Convert.ToString(value));
+					text.Append(string.Join("\t", cells.ToArray())).Append('\n');
+				}
+			}
+			foreach (ReportDocument subreport in subreports)
+			{
+				text.Append('\n');
+				subreport.AppendText(text);
+			}
+		}
+	}
+
+	/// <summary>Base of the compiled report classes; the layout is named by ResourceName.</summary>
+	public abstract class ReportClass : ReportDocument
+	{
+		protected ReportClass()
+		{
+		}
+
+		public abstract string ResourceName { get; set; }
+
+		internal override string DisplayName
+		{
+			get { return FilePath.Length > 0 ? base.DisplayName : ResourceName; }
+		}
+	}
+
+	public class Database
+	{
+		private readonly Tables tables;
+
+		internal Database() : this(new List<DataTable>())
+		{
+		}
+
+		internal Database(IList<DataTable> data)
+		{
+			tables = new Tables(data);
+		}
+
+		public Tables Tables
+		{
+			get { return tables; }
+		}
+	}
+
+	/// <summary>One table per DataTable of the data source set.</summary>
+	public class Tables : IEnumerable
+	{
+		private readonly List<Table> tables = new List<Table>();
+
+		internal Tables(IList<DataTable> data)
+		{
+			foreach (DataTable table in data)
+				tables.Add(new Table(table));
+		}
+
+		public int Count
+		{
+			get { return tables.Count; }
+		}
+
+		public Table this[int index]
+		{
+			get { return tables[index]; }
+		}
+
+		/// <summary>A table the data source did not bring is made, empty, as it is named.</summary>
+		public Table this[string tableName]
+		{
+			get
+			{
+				Table table = tables.Find(t => string.Equals(t.Data.TableName, tableName, StringComparison.OrdinalIgnoreCase));
+				if (table == null)
+				{
+					table = new Table(new DataTable(tableName));
+					tables.Add(table);
+				}
+				return table;
+			}
+		}
+
+		public IEnumerator GetEnumerator()
+		{
+			return tables.GetEnumerator();
+		}
+	}
+
+	public class Table
+	{
+		private readonly DataTable data;
+		private readonly FieldDefinitions fields = new FieldDefinitions();
+		private TableLogOnInfo logOnInfo = new TableLogOnInfo();
+
+		internal Table(DataTable data)
+		{
+			this.data = data;
+		}
+
+		public FieldDefinitions Fields
+		{
+			get { return fields; }
+		}
+
+		internal DataTable Data
+		{
+			get { return data; }
+		}
+
+		/// <summary>A copy: changes count once given to ApplyLogOnInfo.</summary>
+		public TableLogOnInfo LogOnInfo
+		{
+			get
+			{
+				TableLogOnInfo copy = new TableLogOnInfo();
+				copy.ConnectionInfo.ServerName = logOnInfo.ConnectionInfo.ServerName;
+				return copy;
+			}
+		}
+
+		public void ApplyLogOnInfo(TableLogOnInfo logonInfo)
+		{
+			TableLogOnInfo applied = new TableLogOnInfo();
+			applied.ConnectionInfo.ServerName = logonInfo.ConnectionInfo.ServerName;
+			logOnInfo = applied;
+		}
+	}
+
+	public class PrintOptions
+	{
+		private PageMargins pageMargins;
+
+		public Shared.PaperSize PaperSize { get; set; }
+
+		public PageMargins PageMargins
+		{
+			get { return pageMargins; }
+		}
+
+		public void ApplyPageMargins(PageMargins margins)
+		{
+			if (margins.leftMargin < 0 || margins.topMargin < 0 || margins.rightMargin < 0 || margins.bottomMargin < 0)
+				throw new ArgumentOutOfRangeException("margins", "Page margins cannot be negative.");
+			pageMargins = margins;
+		}
+
+		/// <summary>Margins go from twips to hundredths of an inch.</summary>
+		internal void ApplyTo(PrintDocument document)
+		{
+			PageSettings page = document.DefaultPageSettings;
+			page.Margins = new Margins(pageMargins.leftMargin * 100 / 1440, pageMargins.rightMargin * 100 / 1440,
+				pageMargins.topMargin * 100 / 1440, pageMargins.bottomMargin * 100 / 1440);
+			if (PaperSize == Shared.PaperSize.PaperA4)
+			{
+				System.Drawing.Printing.PaperSize a4 = null;
+				if (document.PrinterSettings.IsValid)
+					foreach (System.Drawing.Printing.PaperSize size in document.PrinterSettings.PaperSizes)
+						if (size.Kind == PaperKind.A4)
+							a4 = size;
+				page.PaperSize = a4 ?? new System.Drawing.Printing.PaperSize("A4", 827, 1169);
+			}
+		}
+	}
+
+	/// <summary>Sections are made as the code names them, since no layout lists them.</summary>
+	public class ReportDefinition
+	{
+		private readonly Sections sections = new Sections();
+
+		public Sections Sections
+		{
+			get { return sections; }
+		}
+	}
+
+	public class Sections
+	{
+		private readonly List<Section> sections = new List<Section>();
+
+		public Section this[int index]
+		{
+			get
+			{
+				while (sections.Count <= index)
+					sections.Add(new Section(null));
+				return sections[index];
+			}
+		}
+
+		public Section this[string sectionName]
+		{
+			get
+			{
+				Section section = sections.Find(s => s.Name == sectionName);
+				if (section == null)
+				{
+					section = new Section(sectionName);
+					sections.Add(section);
+				}
+				return section;
+			}
+		}
+	}
+
+	public class Section
+	{
+		private readonly ReportObjects reportObjects = new ReportObjects();
+
+		internal Section(string name)
+		{
+			Name = name;
+		}
+
+		internal string Name { get; }
+
+		public ReportObjects ReportObjects
+		{
+			get { return reportObjects; }
+		}
+	}
+
+	public class ReportObjects
+	{
+		private readonly Dictionary<string, ReportObject> objects = new Dictionary<string, ReportObject>();
+
+		public ReportObject this[string name]
+		{
+			get
+			{
+				ReportObject reportObject;
+				if (!objects.TryGetValue(name, out reportObject))
+				{
+					reportObject = new ReportObject();
+					objects.Add(name, reportObject);
+				}
+				return reportObject;
+			}
+		}
+	}
+
+	public class ReportObject
+	{
+		public int Width { get; set; }
+		public int Height { get; set; }
+	}
+
+	public class DataDefinition
+	{
+		private readonly ParameterFieldDefinitions parameterFields = new ParameterFieldDefinitions();
+		private readonly SortFields sortFields = new SortFields();
+		private readonly Groups groups = new Groups();
+
+		public ParameterFieldDefinitions ParameterFields
+		{
+			get { return parameterFields; }
+		}
+
+		public SortFields SortFields
+		{
+			get { return sortFields; }
+		}
+
+		public Groups Groups
+		{
+			get { return groups; }
+		}
+
+		/// <summary>Group fields first, then sort fields, as a DataView sort over the columns present.</summary>
+		internal string SortExpression(DataTable table)
+		{
+			List<string> keys = new List<string>();
+			foreach (Group group in groups.All)
+				if (group.ConditionField != null && table.Columns.Contains(group.ConditionField.Name))
+					keys.Add("[" + group.ConditionField.Name + "]");
+			foreach (SortField sortField in sortFields.All)
+				if (sortField.Field != null && table.Columns.Contains(sortField.Field.Name))
+					keys.Add("[" + sortField.Field.Name + "]" + (sortField.SortDirection == SortDirection.DescendingOrder ? " DESC" : ""));
+			return string.Join(", ", keys.ToArray());
+		}
+	}
+
+	/// <summary>The fields of a table, made as the code names them.</summary>
+	public class FieldDefinitions
+	{
+		private readonly Dictionary<string, FieldDefinition> fields = new Dictionary<string, FieldDefinition>(StringComparer.OrdinalIgnoreCase);
+
+		public FieldDefinition this[string fieldName]
+		{
+			get
+			{
+				FieldDefinition field;
+				if (!fields.TryGetValue(fieldName, out field))
+				{
+					field = new FieldDefinition(fieldName);
+					fields.Add(fieldName, field);
+				}
+				return field;
+			}
+		}
+	}
+
+	public class FieldDefinition
+	{
+		internal FieldDefinition(string name)
+		{
+			Name = name;
+		}
+
+		internal string Name { get; }
+	}
+
+	public class SortFields
+	{
+		private readonly List<SortField> sortFields = new List<SortField>();
+
+		public SortField this[int index]
+		{
+			get
+			{
+				while (sortFields.Count <= index)
+					sortFields.Add(new SortField());
+				return sortFields[index];
+			}
+		}
+
+		internal IList<SortField> All
+		{
+			get { return sortFields; }
+		}
+	}
+
+	public class SortField
+	{
+		public FieldDefinition Field { get; set; }
+		public SortDirection SortDirection { get; set; }
+	}
+
+	public class Groups
+	{
+		private readonly List<Group> groups = new List<Group>();
+
+		public Group this[int index]
+		{
+			get
+			{
+				while (groups.Count <= index)
+					groups.Add(new Group());
+				return groups[index];
+			}
+		}
+
+		internal IList<Group> All
+		{
+			get { return groups; }
+		}
+	}
+
+	public class Group
+	{
+		public FieldDefinition ConditionField { get; set; }
+	}
+
+	/// <summary>Parameters as they are set; a position not yet set is made empty.</summary>
+	public class ParameterFieldDefinitions
+	{
+		private readonly List<ParameterFieldDefinition> fields = new List<ParameterFieldDefinition>();
+
+		public ParameterFieldDefinition this[int index]
+		{
+			get
+			{
+				while (fields.Count <= index)
+					fields.Add(new ParameterFieldDefinition(null));
+				return fields[index];
+			}
+		}
+
+		internal void Named(string name)
+		{
+			if (!fields.Exists(f => string.Equals(f.Name, name, StringComparison.OrdinalIgnoreCase)))
+				fields.Add(new ParameterFieldDefinition(name));
+		}
+	}
+
+	public class ParameterFieldDefinition : IParameterField
+	{
+		internal ParameterFieldDefinition(string name)
+		{
+			Name = name;
+		}
+
+		internal string Name { get; }
+	}
+}
