@@ -1188,9 +1188,9 @@ namespace Events
 		{
 
 			{
-				if (this.OnLoadToolBarEventEvent != null)
+				if (OnLoadToolBarEventEvent != null)
 				{
-					this.OnLoadToolBarEventEvent(Category, showButton);
+					OnLoadToolBarEventEvent(Category, showButton);
 				}
 			}
 			return null;
@@ -1502,9 +1502,9 @@ namespace Events
 		protected void CompanySelectionEvent(string psConnectString)
 		{
 			{
-				if (this.OnCompanySelectionEventEvent != null)
+				if (OnCompanySelectionEventEvent != null)
 				{
-					this.OnCompanySelectionEventEvent(psConnectString);
+					OnCompanySelectionEventEvent(psConnectString);
 				}
 			}
 
@@ -1513,9 +1513,9 @@ namespace Events
 		protected void CompanySelectionChangedEvent(object pCompany)
 		{
 			{
-				if (this.OnCompanySelectionChangedEventEvent != null)
+				if (OnCompanySelectionChangedEventEvent != null)
 				{
-					this.OnCompanySelectionChangedEventEvent(RuntimeHelpers.GetObjectValue(pCompany));
+					OnCompanySelectionChangedEventEvent(RuntimeHelpers.GetObjectValue(pCompany));
 				}
 			}
 
@@ -1524,9 +1524,9 @@ namespace Events
 		protected void AfterSaveContact(object p_contact)
 		{
 			{
-				if (this.OnAfterSaveContactEventEvent != null)
+				if (OnAfterSaveContactEventEvent != null)
 				{
-					this.OnAfterSaveContactEventEvent(RuntimeHelpers.GetObjectValue(p_contact));
+					OnAfterSaveContactEventEvent(RuntimeHelpers.GetObjectValue(p_contact));
 				}
 			}
 		}
@@ -1540,11 +1540,11 @@ namespace Events
 		protected void BeforeSaveContact(ref object p_contact)
 		{
 			{
-				if (this.OnBeforeSaveContactEventEvent != null)
+				if (OnBeforeSaveContactEventEvent != null)
 				{
 					// The ref argument is not routed through GetObjectValue, so handlers receive
 					// and may overwrite the caller's own reference.
-					this.OnBeforeSaveContactEventEvent(ref p_contact);
+					OnBeforeSaveContactEventEvent(ref p_contact);
 				}
 			}
 
@@ -1553,9 +1553,9 @@ namespace Events
 		protected void ContactSelectionChanged(object p_contact)
 		{
 			{
-				if (this.OnSelectionChangedEventEvent != null)
+				if (OnSelectionChangedEventEvent != null)
 				{
-					this.OnSelectionChangedEventEvent(RuntimeHelpers.GetObjectValue(p_contact));
+					OnSelectionChangedEventEvent(RuntimeHelpers.GetObjectValue(p_contact));
 				}
 			}
 
@@ -1568,9 +1568,9 @@ namespace Events
 		protected void ContactDetailsAlteredEvent(ContactDetail DETAIL, string sNewDetail)
 		{
 			{
-				if (this.OnContactDetailsAlteredEventEvent != null)
+				if (OnContactDetailsAlteredEventEvent != null)
 				{
-					this.OnContactDetailsAlteredEventEvent(DETAIL, sNewDetail);
+					OnContactDetailsAlteredEventEvent(DETAIL, sNewDetail);
 				}
 			}
 
@@ -1579,9 +1579,9 @@ namespace Events
 		protected void SendContactIDEvent(int pContactID)
 		{
 			{
-				if (this.OnSendContactIDEventEvent != null)
+				if (OnSendContactIDEventEvent != null)
 				{
-					this.OnSendContactIDEventEvent(pContactID);
+					OnSendContactIDEventEvent(pContactID);
 				}
 			}
 		}
@@ -1589,9 +1589,9 @@ namespace Events
 		protected void SendNominalID(int pNominalID)
 		{
 			{
-				if (this.OnSendNominalIDEventEvent != null)
+				if (OnSendNominalIDEventEvent != null)
 				{
-					this.OnSendNominalIDEventEvent(pNominalID);
+					OnSendNominalIDEventEvent(pNominalID);
 				}
 			}
 
@@ -1600,9 +1600,9 @@ namespace Events
 		protected void GenericFormClosedEvent(Form GForm)
 		{
 			{
-				if (this.OnGenericFormClosedEventEvent != null)
+				if (OnGenericFormClosedEventEvent != null)
 				{
-					this.OnGenericFormClosedEventEvent(GForm);
+					OnGenericFormClosedEventEvent(GForm);
 				}
 			}
 
@@ -1616,9 +1616,9 @@ namespace Events
 		protected void GenericFormClosingEvent(object sender, CancelEventArgs e)
 		{
 			{
-				if (this.OnGenericFormClosingEventEvent != null)
+				if (OnGenericFormClosingEventEvent != null)
 				{
-					this.OnGenericFormClosingEventEvent(RuntimeHelpers.GetObjectValue(sender), e);
+					OnGenericFormClosingEventEvent(RuntimeHelpers.GetObjectValue(sender), e);
 				}
 			}
 
@@ -1627,9 +1627,9 @@ namespace Events
 		protected void GenericFormActivateEvent(Form GForm)
 		{
 			{
-				if (this.OnGenericFormActivateEventEvent != null)
+				if (OnGenericFormActivateEventEvent != null)
 				{
-					this.OnGenericFormActivateEventEvent(GForm);
+					OnGenericFormActivateEventEvent(GForm);
 				}
 			}
 
@@ -1642,9 +1642,9 @@ namespace Events
 		protected void PopulateWindowsControlEvent(Collection Categories, Array sortedForms)
 		{
 			{
-				if (this.OnPopulateWindowsControlEventEvent != null)
+				if (OnPopulateWindowsControlEventEvent != null)
 				{
-					this.OnPopulateWindowsControlEventEvent(Categories, sortedForms);
+					OnPopulateWindowsControlEventEvent(Categories, sortedForms);
 				}
 			}
 
@@ -1653,9 +1653,9 @@ namespace Events
 		protected void InitialiseWindowsControlEvent(Form p_MDIParent)
 		{
 			{
-				if (this.OnInitialiseWindowsControlEventEvent != null)
+				if (OnInitialiseWindowsControlEventEvent != null)
 				{
-					this.OnInitialiseWindowsControlEventEvent(p_MDIParent);
+					OnInitialiseWindowsControlEventEvent(p_MDIParent);
 				}
 			}
 
@@ -1668,9 +1668,9 @@ namespace Events
 		protected void KeyPressEvent(KeyEventArgs KeyCode)
 		{
 			{
-				if (this.OnKeyPressEventEvent != null)
+				if (OnKeyPressEventEvent != null)
 				{
-					this.OnKeyPressEventEvent(KeyCode);
+					OnKeyPressEventEvent(KeyCode);
 				}
 			}
 
@@ -1679,9 +1679,9 @@ namespace Events
 		protected void KeyUpEvent()
 		{
 			{
-				if (this.OnKeyUpEventEvent != null)
+				if (OnKeyUpEventEvent != null)
 				{
-					this.OnKeyUpEventEvent();
+					OnKeyUpEventEvent();
 				}
 			}
 		}
@@ -1692,9 +1692,9 @@ namespace Events
 		protected void FormHandleChangedEvent(string oldHandle, string newHandle)
 		{
 			{
-				if (this.OnFormHandleChangedEventEvent != null)
+				if (OnFormHandleChangedEventEvent != null)
 				{
-					this.OnFormHandleChangedEventEvent(oldHandle, newHandle);
+					OnFormHandleChangedEventEvent(oldHandle, newHandle);
 				}
 			}
 
@@ -1703,9 +1703,9 @@ namespace Events
 		protected void RepopulateWindowsManagerEvent()
 		{
 			{
-				if (this.OnRepopulateWindowsManagerEventEvent != null)
+				if (OnRepopulateWindowsManagerEventEvent != null)
 				{
-					this.OnRepopulateWindowsManagerEventEvent();
+					OnRepopulateWindowsManagerEventEvent();
 				}
 			}
 
@@ -1720,9 +1720,9 @@ namespace Events
 		{
 			{
 				// If there are no subscribers, MDILayout keeps the value the caller passed in.
-				if (this.OnSendMDIlayoutEventEvent != null)
+				if (OnSendMDIlayoutEventEvent != null)
 				{
-					this.OnSendMDIlayoutEventEvent(ref MDILayout);
+					OnSendMDIlayoutEventEvent(ref MDILayout);
 				}
 			}
 
@@ -1734,9 +1734,9 @@ namespace Events
 		protected void UndockDockEvent(bool Dock)
 		{
 			{
-				if (this.OnUndockDockEventEvent != null)
+				if (OnUndockDockEventEvent != null)
 				{
-					this.OnUndockDockEventEvent(Dock);
+					OnUndockDockEventEvent(Dock);
 				}
 			}
 
@@ -1745,9 +1745,9 @@ namespace Events
 		protected void CategoryAreaChangedEvent(string Category)
 		{
 			{
-				if (this.OnCategoryAreaChangedEventEvent != null)
+				if (OnCategoryAreaChangedEventEvent != null)
 				{
-					this.OnCategoryAreaChangedEventEvent(Category);
+					OnCategoryAreaChangedEventEvent(Category);
 				}
 			}
 
@@ -1756,9 +1756,9 @@ namespace Events
 		protected void CloseSavedFormEvent()
 		{
 			{
-				if (this.OnCloseSavedFormEventEvent != null)
+				if (OnCloseSavedFormEventEvent != null)
 				{
-					this.OnCloseSavedFormEventEvent();
+					OnCloseSavedFormEventEvent();
 				}
 			}
 
@@ -1767,9 +1767,9 @@ namespace Events
 		protected void BRAROZOStartEvent()
 		{
 			{
-				if (this.OnBRAROZOStartEventEvent != null)
+				if (OnBRAROZOStartEventEvent != null)
 				{
-					this.OnBRAROZOStartEventEvent();
+					OnBRAROZOStartEventEvent();
 				}
 			}
 
@@ -1781,9 +1781,9 @@ namespace Events
 		protected void ChangeMadeEvent()
 		{
 			{
-				if (this.OnChangeMadeEventEvent != null)
+				if (OnChangeMadeEventEvent != null)
 				{
-					this.OnChangeMadeEventEvent();
+					OnChangeMadeEventEvent();
 				}
 			}
 		}
@@ -1794,9 +1794,9 @@ namespace Events
 		protected void SaveAndCloseOpeningBalances()
 		{
 			{
-				if (this.OnSaveAndCloseOpeningBalancesEvent != null)
+				if (OnSaveAndCloseOpeningBalancesEvent != null)
 				{
-					this.OnSaveAndCloseOpeningBalancesEvent();
+					OnSaveAndCloseOpeningBalancesEvent();
 				}
 			}
 
@@ -1805,9 +1805,9 @@ namespace Events
 		protected void SaveAndNewOpeningBalances()
 		{
 			{
-				if (this.OnSaveAndNewOpeningBalancesEvent != null)
+				if (OnSaveAndNewOpeningBalancesEvent != null)
 				{
-					this.OnSaveAndNewOpeningBalancesEvent();
+					OnSaveAndNewOpeningBalancesEvent();
 				}
 			}
 
@@ -1816,18 +1816,18 @@ namespace Events
 		protected void AbandonOpeningBalances()
 		{
 			{
-				if (this.OnAbandonOpeningBalancesEvent != null)
+				if (OnAbandonOpeningBalancesEvent != null)
 				{
-					this.OnAbandonOpeningBalancesEvent();
+					OnAbandonOpeningBalancesEvent();
 				}
 			}
 		}
 		protected void NewCompanyCreated()
 		{
 			{
-				if (this.OnNewCompanyCreatedEvent != null)
+				if (OnNewCompanyCreatedEvent != null)
 				{
-					this.OnNewCompanyCreatedEvent();
+					OnNewCompanyCreatedEvent();
 				}
 			}
 		}
@@ -1840,9 +1840,9 @@ namespace Events
 		protected void StockItemChangeEvent()
 		{
 			{
-				if (this.OnStockItemChangeEventEvent != null)
+				if (OnStockItemChangeEventEvent != null)
 				{
-					this.OnStockItemChangeEventEvent();
+					OnStockItemChangeEventEvent();
 				}
 			}
 
@@ -1851,9 +1851,9 @@ namespace Events
 		protected void StockItemPerBinChangeEvent()
 		{
 			{
-				if (this.OnStockItemPerBinChangeEventEvent != null)
+				if (OnStockItemPerBinChangeEventEvent != null)
 				{
-					this.OnStockItemPerBinChangeEventEvent();
+					OnStockItemPerBinChangeEventEvent();
 				}
 			}
 
@@ -1862,9 +1862,9 @@ namespace Events
 		protected void StockItemSelectedEvent()
 		{
 			{
-				if (this.OnStockItemSelectedEventEvent != null)
+				if (OnStockItemSelectedEventEvent != null)
 				{
-					this.OnStockItemSelectedEventEvent();
+					OnStockItemSelectedEventEvent();
 				}
 			}
 
@@ -1873,9 +1873,9 @@ namespace Events
 		protected void StockUnitSelectedEvent()
 		{
 			{
-				if (this.OnStockUnitSelectedEventEvent != null)
+				if (OnStockUnitSelectedEventEvent != null)
 				{
-					this.OnStockUnitSelectedEventEvent();
+					OnStockUnitSelectedEventEvent();
 				}
 			}
 
@@ -1884,9 +1884,9 @@ namespace Events
 		protected void StockBinSelectedEvent()
 		{
 			{
-				if (this.OnStockBinSelectedEventEvent != null)
+				if (OnStockBinSelectedEventEvent != null)
 				{
-					this.OnStockBinSelectedEventEvent();
+					OnStockBinSelectedEventEvent();
 				}
 			}
 
@@ -1899,9 +1899,9 @@ namespace Events
 		protected void StockQtyDPChangeEvent()
 		{
 			{
-				if (this.OnStockQtyDPChangeEventEvent != null)
+				if (OnStockQtyDPChangeEventEvent != null)
 				{
-					this.OnStockQtyDPChangeEventEvent();
+					OnStockQtyDPChangeEventEvent();
 				}
 			}
 
@@ -1910,9 +1910,9 @@ namespace Events
 		protected void StockPriceDPChangeEvent()
 		{
 			{
-				if (this.OnStockPriceDPChangeEventEvent != null)
+				if (OnStockPriceDPChangeEventEvent != null)
 				{
-					this.OnStockPriceDPChangeEventEvent();
+					OnStockPriceDPChangeEventEvent();
 				}
 			}
 
@@ -1921,9 +1921,9 @@ namespace Events
 		protected void StockNewItemEvent()
 		{
 			{
-				if (this.OnStockNewItemEventEvent != null)
+				if (OnStockNewItemEventEvent != null)
 				{
-					this.OnStockNewItemEventEvent();
+					OnStockNewItemEventEvent();
 				}
 			}
 
@@ -1932,9 +1932,9 @@ namespace Events
 		protected void StockSaveItemEvent()
 		{
 			{
-				if (this.OnStockSaveItemEventEvent != null)
+				if (OnStockSaveItemEventEvent != null)
 				{
-					this.OnStockSaveItemEventEvent();
+					OnStockSaveItemEventEvent();
 				}
 			}
 
@@ -1943,9 +1943,9 @@ namespace Events
 		protected void StockDeleteItemEvent()
 		{
 			{
-				if (this.OnStockDeleteItemEventEvent != null)
+				if (OnStockDeleteItemEventEvent != null)
 				{
-					this.OnStockDeleteItemEventEvent();
+					OnStockDeleteItemEventEvent();
 				}
 			}
 
@@ -1954,9 +1954,9 @@ namespace Events
 		protected void StockOpenItemEvent()
 		{
 			{
-				if (this.OnStockOpenItemEventEvent != null)
+				if (OnStockOpenItemEventEvent != null)
 				{
-					this.OnStockOpenItemEventEvent();
+					OnStockOpenItemEventEvent();
 				}
 			}
 
@@ -1965,9 +1965,9 @@ namespace Events
 		protected void StockGoodsReceivedEvent()
 		{
 			{
-				if (this.OnStockGoodsReceivedEventEvent != null)
+				if (OnStockGoodsReceivedEventEvent != null)
 				{
-					this.OnStockGoodsReceivedEventEvent();
+					OnStockGoodsReceivedEventEvent();
 				}
 			}
 
@@ -1976,9 +1976,9 @@ namespace Events
 		protected void StockGoodsDispatchedEvent()
 		{
 			{
-				if (this.OnStockGoodsDispatchedEventEvent != null)
+				if (OnStockGoodsDispatchedEventEvent != null)
 				{
-					this.OnStockGoodsDispatchedEventEvent();
+					OnStockGoodsDispatchedEventEvent();
 				}
 			}
 
@@ -1987,9 +1987,9 @@ namespace Events
 		protected void StockViewCodeTablesEvent()
 		{
 			{
-				if (this.OnStockViewCodeTablesEventEvent != null)
+				if (OnStockViewCodeTablesEventEvent != null)
 				{
-					this.OnStockViewCodeTablesEventEvent();
+					OnStockViewCodeTablesEventEvent();
 				}
 			}
 		}

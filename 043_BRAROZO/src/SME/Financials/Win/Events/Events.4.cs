@@ -1,11 +1,7 @@
 using System;
 
-
 using System.Collections;
 using System.Windows.Forms;
-using DataAccess = BRAROZO.Core.DataAccess;
-
-using Businesslogic = BRAROZO.SME.Financials.Win.BusinessLogic;
 
 namespace BRAROZO.SME.Financials.Win.Events
 {
@@ -16,248 +12,134 @@ namespace BRAROZO.SME.Financials.Win.Events
         /// local and test it for null before invoking, so a handler removed between the test and
         /// the call cannot cause a NullReferenceException.
         /// </summary>
-        public delegate void OnSelectionChangedEventEventHandler(string moduleID);
-        public static event OnSelectionChangedEventEventHandler OnSelectionChangedEvent;
+        public static event OnSelectionChangedEventEventHandler OnSelectionChangedEvent { add { OnSelectionChangedEventEvent += value; } remove { OnSelectionChangedEventEvent -= value; } }
 
-        public delegate void OnContactDetailsAlteredEventEventHandler(string contactID);
-        public static event OnContactDetailsAlteredEventEventHandler OnContactDetailsAlteredEvent;
+        public static event OnContactDetailsAlteredEventEventHandler OnContactDetailsAlteredEvent { add { OnContactDetailsAlteredEventEvent += value; } remove { OnContactDetailsAlteredEventEvent -= value; } }
 
-        public static event Events.OnBankRecSaveAndNewEventEventHandler OnBankRecSaveAndNewEvent;
+        public static event Events.OnBankRecSaveAndNewEventEventHandler OnBankRecSaveAndNewEvent { add { OnBankRecSaveAndNewEventEvent += value; } remove { OnBankRecSaveAndNewEventEvent -= value; } }
 
-        public static event Events.OnSendContactIDEventEventHandler OnSendContactIDEvent;
+        public static event Events.OnSendContactIDEventEventHandler OnSendContactIDEvent { add { OnSendContactIDEventEvent += value; } remove { OnSendContactIDEventEvent -= value; } }
 
-        public static event Events.OnSendNominalIDEventEventHandler OnSendNominalIDEvent;
+        public static event Events.OnSendNominalIDEventEventHandler OnSendNominalIDEvent { add { OnSendNominalIDEventEvent += value; } remove { OnSendNominalIDEventEvent -= value; } }
 
-        public static event Events.OnBankReconcileEventEventHandler OnBankReconcileEvent;
+        public static event Events.OnBankReconcileEventEventHandler OnBankReconcileEvent { add { OnBankReconcileEventEvent += value; } remove { OnBankReconcileEventEvent -= value; } }
 
         /// <summary>
         /// Handlers run synchronously, in subscription order, on the raising thread. An exception
         /// in one handler stops the later handlers and reaches the caller.
         /// </summary>
-        public delegate void OnGenericFormActivateEventEventHandler(string moduleID, Businesslogic.COSTAPFinancial cost, Businesslogic.ContextMenu.eCompanyContext context);
-        public static event OnGenericFormActivateEventEventHandler OnGenericFormActivateEvent;
+        public static event OnGenericFormActivateEventEventHandler OnGenericFormActivateEvent { add { OnGenericFormActivateEventEvent += value; } remove { OnGenericFormActivateEventEvent -= value; } }
 
-        /// <summary>
-        /// The close mode is passed through as given. Each handler decides how to react to each
-        /// eCloseMode value.
-        /// </summary>
-        public delegate void OnGenericFormClosedEventEventHandler(string moduleID, eCloseMode closeMode);
-        public static event OnGenericFormClosedEventEventHandler OnGenericFormClosedEvent;
+        public static event OnGenericFormClosedEventEventHandler OnGenericFormClosedEvent { add { OnGenericFormClosedEventEvent += value; } remove { OnGenericFormClosedEventEvent -= value; } }
 
-        public delegate void OnDeleteBankAccountEventEventHandler();
-        public static event OnDeleteBankAccountEventEventHandler OnDeleteBankAccountEvent;
+        public static event OnDeleteBankAccountEventEventHandler OnDeleteBankAccountEvent { add { OnDeleteBankAccountEventEvent += value; } remove { OnDeleteBankAccountEventEvent -= value; } }
 
-        public delegate void OnGenericFormClosingEventEventHandler(string moduleID);
-        public static event OnGenericFormClosingEventEventHandler OnGenericFormClosingEvent;
+        public static event OnGenericFormClosingEventEventHandler OnGenericFormClosingEvent { add { OnGenericFormClosingEventEvent += value; } remove { OnGenericFormClosingEventEvent -= value; } }
 
-        /// <summary>
-        /// The holder form is passed by reference, so every subscriber sees and can change the same
-        /// instance.
-        /// </summary>
-        public delegate void OnNewBankAccountEventEventHandler(frmGenericHolder genericFormHolder, string moduleID, Businesslogic.COSTAPFinancial cost, Businesslogic.ContextMenu.eCompanyContext context);
-        public static event OnNewBankAccountEventEventHandler OnNewBankAccountEvent;
+        public static event OnNewBankAccountEventEventHandler OnNewBankAccountEvent { add { OnNewBankAccountEventEvent += value; } remove { OnNewBankAccountEventEvent -= value; } }
 
-        public delegate void OnInitialiseWindowsControlEventEventHandler();
-        public static event OnInitialiseWindowsControlEventEventHandler OnInitialiseWindowsControlEvent;
+        public static event OnInitialiseWindowsControlEventEventHandler OnInitialiseWindowsControlEvent { add { OnInitialiseWindowsControlEventEvent += value; } remove { OnInitialiseWindowsControlEventEvent -= value; } }
 
-        /// <summary>
-        /// lastRun is a DateTime value, so it cannot be null. Handlers that need "no previous run"
-        /// must agree on a sentinel value such as DateTime.MinValue.
-        /// </summary>
-        public delegate void OnNewCompanyCreatedEventHandler(DateTime lastRun);
-        public static event OnNewCompanyCreatedEventHandler OnNewCompanyCreated;
+        public static event OnNewCompanyCreatedEventHandler OnNewCompanyCreated { add { OnNewCompanyCreatedEvent += value; } remove { OnNewCompanyCreatedEvent -= value; } }
 
-        public static event Events.OnKeyPressEventEventHandler OnKeyPressEvent;
+        public static event Events.OnKeyPressEventEventHandler OnKeyPressEvent { add { OnKeyPressEventEvent += value; } remove { OnKeyPressEventEvent -= value; } }
 
-        public static event Events.OnKeyUpEventEventHandler OnKeyUpEvent;
+        public static event Events.OnKeyUpEventEventHandler OnKeyUpEvent { add { OnKeyUpEventEvent += value; } remove { OnKeyUpEventEvent -= value; } }
 
-        public delegate void OnFormHandleChangedEventEventHandler(string moduleID, Businesslogic.COSTAPFinancial cost);
-        public static event OnFormHandleChangedEventEventHandler OnFormHandleChangedEvent;
+        public static event OnFormHandleChangedEventEventHandler OnFormHandleChangedEvent { add { OnFormHandleChangedEventEvent += value; } remove { OnFormHandleChangedEventEvent -= value; } }
 
-        public delegate void OnAbandonOpeningBalancesEventHandler();
-        public static event OnAbandonOpeningBalancesEventHandler OnAbandonOpeningBalances;
+        public static event OnAbandonOpeningBalancesEventHandler OnAbandonOpeningBalances { add { OnAbandonOpeningBalancesEvent += value; } remove { OnAbandonOpeningBalancesEvent -= value; } }
 
-        public delegate void OnRepopulateWindowsManagerEventEventHandler();
-        public static event OnRepopulateWindowsManagerEventEventHandler OnRepopulateWindowsManagerEvent;
+        public static event OnRepopulateWindowsManagerEventEventHandler OnRepopulateWindowsManagerEvent { add { OnRepopulateWindowsManagerEventEvent += value; } remove { OnRepopulateWindowsManagerEventEvent -= value; } }
 
-        public delegate void OnSaveAndNewOpeningBalancesEventHandler();
-        public static event OnSaveAndNewOpeningBalancesEventHandler OnSaveAndNewOpeningBalances;
+        public static event OnSaveAndNewOpeningBalancesEventHandler OnSaveAndNewOpeningBalances { add { OnSaveAndNewOpeningBalancesEvent += value; } remove { OnSaveAndNewOpeningBalancesEvent -= value; } }
 
-        public delegate void OnSendMDIlayoutEventEventHandler(eTaskPaneMode mode);
-        public static event OnSendMDIlayoutEventEventHandler OnSendMDIlayoutEvent;
+        public static event OnSendMDIlayoutEventEventHandler OnSendMDIlayoutEvent { add { OnSendMDIlayoutEventEvent += value; } remove { OnSendMDIlayoutEventEvent -= value; } }
 
-        public delegate void OnUndockDockEventEventHandler(string moduleID, Businesslogic.COSTAPFinancial cost, eFormLoadMethod loadType);
-        public static event OnUndockDockEventEventHandler OnUndockDockEvent;
+        public static event OnUndockDockEventEventHandler OnUndockDockEvent { add { OnUndockDockEventEvent += value; } remove { OnUndockDockEventEvent -= value; } }
 
-        /// <summary>
-        /// ArrayList is untyped. Handlers cast its elements and get an InvalidCastException at run
-        /// time if the raiser fills it with another type. The list is shared, not copied, so a
-        /// handler that changes it changes it for the handlers that run after it.
-        /// </summary>
-        public delegate void OnPopulateWindowsControlEventEventHandler(ArrayList costapList, bool bRepopulateCategories);
-        public static event OnPopulateWindowsControlEventEventHandler OnPopulateWindowsControlEvent;
+        public static event OnPopulateWindowsControlEventEventHandler OnPopulateWindowsControlEvent { add { OnPopulateWindowsControlEventEvent += value; } remove { OnPopulateWindowsControlEventEvent -= value; } }
 
-        public delegate void OnSaveAndCloseOpeningBalancesEventHandler();
-        public static event OnSaveAndCloseOpeningBalancesEventHandler OnSaveAndCloseOpeningBalances;
+        public static event OnSaveAndCloseOpeningBalancesEventHandler OnSaveAndCloseOpeningBalances { add { OnSaveAndCloseOpeningBalancesEvent += value; } remove { OnSaveAndCloseOpeningBalancesEvent -= value; } }
 
-        public delegate void OnCategoryAreaChangedEventEventHandler();
-        public static event OnCategoryAreaChangedEventEventHandler OnCategoryAreaChangedEvent;
+        public static event OnCategoryAreaChangedEventEventHandler OnCategoryAreaChangedEvent { add { OnCategoryAreaChangedEventEvent += value; } remove { OnCategoryAreaChangedEventEvent -= value; } }
 
-        /// <summary>
-        /// restartFlag and resetScreen are independent flags. Handlers must accept all four
-        /// combinations.
-        /// </summary>
-        public delegate void OnRefeshContactCatListEventEventHandler(bool restartFlag, bool resetScreen);
-        public static event OnRefeshContactCatListEventEventHandler OnRefeshContactCatListEvent;
+        public static event OnRefeshContactCatListEventEventHandler OnRefeshContactCatListEvent { add { OnRefeshContactCatListEventEvent += value; } remove { OnRefeshContactCatListEventEvent -= value; } }
 
-        /// <summary>
-        /// A delegate type may be declared after the event that uses it. Declaration order within
-        /// the class has no effect.
-        /// </summary>
-        public static event Events.OnCloseSavedFormEventEventHandler OnCloseSavedFormEvent;
-        public delegate void OnCloseSavedFormEventEventHandler(string action, bool hideCheck);
+        public static event Events.OnCloseSavedFormEventEventHandler OnCloseSavedFormEvent { add { OnCloseSavedFormEventEvent += value; } remove { OnCloseSavedFormEventEvent -= value; } }
 
-        public delegate void OnBRAROZOStartEventEventHandler(bool brarozoStart);
-        public static event OnBRAROZOStartEventEventHandler OnBRAROZOStartEvent;
+        public static event OnBRAROZOStartEventEventHandler OnBRAROZOStartEvent { add { OnBRAROZOStartEventEvent += value; } remove { OnBRAROZOStartEventEvent -= value; } }
 
-        public delegate void OnChangeMadeEventEventHandler();
-        public static event OnChangeMadeEventEventHandler OnChangeMadeEvent;
+        public static event OnChangeMadeEventEventHandler OnChangeMadeEvent { add { OnChangeMadeEventEvent += value; } remove { OnChangeMadeEventEvent -= value; } }
 
-        public static event Events.OnAbandonContactCategoryChangesEventEventHandler OnAbandonContactCategoryChangesEvent;
-        public delegate void OnAbandonContactCategoryChangesEventEventHandler();
+        public static event Events.OnAbandonContactCategoryChangesEventEventHandler OnAbandonContactCategoryChangesEvent { add { OnAbandonContactCategoryChangesEventEvent += value; } remove { OnAbandonContactCategoryChangesEventEvent -= value; } }
 
-        public delegate void OnStockItemChangeEventEventHandler();
-        public static event OnStockItemChangeEventEventHandler OnStockItemChangeEvent;
+        public static event OnStockItemChangeEventEventHandler OnStockItemChangeEvent { add { OnStockItemChangeEventEvent += value; } remove { OnStockItemChangeEventEvent -= value; } }
 
-        public static event OnSaveAndCloseContactCategoriesEventEventHandler OnSaveAndCloseContactCategoriesEvent;
-        public delegate void OnSaveAndCloseContactCategoriesEventEventHandler();
+        public static event OnSaveAndCloseContactCategoriesEventEventHandler OnSaveAndCloseContactCategoriesEvent { add { OnSaveAndCloseContactCategoriesEventEvent += value; } remove { OnSaveAndCloseContactCategoriesEventEvent -= value; } }
 
-        public delegate void OnStockItemPerBinChangeEventEventHandler();
-        public static event OnStockItemPerBinChangeEventEventHandler OnStockItemPerBinChangeEvent;
+        public static event OnStockItemPerBinChangeEventEventHandler OnStockItemPerBinChangeEvent { add { OnStockItemPerBinChangeEventEvent += value; } remove { OnStockItemPerBinChangeEventEvent -= value; } }
 
-        public delegate void OnStockItemSelectedEventEventHandler();
-        public static event OnStockItemSelectedEventEventHandler OnStockItemSelectedEvent;
+        public static event OnStockItemSelectedEventEventHandler OnStockItemSelectedEvent { add { OnStockItemSelectedEventEvent += value; } remove { OnStockItemSelectedEventEvent -= value; } }
 
-        public delegate void OnSaveContactCategoriesEventEventHandler();
-        public static event OnSaveContactCategoriesEventEventHandler OnSaveContactCategoriesEvent;
+        public static event OnSaveContactCategoriesEventEventHandler OnSaveContactCategoriesEvent { add { OnSaveContactCategoriesEventEvent += value; } remove { OnSaveContactCategoriesEventEvent -= value; } }
 
-        public delegate void OnStockUnitSelectedEventEventHandler();
-        public static event OnStockUnitSelectedEventEventHandler OnStockUnitSelectedEvent;
+        public static event OnStockUnitSelectedEventEventHandler OnStockUnitSelectedEvent { add { OnStockUnitSelectedEventEvent += value; } remove { OnStockUnitSelectedEventEvent -= value; } }
 
-        public delegate void OnStockBinSelectedEventEventHandler();
-        public static event OnStockBinSelectedEventEventHandler OnStockBinSelectedEvent;
+        public static event OnStockBinSelectedEventEventHandler OnStockBinSelectedEvent { add { OnStockBinSelectedEventEvent += value; } remove { OnStockBinSelectedEventEvent -= value; } }
 
-        /// <summary>
-        /// Both lists are passed as the same instances the raiser holds. A handler that keeps them
-        /// must copy them if the raiser may reuse or clear them later.
-        /// </summary>
-        public delegate void OnContactCategoriesEventEventHandler(ArrayList contactCategoryList, ArrayList companyCatgeoryList);
-        public static event OnContactCategoriesEventEventHandler OnContactCategoriesEvent;
+        public static event OnContactCategoriesEventEventHandler OnContactCategoriesEvent { add { OnContactCategoriesEventEvent += value; } remove { OnContactCategoriesEventEvent -= value; } }
 
-        public delegate void OnStockQtyDPChangeEventEventHandler();
-        public static event OnStockQtyDPChangeEventEventHandler OnStockQtyDPChangeEvent;
+        public static event OnStockQtyDPChangeEventEventHandler OnStockQtyDPChangeEvent { add { OnStockQtyDPChangeEventEvent += value; } remove { OnStockQtyDPChangeEventEvent -= value; } }
 
-        public delegate void OnStockPriceDPChangeEventEventHandler();
-        public static event OnStockPriceDPChangeEventEventHandler OnStockPriceDPChangeEvent;
+        public static event OnStockPriceDPChangeEventEventHandler OnStockPriceDPChangeEvent { add { OnStockPriceDPChangeEventEvent += value; } remove { OnStockPriceDPChangeEventEvent -= value; } }
 
-        public delegate void OnSaveCompanyEventEventHandler();
-        public static event OnSaveCompanyEventEventHandler OnSaveCompanyEvent;
+        public static event OnSaveCompanyEventEventHandler OnSaveCompanyEvent { add { OnSaveCompanyEventEvent += value; } remove { OnSaveCompanyEventEvent -= value; } }
 
-        public delegate void OnStockNewItemEventEventHandler();
-        public static event OnStockNewItemEventEventHandler OnStockNewItemEvent;
+        public static event OnStockNewItemEventEventHandler OnStockNewItemEvent { add { OnStockNewItemEventEvent += value; } remove { OnStockNewItemEventEvent -= value; } }
 
-        public static event OnStockSaveItemEventEventHandler OnStockSaveItemEvent;
-        /// <summary>
-        /// allPricebandsChanged lets a handler tell a save that touched every price band apart from
-        /// a partial save, without reloading the item.
-        /// </summary>
-        public delegate void OnStockSaveItemEventEventHandler(int stockItemID, bool allPricebandsChanged);
+        public static event OnStockSaveItemEventEventHandler OnStockSaveItemEvent { add { OnStockSaveItemEventEvent += value; } remove { OnStockSaveItemEventEvent -= value; } }
 
-        public delegate void OnUpdateBalanceNowEventEventHandler();
+        public static event OnUpdateBalanceNowEventEventHandler OnUpdateBalanceNowEvent { add { OnUpdateBalanceNowEventEvent += value; } remove { OnUpdateBalanceNowEventEvent -= value; } }
 
-        public static event OnUpdateBalanceNowEventEventHandler OnUpdateBalanceNowEvent;
+        public static event OnStockDeleteItemEventEventHandler OnStockDeleteItemEvent { add { OnStockDeleteItemEventEvent += value; } remove { OnStockDeleteItemEventEvent -= value; } }
 
-        public static event OnStockDeleteItemEventEventHandler OnStockDeleteItemEvent;
-        public delegate void OnStockDeleteItemEventEventHandler();
+        public static event OnSetClientSyncModeEventEventHandler OnSetClientSyncModeEvent { add { OnSetClientSyncModeEventEvent += value; } remove { OnSetClientSyncModeEventEvent -= value; } }
 
-        /// <summary>
-        /// isMaster is the only sync-mode input. Handlers switch behaviour on it alone.
-        /// </summary>
-        public delegate void OnSetClientSyncModeEventEventHandler(bool isMaster);
-        public static event OnSetClientSyncModeEventEventHandler OnSetClientSyncModeEvent;
+        public static event OnStockOpenItemEventEventHandler OnStockOpenItemEvent { add { OnStockOpenItemEventEvent += value; } remove { OnStockOpenItemEventEvent -= value; } }
 
-        public static event OnStockOpenItemEventEventHandler OnStockOpenItemEvent;
-        public delegate void OnStockOpenItemEventEventHandler();
+        public static event OnStockGoodsReceivedEventEventHandler OnStockGoodsReceivedEvent { add { OnStockGoodsReceivedEventEvent += value; } remove { OnStockGoodsReceivedEventEvent -= value; } }
 
-        public delegate void OnStockGoodsReceivedEventEventHandler();
+        public static event OnStockGoodsDispatchedEventEventHandler OnStockGoodsDispatchedEvent { add { OnStockGoodsDispatchedEventEvent += value; } remove { OnStockGoodsDispatchedEventEvent -= value; } }
 
-        public static event OnStockGoodsReceivedEventEventHandler OnStockGoodsReceivedEvent;
+        public static event OnSetOpeningBalanceModeEventEventHandler OnSetOpeningBalanceModeEvent { add { OnSetOpeningBalanceModeEventEvent += value; } remove { OnSetOpeningBalanceModeEventEvent -= value; } }
 
-        public static event OnStockGoodsDispatchedEventEventHandler OnStockGoodsDispatchedEvent;
+        public static event OnStockViewCodeTablesEventEventHandler OnStockViewCodeTablesEvent { add { OnStockViewCodeTablesEventEvent += value; } remove { OnStockViewCodeTablesEventEvent -= value; } }
 
-        public delegate void OnStockGoodsDispatchedEventEventHandler();
+        public static event OnDeleteAddressEventEventHandler OnDeleteAddressEvent { add { OnDeleteAddressEventEvent += value; } remove { OnDeleteAddressEventEvent -= value; } }
 
-        public delegate void OnSetOpeningBalanceModeEventEventHandler();
-        public static event OnSetOpeningBalanceModeEventEventHandler OnSetOpeningBalanceModeEvent;
+        public static event OnStockItemSelectedChangeEventEventHandler OnStockItemSelectedChangeEvent { add { OnStockItemSelectedChangeEventEvent += value; } remove { OnStockItemSelectedChangeEventEvent -= value; } }
 
-        public delegate void OnStockViewCodeTablesEventEventHandler();
-        public static event OnStockViewCodeTablesEventEventHandler OnStockViewCodeTablesEvent;
+        public static event OnStockSaveAndCloseEventEventHandler OnStockSaveAndCloseEvent { add { OnStockSaveAndCloseEventEvent += value; } remove { OnStockSaveAndCloseEventEvent -= value; } }
 
-        public static event OnDeleteAddressEventEventHandler OnDeleteAddressEvent;
-        public delegate void OnDeleteAddressEventEventHandler();
+        public static event OnNewAddressEventEventHandler OnNewAddressEvent { add { OnNewAddressEventEvent += value; } remove { OnNewAddressEventEvent -= value; } }
 
-        public static event OnStockItemSelectedChangeEventEventHandler OnStockItemSelectedChangeEvent;
+        public static event OnStockSaveAndNewEventEventHandler OnStockSaveAndNewEvent { add { OnStockSaveAndNewEventEvent += value; } remove { OnStockSaveAndNewEventEvent -= value; } }
 
-        public delegate void OnStockItemSelectedChangeEventEventHandler();
+        public static event OnStockDeleteRowEventEventHandler OnStockDeleteRowEvent { add { OnStockDeleteRowEventEvent += value; } remove { OnStockDeleteRowEventEvent -= value; } }
 
-        public static event OnStockSaveAndCloseEventEventHandler OnStockSaveAndCloseEvent;
+        public static event OnGetLicenceEventEventHandler OnGetLicenceEvent { add { OnGetLicenceEventEvent += value; } remove { OnGetLicenceEventEvent -= value; } }
 
-        public delegate void OnStockSaveAndCloseEventEventHandler();
+        public static event OnStockItemRefreshEventEventHandler OnStockItemRefreshEvent { add { OnStockItemRefreshEventEvent += value; } remove { OnStockItemRefreshEventEvent -= value; } }
 
-        public static event OnNewAddressEventEventHandler OnNewAddressEvent;
-        public delegate void OnNewAddressEventEventHandler();
+        public static event OnStockLeadTimeChangeEventEventHandler OnStockLeadTimeChangeEvent { add { OnStockLeadTimeChangeEventEvent += value; } remove { OnStockLeadTimeChangeEventEvent -= value; } }
 
-        public static event OnStockSaveAndNewEventEventHandler OnStockSaveAndNewEvent;
+        public static event OnGiveLicenceEventEventHandler OnGiveLicenceEvent { add { OnGiveLicenceEventEvent += value; } remove { OnGiveLicenceEventEvent -= value; } }
 
-        public delegate void OnStockSaveAndNewEventEventHandler();
+        public static event OnStockReorderLevelChangeEventEventHandler OnStockReorderLevelChangeEvent { add { OnStockReorderLevelChangeEventEvent += value; } remove { OnStockReorderLevelChangeEventEvent -= value; } }
 
-        public static event OnStockDeleteRowEventEventHandler OnStockDeleteRowEvent;
-        /// <summary>
-        /// row is passed unchecked. Handlers must range-check it against their own grid before
-        /// indexing, since -1 or a stale index can arrive.
-        /// </summary>
-        public delegate void OnStockDeleteRowEventEventHandler(int row);
+        public static event OnDeletedCompanyEventEventHandler OnDeletedCompanyEvent { add { OnDeletedCompanyEventEvent += value; } remove { OnDeletedCompanyEventEvent -= value; } }
 
-        public static event OnGetLicenceEventEventHandler OnGetLicenceEvent;
-
-        public delegate void OnGetLicenceEventEventHandler();
-
-        public static event OnStockItemRefreshEventEventHandler OnStockItemRefreshEvent;
-        public delegate void OnStockItemRefreshEventEventHandler();
-
-        public static event OnStockLeadTimeChangeEventEventHandler OnStockLeadTimeChangeEvent;
-
-        public delegate void OnStockLeadTimeChangeEventEventHandler();
-
-        public static event OnGiveLicenceEventEventHandler OnGiveLicenceEvent;
-
-        /// <summary>
-        /// The licences array is shared with the raiser and may be empty or null. Handlers must
-        /// check before indexing.
-        /// </summary>
-        public delegate void OnGiveLicenceEventEventHandler(string[] licenses, string device);
-
-        public delegate void OnStockReorderLevelChangeEventEventHandler();
-        public static event OnStockReorderLevelChangeEventEventHandler OnStockReorderLevelChangeEvent;
-
-        /// <summary>
-        /// The data-access object refers to the company that was just deleted. Handlers should use
-        /// it only to release or clear their own state, not to read company records.
-        /// </summary>
-        public delegate void OnDeletedCompanyEventEventHandler(DataAccess.iDataAccess data);
-        public static event OnDeletedCompanyEventEventHandler OnDeletedCompanyEvent;
-
-        public static event OnStockMinLevelChangeEventEventHandler OnStockMinLevelChangeEvent;
-        public delegate void OnStockMinLevelChangeEventEventHandler();
+        public static event OnStockMinLevelChangeEventEventHandler OnStockMinLevelChangeEvent { add { OnStockMinLevelChangeEventEvent += value; } remove { OnStockMinLevelChangeEventEvent -= value; } }
     }
 }

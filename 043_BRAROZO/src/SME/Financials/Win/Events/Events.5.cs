@@ -1,5 +1,4 @@
 using System;
-using BRAROZO.SME.BusinessClasses;
 using System.Windows.Forms;
 
 namespace BRAROZO.SME.Financials.Win.Events
@@ -12,51 +11,51 @@ namespace BRAROZO.SME.Financials.Win.Events
 		/// through one instance is reached by firing from any other, and it stays attached until it
 		/// is removed.
 		/// </summary>
-		public static event OnDeleteCompanyEventEventHandler OnDeleteCompanyEvent;
-        public static event OnStockMaxLevelChangeEventEventHandler OnStockMaxLevelChangeEvent;
-        public static event OnStockCodeTablesChangeEventEventHandler OnStockCodeTablesChangeEvent;
-        public static event OnStockTurnoverChangeEventEventHandler OnStockTurnoverChangeEvent;
-        public static event OnStockListRowChangeEventEventHandler OnStockListRowChangeEvent;
-        public static event OnStockAbandonChangesEventEventHandler OnStockAbandonChangesEvent;
-        public static event OnRenamedCompanyEventEventHandler OnRenamedCompanyEvent;
-        public static event OnRenameCompanyEventEventHandler OnRenameCompanyEvent;
-        public static event OnNomTransGridUpdateEventEventHandler OnNomTransGridUpdateEvent;
-        public static event OnNomAccountSelectedEventEventHandler OnNomAccountSelectedEvent;
-        public static event OnRefreshCompanyOverviewEventEventHandler OnRefreshCompanyOverviewEvent;
-        public static event OnJournalSaveAndCloseEventEventHandler OnJournalSaveAndCloseEvent;
-        public static event OnRefreshCompanyListEventEventHandler OnRefreshCompanyListEvent;
-        public static event OnJournalSaveAndNewEventEventHandler OnJournalSaveAndNewEvent;
-        public static event OnJournalsClearEventEventHandler OnJournalsClearEvent;
-        public static event OnNominalOpenAccountEventEventHandler OnNominalOpenAccountEvent;
-        public static event OnRegisterMigrateCompanyEventEventHandler OnRegisterMigrateCompanyEvent;
-        public static event OnNominalNewAccountEventEventHandler OnNominalNewAccountEvent;
-        public static event OnReloadCompanyEventHandler OnReloadCompany;
-        public static event OnNominalSaveAccountEventEventHandler OnNominalSaveAccountEvent;
-        public static event OnNominalDeleteAccountEventEventHandler OnNominalDeleteAccountEvent;
-        public static event OnNewCompanyEventEventHandler OnNewCompanyEvent;
-        public static event OnNominalListViewRefreshEventHandler OnNominalListViewRefresh;
-        public static event OnOpenCompanyEventEventHandler OnOpenCompanyEvent;
-        public static event OnNomAccountSelectedChangeEventEventHandler OnNomAccountSelectedChangeEvent;
-        public static event OnNominalSaveAndCloseAccountEventEventHandler OnNominalSaveAndCloseAccountEvent;
-        public static event OnNominalSaveAndNewAccountEventEventHandler OnNominalSaveAndNewAccountEvent;
-        public static event OnSaveAndCloseContactEventEventHandler OnSaveAndCloseContactEvent;
-        public static event OnNominalListAccountsEventEventHandler OnNominalListAccountsEvent;
-        public static event OnViewContactEventEventHandler OnViewContactEvent;
-        public static event OnNominalListRowChangeEventEventHandler OnNominalListRowChangeEvent;
-        public static event OnNominalListViewShowAllEventEventHandler OnNominalListViewShowAllEvent;
-        public static event OnDeleteContactEventEventHandler OnDeleteContactEvent;
-        public static event OnNominalAbandonChangesEventEventHandler OnNominalAbandonChangesEvent;
-        public static event OnVATCodeSelectedEventEventHandler OnVATCodeSelectedEvent;
-        public static event OnCreateRemoteContactEventEventHandler OnCreateRemoteContactEvent;
-        public static event OnVATCodeSelectedCashAccEventEventHandler OnVATCodeSelectedCashAccEvent;
-        public static event OnContactAccountSelectedEventHandler OnContactAccountSelected;
-        public static event OnCreateContactEventEventHandler OnCreateContactEvent;
-        public static event OnBankAccountSelectedEventHandler OnBankAccountSelected;
-        public static event OnPSDiscSelectedEventEventHandler OnPSDiscSelectedEvent;
-        public static event OnStockCategorySelectedEventEventHandler OnStockCategorySelectedEvent;
-        public static event OnECCodeSelectedEventEventHandler OnECCodeSelectedEvent; 
-        public static event OnInvoiceTypeSelectedEventEventHandler OnInvoiceTypeSelectedEvent;
-        public static event OnContactCategorySelectedEventEventHandler OnContactCategorySelectedEvent;
+		public static event OnDeleteCompanyEventEventHandler OnDeleteCompanyEvent { add { OnDeleteCompanyEventEvent += value; } remove { OnDeleteCompanyEventEvent -= value; } }
+        public static event OnStockMaxLevelChangeEventEventHandler OnStockMaxLevelChangeEvent { add { OnStockMaxLevelChangeEventEvent += value; } remove { OnStockMaxLevelChangeEventEvent -= value; } }
+        public static event OnStockCodeTablesChangeEventEventHandler OnStockCodeTablesChangeEvent { add { OnStockCodeTablesChangeEventEvent += value; } remove { OnStockCodeTablesChangeEventEvent -= value; } }
+        public static event OnStockTurnoverChangeEventEventHandler OnStockTurnoverChangeEvent { add { OnStockTurnoverChangeEventEvent += value; } remove { OnStockTurnoverChangeEventEvent -= value; } }
+        public static event OnStockListRowChangeEventEventHandler OnStockListRowChangeEvent { add { OnStockListRowChangeEventEvent += value; } remove { OnStockListRowChangeEventEvent -= value; } }
+        public static event OnStockAbandonChangesEventEventHandler OnStockAbandonChangesEvent { add { OnStockAbandonChangesEventEvent += value; } remove { OnStockAbandonChangesEventEvent -= value; } }
+        public static event OnRenamedCompanyEventEventHandler OnRenamedCompanyEvent { add { OnRenamedCompanyEventEvent += value; } remove { OnRenamedCompanyEventEvent -= value; } }
+        public static event OnRenameCompanyEventEventHandler OnRenameCompanyEvent { add { OnRenameCompanyEventEvent += value; } remove { OnRenameCompanyEventEvent -= value; } }
+        public static event OnNomTransGridUpdateEventEventHandler OnNomTransGridUpdateEvent { add { OnNomTransGridUpdateEventEvent += value; } remove { OnNomTransGridUpdateEventEvent -= value; } }
+        public static event OnNomAccountSelectedEventEventHandler OnNomAccountSelectedEvent { add { OnNomAccountSelectedEventEvent += value; } remove { OnNomAccountSelectedEventEvent -= value; } }
+        public static event OnRefreshCompanyOverviewEventEventHandler OnRefreshCompanyOverviewEvent { add { OnRefreshCompanyOverviewEventEvent += value; } remove { OnRefreshCompanyOverviewEventEvent -= value; } }
+        public static event OnJournalSaveAndCloseEventEventHandler OnJournalSaveAndCloseEvent { add { OnJournalSaveAndCloseEventEvent += value; } remove { OnJournalSaveAndCloseEventEvent -= value; } }
+        public static event OnRefreshCompanyListEventEventHandler OnRefreshCompanyListEvent { add { OnRefreshCompanyListEventEvent += value; } remove { OnRefreshCompanyListEventEvent -= value; } }
+        public static event OnJournalSaveAndNewEventEventHandler OnJournalSaveAndNewEvent { add { OnJournalSaveAndNewEventEvent += value; } remove { OnJournalSaveAndNewEventEvent -= value; } }
+        public static event OnJournalsClearEventEventHandler OnJournalsClearEvent { add { OnJournalsClearEventEvent += value; } remove { OnJournalsClearEventEvent -= value; } }
+        public static event OnNominalOpenAccountEventEventHandler OnNominalOpenAccountEvent { add { OnNominalOpenAccountEventEvent += value; } remove { OnNominalOpenAccountEventEvent -= value; } }
+        public static event OnRegisterMigrateCompanyEventEventHandler OnRegisterMigrateCompanyEvent { add { OnRegisterMigrateCompanyEventEvent += value; } remove { OnRegisterMigrateCompanyEventEvent -= value; } }
+        public static event OnNominalNewAccountEventEventHandler OnNominalNewAccountEvent { add { OnNominalNewAccountEventEvent += value; } remove { OnNominalNewAccountEventEvent -= value; } }
+        public static event OnReloadCompanyEventHandler OnReloadCompany { add { OnReloadCompanyEvent += value; } remove { OnReloadCompanyEvent -= value; } }
+        public static event OnNominalSaveAccountEventEventHandler OnNominalSaveAccountEvent { add { OnNominalSaveAccountEventEvent += value; } remove { OnNominalSaveAccountEventEvent -= value; } }
+        public static event OnNominalDeleteAccountEventEventHandler OnNominalDeleteAccountEvent { add { OnNominalDeleteAccountEventEvent += value; } remove { OnNominalDeleteAccountEventEvent -= value; } }
+        public static event OnNewCompanyEventEventHandler OnNewCompanyEvent { add { OnNewCompanyEventEvent += value; } remove { OnNewCompanyEventEvent -= value; } }
+        public static event OnNominalListViewRefreshEventHandler OnNominalListViewRefresh { add { OnNominalListViewRefreshEvent += value; } remove { OnNominalListViewRefreshEvent -= value; } }
+        public static event OnOpenCompanyEventEventHandler OnOpenCompanyEvent { add { OnOpenCompanyEventEvent += value; } remove { OnOpenCompanyEventEvent -= value; } }
+        public static event OnNomAccountSelectedChangeEventEventHandler OnNomAccountSelectedChangeEvent { add { OnNomAccountSelectedChangeEventEvent += value; } remove { OnNomAccountSelectedChangeEventEvent -= value; } }
+        public static event OnNominalSaveAndCloseAccountEventEventHandler OnNominalSaveAndCloseAccountEvent { add { OnNominalSaveAndCloseAccountEventEvent += value; } remove { OnNominalSaveAndCloseAccountEventEvent -= value; } }
+        public static event OnNominalSaveAndNewAccountEventEventHandler OnNominalSaveAndNewAccountEvent { add { OnNominalSaveAndNewAccountEventEvent += value; } remove { OnNominalSaveAndNewAccountEventEvent -= value; } }
+        public static event OnSaveAndCloseContactEventEventHandler OnSaveAndCloseContactEvent { add { OnSaveAndCloseContactEventEvent += value; } remove { OnSaveAndCloseContactEventEvent -= value; } }
+        public static event OnNominalListAccountsEventEventHandler OnNominalListAccountsEvent { add { OnNominalListAccountsEventEvent += value; } remove { OnNominalListAccountsEventEvent -= value; } }
+        public static event OnViewContactEventEventHandler OnViewContactEvent { add { OnViewContactEventEvent += value; } remove { OnViewContactEventEvent -= value; } }
+        public static event OnNominalListRowChangeEventEventHandler OnNominalListRowChangeEvent { add { OnNominalListRowChangeEventEvent += value; } remove { OnNominalListRowChangeEventEvent -= value; } }
+        public static event OnNominalListViewShowAllEventEventHandler OnNominalListViewShowAllEvent { add { OnNominalListViewShowAllEventEvent += value; } remove { OnNominalListViewShowAllEventEvent -= value; } }
+        public static event OnDeleteContactEventEventHandler OnDeleteContactEvent { add { OnDeleteContactEventEvent += value; } remove { OnDeleteContactEventEvent -= value; } }
+        public static event OnNominalAbandonChangesEventEventHandler OnNominalAbandonChangesEvent { add { OnNominalAbandonChangesEventEvent += value; } remove { OnNominalAbandonChangesEventEvent -= value; } }
+        public static event OnVATCodeSelectedEventEventHandler OnVATCodeSelectedEvent { add { OnVATCodeSelectedEventEvent += value; } remove { OnVATCodeSelectedEventEvent -= value; } }
+        public static event OnCreateRemoteContactEventEventHandler OnCreateRemoteContactEvent { add { OnCreateRemoteContactEventEvent += value; } remove { OnCreateRemoteContactEventEvent -= value; } }
+        public static event OnVATCodeSelectedCashAccEventEventHandler OnVATCodeSelectedCashAccEvent { add { OnVATCodeSelectedCashAccEventEvent += value; } remove { OnVATCodeSelectedCashAccEventEvent -= value; } }
+        public static event OnContactAccountSelectedEventHandler OnContactAccountSelected { add { OnContactAccountSelectedEvent += value; } remove { OnContactAccountSelectedEvent -= value; } }
+        public static event OnCreateContactEventEventHandler OnCreateContactEvent { add { OnCreateContactEventEvent += value; } remove { OnCreateContactEventEvent -= value; } }
+        public static event OnBankAccountSelectedEventHandler OnBankAccountSelected { add { OnBankAccountSelectedEvent += value; } remove { OnBankAccountSelectedEvent -= value; } }
+        public static event OnPSDiscSelectedEventEventHandler OnPSDiscSelectedEvent { add { OnPSDiscSelectedEventEvent += value; } remove { OnPSDiscSelectedEventEvent -= value; } }
+        public static event OnStockCategorySelectedEventEventHandler OnStockCategorySelectedEvent { add { OnStockCategorySelectedEventEvent += value; } remove { OnStockCategorySelectedEventEvent -= value; } }
+        public static event OnECCodeSelectedEventEventHandler OnECCodeSelectedEvent { add { OnECCodeSelectedEventEvent += value; } remove { OnECCodeSelectedEventEvent -= value; } } 
+        public static event OnInvoiceTypeSelectedEventEventHandler OnInvoiceTypeSelectedEvent { add { OnInvoiceTypeSelectedEventEvent += value; } remove { OnInvoiceTypeSelectedEventEvent -= value; } }
+        public static event OnContactCategorySelectedEventEventHandler OnContactCategorySelectedEvent { add { OnContactCategorySelectedEventEvent += value; } remove { OnContactCategorySelectedEventEvent -= value; } }
 
 		#endregion
 	
