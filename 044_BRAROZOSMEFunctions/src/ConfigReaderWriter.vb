@@ -18,6 +18,19 @@ Public Class ConfigReaderWriter
         FinancialsSettings = 0 ' Contains config data such as tax rates etc.. FinancialsSettings.xml, located in the common application data folder.
         FinancialsUserPreferences = 1 'This is where all general options are stored, by users. Financials.xml, located in the local application data folder.
         CommonFiles = 3 'This is for common files used by the system but not specific to a module.
+        ' The other names the callers give the same three files.
+        Application = FinancialsSettings ' The application config: the licence date marker lives here.
+        appConfig = FinancialsSettings
+        User = FinancialsUserPreferences
+        userXML = FinancialsUserPreferences
+        Normal = FinancialsUserPreferences
+        General = FinancialsUserPreferences
+        FinancialsMainUserPrefsFile = FinancialsUserPreferences
+        FinAppConfig = FinancialsUserPreferences
+        COMMON = CommonFiles
+        CommonFile = CommonFiles
+        commonXML = CommonFiles
+        AllUsers = CommonFiles
     End Enum
 
     ''' <summary>

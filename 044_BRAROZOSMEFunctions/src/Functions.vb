@@ -852,6 +852,12 @@ Close_Connection:
                 ExpressionString = "\b[a-zA-Z0-9][a-zA-Z0-9]{0,18}\b"
             Case ExpressionToValidate.DATE_DDMMYY
                 ExpressionString = "[0-9]{2}-[0-9]{2}-[0-9]{2}"
+            Case ExpressionToValidate.AccountNumber
+                ExpressionString = "^[0-9]+$"
+            Case ExpressionToValidate.SortCode
+                ExpressionString = "^[0-9]{2}-[0-9]{2}-[0-9]{2}$"
+            Case ExpressionToValidate.rollNumber, ExpressionToValidate.NotNullable
+                ExpressionString = "\S"
         End Select
 
         Dim expressionRegex As New Regex(ExpressionString)

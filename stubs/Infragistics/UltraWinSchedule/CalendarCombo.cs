@@ -1,0 +1,101 @@
+// Stand-in for the calendar combo of Infragistics.Win.UltraWinSchedule (Infragistics WinForms controls) over a
+// DateTimePicker: Value is the date chosen, or null when none is.
+using System;
+using System.Collections;
+using System.ComponentModel;
+using System.Globalization;
+using System.Windows.Forms;
+
+namespace Infragistics.Win.UltraWinSchedule.CalendarCombo
+{
+    public class DateButton
+    {
+        public string Caption { get; set; }
+    }
+}
+
+namespace Infragistics.Win.UltraWinSchedule
+{
+    public class DateButtonsCollection : IEnumerable
+    {
+        private readonly ArrayList list = new ArrayList();
+
+        public int Count => list.Count;
+
+        public CalendarCombo.DateButton Add(CalendarCombo.DateButton button)
+        {
+            list.Add(button);
+            return button;
+        }
+
+        public IEnumerator GetEnumerator() => list.GetEnumerator();
+    }
+
+    public class UltraCalendarCombo : DateTimePicker, ISupportInitialize
+    {
+        private object value;
+        private bool settingValue;
+
+        public UltraCalendarCombo() { ShowValue(); }
+
+        public DateButtonsCollection DateButtons { get; } = new DateButtonsCollection();
+        public int NonAutoSizeHeight { get; set; }
+        public UIElementBorderStyle BorderStyle { get; set; }
+        public UIElementButtonStyle ButtonStyle { get; set; }
+        public string NullDateLabel { get; set; }
+
+        public new object Value
+        {
+            get => value;
+            set
+            {
+                this.value = value == null || value is DBNull || (value is string s && s.Length == 0)
+                    ? null : (object)Convert.ToDateTime(value, CultureInfo.CurrentCulture);
+                ShowValue();
+            }
+        }
+
+        public event CancelEventHandler BeforeDropDown;
+        public event EventHandler AfterCloseUp;
+
+        public void BeginInit() { }
+
+        public void EndInit() { }
+
+        private void ShowValue()
+        {
+            settingValue = true;
+            if (value == null)
+            {
+                Format = DateTimePickerFormat.Custom;
+                CustomFormat = string.IsNullOrEmpty(NullDateLabel) ? " " : NullDateLabel;
+            }
+            else
+            {
+                Format = DateTimePickerFormat.Short;
+                base.Value = (DateTime)value;
+            }
+            settingValue = false;
+        }
+
+        protected override void OnValueChanged(EventArgs eventargs)
+        {
+            base.OnValueChanged(eventargs);
+            if (settingValue) return;
+            value = base.Value;
+            Format = DateTimePickerFormat.Short;
+        }
+
+        protected override void OnDropDown(EventArgs eventargs)
+        {
+            BeforeDropDown?.Invoke(this, new CancelEventArgs());
+            base.OnDropDown(eventargs);
+        }
+
+        protected override void OnCloseUp(EventArgs eventargs)
+        {
+            base.OnCloseUp(eventargs);
+            AfterCloseUp?.Invoke(this, EventArgs.Empty);
+        }
+    }
+}
