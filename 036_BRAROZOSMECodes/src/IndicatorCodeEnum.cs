@@ -11,7 +11,33 @@ namespace BRAROZO.SME.Codes
         Unassigned = 0,
         SalesSupplyOfGoods = 1,
         SalesTriangulatedSupplyOfGoods = 2,
-        SalesSupplyOfServices = 3
+        SalesSupplyOfServices = 3,
+
+        // The names the callers use for the same codes.
+        icPurchaseService = PurchaseService,
+        icPurchaseGoods = PurchaseGoods,
+        icNone = Unassigned,
+        icSalesGoods = SalesSupplyOfGoods,
+        icSalesTriGoods = SalesTriangulatedSupplyOfGoods,
+        icSalesService = SalesSupplyOfServices,
+        PURCHASESERVICE = PurchaseService,
+        PURCHASEGOODS = PurchaseGoods,
+        NOTDEFINED = Unassigned,
+        ecsGOODS = SalesSupplyOfGoods,
+        ecsTRIANGULATION = SalesTriangulatedSupplyOfGoods,
+        ecsSERVICE = SalesSupplyOfServices,
+        None = Unassigned,
+        Goods = SalesSupplyOfGoods,
+        TriangularGoods = SalesTriangulatedSupplyOfGoods,
+        TriangulationGoods = SalesTriangulatedSupplyOfGoods,
+        Serv = SalesSupplyOfServices,
+        Service = SalesSupplyOfServices,
+
+        // Codes of their own, tested by the invoice lines: a purchase from the EU with no VAT
+        // (posted to VAT ledger 10), and lines outside VAT.
+        EUPurchaseNoVAT = -3,
+        NotTaxable = 4,
+        Exempt = 5
     }
 
 }

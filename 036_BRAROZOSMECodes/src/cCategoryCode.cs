@@ -1,5 +1,4 @@
 using System;
-using BRAROZO.Law;
 
 namespace BRAROZO.SME.Codes
 {

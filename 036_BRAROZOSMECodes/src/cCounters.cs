@@ -1,6 +1,5 @@
 using System;
 using System.Data.OleDb;
-using BRAROZO.Law;
 
 namespace BRAROZO.SME.Codes
 {
@@ -146,7 +145,6 @@ namespace BRAROZO.SME.Codes
 		public	virtual		int		Initialise()
 		{
 			
-			Dates dates = new Dates();
 			try
 			{
 				LedgerTransNo = 0;
@@ -172,6 +170,44 @@ namespace BRAROZO.SME.Codes
 			}
 			return -1;
 		}
+
+		/// <summary>
+		/// Reads the counters record back from the company file. With no row the fields keep their
+		/// values; a failure is queued.
+		/// </summary>
+		public	virtual		int		Refresh()
+		{
+			try
+			{
+				OleDbDataReader reader = QueryLibCodes.SelectCounters(connectString);
+				if (reader != null && reader.Read())
+				{
+					nLedgerTransNo = int.Parse(reader[Resource.Counters.LedgerTransNo].ToString());
+					nSalesCount = int.Parse(reader[Resource.Counters.SalesCount].ToString());
+					nPurchCount = int.Parse(reader[Resource.Counters.PurchCount].ToString());
+					nBankCount = int.Parse(reader[Resource.Counters.BankCount].ToString());
+					nInvoiceNo = int.Parse(reader[Resource.Counters.InvoiceNo].ToString());
+					nStockCount = int.Parse(reader[Resource.Counters.StockCount].ToString());
+					nPinSlipNo = int.Parse(reader[Resource.Counters.PinSlipNo].ToString());
+					currentPeriod = int.Parse(reader[Resource.Counters.CurrentPeriod].ToString());
+					nNominalCount = int.Parse(reader[Resource.Counters.NominalCount].ToString());
+					databaseMode = (EditingMode)int.Parse(reader[Resource.Counters.DEBMode].ToString());
+					nRemittanceCount = int.Parse(reader[Resource.Counters.RemittanceCount].ToString());
+					if (reader[Resource.Counters.ReviewDate] != DBNull.Value)
+						reviewDate = DateTime.Parse(reader[Resource.Counters.ReviewDate].ToString());
+					IsNew = false;
+				}
+				if (reader != null && !reader.IsClosed)
+					reader.Close();
+			}
+			catch (Exception error)
+			{
+				error.Source = DateTime.Now.ToShortDateString() + " " + DateTime.Now.ToShortTimeString() + " : BRAROZO.SME.Codes.cCounters.Refresh()";
+				AddMessage(error);
+			}
+			return -1;
+		}
+
 		/// <summary>
 		/// Counters are never deleted; this always returns 0.
 		/// </summary>

@@ -3,9 +3,6 @@ using System.Xml;
 using System.IO;
 
 using BRAROZO.SME;
-using BRAROZO.Law;
-using BRAROZO.Law.SME;
-using BRAROZO.Law.DataAccess;
 using BRAROZO.SME.Codes.Resource;
 
 namespace BRAROZO.SME.Codes {

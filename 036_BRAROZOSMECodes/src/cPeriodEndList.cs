@@ -2,9 +2,6 @@ using System;
 using System.Data.OleDb;
 
 using BRAROZO.SME;
-using BRAROZO.Law;
-using BRAROZO.Law.SME;
-using BRAROZO.Law.DataAccess;
 
 namespace BRAROZO.SME.Codes {
 	#region Collections

@@ -4,9 +4,6 @@ using System.Xml;
 using System.IO;
 using System.ComponentModel;
 using BRAROZO.SME;
-using BRAROZO.Law;
-using BRAROZO.Law.SME;
-using BRAROZO.Law.DataAccess;
 using BRAROZO.SME.Codes.Resource;
 
 

@@ -2,9 +2,6 @@ using System;
 using System.Data.OleDb;
 using System.ComponentModel;
 using BRAROZO.SME;
-using BRAROZO.Law;
-using BRAROZO.Law.SME;
-using BRAROZO.Law.DataAccess;
 using BRAROZO.SME.Codes.Resource;
 
 

@@ -167,6 +167,14 @@ namespace BRAROZO.SME.Codes
 			get{return dNetSumIn;}
 			set{dNetSumIn = value;}
 		}
+
+		/// <summary>
+		/// True for the standard-rated code, VAT code 1.
+		/// </summary>
+		public bool IsStandard
+		{
+			get{return sCode == "1";}
+		}
 		#endregion
 
 		#region Base class methods

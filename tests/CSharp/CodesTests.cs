@@ -1,0 +1,100 @@
+using System;
+using System.IO;
+using BRAROZO.Core.DataAccess;
+using BRAROZO.SME.Codes;
+using Xunit;
+
+namespace FinApp.Tests
+{
+    /// <summary>
+    /// Codes (036): a nominal account and a VAT code saved and read back through their own
+    /// classes, on a company file made by dataLayer.CreateNewDatabase.
+    /// </summary>
+    public class CodesTests
+    {
+        static readonly string Bin = Path.GetDirectoryName(typeof(CodesTests).Assembly.Location);
+
+        static string NewCompany()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
+            Directory.CreateDirectory(dir);
+            string file = Path.Combine(dir, "Books.mdb");
+            dataLayer.CreateNewDatabase(file, "", Path.Combine(Bin, "financials_schema.xsd"),
+                Path.Combine(Bin, "financials_data.xml"), Path.Combine(Bin, "financials_query.xml"));
+            return GLOBALS.DBProvider + file + ";";
+        }
+
+        [Fact]
+        public void NominalAccountIsSavedAndReadBack()
+        {
+            string company = NewCompany();
+            cNominalAccount account = new cNominalAccount(company);
+            account.AnalysisCode = "4999";
+            account.Description = "Sundry sales";
+            account.Group = "T";
+            account.SubGroup = "A";
+            account.InternalNo = 4999;
+            account.NominalSet = 1;
+            account.VATCode = 1;
+            account.Assigned = true;
+            int id = account.Save();
+            Assert.Equal("", account.Message);
+            Assert.True(id > 0);
+
+            // A second save of the same account updates it rather than adding another.
+            account.Description = "Other sales";
+            Assert.Equal(id, account.Save());
+
+            cNominalAccount read = new cNominalAccount(company);
+            read.AccountID = id;
+            read.Refresh();
+            Assert.Equal("4999", read.AnalysisCode);
+            Assert.Equal("Other sales", read.Description);
+            Assert.Equal("T", read.Group);
+            Assert.Equal(1, read.VATCode);
+            Assert.True(read.Assigned);
+        }
+
+        [Fact]
+        public void VatCodeIsSavedAndReadBack()
+        {
+            string company = NewCompany();
+            cVATCode vat = new cVATCode(company);
+            vat.Code = "9";
+            vat.Description = "Reduced rate";
+            vat.Rate = 12.5;
+            vat.Save();
+            Assert.Equal("", vat.Message);
+
+            vat.Rate = 5;
+            vat.Save();
+
+            cVATCode read = new cVATCode(company);
+            read.Code = "9";
+            read.Refresh();
+            Assert.False(read.IsNew);
+            Assert.Equal("Reduced rate", read.Description);
+            Assert.Equal(5.0, read.Rate);
+        }
+
+        [Fact]
+        public void CountersAreSavedAndReadBack()
+        {
+            string company = NewCompany();
+            cCounters counters = new cCounters(company);
+            counters.Initialise();
+            counters.SalesCount = 7;
+            counters.LedgerTransNo = 42;
+            counters.ReviewDate = new DateTime(2026, 3, 31);
+            counters.Save();
+
+            cCounters read = new cCounters(company);
+            read.Refresh();
+            Assert.Equal("", read.Message);
+            Assert.Equal(7, read.SalesCount);
+            Assert.Equal(42, read.LedgerTransNo);
+            Assert.Equal(1, read.PurchCount);
+            Assert.Equal(new DateTime(2026, 3, 31), read.ReviewDate);
+        }
+    }
+}
