@@ -189,13 +189,8 @@ namespace BRAROZO.Core.DataAccess
             // get the run location path
             Assembly a = Assembly.GetExecutingAssembly();
             string s = a.Location;
-            string[] loc = s.Split('\\');
-            string refDatabasePath = "";
             // build the compact database path
-            for (int i = 0; i < loc.Length - 1; i++)
-            {
-                refDatabasePath = refDatabasePath + loc[i] + "\\";
-            }
+            string refDatabasePath = System.IO.Path.GetDirectoryName(s) + System.IO.Path.DirectorySeparatorChar;
             string strFinancialdataSchema = refDatabasePath + SCHEMAFILE_CONSTANT;
             string strFinancialdataDefaults = refDatabasePath + DEFAULTSFILE_CONSTANT;
             string strFinancialdataQuery = refDatabasePath + QUERYFILE_CONSTANT;

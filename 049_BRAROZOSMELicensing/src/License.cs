@@ -941,10 +941,7 @@ namespace BRAROZO.SME.Licensing
 
             var a = Assembly.GetExecutingAssembly();
             string aPath = a.Location;
-            string[] aPathPieces = aPath.Split('\\');
-            string aFolder = "";
-            for (int i = 0; (i < (aPathPieces.Length - 1)); i++)
-                aFolder = aFolder + aPathPieces[i] + "\\";
+            string aFolder = Path.GetDirectoryName(aPath) + Path.DirectorySeparatorChar;
 
             string schemaFile = aFolder + _schemaFile;
             string defaultsFile = aFolder + _defaultsFile;

@@ -173,6 +173,7 @@ namespace ADOX
 				var column = new Column { Name = (string)row[1], Default = row[4] as string };
 				column.Type = Column.TypeOf(row[2] as string, out column.definedSize);
 				column.Properties["Nullable"].Value = Convert.ToInt64(row[3]) == 0;
+				column.Properties["Autoincrement"].Value = (row[2] as string) == "INTEGER" && Convert.ToInt64(row[5]) > 0;
 				columns.Items.Add(column);
 				if (Convert.ToInt64(row[5]) > 0) primary.Add((int)Convert.ToInt64(row[5]), column.Name);
 			}
@@ -227,14 +228,15 @@ namespace ADOX
 		internal void Write(Column added)
 		{
 			string table = JetSql.Quote(Name);
-			if (Exists && added != null && !added.NotNull)
+			if (Exists && added != null && !added.NotNull && !added.AutoIncrement)
 			{
 				Catalog.Run("ALTER TABLE " + table + " ADD COLUMN " + added.Definition());
 				return;
 			}
 			var definition = new List<string>();
 			foreach (Column c in Columns.Items) definition.Add(c.Definition());
-			foreach (Key k in Keys.Items) definition.Add(k.Definition());
+			// an auto-numbered column is the table's key itself (SQLite's INTEGER PRIMARY KEY)
+			foreach (Key k in Keys.Items) if (k.Type != KeyTypeEnum.adKeyPrimary || !Columns.Items.Any(c => c.AutoIncrement)) definition.Add(k.Definition());
 			string create = " (" + string.Join(", ", definition.ToArray()) + ")";
 			if (!Exists)
 			{
@@ -322,9 +324,11 @@ namespace ADOX
 
 		/// <summary>Declared types that Mono.Data.Sqlite reads back as the .NET types Jet gives.</summary>
 		internal bool NotNull { get { return !(bool)Properties["Nullable"].Value; } }
+		internal bool AutoIncrement { get { return (bool)Properties["Autoincrement"].Value; } }
 
 		internal string Definition()
 		{
+			if (AutoIncrement) return JetSql.Quote(Name) + " INTEGER PRIMARY KEY";
 			string type;
 			switch (Type)
 			{

@@ -255,7 +255,7 @@ namespace System.Data.OleDb
 
 		public static object Value(object value, string declaredType)
 		{
-			if (value is long && string.IsNullOrEmpty(declaredType) && (long)value >= int.MinValue && (long)value <= int.MaxValue)
+			if (value is long && (string.IsNullOrEmpty(declaredType) || declaredType == "INTEGER") && (long)value >= int.MinValue && (long)value <= int.MaxValue)
 				return (int)(long)value;
 			return value;
 		}

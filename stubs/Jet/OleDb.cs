@@ -251,7 +251,7 @@ namespace System.Data.OleDb
 		}
 	}
 
-	/// <summary>Values as Jet gives them: a whole number the query computes (Count and the like) is an Int32.</summary>
+	/// <summary>Values as Jet gives them: a whole number the query computes (Count and the like) or an auto number is an Int32.</summary>
 	public sealed class OleDbDataReader : DbDataReader
 	{
 		private readonly SqliteDataReader inner;
@@ -292,7 +292,7 @@ namespace System.Data.OleDb
 		public override Type GetFieldType(int ordinal)
 		{
 			Type type = inner.GetFieldType(ordinal);
-			return type == typeof(long) && string.IsNullOrEmpty(inner.GetDataTypeName(ordinal)) ? typeof(int) : type;
+			return type == typeof(long) && (string.IsNullOrEmpty(inner.GetDataTypeName(ordinal)) || inner.GetDataTypeName(ordinal) == "INTEGER") ? typeof(int) : type;
 		}
 		public override string GetName(int ordinal) { return inner.GetName(ordinal); }
 		public override int GetOrdinal(string name) { return inner.GetOrdinal(name); }
