@@ -2,7 +2,7 @@ using System;
 using System.Data.OleDb;
 using System.Resources;
 using BRAROZO.Core.DataAccess;
-using ClassResources = BRAROZO.SME.Resources.Resource;
+using ClassResources = BRAROZO.SME.Ledger.Resource;
 
 namespace BRAROZO.SME.Ledger
 {

@@ -1,5 +1,5 @@
 using System;
-using LocalResources = BRAROZO.SME.Resources.Resource;
+using LocalResources = BRAROZO.SME.Ledger.Resource;
 
 namespace BRAROZO.SME.Ledger
 {

@@ -1,6 +1,6 @@
 using System;
 using System.Data.OleDb;
-using LocalResources = BRAROZO.SME.Resources.Resource;
+using LocalResources = BRAROZO.SME.Ledger.Resource;
 
 namespace BRAROZO.SME.Ledger
 {

@@ -2,7 +2,7 @@ using System;
 using System.ComponentModel;
 using System.Data.OleDb;
 using BRAROZO.SME.Codes;
-using LocalResources = BRAROZO.SME.Resources.Resource;
+using LocalResources = BRAROZO.SME.Ledger.Resource;
 
 namespace BRAROZO.SME.Ledger
 {

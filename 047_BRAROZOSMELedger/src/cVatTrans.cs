@@ -19,6 +19,22 @@ namespace BRAROZO.SME.Ledger
 		private bool bCancelDelete;
 		private EditingMode currentMode;
 		private ExceptionQueue exQueue;
+
+		public cVatTrans(String connectBroker)
+		{
+			connectString = connectBroker;
+			exQueue = new ExceptionQueue();
+			IsNew = true;
+		}
+
+		public cVatTrans(String connectBroker, ExceptionEnqueued target)
+		{
+			connectString = connectBroker;
+			exQueue = new ExceptionQueue();
+			exQueue.NewException += new ExceptionEnqueued(MessageEnqueued);
+			exQueue.NewException += target;
+			IsNew = true;
+		}
 			
 		public bool CancelDelete
 		{
