@@ -1,8 +1,6 @@
 using System;
 using System.ComponentModel;
 using System.Data.OleDb;
-using BRAROZO.SME.Common;
-using BRAROZO.SME.Data;
 using BRAROZO.SME.Codes;
 
 namespace BRAROZO.SME.Contact

@@ -733,7 +733,7 @@ namespace BRAROZO.SME.Contact
 											row[Resource.PSDiscount].ToString(),
 											Double.Parse(row[Resource.Unallocated].ToString()),
 											row[Resource.ReportingCurrCode].ToString(),
-											Boolean.Parse(row[Resource.Supplier].ToString()),
+											Boolean.Parse(row[Resource.Customer].ToString()),
 											Boolean.Parse(row[Resource.Supplier].ToString()),
 											Boolean.Parse(row[Resource.Bank].ToString())); 
 

@@ -1,0 +1,101 @@
+using System;
+using System.IO;
+using BRAROZO.Core.DataAccess;
+using BRAROZO.SME.Contact;
+using Xunit;
+
+namespace FinApp.Tests
+{
+    /// <summary>
+    /// Contact (038): a customer and a supplier saved and read back through their own classes,
+    /// on a company file made by dataLayer.CreateNewDatabase.
+    /// </summary>
+    public class ContactTests
+    {
+        static readonly string Bin = Path.GetDirectoryName(typeof(ContactTests).Assembly.Location);
+
+        static string NewCompany()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
+            Directory.CreateDirectory(dir);
+            string file = Path.Combine(dir, "Books.mdb");
+            dataLayer.CreateNewDatabase(file, "", Path.Combine(Bin, "financials_schema.xsd"),
+                Path.Combine(Bin, "financials_data.xml"), Path.Combine(Bin, "financials_query.xml"));
+            return GLOBALS.DBProvider + file + ";";
+        }
+
+        static cAddress Address(string company, string town)
+        {
+            cAddress address = new cAddress(company);
+            address.Description = "Main";
+            address.Address1 = "1 High Street";
+            address.Town = town;
+            return address;
+        }
+
+        [Fact]
+        public void CustomerIsSavedAndReadBack()
+        {
+            string company = NewCompany();
+            cCustomer customer = new cCustomer(company);
+            customer.Code = "ACME";
+            customer.Name = "Acme Ltd";
+            customer.Email = "sales@acme.test";
+            customer.CreditLimit = 2500;
+            customer.BalTM = 120.5;
+            customer.Addresses.Add(Address(company, "Leeds"));
+            int id = customer.Save();
+            Assert.Equal("", customer.Message);
+            Assert.True(id > 0);
+
+            cCustomer read = new cCustomer(company);
+            read.ContactID = id;
+            read.Refresh();
+            Assert.Equal("ACME", read.Code);
+            Assert.Equal("Acme Ltd", read.Name);
+            Assert.Equal("sales@acme.test", read.Email);
+            Assert.Equal(2500.0, read.CreditLimit);
+            Assert.Equal(120.5, read.BalTM);
+            Assert.Equal("Leeds", ((cAddress)read.Addresses[0]).Town);
+
+            cCustomerList list = new cCustomerList();
+            list.Populate(company);
+            Assert.Equal(1, list.Count);
+            Assert.Equal(id, list["ACME"].ContactID);
+        }
+
+        [Fact]
+        public void SupplierIsSavedAndReadBack()
+        {
+            string company = NewCompany();
+            cSupplier supplier = new cSupplier(company);
+            supplier.Code = "PAPER";
+            supplier.Name = "Paper Co";
+            supplier.CreditLimit = 800;
+            supplier.Addresses.Add(Address(company, "York"));
+            int id = supplier.Save();
+            Assert.Equal("", supplier.Message);
+
+            cSupplierList list = new cSupplierList();
+            list.Populate(company);
+            Assert.Equal(1, list.Count);
+            list[0].BeginEdit();
+            list[0].Name = "Paper Company";
+            list[0].EndEdit();
+            list.Update();
+
+            cSupplier read = new cSupplier(company);
+            read.ContactID = id;
+            read.Refresh();
+            Assert.Equal("Paper Company", read.Name);
+            Assert.Equal(800.0, read.CreditLimit);
+            Assert.Equal("York", ((cAddress)read.Addresses[0]).Town);
+            // Saved back from the supplier list, it is still a supplier and no customer.
+            cContact contact = new cContact(company);
+            contact.ContactID = id;
+            contact.Refresh();
+            Assert.False(contact.IsCustomer);
+            Assert.True(contact.IsSupplier);
+        }
+    }
+}
