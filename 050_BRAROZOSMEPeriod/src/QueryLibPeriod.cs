@@ -214,7 +214,7 @@ namespace BRAROZO.SME.Period
 				}
 				// If no branch matches, the command has no text and the execute fails into the
 				// catch.
-				if(Ledger == PeriodEndLedger.NominalLedger)
+				if(Ledger == PeriodEndLedger.Stock)
 				{
 					oCommand.CommandText = Resource.EndStockPeriod;
 					oCommand.Parameters.Add(Resource.paramYearEnd, bYearEnd);

@@ -2,7 +2,6 @@ using BRAROZO.SME.Codes;
 using BRAROZO.Core.DataAccess;
 using BRAROZO.SME.Ledger;
 using BRAROZO.SME.Functions;
-using BRAROZO.SME.Dataset;
 using System.Windows.Forms;
 using CrystalDecisions.CrystalReports.Engine;
 using CrystalDecisions.Shared;

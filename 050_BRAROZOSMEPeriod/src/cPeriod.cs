@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.ComponentModel;
 using System.Data;
 using System.Data.OleDb;
-using BRAROZO.Law.Errors;
 using System.Collections;
 using BRAROZO.Core.DataAccess;
 namespace BRAROZO.SME.Period
@@ -496,8 +495,6 @@ namespace BRAROZO.SME.Period
             // The end date goes in as the backing field rather than the property, but both give
             // the same value. PeriodId is sent as it stands and never updated from the result.
             nPeriodNo = QueryLibPeriod.SavePeriod(ConnectionBroker, PeriodId, PeriodNo, PeriodYearID, PeriodStartDate, dtPeriodEndDate, bSalesPeriodEnd, bPurchasePeriodEnd, bNominalPeriodEnd, bStockPeriodEnd);
-            if (AfterSave != null)
-                AfterSave(this);
         }
         catch (System.Exception e)
         {
@@ -506,8 +503,7 @@ namespace BRAROZO.SME.Period
             // whatever nPeriodNo held before the failed call.
             AddMessage(e);
         }
-        // AfterSave is raised here after the try block has finished, whether or not it failed. On
-        // a successful save the handlers run twice, since the try block raises the event as well.
+        // AfterSave is raised here after the try block has finished, whether or not it failed.
         if (AfterSave != null)
             AfterSave(this);
         return nPeriodNo;

@@ -32,7 +32,7 @@ namespace BRAROZO.SME.Period
 		/// Exceptions passed to AddMessage are queued here and never thrown, so callers have to
 		/// inspect the queue.
 		/// </summary>
-		private BRAROZO.ExceptionQueue exQueue = new ExceptionQueue();
+		private BRAROZO.SME.ExceptionQueue exQueue = new ExceptionQueue();
 		#endregion
 
 		#region Constructors and initialisation
@@ -52,7 +52,7 @@ namespace BRAROZO.SME.Period
 		/// The target argument is never stored, so no handler is wired to the exception queue by
 		/// this overload.
 		/// </summary>
-		public cVATPeriod(string connectBroker, BRAROZO.ExceptionEnqueued target)
+		public cVATPeriod(string connectBroker, BRAROZO.SME.ExceptionEnqueued target)
 		{
 			connectString = connectBroker;
 			Initialise();

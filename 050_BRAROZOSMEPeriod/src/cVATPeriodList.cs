@@ -29,8 +29,7 @@ namespace BRAROZO.SME.Period
 			// open period from PopulateDetails.
 			OleDbDataReader rsData = QueryLibPeriod.SelectVATPeriod(connectBroker);
 			
-			if(rsData != null)
-				PopulateDetails(connectBroker, rsData);
+			PopulateDetails(connectBroker, rsData);
 			
 			if(rsData != null && rsData.IsClosed == false)
 				rsData.Close();	
