@@ -52,6 +52,7 @@ Partial Public Class GenericForm
         Me.BackColor = System.Drawing.Color.GhostWhite
         Me.ClientSize = New System.Drawing.Size(752, 446)
         Me.Controls.Add(Me.UltraTabControl1)
+        Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
         Me.Name = "GenericForm"
         Me.Text = "GenericForm"
         CType(Me.UltraTabControl1, System.ComponentModel.ISupportInitialize).EndInit()

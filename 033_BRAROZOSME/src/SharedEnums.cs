@@ -718,4 +718,14 @@ namespace BRAROZO.SME
 		INV_STATUS_HELD_ALLOCATED_CANCELLED = 11,
 		INV_STATUS_HELD_C_UNALLOCATED = 12
 	}
+
+	/// <summary>
+	/// The state of a transaction in its Status column; 0 is a new one.
+	/// </summary>
+	public enum TransactionStatus
+	{
+		OPEN = 0,
+		Authorised = 1,
+		Posted = 1
+	}
 }

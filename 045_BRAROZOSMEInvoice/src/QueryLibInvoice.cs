@@ -2944,5 +2944,15 @@ namespace BRAROZO.SME.Invoice
             NarrativeReceipt = 2,
             NarrativeRemittance = 3,
         }
+
+        /// <summary>
+        /// invoice sub types, numbered as InvoiceSubType
+        /// </summary>
+        public enum SubType : int
+        {
+            SalesInvoice = 1,
+            SalesCreditNote = 4,
+            SalesQuote = 5,
+        }
     }
 }

@@ -12,7 +12,7 @@ using BRAROZO.SME.Codes;
 
 namespace BRAROZO.SME.Invoice
 {
-	[BRAROZO.Core.DataAccess.TypedCollection(typeof(cTradingInvoice))]
+	[BRAROZO.SME.TypedCollection(typeof(cTradingInvoice))]
 	public class cTradingInvoice : cSalesInvoice
 	{
 		private const int cSalesType = 1;

@@ -7,7 +7,6 @@ namespace BRAROZO.SME.Invoice
 	using System.ComponentModel;
 	using BRAROZO.SME;
 	using BRAROZO.SME.Codes;
-	using BRAROZO.SME.Data;
 	using BRAROZO.SME.Contact;
 	using BRAROZO.SME.Stock;
 	using BRAROZO.SME.Ledger;

@@ -3,7 +3,6 @@
 using System;
 using System.Data.OleDb;
 using BRAROZO.SME.Contact;
-using BRAROZO.SME.Data;
 
 #endregion
 

@@ -3,9 +3,7 @@
 using System;
 using System.Collections;
 using System.Data.OleDb;
-using BRAROZO.SME.Accounts;
 using BRAROZO.SME.Contact;
-using BRAROZO.SME.Data;
 using BRAROZO.SME.Functions;
 using BRAROZO.SME.Invoice;
 

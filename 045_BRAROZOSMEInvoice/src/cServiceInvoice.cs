@@ -2,7 +2,6 @@ using System;
 using System.Data.OleDb;
 using BRAROZO.SME.Codes;
 using BRAROZO.SME.Contact;
-using BRAROZO.SME.Global;
 using BRAROZO.SME.Stock;
 using BRAROZO.SME.Functions;
 using BRAROZO.SME.Ledger;
@@ -26,8 +25,8 @@ namespace BRAROZO.SME.Invoice
 		private int ledgTransNo = 0 ;
 		private const int cSalesType = 2 ;
 		private cServiceInvoice oldItem = null ;
-		private event BRAROZO.SME.Global.AfterSaveEventHandler afterSaveCallbacks ;
-		private event BRAROZO.SME.Global.BeforeDeleteEventHandler beforeDeleteCallbacks ;
+		private event BRAROZO.SME.AfterSaveEventHandler afterSaveCallbacks ;
+		private event BRAROZO.SME.BeforeDeleteEventHandler beforeDeleteCallbacks ;
 
 		/// <summary>
 		///		Constructor to create invoice.
@@ -84,19 +83,19 @@ namespace BRAROZO.SME.Invoice
 		/// <summary>
 		/// Combined action for adding / deleting / modifiying the after update calback table.
 		/// </summary>
-		public override event BRAROZO.SME.Global.AfterSaveEventHandler AfterSave
+		public override event BRAROZO.SME.AfterSaveEventHandler AfterSave
 		{
-			add{ afterSaveCallbacks = ( BRAROZO.SME.Global.AfterSaveEventHandler ) System.Delegate.Combine ( afterSaveCallbacks , value ) ; }
-			remove{ afterSaveCallbacks = ( BRAROZO.SME.Global.AfterSaveEventHandler ) System.Delegate.Remove ( afterSaveCallbacks , value ) ; }
+			add{ afterSaveCallbacks = ( BRAROZO.SME.AfterSaveEventHandler ) System.Delegate.Combine ( afterSaveCallbacks , value ) ; }
+			remove{ afterSaveCallbacks = ( BRAROZO.SME.AfterSaveEventHandler ) System.Delegate.Remove ( afterSaveCallbacks , value ) ; }
 		}
 
 		/// <summary>
 		/// Combined action for adding / deleting / modifiying the before delete calback table.
 		/// </summary>
-		public override event BRAROZO.SME.Global.BeforeDeleteEventHandler BeforeDelete
+		public override event BRAROZO.SME.BeforeDeleteEventHandler BeforeDelete
 		{
-			add{ beforeDeleteCallbacks = ( BRAROZO.SME.Global.BeforeDeleteEventHandler ) System.Delegate.Combine ( beforeDeleteCallbacks , value ) ; }
-			remove{ beforeDeleteCallbacks = ( BRAROZO.SME.Global.BeforeDeleteEventHandler ) System.Delegate.Remove ( beforeDeleteCallbacks , value ) ; }
+			add{ beforeDeleteCallbacks = ( BRAROZO.SME.BeforeDeleteEventHandler ) System.Delegate.Combine ( beforeDeleteCallbacks , value ) ; }
+			remove{ beforeDeleteCallbacks = ( BRAROZO.SME.BeforeDeleteEventHandler ) System.Delegate.Remove ( beforeDeleteCallbacks , value ) ; }
 		}
 
 		/// <summary>
@@ -367,7 +366,7 @@ namespace BRAROZO.SME.Invoice
 						{
 							line.IsNew = isNew ;
 						}
-						line.PostingLedger = BRAROZO.SME.Global.VatLedger.SalesLedger ;
+						line.PostingLedger = BRAROZO.SME.VatLedger.SalesLedger ;
 						line.TransactionDate = TransDate ;
 						line.Save () ;
 					}
@@ -541,7 +540,7 @@ namespace BRAROZO.SME.Invoice
 						{
 							line.IsNew = isNew ;
 						}
-						line.PostingLedger = BRAROZO.SME.Global.VatLedger.SalesLedger ;
+						line.PostingLedger = BRAROZO.SME.VatLedger.SalesLedger ;
 						line.TransactionDate = TransDate ;
 						line.Save ( oleConnection , oleTransaction ) ;
 					}

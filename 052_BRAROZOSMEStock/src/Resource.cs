@@ -102,6 +102,10 @@ namespace BRAROZO.SME.Stock
         public static string DPPrices { get { return ("DPPrices"); } }
         public static string DPQuantity { get { return ("DPQuantity"); } }
         public static string PhysicalLevel { get { return ("PhysicalLevel"); } }
+        /// <summary>
+        /// The bin's description as the stock level queries return it.
+        /// </summary>
+        public static string BinDescription { get { return ("BinDescription"); } }
 
         //Query string names - StockLevel
         public static string InsertBinStock { get { return ("qryInsertIntoBinStock"); } }

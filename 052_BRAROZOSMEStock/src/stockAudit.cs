@@ -23,6 +23,27 @@ namespace BRAROZO.SME.Stock
 		private double		qty;
 
 
+		/// <summary>
+		/// Writes the entry as it is made.
+		/// </summary>
+		public stockAudit(string connectBroker, DateTime TransDate, string Reference, string Bin, string Code, string Description, string BatchRef, string Type, double Quantity)
+		{
+			connectString = connectBroker;
+			dtTransDate = TransDate; reference = Reference; binName = Bin; stockCode = Code; stockDesc = Description;
+			batchRef = BatchRef; transType = Type; qty = Quantity;
+			Save();
+		}
+
+		/// <summary>
+		/// Writes the entry as it is made, on the caller's connection and transaction.
+		/// </summary>
+		public stockAudit(OleDbConnection oleConnection, OleDbTransaction oleTransaction, DateTime TransDate, string Reference, string Bin, string Code, string Description, string BatchRef, string Type, double Quantity)
+		{
+			dtTransDate = TransDate; reference = Reference; binName = Bin; stockCode = Code; stockDesc = Description;
+			batchRef = BatchRef; transType = Type; qty = Quantity;
+			Save(oleConnection, oleTransaction);
+		}
+
 		public string ConnectionBroker{get{return(connectString);}set{connectString = value;}}
 		public DateTime TransDate{get{return(dtTransDate);}set{dtTransDate = value;}}
 		public string Reference{get{return(reference);}set{reference = value;}}

@@ -1,0 +1,86 @@
+using System;
+using System.IO;
+using BRAROZO.Core.DataAccess;
+using BRAROZO.SME;
+using BRAROZO.SME.Contact;
+using BRAROZO.SME.Invoice;
+using Xunit;
+
+namespace FinApp.Tests
+{
+    /// <summary>
+    /// Invoice (045): a sales invoice with two lines saved and reloaded with its totals through
+    /// its own classes, on a company file made by dataLayer.CreateNewDatabase.
+    /// </summary>
+    public class InvoiceTests
+    {
+        static readonly string Bin = Path.GetDirectoryName(typeof(InvoiceTests).Assembly.Location);
+
+        static string NewCompany()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
+            Directory.CreateDirectory(dir);
+            string file = Path.Combine(dir, "Books.mdb");
+            dataLayer.CreateNewDatabase(file, "", Path.Combine(Bin, "financials_schema.xsd"),
+                Path.Combine(Bin, "financials_data.xml"), Path.Combine(Bin, "financials_query.xml"));
+            return GLOBALS.DBProvider + file + ";";
+        }
+
+        static cTransactionLine Line(string company, int account, double net, double vat)
+        {
+            cTransactionLine line = new cTransactionLine(company, VatLedger.Sales);
+            line.NominalAccount.AccountID = account;
+            line.VATCode.Code = "1";
+            line.VATRate = 20;
+            line.CurrCode.CurrencyCode = "GBP";
+            line.BaseNet = net;
+            line.BaseVat = vat;
+            line.BaseGross = net + vat;
+            return line;
+        }
+
+        [Fact]
+        public void InvoiceWithTwoLinesIsSavedAndReloadedWithItsTotals()
+        {
+            string company = NewCompany();
+            cCustomer customer = new cCustomer(company);
+            customer.Code = "ACME";
+            customer.Name = "Acme Ltd";
+            cAddress address = new cAddress(company);
+            address.Address1 = "1 High Street";
+            customer.Addresses.Add(address);
+            int contactId = customer.Save();
+
+            cSalesInvoice invoice = new cSalesInvoice(company);
+            invoice.Contact.ContactID = contactId;
+            invoice.TransDate = new DateTime(2026, 3, 31);
+            invoice.Reference = "INV0001";
+            invoice.Type = (int)InvoiceType.TradingInvoice;
+            invoice.SubType = (int)InvoiceSubType.Invoice;
+            invoice.ConvRate = 1;
+            invoice.CurrCode.CurrencyCode = "GBP";
+            invoice.Lines.Add(Line(company, 4000, 100, 20));
+            invoice.Lines.Add(Line(company, 4010, 50.25, 10.05));
+            invoice.TotalInvoice();
+            int id = invoice.Save();
+            Assert.Equal("", invoice.Message);
+            Assert.Equal("", ((cTransactionLine)invoice.Lines[1]).Message);
+            Assert.True(id > 0);
+
+            cSalesInvoice read = new cSalesInvoice(company);
+            read.InvoiceID = id;
+            read.Refresh();
+            Assert.Equal("", read.Message);
+            Assert.Equal("INV0001", read.Reference);
+            Assert.Equal("ACME", read.Contact.Code);
+            Assert.Equal(150.25, read.BaseInvoiceNet, 2);
+            Assert.Equal(30.05, read.BaseVatTotal, 2);
+            Assert.Equal(180.30, read.BaseInvoiceTotal, 2);
+            Assert.Equal(2, read.Lines.Count);
+            cTransactionLine second = (cTransactionLine)read.Lines[1];
+            Assert.Equal(4010, second.NominalAccount.AccountID);
+            Assert.Equal(60.30, second.BaseGross, 2);
+            Assert.Equal("1", second.VATCode.Code);
+        }
+    }
+}
