@@ -362,6 +362,12 @@ namespace System.Data.OleDb
 			DateTime date;
 			if (text != null && text.Length >= 6 && !char.IsWhiteSpace(text[0]) && DateTime.TryParseExact(text, DatePatterns(), CultureInfo.CurrentCulture, DateTimeStyles.AllowWhiteSpaces, out date))
 				return date.ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture);
+			// an amount formatted with thousands separators ("1,234.00") is a number to Jet
+			NumberFormatInfo n = CultureInfo.CurrentCulture.NumberFormat;
+			double amount;
+			if (text != null && System.Text.RegularExpressions.Regex.IsMatch(text, "^-?\\d{1,3}(" + System.Text.RegularExpressions.Regex.Escape(n.NumberGroupSeparator)
+				+ "\\d{3})+(" + System.Text.RegularExpressions.Regex.Escape(n.NumberDecimalSeparator) + "\\d+)?$") && double.TryParse(text, NumberStyles.Number, n, out amount))
+				return amount;
 			return value;
 		}
 
