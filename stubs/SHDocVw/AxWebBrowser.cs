@@ -12,6 +12,9 @@ namespace AxSHDocVw
 
 		public ContainerControl ContainingControl { get; set; }
 
+		/// <summary>The ActiveX control's own flag; WebBrowser refuses Enabled, so it is only kept.</summary>
+		public new bool Enabled { get; set; }
+
 		/// <summary>
 		/// The ActiveX form: every optional argument by ref. Flags are not used; the others go to
 		/// WebBrowser.Navigate.

@@ -9,8 +9,6 @@ using BRAROZO.SME.Contact;
 using BRAROZO.SME.Ledger;
 using BRAROZO.SME.Invoice;
 using BRAROZO.SME.Stock;
-using BRAROZO.Core.DataAccess.BTrieve.SQLSetup;
-using BRAROZO.Core.DataAccess.BTrieve.SQL;
 using BRAROZO.SME.Functions;
 using System.Xml.Schema;
 
@@ -170,8 +168,9 @@ namespace BRAROZO.SME.ClientSynch
 			if (typeName == null || !typeName.StartsWith(_nsroot + ".", StringComparison.Ordinal))
 				return null;
 			// A type name with no registered ProgID gives null here, and the code then falls back
-			// to loading it from the business assemblies by name.
-			objectType=Type.GetTypeFromProgID(typeName);
+			// to loading it from the business assemblies by name. Where there is no COM (Mono on
+			// Linux throws on the lookup) there is no ProgID either.
+			objectType=Environment.OSVersion.Platform==PlatformID.Win32NT ? Type.GetTypeFromProgID(typeName) : null;
 			try
 			{
 				if(objectType==null)

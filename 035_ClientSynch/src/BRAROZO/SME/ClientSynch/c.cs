@@ -5,9 +5,8 @@ using BRAROZO.SME.ClientSynch;
 using BRAROZO.SME.Contact;
 using BRAROZO.SME.Ledger;
 using java.util.zip;
-using BRAROZO.SME.cNarrative;
+using BRAROZO.SME;
 using BRAROZO.SME.Invoice;
-using BRAROZO.SME.ClientSynch.Seriailser;
 
 namespace BRAROZO.SME.ClientSynch
 {
