@@ -66,6 +66,11 @@ namespace BRAROZO.SME.Contact
         }
 
         /// <summary>
+        /// The integration code of a company read from a V1 file (its IsBRAROZOCode column).
+        /// </summary>
+        public string IntegrationCode { get; set; }
+
+        /// <summary>
         /// VAT Number of the company.
         /// </summary>
         public string VATNumber

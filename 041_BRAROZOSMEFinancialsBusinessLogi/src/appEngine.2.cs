@@ -3,33 +3,17 @@ using System.Data.OleDb;
 using System.Security.Principal;
 using System.Windows.Forms;
 using BRAROZO.Core.DataAccess;
-using BRAROZO.SME.General;
-using BRAROZO.SME.Accounts;
-using BRAROZO.SME.Bank;
 using BRAROZO.SME.Codes;
-using BRAROZO.SME.Generators.Statements;
-using BRAROZO.SME.Quotes;
 using BRAROZO.SME.Contact;
-using BRAROZO.SME.Co_Settings;
-using BRAROZO.SME.Credit;
-using BRAROZO.SME.Debit;
-using BRAROZO.SME.EFT;
 using BRAROZO.SME.Financials;
 using BRAROZO.SME.Financials.Win.Events;
 using BRAROZO.SME.Functions;
-using BRAROZO.SME.Help;
 using BRAROZO.SME.Invoice;
-using BRAROZO.SME.Journal;
 using BRAROZO.SME.Ledger;
 using BRAROZO.SME.Licensing;
 using BRAROZO.SME.Period;
-using BRAROZO.SME.Reporting.Printing;
-using BRAROZO.SME.Reporting.PrintJobs;
-using BRAROZO.SME.Reporting.PrintJobBases;
 using BRAROZO.SME.Stock;
-using BRAROZO.SME.Utility;
-using BRAROZO.SME.Utility.ErrorLogging;
-using BRAROZO.SME.SmartUpdate;
+using Dates = BRAROZO.SME.Functions.cDates;
 
 namespace BRAROZO.SME.Financials.BusinessLogic
 {

@@ -5,6 +5,7 @@ using BRAROZO.SME.Codes;
 using BRAROZO.SME.Contact;
 using BRAROZO.SME.Invoice;
 using BRAROZO.SME.Ledger;
+using Dates = BRAROZO.SME.Functions.cDates;
 
 namespace BRAROZO.SME.Financials.BusinessLogic {
     public partial class appEngine {
@@ -43,8 +44,8 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                 cNote tNote = new cNote();
                 bool updateBank = false;
                 int tLedgerTransNo = 0;
-                string t_nomgrp_letter = Functions.Functions.GetNominalGroupLetter((Functions.NominalGroupIndex)Functions.NominalGroupIndex.Bank);
-                string t_nomsubgrp_letter = Functions.Functions.GetNominalSubGroupLetter((Functions.NominalSubGroupIndex)Functions.NominalSubGroupIndex.Bank_All);
+                string t_nomgrp_letter = Functions.Functions.GetNominalGroupLetter((NominalGroupIndex)NominalGroupIndex.Bank);
+                string t_nomsubgrp_letter = Functions.Functions.GetNominalSubGroupLetter((NominalSubGroupIndex)NominalSubGroupIndex.Bank_All);
                 #endregion Setup
 
                 // The reference is taken from BankCount once, before the loop, so every line of

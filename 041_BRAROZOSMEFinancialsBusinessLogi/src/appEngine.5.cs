@@ -10,17 +10,11 @@ using System.Collections.Specialized;
 using BRAROZO.SME;
 using BRAROZO.SME.Codes;
 using BRAROZO.SME.Contact;
-using BRAROZO.SME.Contact.Events;
 using BRAROZO.SME.ClientSynch;
-using BRAROZO.SME.Contact.Payroll;
 using BRAROZO.SME.Invoice;
-using BRAROZO.SME.Invoice.Events;
 using BRAROZO.SME.Ledger;
 using BRAROZO.SME.Period;
-using BRAROZO.SME.Period.Events;
 using BRAROZO.SME.Stock;
-using BRAROZO.SME.Stock.Events;
-using BRAROZO.SME.Data;
 using BRAROZO.SME.Functions;
 using BRAROZO.SME.Licensing;
 using BRAROZO.SME.Financials.Win.Events;
@@ -175,13 +169,8 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 			Assembly myAssembly;
 			myAssembly = Assembly.GetExecutingAssembly();
 			string DLLPath = myAssembly.Location;
-			string[] arDLLPath = DLLPath.Split("\\".ToCharArray());
-
-			string formattedDLLPath = "";
-			// Every segment except the last, the assembly file name, is kept, so the path ends
-			// with the folder that holds the assembly and a trailing backslash.
-			for (int i = 0; i < arDLLPath.Length - 1; i++)
-				formattedDLLPath = formattedDLLPath + arDLLPath[i] + "\\";
+			// The folder that holds the assembly, with a trailing separator.
+			string formattedDLLPath = Path.GetDirectoryName(DLLPath) + Path.DirectorySeparatorChar;
 
 			string schemaLoc = formattedDLLPath + _schemaFile;
 			string dataLoc = formattedDLLPath + _defaultsFile;
@@ -318,13 +307,9 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 				Assembly myAssembly;
 				myAssembly = Assembly.GetExecutingAssembly();
 				string DLLPath = myAssembly.Location;
-				string[] arDLLPath = DLLPath.Split("\\".ToCharArray());
-
-				string formattedDLLPath = "";
-				// Two segments are dropped here, so scripts are looked for in the parent of the
-				// assembly's folder first, and then under its bin folder.
-				for (int i = 0; i < arDLLPath.Length - 2; i++)
-					formattedDLLPath = formattedDLLPath + arDLLPath[i] + "\\";
+				// Scripts are looked for in the parent of the assembly's folder first, and then
+				// under its bin folder.
+				string formattedDLLPath = Path.GetDirectoryName(Path.GetDirectoryName(DLLPath)) + Path.DirectorySeparatorChar;
 
 				migrateDataSQLLoc = formattedDLLPath + "scripts_migrate\\";
 				if (!Directory.Exists(migrateDataSQLLoc))

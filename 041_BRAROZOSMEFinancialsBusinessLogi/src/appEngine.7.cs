@@ -86,7 +86,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
             purchInvoice.CashAccounting = CashAccounting;
 
             // If this is a purchase refund, reverse the signs of the amounts.
-            if (purchInvoice.SubType == InvoiceSubType.PurchaseRefund)
+            if (purchInvoice.SubType == (int)InvoiceSubType.PurchaseRefund)
             {
                 // Refunds are posted as negative invoices. The header totals are flipped here,
                 // before the try, on the caller's object. Posting the same refund object twice
@@ -138,7 +138,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                     trLine = (cTransactionLine)purchInvoice.Lines[i];
                     if (trLine.BaseGross != 0)
                     {
-                        if (purchInvoice.SubType == InvoiceSubType.PurchaseRefund)
+                        if (purchInvoice.SubType == (int)InvoiceSubType.PurchaseRefund)
                         {
                             // Line amounts are flipped only for lines with non-zero gross,
                             // matching the header flip above. Lines with zero gross keep their
@@ -201,7 +201,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                     ledgerItem.CurrencyCode = purchInvoice.CurrCode;
                     ledgerItem.ConversionRate = purchInvoice.ConvRate;
                     ledgerItem.TransactionNumber = int.Parse(objLookupCodes.Counters.LedgerTransNo.ToString());
-                    ledgerItem.TransactionType = TransactionType.Purchase;
+                    ledgerItem.TransactionType = (int)TransactionType.Purchase;
                     ledgerItem.UserReference = purchInvoice.UserRef;
                     ledgerItem.AddNarrative("",narrative);
                     if (ledgerItem.Save(m_objConnection.ConnectionObject, m_objTransaction) == 0)
@@ -237,7 +237,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                         ledgerItem.BaseAmount = -1 * purchInvoice.BaseVatTotal;
 
                     ledgerItem.TransactionNumber = int.Parse(objLookupCodes.Counters.LedgerTransNo.ToString());
-                    ledgerItem.TransactionType = TransactionType.Purchase;
+                    ledgerItem.TransactionType = (int)TransactionType.Purchase;
                     ledgerItem.UserReference = purchInvoice.UserRef;
                     ledgerItem.CurrencyCode = purchInvoice.CurrCode;
                     ledgerItem.ConversionRate = purchInvoice.ConvRate;
@@ -264,7 +264,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                             // net of 1000 at rate 20 gives -200 and +200.
                             ledgerItem.BaseAmount = purchInvoice.BaseInvoiceNet * (vatCode1.Rate / 100f);
                             ledgerItem.TransactionNumber = int.Parse(objLookupCodes.Counters.LedgerTransNo.ToString());
-                            ledgerItem.TransactionType = TransactionType.Purchase;
+                            ledgerItem.TransactionType = (int)TransactionType.Purchase;
                             ledgerItem.UserReference = purchInvoice.UserRef;
                             ledgerItem.CurrencyCode = purchInvoice.CurrCode;
                             ledgerItem.ConversionRate = purchInvoice.ConvRate;
@@ -290,7 +290,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                 // ConvRate. For example, net 100, VAT 20 and rate 1.1 give 132.
                 ledgerItem.BaseAmount = (purchInvoice.BaseInvoiceNet + purchInvoice.BaseVatTotal) * purchInvoice.ConvRate;
                 ledgerItem.TransactionNumber = int.Parse(objLookupCodes.Counters.LedgerTransNo.ToString());
-                ledgerItem.TransactionType = TransactionType.Purchase;
+                ledgerItem.TransactionType = (int)TransactionType.Purchase;
                 ledgerItem.UserReference = purchInvoice.UserRef;
                 ledgerItem.CurrencyCode = purchInvoice.CurrCode;
                 ledgerItem.ConversionRate = purchInvoice.ConvRate;

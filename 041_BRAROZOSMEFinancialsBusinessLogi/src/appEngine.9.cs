@@ -7,7 +7,6 @@ using BRAROZO.Core.DataAccess;
 using BRAROZO.SME.Contact;
 using BRAROZO.SME.ClientSynch;
 using BRAROZO.SME.Codes;
-using BRAROZO.SME.DataMigration;
 using BRAROZO.SME.Functions;
 using BRAROZO.SME.Invoice;
 using BRAROZO.SME.Ledger;
@@ -16,6 +15,7 @@ using BRAROZO.SME.Period;
 using BRAROZO.SME.Stock;
 
 using BRAROZO.SME.Financials.Win.Events;
+using Dates = BRAROZO.SME.Functions.cDates;
 
 namespace BRAROZO.SME.Financials.BusinessLogic
 {

@@ -9,6 +9,7 @@ using BRAROZO.SME.Ledger;
 using System.Windows.Forms;
 using System.Data;
 using BRAROZO.SME.Codes;
+using Dates = BRAROZO.SME.Functions.cDates;
 
 namespace BRAROZO.SME.Financials.BusinessLogic
 {
@@ -426,10 +427,10 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                 objInvoice.TransDate = Receipt.TransDate;
                 objInvoice.ConvRate = Receipt.ConvRate;
                 objInvoice.Reference = "U/C " + Receipt.Reference;
-                objInvoice.Status = TransactionStatus.OPEN;
+                objInvoice.Status = (int)TransactionStatus.OPEN;
                 objInvoice.TransactionNumber = objLookupCodes.Counters.LedgerTransNo;
-                objInvoice.Type = TransactionType.SIN;
-                objInvoice.SubType = TransactionSubType.Normal;
+                objInvoice.Type = (int)TransactionType.SIN;
+                objInvoice.SubType = (int)TransactionSubType.Normal;
                 objInvoice.BaseInvoiceNet = 0;
                 objInvoice.PeriodID = objPeriod.PeriodId;
                 objInvoice.CurrCode = GetCurrencyCode("GBP");
@@ -468,7 +469,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 						VATTrans.VATPaid = vatNet;
 						VATTrans.InvNet = GrossAmount - vatNet;
 						VATTrans.NetPaid = GrossAmount - vatNet;
-						VATTrans.VatLedger = VatLedger.SLC;
+						VATTrans.VatLedger = (int)VatLedger.SLC;
 						VATTrans.Save();
 					}
 				}

@@ -2,11 +2,11 @@ using System;
 using System.Data.OleDb;
 using System.Windows.Forms;
 using BRAROZO.Core.DataAccess;
-using BRAROZO.SME.Invoice.BusinessLogic;
 using BRAROZO.SME.Codes;
 using BRAROZO.SME.Contact;
 using BRAROZO.SME.Financials.Win.Events;
 using BRAROZO.SME.ClientSynch;
+using Dates = BRAROZO.SME.Functions.cDates;
 
 namespace BRAROZO.SME.Financials.BusinessLogic
 {
