@@ -9,7 +9,6 @@ using Infragistics.Win;
 using Infragistics.Win.UltraWinGrid;
 using Infragistics.Shared;
 
-using BRAROZO.SME.Common;
 using BRAROZO.SME.Financials.BusinessLogic;
 using BRAROZO.SME.Financials.Win;
 
