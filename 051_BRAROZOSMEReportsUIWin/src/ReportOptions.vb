@@ -272,12 +272,12 @@ Public Class ReportOptions
                 reportDocument = New PaymentsDayBook
             Case ReportType.PurchaseDayBook
                 reportDocument = New SalesDayBook
-                reportDataTable = New DaybookInvoiceReports(ConnectionString, DaybookLedger.PurchaseDaybook).DataTable
+                reportDataTable = New DaybookInvoiceReports(ConnectionString, DaybookLedger.DaybookLedger_Purchase).DataTable
             Case ReportType.ReceiptsDayBook
                 reportDocument = New ReceiptsDayBook
             Case ReportType.SalesDayBook
                 reportDocument = New SalesDayBook
-                reportDataTable = New DaybookInvoiceReports(ConnectionString, DaybookLedger.SalesDaybook).DataTable
+                reportDataTable = New DaybookInvoiceReports(ConnectionString, DaybookLedger.DaybookLedger_Sales).DataTable
         End Select
 
         reportDocument.SetDataSource(reportDataTable)
@@ -329,7 +329,7 @@ Public Class ReportOptions
         ' The viewer title is the dialog caption without " Options", for example "Sales Day Book
         ' Options" becomes "Sales Day Book".
         FormManager.CreateForm(reportViewer, "Generic", Me.Text.Replace(" Options", ""), _
-                GenericForm.genTabs.genTab1, GenericForm.genTabs.genNone, "NO GUID", DuplicateFormTypes.None)
+                GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.None)
         ' The dialog closes as OK once the viewer form has been handed to the window manager.
         Me.DialogResult = DialogResult.OK
         Me.Close()
