@@ -56,6 +56,49 @@ Public Enum ImageName
     SaveAndNew
     SaveAndClose
     Clear
+    ' Named by the screens of the other parts
+    AccountTransfer
+    Audit
+    BRAROZOAccts
+    BRAROZOImport
+    BRAROZOQuestionMark
+    BankAccount
+    BulletIcon
+    BulletIconBlue
+    Closed
+    ContactLarge
+    CustomMenuIcon
+    CustomerPng
+    CustomerQuestionMark
+    Customers16x16
+    [Date]
+    Document_New
+    JournalEntry
+    LaunchPage
+    Mag
+    NewCompanyBlueWizard
+    NominalAccount
+    NominalLedger
+    PaymentMade
+    PettyCash
+    PrintInvoice
+    ProjectAccountQuestionMark
+    Purchases
+    ReceiveMoney
+    Sales
+    SaveAs
+    Stock2
+    StockDispatch
+    StockQuestionMark
+    StockReceive
+    StockTables
+    SupplierQuestionMark
+    Suppliers16x16
+    Up
+    Vat16x16
+    WithdrawalWithChequeCreation
+    WithdrawalWithChequeDeposit
+    colleaguefilter
 End Enum
 ''' <summary>
 ''' Small is 0, so an unset ImageSize defaults to Small.
@@ -63,4 +106,6 @@ End Enum
 Public Enum ImageSize
     Small
     Large
+    Small16 = Small
+    Large32 = Large
 End Enum

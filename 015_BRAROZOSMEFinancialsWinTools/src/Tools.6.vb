@@ -22,10 +22,6 @@ Partial Public Class Tools
 #Region " Private Member Properties "
 
 #End Region
-Private m_SuperCollection As Collection = New Collection
-    Private WithEvents m_Events As New Events.Events
-    Private WithEvents NewSuperPopup As New PopupMenuTool("NewSuperPopup")
-
     Private WithEvents btNominalRatesSaveNew As ButtonTool
     Private WithEvents btNominalRatesSaveClose As ButtonTool
 #Region " Public Member Properties "

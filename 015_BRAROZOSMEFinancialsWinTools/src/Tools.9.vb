@@ -19,6 +19,9 @@ Partial Public Class Tools
         Nominal
         Reports
         Bank
+        [New]
+        Creditors
+        Print
     End Enum
 
     'Toolbars specific to the bank
@@ -72,7 +75,7 @@ Partial Public Class Tools
 
         ' In read-only mode the allocation and withdrawal buttons are left out, but End
         ' Payslip and the save buttons are still added.
-        If AppEngine.CurrentCompany.CurrentMode <> Contact.EditingMode.ReadOnly Then
+        If AppEngine.CurrentCompany.CurrentMode <> EditingMode.ReadOnly Then
             AddButtonToSuperCollection(autoAllocateReceipt, ToolbuttonKey.AutoAllocateReceipt, "Auto Allocate", CType(4, ToolDisplayStyle), Images.Image(ImageName.Support), "Auto allocate current amount", Category.Bank)
             AddButtonToSuperCollection(withdrawUnallocatedReceipt, ToolbuttonKey.WithdrawUnallocatedReceipt, "Withdraw Unallocated", CType(4, ToolDisplayStyle), Images.Image(ImageName.Support), "Withdraw unallocated cash", Category.Bank)
         End If
@@ -100,7 +103,7 @@ Partial Public Class Tools
         AddButtonToSuperCollection(btOpenOnInvoiceList, ToolbuttonKey.OpenOnInvoiceList, "Open", CType(4, ToolDisplayStyle), Images.Image(ImageName.Open), "Open Invoice", Category.Invoicing)
         ' In read-only mode Cancel, whose tooltip is "Delete Invoice", and Modify are left
         ' out. Open, print and export stay available.
-        If AppEngine.CurrentCompany.CurrentMode <> Contact.EditingMode.ReadOnly Then
+        If AppEngine.CurrentCompany.CurrentMode <> EditingMode.ReadOnly Then
             AddButtonToSuperCollection(btCancelOnInvoiceList, ToolbuttonKey.CancelOnInvoiceList, "Cancel", CType(4, ToolDisplayStyle), Images.Image(ImageName.Close), "Delete Invoice", Category.Invoicing)
             AddButtonToSuperCollection(btModifyOnInvoiceList, ToolbuttonKey.ModifyOnInvoiceList, "Modify", CType(4, ToolDisplayStyle), Images.Image(ImageName.Support), "Modify Invoice", Category.Invoicing)
         End If
@@ -167,7 +170,7 @@ Partial Public Class Tools
 
         ' In read-only mode only the Cancel button is added, so the screen can be closed but
         ' nothing can be saved.
-        If m_AppEngine.CurrentCompany.CurrentMode <> Contact.EditingMode.ReadOnly Then
+        If m_AppEngine.CurrentCompany.CurrentMode <> EditingMode.ReadOnly Then
             AddButtonToSuperCollection(btSaveCustomerCategories, ToolbuttonKey.SaveCustomerCategories, "Save Categories", CType(4, ToolDisplayStyle), Images.Image(ImageName.Save), "Save Categories", Category.Customers)
             AddButtonToSuperCollection(btSaveAndCloseCustomerCategories, ToolbuttonKey.SaveAndCloseCustomerCategories, "Save and Close", CType(4, ToolDisplayStyle), Images.Image(ImageName.SaveAndClose), "Save and Close Categories", Category.Customers)
         End If
@@ -183,7 +186,7 @@ Partial Public Class Tools
 
         ' In read-only mode only the Cancel button is added, so the screen can be closed but
         ' nothing can be saved.
-        If m_AppEngine.CurrentCompany.CurrentMode <> Contact.EditingMode.ReadOnly Then
+        If m_AppEngine.CurrentCompany.CurrentMode <> EditingMode.ReadOnly Then
             AddButtonToSuperCollection(btSaveSupplierCategories, ToolbuttonKey.SaveSupplierCategories, "Save Categories", CType(4, ToolDisplayStyle), Images.Image(ImageName.Save), "Save Categories", Category.Suppliers)
             AddButtonToSuperCollection(btSaveAndCloseSupplierCategories, ToolbuttonKey.SaveAndCloseSupplierCategories, "Save and Close", CType(4, ToolDisplayStyle), Images.Image(ImageName.SaveAndClose), "Save and Close Categories", Category.Suppliers)
         End If
@@ -337,8 +340,8 @@ Public NotInheritable Class Images
     Public Shared ReadOnly Property ImageList(ByVal imageSize As ImageSize) As ImageList
         Get
             Select Case imageSize
-                Case BRAROZO.SME.Financials.Win.ImageSize.Small : Return mSmallImageList
-                Case BRAROZO.SME.Financials.Win.ImageSize.Large : Return mLargeImageList
+                Case BRAROZO.SME.Financials.Win.Tools.ImageSize.Small : Return mSmallImageList
+                Case BRAROZO.SME.Financials.Win.Tools.ImageSize.Large : Return mLargeImageList
             End Select
         End Get
     End Property
@@ -360,13 +363,13 @@ Public NotInheritable Class Images
     Public Shared ReadOnly Property Image(ByVal imageName As ImageName, ByVal imageSize As ImageSize) As Image
         Get
             Select Case imageSize
-                Case BRAROZO.SME.Financials.Win.ImageSize.Small
+                Case BRAROZO.SME.Financials.Win.Tools.ImageSize.Small
                     If ColorDepth < 24 Then
                         Return mSmallImageList.Images(imageName)
                     Else
                         Return mSmallImages(imageName)
                     End If
-                Case BRAROZO.SME.Financials.Win.ImageSize.Large
+                Case BRAROZO.SME.Financials.Win.Tools.ImageSize.Large
                     If ColorDepth < 24 Then
                         Return mLargeImageList.Images(imageName)
                     Else

@@ -16,9 +16,9 @@ Public Class LocateCentralDB
         ' The setting is written only when the user picks an existing file and confirms.
         If OpenFileDialog1.ShowDialog() = OK Then
             blnFileFound = True
-            ' Saves the folder with its trailing backslash, so C:\Data\bk.dat stores C:\Data\.
-            ' A name with no backslash stores an empty string.
-            myConfig.WriteXMLData("configuration", "CommonFilesLocation", ConfigReaderWriter.ConfigFileType.AllUsers, CType(OpenFileDialog1.FileName.Substring(0, OpenFileDialog1.FileName.LastIndexOf("\") + 1), String))
+            ' Saves the folder with its trailing separator, so C:\Data\bk.dat stores C:\Data\ (and
+            ' /data/bk.dat stores /data/ under Mono). A name with no separator stores an empty string.
+            myConfig.WriteXMLData("configuration", "CommonFilesLocation", ConfigReaderWriter.ConfigFileType.AllUsers, CType(OpenFileDialog1.FileName.Substring(0, OpenFileDialog1.FileName.LastIndexOfAny(New Char() {"\"c, "/"c}) + 1), String))
         Else
             blnError = True
         End If
