@@ -12,22 +12,10 @@ namespace FinApp.Tests
     /// </summary>
     public class CodesTests
     {
-        static readonly string Bin = Path.GetDirectoryName(typeof(CodesTests).Assembly.Location);
-
-        static string NewCompany()
-        {
-            string dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
-            Directory.CreateDirectory(dir);
-            string file = Path.Combine(dir, "Books.mdb");
-            dataLayer.CreateNewDatabase(file, "", Path.Combine(Bin, "financials_schema.xsd"),
-                Path.Combine(Bin, "financials_data.xml"), Path.Combine(Bin, "financials_query.xml"));
-            return GLOBALS.DBProvider + file + ";";
-        }
-
         [Fact]
         public void NominalAccountIsSavedAndReadBack()
         {
-            string company = NewCompany();
+            string company = CompanyFile.New();
             cNominalAccount account = new cNominalAccount(company);
             account.AnalysisCode = "4999";
             account.Description = "Sundry sales";
@@ -58,7 +46,7 @@ namespace FinApp.Tests
         [Fact]
         public void VatCodeIsSavedAndReadBack()
         {
-            string company = NewCompany();
+            string company = CompanyFile.New();
             cVATCode vat = new cVATCode(company);
             vat.Code = "9";
             vat.Description = "Reduced rate";
@@ -80,7 +68,7 @@ namespace FinApp.Tests
         [Fact]
         public void CountersAreSavedAndReadBack()
         {
-            string company = NewCompany();
+            string company = CompanyFile.New();
             cCounters counters = new cCounters(company);
             counters.Initialise();
             counters.SalesCount = 7;

@@ -12,18 +12,6 @@ namespace FinApp.Tests
     /// </summary>
     public class ContactTests
     {
-        static readonly string Bin = Path.GetDirectoryName(typeof(ContactTests).Assembly.Location);
-
-        static string NewCompany()
-        {
-            string dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
-            Directory.CreateDirectory(dir);
-            string file = Path.Combine(dir, "Books.mdb");
-            dataLayer.CreateNewDatabase(file, "", Path.Combine(Bin, "financials_schema.xsd"),
-                Path.Combine(Bin, "financials_data.xml"), Path.Combine(Bin, "financials_query.xml"));
-            return GLOBALS.DBProvider + file + ";";
-        }
-
         static cAddress Address(string company, string town)
         {
             cAddress address = new cAddress(company);
@@ -36,7 +24,7 @@ namespace FinApp.Tests
         [Fact]
         public void CustomerIsSavedAndReadBack()
         {
-            string company = NewCompany();
+            string company = CompanyFile.New();
             cCustomer customer = new cCustomer(company);
             customer.Code = "ACME";
             customer.Name = "Acme Ltd";
@@ -67,7 +55,7 @@ namespace FinApp.Tests
         [Fact]
         public void SupplierIsSavedAndReadBack()
         {
-            string company = NewCompany();
+            string company = CompanyFile.New();
             cSupplier supplier = new cSupplier(company);
             supplier.Code = "PAPER";
             supplier.Name = "Paper Co";

@@ -16,20 +16,10 @@ namespace FinApp.Tests
     {
         static readonly string Bin = Path.GetDirectoryName(typeof(InvoiceStockQueriesTests).Assembly.Location);
 
-        static string NewCompany()
-        {
-            string dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
-            Directory.CreateDirectory(dir);
-            string file = Path.Combine(dir, "Books.mdb");
-            dataLayer.CreateNewDatabase(file, "", Path.Combine(Bin, "financials_schema.xsd"),
-                Path.Combine(Bin, "financials_data.xml"), Path.Combine(Bin, "financials_query.xml"));
-            return GLOBALS.DBProvider + file + ";";
-        }
-
         [Fact]
         public void SalesInvoiceIsSavedWithItsHeaderLineAndNoteAndReadBack()
         {
-            string conn = NewCompany();
+            string conn = CompanyFile.New();
             var invoice = new cTradingInvoice(conn)
             {
                 TransDate = new DateTime(2026, 3, 5), InvoiceNumber = 1001, InvoiceReference = "INV1001", Type = 1, SubType = 1,
@@ -63,7 +53,7 @@ namespace FinApp.Tests
         [Fact]
         public void StockReceiptsWriteTheirMovementsAndRaiseTheBinLevel()
         {
-            string conn = NewCompany();
+            string conn = CompanyFile.New();
             var item = new cStock(conn) { Code = "W1", Description = "Widget" };
             item.Save();
             var bin = new cBin(conn) { Description = "A1" };

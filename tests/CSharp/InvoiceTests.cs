@@ -14,18 +14,6 @@ namespace FinApp.Tests
     /// </summary>
     public class InvoiceTests
     {
-        static readonly string Bin = Path.GetDirectoryName(typeof(InvoiceTests).Assembly.Location);
-
-        static string NewCompany()
-        {
-            string dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
-            Directory.CreateDirectory(dir);
-            string file = Path.Combine(dir, "Books.mdb");
-            dataLayer.CreateNewDatabase(file, "", Path.Combine(Bin, "financials_schema.xsd"),
-                Path.Combine(Bin, "financials_data.xml"), Path.Combine(Bin, "financials_query.xml"));
-            return GLOBALS.DBProvider + file + ";";
-        }
-
         static cTransactionLine Line(string company, int account, double net, double vat)
         {
             cTransactionLine line = new cTransactionLine(company, VatLedger.Sales);
@@ -42,7 +30,7 @@ namespace FinApp.Tests
         [Fact]
         public void InvoiceWithTwoLinesIsSavedAndReloadedWithItsTotals()
         {
-            string company = NewCompany();
+            string company = CompanyFile.New();
             cCustomer customer = new cCustomer(company);
             customer.Code = "ACME";
             customer.Name = "Acme Ltd";

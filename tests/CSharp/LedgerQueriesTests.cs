@@ -12,18 +12,6 @@ namespace FinApp.Tests
     /// </summary>
     public class LedgerQueriesTests
     {
-        static readonly string Bin = Path.GetDirectoryName(typeof(LedgerQueriesTests).Assembly.Location);
-
-        static string NewCompany()
-        {
-            string dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
-            Directory.CreateDirectory(dir);
-            string file = Path.Combine(dir, "Books.mdb");
-            dataLayer.CreateNewDatabase(file, "", Path.Combine(Bin, "financials_schema.xsd"),
-                Path.Combine(Bin, "financials_data.xml"), Path.Combine(Bin, "financials_query.xml"));
-            return GLOBALS.DBProvider + file + ";";
-        }
-
         static void Post(string conn, string batch, double amount)
         {
             cLedgerItem item = new cLedgerItem(conn);
@@ -42,7 +30,7 @@ namespace FinApp.Tests
         [Fact]
         public void NominalActivityShowsOneRowABatchWithItsTotal()
         {
-            string conn = NewCompany();
+            string conn = CompanyFile.New();
             Post(conn, "S1", -100);
             Post(conn, "S1", -20.5);
             Post(conn, "S2", 30);
@@ -77,7 +65,7 @@ namespace FinApp.Tests
         [Fact]
         public void OutOfScopeVatIsLeftOutOfTheInScopeList()
         {
-            string conn = NewCompany();
+            string conn = CompanyFile.New();
             Vat(conn, 1, "1", 100, 20);
             Vat(conn, 2, "9", 50, 0);
 

@@ -13,22 +13,10 @@ namespace FinApp.Tests
     /// </summary>
     public class LedgerTests
     {
-        static readonly string Bin = Path.GetDirectoryName(typeof(LedgerTests).Assembly.Location);
-
-        static string NewCompany()
-        {
-            string dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
-            Directory.CreateDirectory(dir);
-            string file = Path.Combine(dir, "Books.mdb");
-            dataLayer.CreateNewDatabase(file, "", Path.Combine(Bin, "financials_schema.xsd"),
-                Path.Combine(Bin, "financials_data.xml"), Path.Combine(Bin, "financials_query.xml"));
-            return GLOBALS.DBProvider + file + ";";
-        }
-
         [Fact]
         public void LedgerPostingIsSavedAndReadBack()
         {
-            string company = NewCompany();
+            string company = CompanyFile.New();
             cLedgerItem item = new cLedgerItem(company);
             item.NominalAccount.AccountID = 12;
             item.TransDate = new DateTime(2026, 3, 31);
@@ -77,7 +65,7 @@ namespace FinApp.Tests
         [Fact]
         public void VatReturnBoxesComeFromThePaidVatTransactions()
         {
-            string company = NewCompany();
+            string company = CompanyFile.New();
             PayVat(company, 2, 20, 100);    // a sale
             PayVat(company, 1, 5.004, 25);  // a purchase
 

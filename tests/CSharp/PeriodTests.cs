@@ -17,18 +17,6 @@ namespace FinApp.Tests
     /// </summary>
     public class PeriodTests
     {
-        static readonly string Bin = Path.GetDirectoryName(typeof(PeriodTests).Assembly.Location);
-
-        static string NewCompany()
-        {
-            string dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
-            Directory.CreateDirectory(dir);
-            string file = Path.Combine(dir, "Books.mdb");
-            dataLayer.CreateNewDatabase(file, "", Path.Combine(Bin, "financials_schema.xsd"),
-                Path.Combine(Bin, "financials_data.xml"), Path.Combine(Bin, "financials_query.xml"));
-            return GLOBALS.DBProvider + file + ";";
-        }
-
         // The first row of a query, each value as text.
         static string[] Row(string company, string sql)
         {
@@ -48,7 +36,7 @@ namespace FinApp.Tests
         [Fact]
         public void PeriodEndIsSavedAndReadBack()
         {
-            string company = NewCompany();
+            string company = CompanyFile.New();
             new CalculatePeriodEndDates().Calculate(company, PeriodEndType.Monthly, new DateTime(2026, 1, 31), true, false);
             cPeriodList year = new cPeriodList();
             year.Populate(company);
@@ -80,7 +68,7 @@ namespace FinApp.Tests
         [Fact]
         public void SalesPeriodEndAgesTheCustomerBalances()
         {
-            string company = NewCompany();
+            string company = CompanyFile.New();
             new CalculatePeriodEndDates().Calculate(company, PeriodEndType.Monthly, new DateTime(2026, 1, 31), true, false);
             OleDbCommand insert = new OleDbCommand("qryInsertIntoBalances");
             insert.CommandType = CommandType.StoredProcedure;
@@ -103,7 +91,7 @@ namespace FinApp.Tests
         [Fact]
         public void StockPeriodEndRollsTheBinStockFigures()
         {
-            string company = NewCompany();
+            string company = CompanyFile.New();
             new CalculatePeriodEndDates().Calculate(company, PeriodEndType.Monthly, new DateTime(2026, 1, 31), true, false);
             OleDbCommand insert = new OleDbCommand("qryInsertIntoBinStock");
             insert.CommandType = CommandType.StoredProcedure;
@@ -124,7 +112,7 @@ namespace FinApp.Tests
         [Fact]
         public void VatPeriodEndClosesThePeriodAndOpensTheNext()
         {
-            string company = NewCompany();
+            string company = CompanyFile.New();
             // A new company has only the open period.
             cVATPeriodList periods = new cVATPeriodList();
             periods.Populate(company);
