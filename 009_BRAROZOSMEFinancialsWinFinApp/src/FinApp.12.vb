@@ -405,7 +405,7 @@ Partial Public Class FinApp
     ''' Only the Customers, Suppliers and Stock groups are mapped. Any other value returns the
     ''' default value of Category.
     ''' </summary>
-    Private Function ConvertCategory(ByVal psCat As String) As Tools.Tools.Category
+    Private Function ConvertCategory(ByVal psCat As String) As BRAROZO.SME.Financials.Win.Tools.Tools.Category
 
         If psCat = ExGroups.Customers Then
             ConvertCategory = Tools.Tools.Category.Customers

@@ -34,8 +34,6 @@ Partial Public Class FinApp
 
 
 #Region " Windows Form Designer generated code "
-    Private WithEvents oCompCreationWizard As CompCreationWiz
-    Private WithEvents oRegisterComp As RegisterCompany
 #End Region
 
 

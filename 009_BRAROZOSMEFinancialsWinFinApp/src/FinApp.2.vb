@@ -111,54 +111,14 @@ Partial Public Class FinApp
 
 #End Region
 
-    ''' <summary>
-    ''' With WithEvents fields, any Handles clauses attach when a field is assigned and detach when
-    ''' it is reassigned or set to Nothing.
-    ''' </summary>
-    Private WithEvents usbImagesPanel As Infragistics.Win.UltraWinStatusBar.UltraStatusPanel
-    Private WithEvents usbGenPanel As Infragistics.Win.UltraWinStatusBar.UltraStatusPanel
-    Private WithEvents usbClientSyncModePanel As Infragistics.Win.UltraWinStatusBar.UltraStatusPanel
-    Private WithEvents usbRunDatePanel As Infragistics.Win.UltraWinStatusBar.UltraStatusPanel
 
     Private WithEvents appFinancials As BRAROZO.SME.Financials.BusinessLogic.appEngine
-    Private WithEvents ugrdCustList As Infragistics.Win.UltraWinGrid.UltraGrid
-    Private WithEvents ugrdSuppList As Infragistics.Win.UltraWinGrid.UltraGrid
-    Private WithEvents m_Events As BRAROZO.SME.Financials.Win.Events.Events
     Private WithEvents m_oForms As BRAROZO.SME.Financials.Win.WinManager.finWindowsManager
-    Private WithEvents btNewButton As Infragistics.Win.UltraWinToolbars.ButtonTool
-    Private WithEvents btNewOption1 As Infragistics.Win.UltraWinToolbars.ButtonTool
-    Private WithEvents btNewOption2 As Infragistics.Win.UltraWinToolbars.ButtonTool
-    Private WithEvents btNewOption3 As Infragistics.Win.UltraWinToolbars.ButtonTool
-    Private WithEvents btNewOption4 As Infragistics.Win.UltraWinToolbars.ButtonTool
 
-    Private WithEvents FileMenuCreateNewCompany As Infragistics.Win.UltraWinToolbars.ButtonTool
-    Private WithEvents FileMenuOpenCompany As Infragistics.Win.UltraWinToolbars.ButtonTool
-    Private WithEvents FileMenuMigrateCompany As Infragistics.Win.UltraWinToolbars.ButtonTool
 
-    Private WithEvents FileMenuBackupDatabase As Infragistics.Win.UltraWinToolbars.ButtonTool
-    Private WithEvents FileMenuRestoreDatabase As Infragistics.Win.UltraWinToolbars.ButtonTool
-    Private WithEvents FileMenuDisasterRecovery As Infragistics.Win.UltraWinToolbars.ButtonTool
 
-    Private WithEvents FileMenuExitApp As Infragistics.Win.UltraWinToolbars.ButtonTool
-    Private WithEvents FileMenuOption4 As Infragistics.Win.UltraWinToolbars.ButtonTool
-    Private WithEvents FileMenuOption5 As Infragistics.Win.UltraWinToolbars.ButtonTool
-    Private WithEvents FileMenuOption6 As Infragistics.Win.UltraWinToolbars.ButtonTool
-    Private WithEvents FileMenuOption7 As Infragistics.Win.UltraWinToolbars.ButtonTool
-    Private WithEvents FileMenuOption8 As Infragistics.Win.UltraWinToolbars.ButtonTool
-    Private WithEvents FileMenuOption9 As Infragistics.Win.UltraWinToolbars.ButtonTool
 
-    Private WithEvents CompanyMenuListFAssets As Infragistics.Win.UltraWinToolbars.ButtonTool
-    Private WithEvents CompanyMenuCreateNewFAsset As Infragistics.Win.UltraWinToolbars.ButtonTool
-    Private WithEvents CompanyMenuListPartners As Infragistics.Win.UltraWinToolbars.ButtonTool
-    Private WithEvents CompanyMenuCreatePartner As Infragistics.Win.UltraWinToolbars.ButtonTool
-    Private WithEvents CompanyMenuVatReport As Infragistics.Win.UltraWinToolbars.ButtonTool
-    Private WithEvents CompanyMenuVatStats As Infragistics.Win.UltraWinToolbars.ButtonTool
-    Private WithEvents CompanyMenuVatPeriodEnd As Infragistics.Win.UltraWinToolbars.ButtonTool
 
-    Private WithEvents CustomerMenuListCustomers As Infragistics.Win.UltraWinToolbars.ButtonTool
-    Private WithEvents CustomerMenuNewCustomer As Infragistics.Win.UltraWinToolbars.ButtonTool
-    Private WithEvents CustomerMenuRaiseSalesInv As Infragistics.Win.UltraWinToolbars.ButtonTool
-    Private WithEvents CustomerMenuListInvoices As Infragistics.Win.UltraWinToolbars.ButtonTool
 
 
 #End Region

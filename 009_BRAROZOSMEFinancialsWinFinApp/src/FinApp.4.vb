@@ -31,24 +31,9 @@ Partial Public Class FinApp
 
 
     'Nominal Options
-    Private WithEvents btNominalOption4 As ButtonTool
-    ''' <summary>
-    ''' These fields stay Nothing until assigned, so no Handles clause on them fires before
-    ''' that.
-    ''' </summary>
-    Private WithEvents btNominalOption3 As ButtonTool
-    Private WithEvents btNominalOption2 As ButtonTool
-    Private WithEvents btNominalOption1 As ButtonTool
 
 
     'Stock Options
-    Private WithEvents btStockOption4 As ButtonTool
-    ''' <summary>
-    ''' Keep these WithEvents so Handles clauses can bind click handlers to them; assigning a
-    ''' new ButtonTool to a field moves those handlers to the new instance.
-    ''' </summary>
-    Private WithEvents btStockOption3 As ButtonTool
-    Private WithEvents btStockOption2 As ButtonTool
 
 
 #End Region

@@ -193,7 +193,7 @@ Partial Public Class FinApp
 				DoExit = False
 			End If
 			' Reloads the licence so the caller sees anything entered in the form.
-			Lic.GetLicence()
+			Lic.GetLicence(1)
 		End If
 
 		' False tells the caller the program must not go on.

@@ -14,9 +14,6 @@ Partial Public Class FinApp
 
 #Region "Variable Declarations"
 
-    Friend WithEvents MainMenuBar As Infragistics.Win.UltraWinToolbars.UltraToolbar
-    Friend WithEvents tContextFormsMenuBar As Infragistics.Win.UltraWinToolbars.UltraToolbar
-    Friend WithEvents tStandardMenuBar As Infragistics.Win.UltraWinToolbars.UltraToolbar
 
     Friend WithEvents fldBrowse As System.Windows.Forms.FolderBrowserDialog
     Friend WithEvents UltraStatusBar1 As Infragistics.Win.UltraWinStatusBar.UltraStatusBar

@@ -24,7 +24,7 @@ Partial Public Class FinApp
         Dim suppObj As New BRAROZO.SME.Contact.cSupplier(connectionstring)
         Dim bankObj As New BRAROZO.SME.Contact.cBank(connectionstring)
 
-        Dim eg As New Win.FinApp.ExplorerGroups
+        Dim eg As New BRAROZO.SME.ExplorerGroups
 
         Dim isCustomer As Boolean
         Dim isSupplier As Boolean
