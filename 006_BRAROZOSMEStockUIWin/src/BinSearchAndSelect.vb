@@ -17,7 +17,7 @@ Public Class BinSearchAndSelect
     Private appBookkeeping As BRAROZO.SME.Financials.BusinessLogic.appEngine
 
     Private connectionString As String
-    Private binCollection As New BRAROZO.SME.Stock.UI.Win.cBinList
+    Private binCollection As New BRAROZO.SME.Stock.cBinList
     Private searchString As String
 
 

@@ -305,8 +305,8 @@ Public Class ReportSelectOptions
 
         ' The add order fixes the indexes: 0 is the stock image for normal nodes and 1 is the up
         ' image for the selected node.
-        ImageList1.Images.Add(Tools.Images.Image(Tools.ImageName.Stock))
-        ImageList1.Images.Add(Tools.Images.Image(Tools.ImageName.Up))
+        ImageList1.Images.Add(Financials.Win.Tools.Images.Image(Financials.Win.Tools.ImageName.Stock))
+        ImageList1.Images.Add(Financials.Win.Tools.Images.Image(Financials.Win.Tools.ImageName.Up))
 
 
         TreeView1.ImageList = ImageList1
@@ -492,7 +492,7 @@ Public Class ReportSelectOptions
         reportViewer.Dock = DockStyle.Fill
 
         'Create the generic form window
-        m_oForms.CreateForm(reportViewer, "Generic", reportTitle, BRAROZO.SME.Financials.Win.WinManager.GenericForm.genTabs.eti_Report, BRAROZO.SME.Financials.Win.WinManager.GenericForm.genTabs.eti_Notes, "NO GUID", DuplicateFormTypes.dft_NoDuplicates)
+        m_oForms.CreateForm(reportViewer, "Generic", reportTitle, BRAROZO.SME.Financials.Win.WinManager.GenericForm.genTabs.Introduction, BRAROZO.SME.Financials.Win.WinManager.GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.dft_NoDuplicates)
 
         ' The dialog closes as soon as the report window has been created.
         Me.Close()

@@ -378,7 +378,7 @@ Public Class StockDetailsExisting
                         If m_oForms Is Nothing Then m_oForms = New finWindowsManager(Me.ParentForm.ParentForm)
                         frmStockCodes.Dock = DockStyle.Fill
                         frmStockCodes.setAppEngine = appFinancials
-                        m_oForms.CreateForm(frmStockCodes, "Stock", "View Stock Codes", GenericForm.genTabs.tabMain, GenericForm.genTabs.tabNone, "Code Tables", DuplicateFormTypes.Normal)
+                        m_oForms.CreateForm(frmStockCodes, "Stock", "View Stock Codes", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "Code Tables", DuplicateFormTypes.Normal)
                         ' Opens the code tables with the second tab active so a bin can be added.
                         ' Nothing is saved on this path.
                         frmStockCodes.tabCodeTables.ActiveTab = frmStockCodes.tabCodeTables.Tabs(1)
@@ -1032,7 +1032,7 @@ Public Class StockDetailsExisting
             oStockBin.setStockLevelBO = stocklevel
 
             oStockBin.Dock = DockStyle.Fill
-            m_oForms.CreateForm(oStockBin, "Stock", "Stock Item: " & mStockBObject.Code & " Bin: " & stocklevel.Bin.Description, GenericForm.genTabs.tabMain, GenericForm.genTabs.tabNone, mStockBObject.StockID & "/" & stocklevel.Bin.BinID, DuplicateFormTypes.Normal)
+            m_oForms.CreateForm(oStockBin, "Stock", "Stock Item: " & mStockBObject.Code & " Bin: " & stocklevel.Bin.Description, GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, mStockBObject.StockID & "/" & stocklevel.Bin.BinID, DuplicateFormTypes.Normal)
 
         End If
 

@@ -44,7 +44,7 @@ Partial Public Class StockDetailsPerBin
     ''' all of them; the handlers that check checkIfActive act only for the instance whose parent
     ''' form is active.
     ''' </summary>
-    Public Shared WithEvents m_Events As New Events.Events
+    Public Shared WithEvents m_Events As New Financials.Win.Events.Events
 
 
     Public Property WindowsManager() As WinManager.finWindowsManager

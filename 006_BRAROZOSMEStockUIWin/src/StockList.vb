@@ -293,8 +293,8 @@ Partial Class StockList
             newStock.setStockLevelBO = myStockLevelList
             newStock.Dock = DockStyle.Fill
             m_oForms.CreateForm(newStock, "Stock", "Add New Stock Item", _
-                GenericForm.genTabs.genDetail, _
-                GenericForm.genTabs.genZ, "NO GUID", DuplicateFormTypes.None)
+                GenericForm.genTabs.Introduction, _
+                GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.None)
             Exit Sub
         Else
             For i = 0 To stockItemList.Count - 1
@@ -314,8 +314,8 @@ Partial Class StockList
                     newStock.Dock = DockStyle.Fill
                     m_oForms.CreateForm(newStock, "Stock", _
                                 "Stock Item: " & myStockObj.Code, _
-                                GenericForm.genTabs.genDetail, _
-                                GenericForm.genTabs.genZ, myStockObj.StockID, DuplicateFormTypes.None)
+                                GenericForm.genTabs.Introduction, _
+                                GenericForm.genTabs.ShowAllTabs, myStockObj.StockID, DuplicateFormTypes.None)
                 End If
             Next
         End If

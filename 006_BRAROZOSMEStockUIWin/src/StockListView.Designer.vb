@@ -29,7 +29,7 @@ Partial Class StockListView
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container
-        Me.lvwStockRecs = New BRAROZO.SME.Codes.UI.Win.cStockListView
+        Me.lvwStockRecs = New cStockListView
         Me.stockToolbarManager = New Infragistics.Win.UltraWinToolbars.UltraToolbarsManager(Me.components)
         Me._StockListView_Toolbars_Dock_Area_Left = New Infragistics.Win.UltraWinToolbars.UltraToolbarsDockArea
         Me._StockListView_Toolbars_Dock_Area_Right = New Infragistics.Win.UltraWinToolbars.UltraToolbarsDockArea

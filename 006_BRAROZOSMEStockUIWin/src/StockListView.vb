@@ -130,7 +130,7 @@ Public Class StockListView
     Private Sub createContextMenu()
         Dim i As Integer
         Dim button As Infragistics.Win.UltraWinToolbars.ButtonTool
-        Dim objTools As Tools
+        Dim objTools As Financials.Win.Tools.Tools
 
 
         ' Create a toolbar instance from the Toolbar  Manager Tools, 
@@ -139,7 +139,7 @@ Public Class StockListView
         stockToolbarManager.Tools.Add(mnuPopup)
 
         'Get the tools to be added.
-        objTools = New Tools(appBookkeeping)
+        objTools = New Financials.Win.Tools.Tools(appBookkeeping)
         toolsColl = objTools.CreateStockButtons(True, False)
 
         ' Each ButtonTool goes into the manager's root Tools before it goes into the popup,
@@ -271,7 +271,7 @@ Public Class StockListView
 
             ' New items have no StockID yet. Lookups elsewhere use CStr(StockID) as the GUID,
             ' which can never equal "NO GUID", so they never find this window.
-            m_oForms.CreateForm(objStockDetails, "Stock", "Add New Stock Item", GenericForm.genTabs.Details1, GenericForm.genTabs.NoTab, "NO GUID", BRAROZO.SME.DuplicateFormTypes.None)
+            m_oForms.CreateForm(objStockDetails, "Stock", "Add New Stock Item", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", BRAROZO.SME.DuplicateFormTypes.None)
 
         Else
             MsgBox("You cannot create new stock items while in this Client Synchronisation mode", MsgBoxStyle.OKOnly + MsgBoxStyle.Exclamation, "Operation Not Allowed")
@@ -317,7 +317,7 @@ Public Class StockListView
                 If Not m_oForms.OpenForm(CStr(objStock.StockID), "", BRAROZO.SME.DuplicateFormTypes.None) Then
                     ' The window is keyed by CStr(StockID). selectActiveStockItem,
                     ' DeleteStockItem and PerformSingleClick all depend on this exact key.
-                    m_oForms.CreateForm(objStockDetails, "Stock", "Stock Item: " & objStock.Code, GenericForm.genTabs.Details1, GenericForm.genTabs.NoTab, CStr(objStock.StockID), BRAROZO.SME.DuplicateFormTypes.None)
+                    m_oForms.CreateForm(objStockDetails, "Stock", "Stock Item: " & objStock.Code, GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, CStr(objStock.StockID), BRAROZO.SME.DuplicateFormTypes.None)
                 End If
 
                 'Refresh the Codes listview
@@ -484,7 +484,7 @@ Public Class StockListView
         objStockTrans.WindowsManager = m_oForms
         objStockTrans.Dock = System.Windows.Forms.DockStyle.Fill
 
-        m_oForms.CreateForm(objStockTrans, "Stock", "Receive Goods", GenericForm.genTabs.Details1, GenericForm.genTabs.NoTab, "NO GUID", BRAROZO.SME.DuplicateFormTypes.None)
+        m_oForms.CreateForm(objStockTrans, "Stock", "Receive Goods", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", BRAROZO.SME.DuplicateFormTypes.None)
     End Sub
 
     Protected Sub GoodsDispatched()
@@ -502,7 +502,7 @@ Public Class StockListView
         objStockTrans.WindowsManager = m_oForms
         objStockTrans.Dock = System.Windows.Forms.DockStyle.Fill
 
-        m_oForms.CreateForm(objStockTrans, "Stock", "Dispatch Goods", GenericForm.genTabs.Details1, GenericForm.genTabs.NoTab, "NO GUID", BRAROZO.SME.DuplicateFormTypes.None)
+        m_oForms.CreateForm(objStockTrans, "Stock", "Dispatch Goods", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", BRAROZO.SME.DuplicateFormTypes.None)
     End Sub
 
     Protected Sub ViewStockCodeTables()
@@ -521,41 +521,41 @@ Public Class StockListView
 
         ' The fixed GUID "Code Tables" does not parse as an Integer, so selectActiveStockItem
         ' selects no row when this window becomes active.
-        m_oForms.CreateForm(objStockCodes, "Stock", "View Stock Codes", GenericForm.genTabs.Details1, GenericForm.genTabs.NoTab, "Code Tables", BRAROZO.SME.DuplicateFormTypes.None)
+        m_oForms.CreateForm(objStockCodes, "Stock", "View Stock Codes", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "Code Tables", BRAROZO.SME.DuplicateFormTypes.None)
 
     End Sub
 
     Protected Sub ReportStockCodesList()
-        LaunchReportOptions(BRAROZO.SME.Financials.Win.Reports.Options.ReportSelectOptions.eReportType.CodesList)
+        LaunchReportOptions(ReportSelectOptions.eReportType.CodesList)
 
     End Sub
 
     Protected Sub ReportStockCodesListPerBin()
-        LaunchReportOptions(BRAROZO.SME.Financials.Win.Reports.Options.ReportSelectOptions.eReportType.CodesListPerBin)
+        LaunchReportOptions(ReportSelectOptions.eReportType.CodesListPerBin)
 
     End Sub
 
     Protected Sub ReportStockValuation()
-        LaunchReportOptions(BRAROZO.SME.Financials.Win.Reports.Options.ReportSelectOptions.eReportType.Valuation)
+        LaunchReportOptions(ReportSelectOptions.eReportType.Valuation)
 
     End Sub
 
     Protected Sub ReportStockTurnover()
-        LaunchReportOptions(BRAROZO.SME.Financials.Win.Reports.Options.ReportSelectOptions.eReportType.Turnover)
+        LaunchReportOptions(ReportSelectOptions.eReportType.Turnover)
 
     End Sub
 
     Protected Sub ReportStockReorderList()
-        LaunchReportOptions(BRAROZO.SME.Financials.Win.Reports.Options.ReportSelectOptions.eReportType.ReorderList)
+        LaunchReportOptions(ReportSelectOptions.eReportType.ReorderList)
 
     End Sub
 
     Protected Sub ReportStockPriceList()
-        LaunchReportOptions(BRAROZO.SME.Financials.Win.Reports.Options.ReportSelectOptions.eReportType.Pricelist)
+        LaunchReportOptions(ReportSelectOptions.eReportType.Pricelist)
     End Sub
 
     Protected Sub ReportStockCodeTables()
-        LaunchReportOptions(BRAROZO.SME.Financials.Win.Reports.Options.ReportSelectOptions.eReportType.CodeTables)
+        LaunchReportOptions(ReportSelectOptions.eReportType.CodeTables)
 
     End Sub
 
@@ -659,11 +659,11 @@ Public Class StockListView
         OpenStockItem()
     End Sub
 
-    Private Sub LaunchReportOptions(ByVal reportType As BRAROZO.SME.Financials.Win.Reports.Options.ReportSelectOptions.eReportType)
+    Private Sub LaunchReportOptions(ByVal reportType As ReportSelectOptions.eReportType)
 
-        Dim objReportOptions As BRAROZO.SME.Financials.Win.Reports.Options.ReportSelectOptions
+        Dim objReportOptions As ReportSelectOptions
 
-        objReportOptions = New BRAROZO.SME.Financials.Win.Reports.Options.ReportSelectOptions
+        objReportOptions = New ReportSelectOptions
 
         If m_oForms Is Nothing Then
             m_oForms = New finWindowsManager(Me.ParentForm)
@@ -691,7 +691,7 @@ Public Class StockListView
         objReportViewer.setAppEngine = Me.appBookkeeping
         objReportViewer.Dock = System.Windows.Forms.DockStyle.Fill
 
-        m_oForms.CreateForm(objReportViewer, "Generic", formName, GenericForm.genTabs.Details1, GenericForm.genTabs.NoTab, "NO GUID", BRAROZO.SME.DuplicateFormTypes.None)
+        m_oForms.CreateForm(objReportViewer, "Generic", formName, GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", BRAROZO.SME.DuplicateFormTypes.None)
 
     End Sub
 
