@@ -120,16 +120,16 @@ Public Class ChangePassword
         Dim objFunctions As New BRAROZO.SME.Functions.Functions
         Dim PwdResult As PwdContstant = objFunctions.PasswordsMatch(txtNewPassword.Text, txtConfirmPassword.Text)
 
-        If PwdResult = PwdContstant.PasswordsDontMatch And Not PwdResult = PwdContstant.NeitherPasswordSet Then
+        If PwdResult = PwdContstant.DONT_MATCH And Not PwdResult = PwdContstant.CONFIRM_EMPTY Then
             MsgBox("Incorrect Password. Please enter again.", MsgBoxStyle.Exclamation, "Passwords Do Not Match")
             txtConfirmPassword.SelectionStart = 0
             txtConfirmPassword.SelectionLength = Len(txtConfirmPassword.Text)
             txtConfirmPassword.Focus()
         End If
 
-        ' When PasswordsMatch reports NeitherPasswordSet while the new box has text, the confirm
+        ' When PasswordsMatch reports CONFIRM_EMPTY while the new box has text, the confirm
         ' box is cleared and entry restarts at the new password.
-        If PwdResult = PwdContstant.NeitherPasswordSet And Not txtNewPassword.Text = "" Then
+        If PwdResult = PwdContstant.CONFIRM_EMPTY And Not txtNewPassword.Text = "" Then
             MsgBox("Incorrect Password. Please enter again.", MsgBoxStyle.Exclamation, "Passwords Do Not Match")
             txtConfirmPassword.Text = ""
             txtNewPassword.Focus()
@@ -247,7 +247,7 @@ Public Class ChangePassword
 
                     If VerifyPassword(txtEnterOldPassword.Text) Then
 
-                        If objFunctions.PasswordsMatch(txtNewPassword.Text, txtConfirmPassword.Text) = PwdContstant.PasswordsDontMatch Then
+                        If objFunctions.PasswordsMatch(txtNewPassword.Text, txtConfirmPassword.Text) = PwdContstant.DONT_MATCH Then
                             bContinue = False
 
                             txtConfirmPassword.Focus()
@@ -276,7 +276,7 @@ Public Class ChangePassword
                 If bNoNeedToConfirm = False Then
                     If VerifyPassword(txtEnterOldPassword.Text) Then
 
-                        If objFunctions.PasswordsMatch(txtNewPassword.Text, txtConfirmPassword.Text) = PwdContstant.PasswordsDontMatch Then
+                        If objFunctions.PasswordsMatch(txtNewPassword.Text, txtConfirmPassword.Text) = PwdContstant.DONT_MATCH Then
 
                             MsgBox("The passwords must match to continue.", MsgBoxStyle.Information, "Password Mis-Match")
 
@@ -378,7 +378,7 @@ Public Class ChangePassword
                 PwdRequest = objFunctions.PasswordsMatch(sEnteredPassword, sPasswordToCheck)
             End If
 
-            If PwdRequest = PwdContstant.PasswordsDontMatch Then
+            If PwdRequest = PwdContstant.DONT_MATCH Then
                 bVerify = False
             Else
                 bVerify = True

@@ -162,14 +162,12 @@ Public Class CommonLedgerFuncs
         Dim newPopups1 As Infragistics.Win.UltraWinToolbars.ButtonTool
         ' Making the first Popup comp with the new child
         For Each newPopups1 In NewPopupButtonsColl
-            If newPopups1.Key = NewButtonKey.NewNominalCode.ToString Then
+            If newPopups1.Key = NewPopupKey.NewNominalCode.ToString Then
                 newPopupButtonsToInsertColl.Add(newPopups1, , , )
             End If
         Next
         ' Making the second Popup
         For Each newPopups1 In NewPopupButtonsColl
-            ' This test uses NewPopupKey while the loop above uses NewButtonKey, so the two
-            ' loops do not share one filter.
             If Not newPopups1.Key = NewPopupKey.NewNominalCode.ToString Then
                 newPopupButtonsToInsertColl.Add(newPopups1, , , )
             End If
@@ -228,7 +226,7 @@ Public Class CommonLedgerFuncs
         Dim newPopups1 As Infragistics.Win.UltraWinToolbars.ButtonTool
         ' Making the first Popup comp with the new child
         For Each newPopups1 In NewPopupButtonsColl
-            If newPopups1.Key = NewButtonKey.NewNominalCode.ToString Then
+            If newPopups1.Key = NewPopupKey.NewNominalCode.ToString Then
                 newPopupButtonsToInsertColl.Add(newPopups1, , , )
             End If
         Next

@@ -53,7 +53,7 @@ Partial Public Class DateRangeVATReport
         Me.DateSelector1.HideTransactions = False
         Me.DateSelector1.Location = New System.Drawing.Point(8, 0)
         Me.DateSelector1.Name = "DateSelector1"
-        Me.DateSelector1.reportTypeNumber = BRAROZO.SME.Reports.UI.Win.DateSelector.OPT_BUTTONS.Date_Range
+        Me.DateSelector1.reportTypeNumber = BRAROZO.SME.Reports.UI.Win.DateSelector.OPT_BUTTONS.BUTTON_DATE_RANGE
         Me.DateSelector1.setAppEngine = Nothing
         Me.DateSelector1.Size = New System.Drawing.Size(632, 96)
         Me.DateSelector1.StartingDate = New Date(CType(0, Long))

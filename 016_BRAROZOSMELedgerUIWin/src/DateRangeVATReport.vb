@@ -151,8 +151,8 @@ Partial Public Class DateRangeVATReport
                             rptReport.setAppEngine = appBookkeeping
                             rptReport.Dock = System.Windows.Forms.DockStyle.Fill
                             rptReport.reportParameters = rptParameters
-                            m_oForms.CreateForm(rptReport, "Generic", sReportTitle, GenericForm.genTabs.tabGeneric, _
-                                GenericForm.genTabs.tabEvents, "NO GUID", DuplicateFormTypes.dftPreview)
+                            m_oForms.CreateForm(rptReport, "Generic", sReportTitle, GenericForm.genTabs.Introduction, _
+                                GenericForm.genTabs.AllTabs, "NO GUID", DuplicateFormTypes.dftPreview)
                         End If
                     Else
                         ' The dialog is hidden before the message box so it does not stay visible
@@ -209,8 +209,8 @@ Partial Public Class DateRangeVATReport
                                 rptReport.setAppEngine = appBookkeeping
                                 rptReport.Dock = System.Windows.Forms.DockStyle.Fill
                                 rptReport.reportParameters = rptParameters
-                                m_oForms.CreateForm(rptReport, "Generic", sReportTitle, GenericForm.genTabs.tabGeneric, _
-                                    GenericForm.genTabs.tabEvents, "NO GUID", DuplicateFormTypes.dftPreview)
+                                m_oForms.CreateForm(rptReport, "Generic", sReportTitle, GenericForm.genTabs.Introduction, _
+                                    GenericForm.genTabs.AllTabs, "NO GUID", DuplicateFormTypes.dftPreview)
                             End If
                         Else
                             MsgBox("Nothing to report.", MsgBoxStyle.Exclamation, "VAT Report")

@@ -21,7 +21,7 @@ Partial Class DepreciationAdjuster
     Friend WithEvents Button2 As System.Windows.Forms.Button
     Friend WithEvents Button3 As System.Windows.Forms.Button
     Friend WithEvents Panel5 As System.Windows.Forms.Panel
-    Friend WithEvents Rule1 As BRAROZO.SME.Ledger.UI.Win.Controls.General.Rule
+    Friend WithEvents Rule1 As BRAROZO.SME.UI.Win.ExtendedControlsVB.Rule
 
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer
@@ -38,7 +38,7 @@ Partial Class DepreciationAdjuster
         Me.Button2 = New System.Windows.Forms.Button
         Me.Panel4 = New System.Windows.Forms.Panel
         Me.Button1 = New System.Windows.Forms.Button
-        Me.Rule1 = New BRAROZO.SME.Ledger.UI.Win.Controls.General.Rule
+        Me.Rule1 = New BRAROZO.SME.UI.Win.ExtendedControlsVB.Rule
         Me.UltraGrid1 = New Infragistics.Win.UltraWinGrid.UltraGrid
         Me.HelpProvider1 = New System.Windows.Forms.HelpProvider
         Me.Panel2.SuspendLayout()

@@ -31,7 +31,7 @@ Partial Class LedgerOverview
         Me.OverviewHeader1.DockPadding.Bottom = 5
         Me.OverviewHeader1.DockPadding.Right = 8
         Me.OverviewHeader1.DockPadding.Top = 5
-        Me.OverviewHeader1.HeaderStyle = BRAROZO.SME.UI.Win.ExtendedControlsVB.HeaderStyle.Metal
+        Me.OverviewHeader1.HeaderStyle = BRAROZO.SME.UI.Win.ExtendedControlsVB.HeaderStyle.Overview
         Me.OverviewHeader1.Image = Nothing
         Me.OverviewHeader1.Location = New System.Drawing.Point(0, 0)
         Me.OverviewHeader1.Name = "OverviewHeader1"

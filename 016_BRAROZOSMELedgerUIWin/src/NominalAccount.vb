@@ -32,6 +32,10 @@ Public Class NominalAccount
     Private nomList As New cNominalList
     Private formLoading As Boolean = True
     Private formType As Integer 'Indicates the type of form hosting this control: 1 = Nominal Record
+    Public Enum FormTypeEnum
+        ACCOUNTNEW = 0
+        ACCOUNTEDIT = 1
+    End Enum
     Private booRestrictKeypress As Boolean
 
 #End Region

@@ -433,7 +433,7 @@ Public Class NominalActivity
                 ' Contact details are looked up only for purchase and sales payments outside
                 ' nominal activity mode. Other lines leave the contact cells empty, and
                 ' InitializeRow shows them as N/A.
-                If LineItem.TransactionType = cLedgerItem.TransactionTypes.PurchasePayment Then
+                If LineItem.TransactionType = BRAROZO.SME.TransactionType.PurchasePayment Then
                     'update contact name/code if trans type purchase payment
                     Dim oRemit As New BRAROZO.SME.Invoice.cRemittance(Me.connectionString)
                     oRemit.ConnectionBroker = Me.connectionString
@@ -442,7 +442,7 @@ Public Class NominalActivity
                     oRemit.Supplier.Refresh()
                     row("Contact Code") = oRemit.Supplier.Code()
                     row("Contact Name") = oRemit.Supplier.Name
-                ElseIf LineItem.TransactionType = cLedgerItem.TransactionTypes.SalesPayment Then
+                ElseIf LineItem.TransactionType = BRAROZO.SME.TransactionType.SalesReceipt Then
                     'update contact name/code if trans type sales payment
                     Dim oReceipt As New BRAROZO.SME.Invoice.cReceipt(Me.connectionString)
                     oReceipt.ConnectionBroker = Me.connectionString
@@ -788,19 +788,19 @@ Public Class NominalActivity
 
 
         Select Case nTransType
-            Case cLedgerItem.TransactionTypes.SalesInvoice, cLedgerItem.TransactionTypes.SalesCredit
+            Case BRAROZO.SME.TransactionType.SalesInvoice, BRAROZO.SME.TransactionType.SalesManual
                 Return "SDB"
-            Case cLedgerItem.TransactionTypes.PurchaseInvoice
+            Case BRAROZO.SME.TransactionType.PurchaseInvoice
                 Return "PDB"
-            Case cLedgerItem.TransactionTypes.SalesPayment, cLedgerItem.TransactionTypes.PurchasePayment
+            Case BRAROZO.SME.TransactionType.SalesReceipt, BRAROZO.SME.TransactionType.PurchasePayment
                 Return "BANK"
-            Case cLedgerItem.TransactionTypes.BankDebits, cLedgerItem.TransactionTypes.BankCredits
+            Case BRAROZO.SME.TransactionType.BankAdjustmentPayment, BRAROZO.SME.TransactionType.BankAdjustmentReceipt
                 Return "BANK"
-            Case cLedgerItem.TransactionTypes.CashReceipt, cLedgerItem.TransactionTypes.CashPayment
+            Case BRAROZO.SME.TransactionType.CashReceipt, BRAROZO.SME.TransactionType.CashPayment
                 Return "CASH"
-            Case cLedgerItem.TransactionTypes.BankPayment, cLedgerItem.TransactionTypes.BankReceipt
+            Case BRAROZO.SME.TransactionType.BankPayment, BRAROZO.SME.TransactionType.BankReceipt
                 Return "BANK"
-            Case cLedgerItem.TransactionTypes.Other
+            Case BRAROZO.SME.TransactionType.NominalJournal
                 Return "TAF"
         End Select
 

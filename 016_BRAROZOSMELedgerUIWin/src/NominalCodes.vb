@@ -325,7 +325,7 @@ Public Class NominalCodes
         ' Columns are looked up by key below, which needs a bound list; with no rows bound there
         ' are none.
         If ucmbNominalCodes.DisplayLayout.Bands(0).Columns.Count > 0 Then
-            ucmbNominalCodes.DisplayLayout.Bands(0).Columns("AnalysisCode").Style = ColumnStyle.DropDownValidate
+            ucmbNominalCodes.DisplayLayout.Bands(0).Columns("AnalysisCode").Style = Infragistics.Win.UltraWinGrid.ColumnStyle.DropDownValidate
             ucmbNominalCodes.DisplayLayout.Bands(0).Columns("AnalysisCode").Width = 200
 
         End If

@@ -357,7 +357,7 @@ Public Class NominalListView
             End With
 
 
-            m_oForms.CreateForm(AccObj, "Nominal", "New Nominal Account", GenericForm.genTabs.Default, GenericForm.genTabs.Last, "NO GUID", DuplicateFormTypes.Duplicates_Deny)
+            m_oForms.CreateForm(AccObj, "Nominal", "New Nominal Account", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", DuplicateFormTypes.Duplicates_Deny)
         Else
             MsgBox("You are not allowed to enter new details while in this mode of database review", MsgBoxStyle.Critical, "New Data Entry Not Allowed")
         End If
@@ -411,7 +411,7 @@ Public Class NominalListView
                                 ' The form key is "N" plus AccountID. DeleteNominalAccount builds
                                 ' the same key to find and close this form after a delete, so both
                                 ' places must change together.
-                                m_oForms.CreateForm(nomAccForm, "Nominal", "Nominal Account: " & lvItem.SubItems(0).Text, GenericForm.genTabs.Default, GenericForm.genTabs.Last, "N" & cNomAccount.AccountID.ToString, DuplicateFormTypes.Duplicates_Deny)
+                                m_oForms.CreateForm(nomAccForm, "Nominal", "Nominal Account: " & lvItem.SubItems(0).Text, GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "N" & cNomAccount.AccountID.ToString, DuplicateFormTypes.Duplicates_Deny)
                             End If
                         Next
 
@@ -591,7 +591,7 @@ Public Class NominalListView
         ledger.setNoCols = 4
         ledger.setAppEngine = Me.appBookkeeping
         ledger.Dock = DockStyle.Fill
-        m_oForms.CreateForm(ledger, "Nominal", "Nominal Ledger", GenericForm.genTabs.Default, GenericForm.genTabs.Last, "Nominal Ledger", DuplicateFormTypes.Duplicates_Deny)
+        m_oForms.CreateForm(ledger, "Nominal", "Nominal Ledger", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "Nominal Ledger", DuplicateFormTypes.Duplicates_Deny)
     End Sub
 
     'sets the reports options screen to active setting
@@ -632,7 +632,7 @@ Public Class NominalListView
         rep.Dock = DockStyle.Fill
 
         ' call to form manager to load this report
-        m_oForms.CreateForm(rep, "Generic", "Report: Fixed Assets", GenericForm.genTabs.Default, GenericForm.genTabs.Last, "NO GUID", DuplicateFormTypes.Duplicates_Deny)
+        m_oForms.CreateForm(rep, "Generic", "Report: Fixed Assets", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", DuplicateFormTypes.Duplicates_Deny)
 
     End Sub
     'Loads Quick figures a Profit and Loss and Balance Sheet
@@ -698,7 +698,7 @@ Public Class NominalListView
         rep.Dock = DockStyle.Fill
 
         ' call to form manager to load this report
-        m_oForms.CreateForm(rep, "Generic", "Report: Nominal Trial Balance", GenericForm.genTabs.Default, GenericForm.genTabs.Last, "NO GUID", DuplicateFormTypes.Duplicates_Deny)
+        m_oForms.CreateForm(rep, "Generic", "Report: Nominal Trial Balance", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", DuplicateFormTypes.Duplicates_Deny)
 
     End Sub
 
@@ -717,7 +717,7 @@ Public Class NominalListView
         rep.Dock = DockStyle.Fill
 
         ' call to form manager to load this report
-        m_oForms.CreateForm(rep, "Generic", "Report: Nominal Codes List", GenericForm.genTabs.Default, GenericForm.genTabs.Last, "NO GUID", DuplicateFormTypes.Duplicates_Deny)
+        m_oForms.CreateForm(rep, "Generic", "Report: Nominal Codes List", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", DuplicateFormTypes.Duplicates_Deny)
 
     End Sub
 
@@ -737,7 +737,7 @@ Public Class NominalListView
         rep.Dock = DockStyle.Fill
 
         ' call to form manager to load this report
-        m_oForms.CreateForm(rep, "Generic", "Nominal Control Accounts", GenericForm.genTabs.Default, GenericForm.genTabs.Last, "NO GUID", DuplicateFormTypes.Duplicates_Deny)
+        m_oForms.CreateForm(rep, "Generic", "Nominal Control Accounts", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", DuplicateFormTypes.Duplicates_Deny)
 
     End Sub
 

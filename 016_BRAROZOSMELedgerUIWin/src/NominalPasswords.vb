@@ -256,7 +256,7 @@ Public Class NominalPasswords
                 ' The company lookup only sets FileName and CompanyName when a company is found.
                 ' Otherwise the comparison runs without them.
                 enumReturnedValue = sampleFunctions.PasswordsMatch(sEnteredPassword, sRetrievedPassword)
-                If enumReturnedValue = Functions.Functions.PwdContstant.PWD_FAILED_COMPARE Then
+                If enumReturnedValue = Functions.Functions.PwdContstant.DONT_MATCH Then
                     VerifyPassword = False
                 Else
 
@@ -276,7 +276,7 @@ Public Class NominalPasswords
                 End If
 
                 enumReturnedValue = sampleFunctions.PasswordsMatch(sEnteredPassword, sRetrievedPassword)
-                If enumReturnedValue = Functions.Functions.PwdContstant.PWD_FAILED_COMPARE Then
+                If enumReturnedValue = Functions.Functions.PwdContstant.DONT_MATCH Then
                     VerifyPassword = False
                 Else
                     VerifyPassword = True

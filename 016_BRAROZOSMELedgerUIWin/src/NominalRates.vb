@@ -53,14 +53,14 @@ Public Class NominalRates
 
 		' These events are Shared, so every open NominalRates receives each one. That is why
 		' the handlers below act only when their own parent form is the active one.
-		AddHandler BRAROZO.SME.Financials.Win.Events.Events.OnRefreshNominalRates, AddressOf LoadList
-		AddHandler BRAROZO.SME.Financials.Win.Events.Events.OnGenericFormActivate, AddressOf FormActivate
-		AddHandler BRAROZO.SME.Financials.Win.Events.Events.OnNewFixedAssets, AddressOf NewFixedAsset
-		AddHandler BRAROZO.SME.Financials.Win.Events.Events.OnNewPartners, AddressOf NewPartner
-		AddHandler BRAROZO.SME.Financials.Win.Events.Events.OnSaveAndCloseNominalRates, AddressOf SaveAndClose
-		AddHandler BRAROZO.SME.Financials.Win.Events.Events.OnSaveNominalRates, AddressOf Save
-		AddHandler BRAROZO.SME.Financials.Win.Events.Events.OnCloseSavedForm, AddressOf CloseSavedForm
-		AddHandler BRAROZO.SME.Financials.Win.Events.Events.OnAbandonNominalRates, AddressOf FormClose
+		AddHandler BRAROZO.SME.Financials.Win.Events.Events.OnRefreshNominalRatesEvent, AddressOf LoadList
+		AddHandler BRAROZO.SME.Financials.Win.Events.Events.OnGenericFormActivateEvent, AddressOf FormActivate
+		AddHandler BRAROZO.SME.Financials.Win.Events.Events.OnNewFixedAssetsEvent, AddressOf NewFixedAsset
+		AddHandler BRAROZO.SME.Financials.Win.Events.Events.OnNewPartnersEvent, AddressOf NewPartner
+		AddHandler BRAROZO.SME.Financials.Win.Events.Events.OnSaveAndCloseNominalRatesEvent, AddressOf SaveAndClose
+		AddHandler BRAROZO.SME.Financials.Win.Events.Events.OnSaveNominalRatesEvent, AddressOf Save
+		AddHandler BRAROZO.SME.Financials.Win.Events.Events.OnCloseSavedFormEvent, AddressOf CloseSavedForm
+		AddHandler BRAROZO.SME.Financials.Win.Events.Events.OnAbandonNominalRatesEvent, AddressOf FormClose
 
 		'Add any initialization after the InitializeComponent() call
 	End Sub
@@ -300,7 +300,7 @@ Public Class NominalRates
 				pfrm.setAppEngine = appBookkeeping
 				pfrm.WindowsManager = m_oForms
 					
-				m_oForms.CreateForm(pfrm, "Nominal", "Fixed Assets", GenericForm.genTabs.Nominal, GenericForm.genTabs.Undefined, "NO GUID", DuplicateFormTypes.None)
+				m_oForms.CreateForm(pfrm, "Nominal", "Fixed Assets", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", DuplicateFormTypes.None)
 			End If
 		Else
 			MsgBox("You are not allowed to enter new details while in this mode of database review", MsgBoxStyle.Critical, "New Data Entry Not Allowed")
@@ -331,7 +331,7 @@ Public Class NominalRates
 				pfrm.setAppEngine = appBookkeeping
 				pfrm.WindowsManager = m_oForms
 				
-				m_oForms.CreateForm(pfrm, "Nominal", "Partnerships", GenericForm.genTabs.Nominal, GenericForm.genTabs.Undefined, "NO GUID", DuplicateFormTypes.None)
+				m_oForms.CreateForm(pfrm, "Nominal", "Partnerships", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", DuplicateFormTypes.None)
 			End If
 		Else
 			MsgBox("You are not allowed to enter new details while in this mode of database review", MsgBoxStyle.Critical, "New Data Entry Not Allowed")
@@ -410,14 +410,14 @@ Public Class NominalRates
 	Private Sub NominalRates_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
 		' Shared events hold a reference to each subscriber, so without these removals a
 		' disposed control would stay alive and keep handling events.
-		RemoveHandler BRAROZO.SME.Financials.Win.Events.Events.OnRefreshNominalRates, AddressOf LoadList
-		RemoveHandler BRAROZO.SME.Financials.Win.Events.Events.OnGenericFormActivate, AddressOf FormActivate
-		RemoveHandler BRAROZO.SME.Financials.Win.Events.Events.OnNewFixedAssets, AddressOf NewFixedAsset
-		RemoveHandler BRAROZO.SME.Financials.Win.Events.Events.OnNewPartners, AddressOf NewPartner
-		RemoveHandler BRAROZO.SME.Financials.Win.Events.Events.OnSaveAndCloseNominalRates, AddressOf SaveAndClose
-		RemoveHandler BRAROZO.SME.Financials.Win.Events.Events.OnSaveNominalRates, AddressOf Save
-		RemoveHandler BRAROZO.SME.Financials.Win.Events.Events.OnCloseSavedForm, AddressOf CloseSavedForm
-		RemoveHandler BRAROZO.SME.Financials.Win.Events.Events.OnAbandonNominalRates, AddressOf FormClose
+		RemoveHandler BRAROZO.SME.Financials.Win.Events.Events.OnRefreshNominalRatesEvent, AddressOf LoadList
+		RemoveHandler BRAROZO.SME.Financials.Win.Events.Events.OnGenericFormActivateEvent, AddressOf FormActivate
+		RemoveHandler BRAROZO.SME.Financials.Win.Events.Events.OnNewFixedAssetsEvent, AddressOf NewFixedAsset
+		RemoveHandler BRAROZO.SME.Financials.Win.Events.Events.OnNewPartnersEvent, AddressOf NewPartner
+		RemoveHandler BRAROZO.SME.Financials.Win.Events.Events.OnSaveAndCloseNominalRatesEvent, AddressOf SaveAndClose
+		RemoveHandler BRAROZO.SME.Financials.Win.Events.Events.OnSaveNominalRatesEvent, AddressOf Save
+		RemoveHandler BRAROZO.SME.Financials.Win.Events.Events.OnCloseSavedFormEvent, AddressOf CloseSavedForm
+		RemoveHandler BRAROZO.SME.Financials.Win.Events.Events.OnAbandonNominalRatesEvent, AddressOf FormClose
 	End Sub
 	
 	Private Sub grdNominalRates_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles grdNominalRates.DoubleClick
@@ -444,13 +444,13 @@ Public Class NominalRates
 					pfrm.NominalSet = pNomSet
 					pfrm.setAppEngine = appBookkeeping
 					pfrm.WindowsManager = m_oForms
-					m_oForms.CreateForm(pfrm, "Nominal", "Fixed Assets", GenericForm.genTabs.Nominal, GenericForm.genTabs.Undefined, "NO GUID", DuplicateFormTypes.None)
+					m_oForms.CreateForm(pfrm, "Nominal", "Fixed Assets", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", DuplicateFormTypes.None)
 				ElseIf Me.formType = formUse.Partners_View Then
 					pfrm.setFormType = FixedAssetsPartnerships.formUse.Partners
 					pfrm.NominalSet = pNomSet
 					pfrm.setAppEngine = appBookkeeping
 					pfrm.WindowsManager = m_oForms
-					m_oForms.CreateForm(pfrm, "Nominal", "Partnerships", GenericForm.genTabs.Nominal, GenericForm.genTabs.Undefined, "NO GUID", DuplicateFormTypes.None)
+					m_oForms.CreateForm(pfrm, "Nominal", "Partnerships", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", DuplicateFormTypes.None)
 				End If
 			End With
 		Else

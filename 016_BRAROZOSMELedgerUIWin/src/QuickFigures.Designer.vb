@@ -21,8 +21,8 @@ Partial Class QuickFigures
     Friend WithEvents TextBox1 As System.Windows.Forms.TextBox
     Friend WithEvents TextBox2 As System.Windows.Forms.TextBox
     Friend WithEvents Label2 As System.Windows.Forms.Label
-    Friend WithEvents Rule1 As BRAROZO.SME.Ledger.UI.Win.Controls.General.Rule
-    Friend WithEvents Rule2 As BRAROZO.SME.Ledger.UI.Win.Controls.General.Rule
+    Friend WithEvents Rule1 As BRAROZO.SME.UI.Win.ExtendedControlsVB.Rule
+    Friend WithEvents Rule2 As BRAROZO.SME.UI.Win.ExtendedControlsVB.Rule
     Friend WithEvents cmdCancel As System.Windows.Forms.Button
     Friend WithEvents cmdOK As System.Windows.Forms.Button
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
@@ -30,8 +30,8 @@ Partial Class QuickFigures
         Me.TextBox1 = New System.Windows.Forms.TextBox
         Me.TextBox2 = New System.Windows.Forms.TextBox
         Me.Label2 = New System.Windows.Forms.Label
-        Me.Rule1 = New BRAROZO.SME.Ledger.UI.Win.Controls.General.Rule
-        Me.Rule2 = New BRAROZO.SME.Ledger.UI.Win.Controls.General.Rule
+        Me.Rule1 = New BRAROZO.SME.UI.Win.ExtendedControlsVB.Rule
+        Me.Rule2 = New BRAROZO.SME.UI.Win.ExtendedControlsVB.Rule
         Me.cmdCancel = New System.Windows.Forms.Button
         Me.cmdOK = New System.Windows.Forms.Button
         Me.SuspendLayout()

@@ -84,7 +84,7 @@ Public Class QuickFigures
         DialogResult = Windows.Forms.DialogResult.OK
         Me.Close()
 
-        report.nReportType = reportType.gReportTypeQuickFigures
+        report.nReportType = ReportViewer.eReportType.QuickFigures
         report.setAppEngine = mApplicationEngine
         report.Dock = DockStyle.Fill
 
@@ -92,8 +92,8 @@ Public Class QuickFigures
         mForms.CreateForm(report, _
              "Generic", _
              "Report: Quick Figures", _
-             GenericForm.genTabs.gFinancials, _
-             GenericForm.genTabs.gAlways, _
+             GenericForm.genTabs.Introduction, _
+             GenericForm.genTabs.AllTabs, _
              "NO GUID", _
              DuplicateFormTypes.AllowDuplicateForms)
 

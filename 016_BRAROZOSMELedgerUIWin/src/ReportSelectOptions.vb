@@ -284,7 +284,7 @@ Public Class ReportSelectOptions
 
         trialReport.Dock = DockStyle.Fill
 
-        m_oForms.CreateForm(trialReport, "Generic", sTitle, BRAROZO.SME.Financials.Win.WinManager.GenericForm.genTabs.DirectEntry, BRAROZO.SME.Financials.Win.WinManager.GenericForm.genTabs.None, "NO GUID", BRAROZO.SME.DuplicateFormTypes.AllowDuplicates)
+        m_oForms.CreateForm(trialReport, "Generic", sTitle, BRAROZO.SME.Financials.Win.WinManager.GenericForm.genTabs.Introduction, BRAROZO.SME.Financials.Win.WinManager.GenericForm.genTabs.AllTabs, "NO GUID", BRAROZO.SME.DuplicateFormTypes.AllowDuplicates)
 
         Me.Close()
     End Sub

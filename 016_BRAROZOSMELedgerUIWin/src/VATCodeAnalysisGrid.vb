@@ -175,7 +175,7 @@ Partial Public Class VATCodeAnalysisGrid
     End Sub
 
     Private Sub FilterGrid()
-        Dim aVATTrans As New cVatTrans
+        Dim aVATTrans As cVatTrans
         Dim aRow As DataRow
 
         ' The amount columns are typed as Double before any rows exist, so they hold numbers
@@ -211,17 +211,17 @@ Partial Public Class VATCodeAnalysisGrid
                     ' A ledger value outside these six leaves VATLEDGER as DBNull, so the cell
                     ' shows empty.
                     Select Case aVATTrans.VatLedger
-                        Case cVatTrans.enumVatLedger.VatLedgerSales
+                        Case BRAROZO.SME.VatLedger.Sales
                             aRow("VATLEDGER") = "Sales"
-                        Case cVatTrans.enumVatLedger.VatLedgerPurchase
+                        Case BRAROZO.SME.VatLedger.Purchase
                             aRow("VATLEDGER") = "Purchase"
-                        Case cVatTrans.enumVatLedger.VatLedgerNominalOutput
+                        Case BRAROZO.SME.VatLedger.NominalOutput
                             aRow("VATLEDGER") = "Nominal Output"
-                        Case cVatTrans.enumVatLedger.VatLedgerNominalInput
+                        Case BRAROZO.SME.VatLedger.NominalInput
                             aRow("VATLEDGER") = "Nominal Input"
-                        Case cVatTrans.enumVatLedger.VatLedgerBankReceipt
+                        Case BRAROZO.SME.VatLedger.BankReceipt
                             aRow("VATLEDGER") = "Bank Receipt"
-                        Case cVatTrans.enumVatLedger.VatLedgerBankPayment
+                        Case BRAROZO.SME.VatLedger.BankPayment
                             aRow("VATLEDGER") = "Bank Payment"
                     End Select
                     aRow("TRANSSOURCE") = aVATTrans.TransSource

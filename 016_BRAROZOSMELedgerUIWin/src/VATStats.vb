@@ -95,7 +95,7 @@ Public Class VATStats
         MyForm.VATTrans = VATTRansactions
         ' A row must be selected here, since SelectedItems(0) throws when none is.
         MyForm.VATCode = VATCodesLV.SelectedItems(0).Text
-        m_oForms.CreateForm(MyForm, "Generic", "VAT code " & VATCodesLV.SelectedItems(0).Text & " Transactions ", GenericForm.genTabs.grid, GenericForm.genTabs.gridaudit, "NO GUID", BRAROZO.SME.DuplicateFormTypes.None)
+        m_oForms.CreateForm(MyForm, "Generic", "VAT code " & VATCodesLV.SelectedItems(0).Text & " Transactions ", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", BRAROZO.SME.DuplicateFormTypes.None)
     End Sub
 
     Private Sub VATStats_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
