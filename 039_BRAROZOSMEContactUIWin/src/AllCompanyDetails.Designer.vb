@@ -67,7 +67,7 @@ Partial Class AllCompanyDetails
         Me.OverviewHeader1.DockPadding.Bottom = 5
         Me.OverviewHeader1.DockPadding.Right = 8
         Me.OverviewHeader1.DockPadding.Top = 5
-        Me.OverviewHeader1.HeaderStyle = BRAROZO.SME.UI.Win.ExtendedControlsVB.HeaderStyle.Vista
+        Me.OverviewHeader1.HeaderStyle = BRAROZO.SME.UI.Win.ExtendedControlsVB.HeaderStyle.Overview
         Me.OverviewHeader1.Image = Nothing
         Me.OverviewHeader1.Location = New System.Drawing.Point(0, 0)
         Me.OverviewHeader1.Name = "OverviewHeader1"
@@ -171,7 +171,7 @@ Partial Class AllCompanyDetails
         Me.OverviewHeader2.DockPadding.Bottom = 5
         Me.OverviewHeader2.DockPadding.Right = 8
         Me.OverviewHeader2.DockPadding.Top = 5
-        Me.OverviewHeader2.HeaderStyle = BRAROZO.SME.UI.Win.ExtendedControlsVB.HeaderStyle.Office2003
+        Me.OverviewHeader2.HeaderStyle = BRAROZO.SME.UI.Win.ExtendedControlsVB.HeaderStyle.Group
         Me.OverviewHeader2.Image = Nothing
         Me.OverviewHeader2.Location = New System.Drawing.Point(0, 0)
         Me.OverviewHeader2.Name = "OverviewHeader2"
@@ -223,7 +223,7 @@ Partial Class AllCompanyDetails
         Me.OverviewHeader3.DockPadding.Bottom = 5
         Me.OverviewHeader3.DockPadding.Right = 8
         Me.OverviewHeader3.DockPadding.Top = 5
-        Me.OverviewHeader3.HeaderStyle = BRAROZO.SME.UI.Win.ExtendedControlsVB.HeaderStyle.Office2003
+        Me.OverviewHeader3.HeaderStyle = BRAROZO.SME.UI.Win.ExtendedControlsVB.HeaderStyle.Group
         Me.OverviewHeader3.Image = Nothing
         Me.OverviewHeader3.Location = New System.Drawing.Point(1, 1)
         Me.OverviewHeader3.Name = "OverviewHeader3"

@@ -143,8 +143,8 @@ Public Class AllCompanyDetails
         End If
 
 
-        m_oForms.CreateForm(oCompDetails, "Companies", "Edit Company Details", GenericForm.genTabs.HistoryTab, _
-                                  GenericForm.genTabs.None, _
+        m_oForms.CreateForm(oCompDetails, "Companies", "Edit Company Details", GenericForm.genTabs.Advanced, _
+                                  GenericForm.genTabs.ShowAllTabs, _
                                   m_CompanyObj.ContactID, _
                                   BRAROZO.SME.DuplicateFormTypes.None)
 
@@ -157,8 +157,8 @@ Public Class AllCompanyDetails
         oStats.AppEngine = m_AppEngine
         oStats.WindowsManager = m_oForms
 
-        m_oForms.CreateForm(oStats, "Companies", "VAT Statistics", GenericForm.genTabs.HistoryTab, _
-                                 GenericForm.genTabs.None, _
+        m_oForms.CreateForm(oStats, "Companies", "VAT Statistics", GenericForm.genTabs.Advanced, _
+                                 GenericForm.genTabs.ShowAllTabs, _
                                  m_CompanyObj.ContactID, _
                                  BRAROZO.SME.DuplicateFormTypes.None)
 
@@ -194,7 +194,7 @@ Public Class AllCompanyDetails
                 Me.LoadedCompanyDetails1.Show()
                 Me.lbNoCompanyLoaded.Visible = False
                 Me.LoadedCompanyStats.Show()
-                If m_AppEngine.NominalFormat = SME.Helpers.SystemEnums.NominalBalanceFormEnum.GroupedByL Then
+                If m_AppEngine.NominalFormat = SME.NominalFormat.Limited Then
                 Else
                 End If
             End If

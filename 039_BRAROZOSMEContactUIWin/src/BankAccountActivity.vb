@@ -541,7 +541,7 @@ Public Class BankAccountActivity
                                 ' the two keys never match each other. A new window is created
                                 ' only when OpenForm returns False for the key.
                                 If m_oForms.OpenForm("B" & nom.AccountID.ToString, "", BRAROZO.SME.DuplicateFormTypes.DoNotProcess) = False Then
-                                    m_oForms.CreateForm(navbar, "Generic", "Bank Account Activity", Brarozo.SME.Financials.Win.WinManager.GenericForm.genTabs.Briefcase, Brarozo.SME.Financials.Win.WinManager.GenericForm.genTabs.Activities, "NO GUID", BRAROZO.SME.DuplicateFormTypes.DoNotProcess)
+                                    m_oForms.CreateForm(navbar, "Generic", "Bank Account Activity", Brarozo.SME.Financials.Win.WinManager.GenericForm.genTabs.Introduction, Brarozo.SME.Financials.Win.WinManager.GenericForm.genTabs.Advanced, "NO GUID", BRAROZO.SME.DuplicateFormTypes.DoNotProcess)
                                 End If
                             End If
                         End With
@@ -593,7 +593,7 @@ Public Class BankAccountActivity
                                 ' The key is the bare account ID with no "B" prefix, unlike the
                                 ' bank grid.
                                 If m_oForms.OpenForm(nom.AccountID.ToString, "", BRAROZO.SME.DuplicateFormTypes.DoNotProcess) = False Then
-                                    m_oForms.CreateForm(navbar, "Generic", "Cash In Hand Activity", Brarozo.SME.Financials.Win.WinManager.GenericForm.genTabs.Briefcase, Brarozo.SME.Financials.Win.WinManager.GenericForm.genTabs.Activities, "NO GUID", BRAROZO.SME.DuplicateFormTypes.DoNotProcess)
+                                    m_oForms.CreateForm(navbar, "Generic", "Cash In Hand Activity", Brarozo.SME.Financials.Win.WinManager.GenericForm.genTabs.Introduction, Brarozo.SME.Financials.Win.WinManager.GenericForm.genTabs.Advanced, "NO GUID", BRAROZO.SME.DuplicateFormTypes.DoNotProcess)
                                 End If
                             End If
                         End With

@@ -102,7 +102,7 @@ Public Class BankReceiptsAndPayments
         ' The dropdowns must exist before the DataSource is set below, because binding raises
         ' InitializeLayout, which attaches their lists to the code columns. m_AppIFin must be set
         ' through AppEngine before Load.
-        Me.NomCodeDropDown1 = New NomCodeDropDown(Me.m_AppIFin.ConnectionBroker, NomCodeDropDown.NominalListSelection.All)
+        Me.NomCodeDropDown1 = New NomCodeDropDown(Me.m_AppIFin.ConnectionBroker, NomCodeDropDown.NominalListSelection.None)
         Me.VATCodeDropDown1 = New VATCodeDropDown(Me.m_AppIFin.ConnectionBroker)
 
         AddDefaultReceiptLine()

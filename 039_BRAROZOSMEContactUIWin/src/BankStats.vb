@@ -195,8 +195,8 @@ Public Class BankStats
         Dim cash As cNominalAccount = New cNominalAccount(m_ConnectionString)
 
         'GET THE CASH LIST - DEFAULT ONLY
-        cashlist.Populate(m_ConnectionString, GetNominalGroupLetter(NominalGroupIndex.CurrentAssets), _
-                            GetNominalSubGroupLetter(NominalSubGroupIndex.CashInHand), False)
+        cashlist.Populate(m_ConnectionString, Functions.Functions.GetNominalGroupLetter(NominalGroupIndex.CurrentAssets), _
+                            Functions.Functions.GetNominalSubGroupLetter(NominalSubGroupIndex.CashInHand), False)
 
         'CLEAR ANY ROWS FROM A PREVIOUS LOAD
         m_CashTable.Rows.Clear()

@@ -103,8 +103,8 @@ Public Class CommonContactFuncs
                 m_oForms.CreateForm(oContactdetails, _
                                         "Customers", _
                                         "Customer", _
-                                        GenericForm.genTabs.Page1, _
-                                        GenericForm.genTabs.Page999, _
+                                        GenericForm.genTabs.Advanced, _
+                                        GenericForm.genTabs.ShowAllTabs, _
                                         "NO GUID", _
                                         BRAROZO.SME.DuplicateFormTypes.None)
             End If
@@ -113,8 +113,8 @@ Public Class CommonContactFuncs
                 m_oForms.CreateForm(oContactdetails, _
                                         "Suppliers", _
                                         "Supplier", _
-                                        GenericForm.genTabs.Page1, _
-                                        GenericForm.genTabs.Page999, _
+                                        GenericForm.genTabs.Advanced, _
+                                        GenericForm.genTabs.ShowAllTabs, _
                                         "NO GUID", _
                                         BRAROZO.SME.DuplicateFormTypes.None)
             End If
@@ -123,8 +123,8 @@ Public Class CommonContactFuncs
                 m_oForms.CreateForm(oContactdetails, _
                                      "Banks", _
                                      "Bank", _
-                                     GenericForm.genTabs.Page1, _
-                                     GenericForm.genTabs.Page999, _
+                                     GenericForm.genTabs.Advanced, _
+                                     GenericForm.genTabs.ShowAllTabs, _
                                      "NO GUID", _
                                      BRAROZO.SME.DuplicateFormTypes.None)
             End If
@@ -228,7 +228,7 @@ Public Class CommonContactFuncs
             m_AppEngine = New appEngine(connString, False)
         End If
         m_AppEngine.Licence = New BRAROZO.SME.Licensing.License
-        m_AppEngine.Licence.GetLicence(BRAROZO.SME.Licensing.License.Feature.BRAROZOFinancials)
+        m_AppEngine.Licence.GetLicence(BRAROZO.SME.Licensing.Products.Financials)
         company = New BRAROZO.SME.Licensing.Company
         ' Only UpgradeException is caught and shown. Any other exception from the upgrade leaves
         ' this method.

@@ -745,7 +745,7 @@ Public Class CompCreationWiz
     End Function
 
     Private Sub txtEmail_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CompanyDetailsEditor1.EmailChanged
-        m_Events.FireContactDetailsAltered(ContactDetail.EmailAddress, m_CompanyObj.Email)
+        m_Events.FireContactDetailsAltered(ContactDetail.Email, m_CompanyObj.Email)
 
     End Sub
 
@@ -754,11 +754,11 @@ Public Class CompCreationWiz
     End Sub
 
     Private Sub txtPrimaryContact_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CompanyDetailsEditor1.ContactChanged
-        m_Events.FireContactDetailsAltered(ContactDetail.PrimaryContact, m_CompanyObj.PrimaryContact)
+        m_Events.FireContactDetailsAltered(ContactDetail.ADDRESS_CONTACT, m_CompanyObj.PrimaryContact)
     End Sub
 
     Private Sub txtTelephone_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CompanyDetailsEditor1.TelephoneChanged
-        m_Events.FireContactDetailsAltered(ContactDetail.Telephone, m_CompanyObj.Telephone)
+        m_Events.FireContactDetailsAltered(ContactDetail.Tel, m_CompanyObj.Telephone)
     End Sub
 
     Private Sub txtCompanyCode_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtCompanyCode.TextChanged
@@ -1410,12 +1410,12 @@ Public Class CompCreationWiz
                 PasswordResult = FunctionsClass.PasswordsMatch(txtNomPassword.Text, txtNomPasswordConfirm.Text)
                 ' A ConfirmBlank result is an error only when a password was typed, so leaving
                 ' both nominal boxes empty passes. The database check below follows the same rule.
-                If (PasswordResult = BRAROZO.SME.Functions.Functions.PwdContstant.ConfirmBlank And txtNomPassword.Text <> "") Or (PasswordResult = BRAROZO.SME.Functions.Functions.PwdContstant.NotMatched) Then
+                If (PasswordResult = BRAROZO.SME.Functions.Functions.PwdContstant.CONFIRM_EMPTY And txtNomPassword.Text <> "") Or (PasswordResult = BRAROZO.SME.Functions.Functions.PwdContstant.DONT_MATCH) Then
                     iErrorCode += 2
                 End If
 
                 PasswordResult = FunctionsClass.PasswordsMatch(txtDBPassword.Text, txtDBPasswordConfirm.Text)
-                If (PasswordResult = BRAROZO.SME.Functions.Functions.PwdContstant.ConfirmBlank And txtDBPassword.Text <> "") Or (PasswordResult = BRAROZO.SME.Functions.Functions.PwdContstant.NotMatched) Then
+                If (PasswordResult = BRAROZO.SME.Functions.Functions.PwdContstant.CONFIRM_EMPTY And txtDBPassword.Text <> "") Or (PasswordResult = BRAROZO.SME.Functions.Functions.PwdContstant.DONT_MATCH) Then
                     iErrorCode += 4
                 End If
 
@@ -1509,7 +1509,7 @@ Public Class CompCreationWiz
 
     Private Sub txtPathFilename_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtPathFilename.Leave
 
-        m_Events.FireUpdateStatusBar("", SME.StatusBarPanels.Message)
+        m_Events.FireUpdateStatusBar("", Financials.Win.Events.StatusBarPanels.Message)
 
         If Not PathFilenameValid() Then
 

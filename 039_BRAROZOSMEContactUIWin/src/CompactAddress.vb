@@ -110,10 +110,10 @@ Public Class CompactAddress
     ''' </summary>
     Protected Sub NewContactDetailsAvailable(ByVal DETAIL As ContactDetail, ByVal sNewDetail As String)
         Select Case DETAIL
-            Case ContactDetail.AddressContact
+            Case ContactDetail.ADDRESS_CONTACT
                 m_sDefaultAddressContact = sNewDetail
 
-            Case ContactDetail.E_mail
+            Case ContactDetail.Email
                 m_sDefaultEmail = sNewDetail
 
             Case ContactDetail.Fax

@@ -77,28 +77,28 @@ Partial Public Class CompanyDetails
     Private Sub txtEmail_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtEmail.TextChanged
 
         m_CompanyObj.Email = Me.txtEmail.Text
-        m_Events.FireContactDetailsAltered(ContactDetail.EMailNumber, txtEmail.Text)
+        m_Events.FireContactDetailsAltered(ContactDetail.Email, txtEmail.Text)
 
     End Sub
 
     Private Sub txtFax_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtFax.TextChanged
 
         m_CompanyObj.Fax = Me.txtFax.Text
-        m_Events.FireContactDetailsAltered(ContactDetail.FaxNumber, txtFax.Text)
+        m_Events.FireContactDetailsAltered(ContactDetail.Fax, txtFax.Text)
 
     End Sub
 
     Private Sub txtPrimaryContact_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtPrimaryContact.TextChanged
 
         m_CompanyObj.PrimaryContact = Me.txtPrimaryContact.Text
-        m_Events.FireContactDetailsAltered(ContactDetail.PrimaryContactName, txtPrimaryContact.Text)
+        m_Events.FireContactDetailsAltered(ContactDetail.ADDRESS_CONTACT, txtPrimaryContact.Text)
 
     End Sub
 
     Private Sub txtTelephone_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtTelephone.TextChanged
 
         m_CompanyObj.Telephone = Me.txtTelephone.Text
-        m_Events.FireContactDetailsAltered(ContactDetail.TelephoneNumber, txtTelephone.Text)
+        m_Events.FireContactDetailsAltered(ContactDetail.Tel, txtTelephone.Text)
 
     End Sub
 

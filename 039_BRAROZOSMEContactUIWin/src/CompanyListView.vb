@@ -567,8 +567,8 @@ Public Class CompanyListView
                 CompCreateWiz.WindowsManager = m_oForms
                 CompCreateWiz.AppEngine = m_AppEngine
                 m_oForms.CreateForm(CompCreateWiz, "Companies", "Create A New Company", _
-                        BRAROZO.SME.Financials.Win.WinManager.GenericForm.genTabs.genContact, _
-                        BRAROZO.SME.Financials.Win.WinManager.GenericForm.genTabs.genCustomers, _
+                        BRAROZO.SME.Financials.Win.WinManager.GenericForm.genTabs.Introduction, _
+                        BRAROZO.SME.Financials.Win.WinManager.GenericForm.genTabs.Advanced, _
                         "NO GUID", BRAROZO.SME.DuplicateFormTypes.None)
             End If
         Else
@@ -790,7 +790,7 @@ Public Class CompanyListView
         If m_oForms Is Nothing Then
             m_oForms = New BRAROZO.SME.Financials.Win.WinManager.finWindowsManager(Me.ParentForm)
         End If
-        VATReportRange.setFormType = Ledger.UI.Win.DateRangeVATReport.formUse.Detailed
+        VATReportRange.setFormType = Ledger.UI.Win.DateRangeVATReport.formUse.Detailed_VAT
         VATReportRange.setAppEngine = Me.m_AppEngine
         VATReportRange.WindowsManager = Me.m_oForms
         VATReportRange.Dock = DockStyle.Fill
@@ -802,7 +802,7 @@ Public Class CompanyListView
         If m_oForms Is Nothing Then
             m_oForms = New BRAROZO.SME.Financials.Win.WinManager.finWindowsManager(Me.ParentForm)
         End If
-        VATReportRange.setFormType = Ledger.UI.Win.DateRangeVATReport.formUse.VAT100
+        VATReportRange.setFormType = Ledger.UI.Win.DateRangeVATReport.formUse.VAT_100
         VATReportRange.setAppEngine = Me.m_AppEngine
         VATReportRange.WindowsManager = Me.m_oForms
         VATReportRange.Dock = DockStyle.Fill
@@ -814,7 +814,7 @@ Public Class CompanyListView
         If m_oForms Is Nothing Then
             m_oForms = New BRAROZO.SME.Financials.Win.WinManager.finWindowsManager(Me.ParentForm)
         End If
-        VATReportRange.setFormType = Ledger.UI.Win.DateRangeVATReport.formUse.VAT101
+        VATReportRange.setFormType = Ledger.UI.Win.DateRangeVATReport.formUse.VAT_101
         VATReportRange.setAppEngine = Me.m_AppEngine
         VATReportRange.WindowsManager = Me.m_oForms
         VATReportRange.Dock = DockStyle.Fill
@@ -826,7 +826,7 @@ Public Class CompanyListView
         If m_oForms Is Nothing Then
             m_oForms = New BRAROZO.SME.Financials.Win.WinManager.finWindowsManager(Me.ParentForm)
         End If
-        VATReportRange.setFormType = Ledger.UI.Win.DateRangeVATReport.formUse.Statistics
+        VATReportRange.setFormType = Ledger.UI.Win.DateRangeVATReport.formUse.VAT_Statistics
         VATReportRange.setAppEngine = Me.m_AppEngine
         VATReportRange.WindowsManager = Me.m_oForms
         VATReportRange.Dock = DockStyle.Fill

@@ -217,7 +217,7 @@ Public Class Contact
     Private Sub txtTel_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtTel.TextChanged
         b_ChangesMade = True
         m_BObject.Telephone = txtTel.Text
-        m_Events.FireContactDetailsAltered(ContactDetail.Telephone, txtTel.Text)
+        m_Events.FireContactDetailsAltered(ContactDetail.Tel, txtTel.Text)
         lastControlWithFocus = sender
         RaiseEvent TextChanged(Me, e)
     End Sub
@@ -244,7 +244,7 @@ Public Class Contact
     Private Sub txtPrimaryContact_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtPrimaryContact.TextChanged
         b_ChangesMade = True
         m_BObject.PrimaryContact = txtPrimaryContact.Text
-        m_Events.FireContactDetailsAltered(ContactDetail.PrimaryContact, txtPrimaryContact.Text)
+        m_Events.FireContactDetailsAltered(ContactDetail.ADDRESS_CONTACT, txtPrimaryContact.Text)
         lastControlWithFocus = sender
         RaiseEvent TextChanged(Me, e)
     End Sub

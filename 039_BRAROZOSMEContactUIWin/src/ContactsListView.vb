@@ -535,17 +535,17 @@ Public Class ContactsListView
 
                 If pBObject.GetType() Is oCustomer.GetType() Then
                     pContactDetails.BusinessObject = oCustomer
-                    m_oForms.CreateForm(pContactDetails, "Customers", "Customer", GenericForm.genTabs.DetailsTab, GenericForm.genTabs.HistoryTab, "NO GUID", BRAROZO.SME.DuplicateFormTypes.None)
+                    m_oForms.CreateForm(pContactDetails, "Customers", "Customer", GenericForm.genTabs.Introduction, GenericForm.genTabs.Advanced, "NO GUID", BRAROZO.SME.DuplicateFormTypes.None)
                 End If
 
                 If pBObject.GetType() Is oSupplier.GetType() Then
                     pContactDetails.BusinessObject = oSupplier
-                    m_oForms.CreateForm(pContactDetails, "Suppliers", "Supplier", GenericForm.genTabs.DetailsTab, GenericForm.genTabs.HistoryTab, "NO GUID", BRAROZO.SME.DuplicateFormTypes.None)
+                    m_oForms.CreateForm(pContactDetails, "Suppliers", "Supplier", GenericForm.genTabs.Introduction, GenericForm.genTabs.Advanced, "NO GUID", BRAROZO.SME.DuplicateFormTypes.None)
                 End If
 
                 If pBObject.GetType() Is oBank.GetType() Then
                     pContactDetails.BusinessObject = oBank
-                    m_oForms.CreateForm(pContactDetails, "Banks", "Bank", GenericForm.genTabs.DetailsTab, GenericForm.genTabs.HistoryTab, "NO GUID", BRAROZO.SME.DuplicateFormTypes.None)
+                    m_oForms.CreateForm(pContactDetails, "Banks", "Bank", GenericForm.genTabs.Introduction, GenericForm.genTabs.Advanced, "NO GUID", BRAROZO.SME.DuplicateFormTypes.None)
                 End If
 
 
@@ -711,18 +711,18 @@ Public Class ContactsListView
                 If Not oContact Is Nothing Then
                     If (oContact.GetType Is oCustomer.GetType) Then
 
-                        m_oForms.CreateForm(pContactDetails, "Customers", "Customer: " & oContact.Name, GenericForm.genTabs.DetailsTab, GenericForm.genTabs.HistoryTab, oContact.ContactID, BRAROZO.SME.DuplicateFormTypes.None)
+                        m_oForms.CreateForm(pContactDetails, "Customers", "Customer: " & oContact.Name, GenericForm.genTabs.Introduction, GenericForm.genTabs.Advanced, oContact.ContactID, BRAROZO.SME.DuplicateFormTypes.None)
 
                     End If
 
                     If (oContact.GetType Is oSupplier.GetType) Then
 
-                        m_oForms.CreateForm(pContactDetails, "Suppliers", "Supplier: " & oContact.Name, GenericForm.genTabs.DetailsTab, GenericForm.genTabs.HistoryTab, oContact.ContactID, BRAROZO.SME.DuplicateFormTypes.None)
+                        m_oForms.CreateForm(pContactDetails, "Suppliers", "Supplier: " & oContact.Name, GenericForm.genTabs.Introduction, GenericForm.genTabs.Advanced, oContact.ContactID, BRAROZO.SME.DuplicateFormTypes.None)
 
                     End If
 
                     If (oContact.GetType Is oBank.GetType) Then
-                        m_oForms.CreateForm(pContactDetails, "Banks", "Bank: " & oContact.Name, GenericForm.genTabs.DetailsTab, GenericForm.genTabs.HistoryTab, oContact.ContactID, BRAROZO.SME.DuplicateFormTypes.None)
+                        m_oForms.CreateForm(pContactDetails, "Banks", "Bank: " & oContact.Name, GenericForm.genTabs.Introduction, GenericForm.genTabs.Advanced, oContact.ContactID, BRAROZO.SME.DuplicateFormTypes.None)
                     End If
 
                 End If
@@ -753,7 +753,7 @@ Public Class ContactsListView
             bankReconillation.ToolbarManager = m_ToolbarManager
             bankReconillation.WindowsManager = m_oForms
 
-            m_oForms.CreateForm(bankReconillation, "Banks", "Bank Reconciliation", GenericForm.genTabs.DetailsTab, GenericForm.genTabs.HistoryTab, "NO GUID", BRAROZO.SME.DuplicateFormTypes.None)
+            m_oForms.CreateForm(bankReconillation, "Banks", "Bank Reconciliation", GenericForm.genTabs.Introduction, GenericForm.genTabs.Advanced, "NO GUID", BRAROZO.SME.DuplicateFormTypes.None)
         End If
     End Sub
 
@@ -769,7 +769,7 @@ Public Class ContactsListView
             BankTransfer.WindowsManager = m_oForms
             BankTransfer.Toolbar = m_Toolbar
             BankTransfer.ToolbarManager = m_ToolbarManager
-            m_oForms.CreateForm(BankTransfer, "Banks", "Bank Transfer", GenericForm.genTabs.DetailsTab, GenericForm.genTabs.HistoryTab, "Bank Transfer", BRAROZO.SME.DuplicateFormTypes.None)
+            m_oForms.CreateForm(BankTransfer, "Banks", "Bank Transfer", GenericForm.genTabs.Introduction, GenericForm.genTabs.Advanced, "Bank Transfer", BRAROZO.SME.DuplicateFormTypes.None)
         End If
     End Sub
 
@@ -1041,10 +1041,10 @@ Public Class ContactsListView
 
         If Customer Then
             contactCat.setContactType = ContactCategories.ContactType.Customer
-            m_oForms.CreateForm(contactCat, "Customers", "Contact Categories", GenericForm.genTabs.DetailsTab, GenericForm.genTabs.HistoryTab, "Contact Categories", BRAROZO.SME.DuplicateFormTypes.None)
+            m_oForms.CreateForm(contactCat, "Customers", "Contact Categories", GenericForm.genTabs.Introduction, GenericForm.genTabs.Advanced, "Contact Categories", BRAROZO.SME.DuplicateFormTypes.None)
         Else
             contactCat.setContactType = ContactCategories.ContactType.Supplier
-            m_oForms.CreateForm(contactCat, "Suppliers", "Contact Categories", GenericForm.genTabs.DetailsTab, GenericForm.genTabs.HistoryTab, "Contact Categories", BRAROZO.SME.DuplicateFormTypes.None)
+            m_oForms.CreateForm(contactCat, "Suppliers", "Contact Categories", GenericForm.genTabs.Introduction, GenericForm.genTabs.Advanced, "Contact Categories", BRAROZO.SME.DuplicateFormTypes.None)
         End If
 
     End Sub
@@ -1365,19 +1365,19 @@ Public Class ContactsListView
                 If Not lvData Is Nothing Then
                     If (lvData.GetType Is oCustomer.GetType) Then
 
-                        sGuid = m_oForms.CreateForm(pContactDetails, "Customers", "Customer: " & lvData.Name, GenericForm.genTabs.DetailsTab, GenericForm.genTabs.HistoryTab, lvData.ContactID, BRAROZO.SME.DuplicateFormTypes.None)
+                        sGuid = m_oForms.CreateForm(pContactDetails, "Customers", "Customer: " & lvData.Name, GenericForm.genTabs.Introduction, GenericForm.genTabs.Advanced, lvData.ContactID, BRAROZO.SME.DuplicateFormTypes.None)
 
                     End If
 
                     If (lvData.GetType Is oSupplier.GetType) Then
 
-                        sGuid = m_oForms.CreateForm(pContactDetails, "Suppliers", "Supplier: " & lvData.Name, GenericForm.genTabs.DetailsTab, GenericForm.genTabs.HistoryTab, lvData.ContactID, BRAROZO.SME.DuplicateFormTypes.None)
+                        sGuid = m_oForms.CreateForm(pContactDetails, "Suppliers", "Supplier: " & lvData.Name, GenericForm.genTabs.Introduction, GenericForm.genTabs.Advanced, lvData.ContactID, BRAROZO.SME.DuplicateFormTypes.None)
 
                     End If
 
                     If (lvData.GetType Is oBank.GetType) Then
 
-                        sGuid = m_oForms.CreateForm(pContactDetails, "Banks", "Bank: " & lvData.Name, GenericForm.genTabs.DetailsTab, GenericForm.genTabs.HistoryTab, lvData.ContactID, BRAROZO.SME.DuplicateFormTypes.None)
+                        sGuid = m_oForms.CreateForm(pContactDetails, "Banks", "Bank: " & lvData.Name, GenericForm.genTabs.Introduction, GenericForm.genTabs.Advanced, lvData.ContactID, BRAROZO.SME.DuplicateFormTypes.None)
 
                     End If
 

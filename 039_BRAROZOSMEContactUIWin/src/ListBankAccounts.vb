@@ -350,7 +350,7 @@ Public Class ListBankAccounts
             oBank.BankName = oBankAcc.BankName
             ' Without a windows manager the editor is built but never shown.
             If Not m_oForms Is Nothing Then
-                m_oForms.CreateForm(oBank, "Banks", "Edit Bank Account: " & oBankAcc.BankName, GenericForm.genTabs.General, GenericForm.genTabs.None, "NO GUID", DuplicateFormTypes.Generic)
+                m_oForms.CreateForm(oBank, "Banks", "Edit Bank Account: " & oBankAcc.BankName, GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.Generic)
             End If
         End If
     End Sub
@@ -380,7 +380,7 @@ Public Class ListBankAccounts
             oNomAcc.setFormType = 2
             ' The account code cannot be changed from this editor.
             oNomAcc.txtCode.Enabled = False
-            m_oForms.CreateForm(oNomAcc, "Generic", "Nominal Account: " & oAllocNomAcc.AnalysisCode, GenericForm.genTabs.General, GenericForm.genTabs.None, oAllocNomAcc.AccountID, DuplicateFormTypes.Generic)
+            m_oForms.CreateForm(oNomAcc, "Generic", "Nominal Account: " & oAllocNomAcc.AnalysisCode, GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, oAllocNomAcc.AccountID, DuplicateFormTypes.Generic)
 
         End If
     End Function

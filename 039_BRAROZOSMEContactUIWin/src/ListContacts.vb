@@ -652,7 +652,7 @@ Public Class ListContacts
 
         oContactDetails.BusinessObject = Nothing
         m_oForms.CreateForm(oContactDetails, "Contacts", "New Contact", _
-        Financials.Win.WinManager.GenericForm.genTabs.tabSummary, Financials.Win.WinManager.GenericForm.genTabs.tabContacts, "NO GUID", DuplicateFormTypes.ftContact_Details)
+        Financials.Win.WinManager.GenericForm.genTabs.Introduction, Financials.Win.WinManager.GenericForm.genTabs.Advanced, "NO GUID", DuplicateFormTypes.ftContact_Details)
 
     End Sub
 
@@ -698,8 +698,8 @@ Public Class ListContacts
                     m_oForms.CreateForm(oContactDetails, _
                     "Customers", _
                     "Customer: " & oObj.Name, _
-                    Financials.Win.WinManager.GenericForm.genTabs.tabSummary, _
-                    Financials.Win.WinManager.GenericForm.genTabs.tabContacts, oObj.ContactID, DuplicateFormTypes.ftContact_Details)
+                    Financials.Win.WinManager.GenericForm.genTabs.Introduction, _
+                    Financials.Win.WinManager.GenericForm.genTabs.Advanced, oObj.ContactID, DuplicateFormTypes.ftContact_Details)
                 End If
 
                 If mSupplier.GetType Is oObj.GetType Then
@@ -707,8 +707,8 @@ Public Class ListContacts
                     m_oForms.CreateForm(oContactDetails, _
                     "Suppliers", _
                     "Supplier: " & oObj.Name, _
-                    Financials.Win.WinManager.GenericForm.genTabs.tabSummary, _
-                    Financials.Win.WinManager.GenericForm.genTabs.tabContacts, oObj.ContactID, DuplicateFormTypes.ftContact_Details)
+                    Financials.Win.WinManager.GenericForm.genTabs.Introduction, _
+                    Financials.Win.WinManager.GenericForm.genTabs.Advanced, oObj.ContactID, DuplicateFormTypes.ftContact_Details)
                 End If
 
                 If mBank.GetType Is oObj.GetType Then
@@ -716,8 +716,8 @@ Public Class ListContacts
                     m_oForms.CreateForm(oContactDetails, _
                     "Banks", _
                     "Bank: " & oObj.Name, _
-                    Financials.Win.WinManager.GenericForm.genTabs.tabSummary, _
-                    Financials.Win.WinManager.GenericForm.genTabs.tabContacts, oObj.ContactID, DuplicateFormTypes.ftContact_Details)
+                    Financials.Win.WinManager.GenericForm.genTabs.Introduction, _
+                    Financials.Win.WinManager.GenericForm.genTabs.Advanced, oObj.ContactID, DuplicateFormTypes.ftContact_Details)
                 End If
 
 
@@ -730,8 +730,8 @@ Public Class ListContacts
                     m_oForms.CreateForm(oCompanyDetails, _
                     "Companies", _
                     "Edit Company: " & oObj.Name, _
-                    Financials.Win.WinManager.GenericForm.genTabs.tabSummary, _
-                    Financials.Win.WinManager.GenericForm.genTabs.tabContacts, oObj.ContactID, DuplicateFormTypes.ftContact_Details)
+                    Financials.Win.WinManager.GenericForm.genTabs.Introduction, _
+                    Financials.Win.WinManager.GenericForm.genTabs.Advanced, oObj.ContactID, DuplicateFormTypes.ftContact_Details)
                 End If
 
             End If
@@ -1040,8 +1040,8 @@ Public Class ListContacts
                         oContactDetails.BusinessObject = mCustomer
                         m_Events.FireGoToGroup(oGroupObths.Customers)
                         m_oForms.CreateForm(oContactDetails, "Customers", _
-                         "Customer", Financials.Win.WinManager.GenericForm.genTabs.tabSummary, _
-                         Financials.Win.WinManager.GenericForm.genTabs.tabContacts, "NO GUID", DuplicateFormTypes.ftContact_Details)
+                         "Customer", Financials.Win.WinManager.GenericForm.genTabs.Introduction, _
+                         Financials.Win.WinManager.GenericForm.genTabs.Advanced, "NO GUID", DuplicateFormTypes.ftContact_Details)
                     End If
 
                     'if the object passed in is a supplier...
@@ -1049,8 +1049,8 @@ Public Class ListContacts
                         oContactDetails.BusinessObject = mSupplier
                         m_Events.FireGoToGroup(oGroupObths.Suppliers)
                         m_oForms.CreateForm(oContactDetails, "Suppliers", _
-                        "Supplier", Financials.Win.WinManager.GenericForm.genTabs.tabSummary, _
-                         Financials.Win.WinManager.GenericForm.genTabs.tabContacts, "NO GUID", DuplicateFormTypes.ftContact_Details)
+                        "Supplier", Financials.Win.WinManager.GenericForm.genTabs.Introduction, _
+                         Financials.Win.WinManager.GenericForm.genTabs.Advanced, "NO GUID", DuplicateFormTypes.ftContact_Details)
                     End If
 
                     'if the object passed in is a bank...
@@ -1058,8 +1058,8 @@ Public Class ListContacts
                         oContactDetails.BusinessObject = mBank
                         m_Events.FireGoToGroup(oGroupObths.Banks)
                         m_oForms.CreateForm(oContactDetails, "Banks", _
-                        "Bank", Financials.Win.WinManager.GenericForm.genTabs.tabSummary, _
-                         Financials.Win.WinManager.GenericForm.genTabs.tabContacts, "NO GUID", DuplicateFormTypes.ftContact_Details)
+                        "Bank", Financials.Win.WinManager.GenericForm.genTabs.Introduction, _
+                         Financials.Win.WinManager.GenericForm.genTabs.Advanced, "NO GUID", DuplicateFormTypes.ftContact_Details)
                     End If
                 End If
             End If
@@ -1186,7 +1186,7 @@ Public Class ListContacts
                     m_oForms.CreateForm(oCompanyDetails, _
                     "Companies", _
                     "Edit Company: " & mObject.Name, _
-                    Financials.Win.WinManager.GenericForm.genTabs.tabSummary, Financials.Win.WinManager.GenericForm.genTabs.tabContacts, mObject.ContactID, DuplicateFormTypes.ftContact_Details)
+                    Financials.Win.WinManager.GenericForm.genTabs.Introduction, Financials.Win.WinManager.GenericForm.genTabs.Advanced, mObject.ContactID, DuplicateFormTypes.ftContact_Details)
                 Else
 
                     oContactDetails.WindowsManager = m_oForms
@@ -1203,8 +1203,8 @@ Public Class ListContacts
                                 m_oForms.CreateForm(oContactDetails, _
                                 "Customers", _
                                 "Customer: " & mObject.Name, _
-                                Financials.Win.WinManager.GenericForm.genTabs.tabSummary, _
-                                Financials.Win.WinManager.GenericForm.genTabs.tabContacts, mObject.ContactID, DuplicateFormTypes.ftContact_Details)
+                                Financials.Win.WinManager.GenericForm.genTabs.Introduction, _
+                                Financials.Win.WinManager.GenericForm.genTabs.Advanced, mObject.ContactID, DuplicateFormTypes.ftContact_Details)
                             End If
 
                             If mObject.GetType Is mSupplier.GetType Then
@@ -1213,8 +1213,8 @@ Public Class ListContacts
                                 m_Events.FireGoToGroup(oGroupObths.Suppliers)
                                 m_oForms.CreateForm(oContactDetails, "Suppliers", _
                                 "Supplier: " & mObject.Name, _
-                                Financials.Win.WinManager.GenericForm.genTabs.tabSummary, _
-                                Financials.Win.WinManager.GenericForm.genTabs.tabContacts, mObject.ContactID, DuplicateFormTypes.ftContact_Details)
+                                Financials.Win.WinManager.GenericForm.genTabs.Introduction, _
+                                Financials.Win.WinManager.GenericForm.genTabs.Advanced, mObject.ContactID, DuplicateFormTypes.ftContact_Details)
                             End If
 
                             If mObject.GetType Is mBank.GetType Then
@@ -1223,8 +1223,8 @@ Public Class ListContacts
                                 m_oForms.CreateForm(oContactDetails, _
                                 "Banks", _
                                 "Bank: " & mObject.Name, _
-                                Financials.Win.WinManager.GenericForm.genTabs.tabSummary, _
-                                Financials.Win.WinManager.GenericForm.genTabs.tabContacts, mObject.ContactID, DuplicateFormTypes.ftContact_Details)
+                                Financials.Win.WinManager.GenericForm.genTabs.Introduction, _
+                                Financials.Win.WinManager.GenericForm.genTabs.Advanced, mObject.ContactID, DuplicateFormTypes.ftContact_Details)
                             End If
                         End If
                     End If
@@ -1258,7 +1258,7 @@ Public Class ListContacts
                 m_Events.FireGoToGroup(oGroupObths.Companies)
                 m_oForms.CreateForm(oCompanyDetails, "Companies", _
                 "Edit Company: " & mCompany.Name, _
-                Financials.Win.WinManager.GenericForm.genTabs.tabSummary, Financials.Win.WinManager.GenericForm.genTabs.tabContacts, mCompany.ContactID, DuplicateFormTypes.ftContact_Details)
+                Financials.Win.WinManager.GenericForm.genTabs.Introduction, Financials.Win.WinManager.GenericForm.genTabs.Advanced, mCompany.ContactID, DuplicateFormTypes.ftContact_Details)
             End If
 
         End If
@@ -1650,8 +1650,8 @@ Public Class ListContacts
                     '-- Fire the event to update the explorer bar
                     m_Events.FireGoToGroup(oGroupObths.Customers)
                     m_oForms.CreateForm(oContactDetails, "Customers", _
-                    "Edit Customer: " & mObject.Name, Financials.Win.WinManager.GenericForm.genTabs.tabSummary, _
-                    Financials.Win.WinManager.GenericForm.genTabs.tabContacts, mObject.ContactID, DuplicateFormTypes.ftContact_Details)
+                    "Edit Customer: " & mObject.Name, Financials.Win.WinManager.GenericForm.genTabs.Introduction, _
+                    Financials.Win.WinManager.GenericForm.genTabs.Advanced, mObject.ContactID, DuplicateFormTypes.ftContact_Details)
                 End If
 
                 If mObject.GetType Is mSupplier.GetType Then
@@ -1659,8 +1659,8 @@ Public Class ListContacts
 
                     m_Events.FireGoToGroup(oGroupObths.Suppliers)
                     m_oForms.CreateForm(oContactDetails, "Suppliers", _
-                    "Edit Supplier: " & mObject.Name, Financials.Win.WinManager.GenericForm.genTabs.tabSummary, _
-                    Financials.Win.WinManager.GenericForm.genTabs.tabContacts, mObject.ContactID, DuplicateFormTypes.ftContact_Details)
+                    "Edit Supplier: " & mObject.Name, Financials.Win.WinManager.GenericForm.genTabs.Introduction, _
+                    Financials.Win.WinManager.GenericForm.genTabs.Advanced, mObject.ContactID, DuplicateFormTypes.ftContact_Details)
                 End If
 
                 If mObject.GetType Is mBank.GetType Then
@@ -1669,8 +1669,8 @@ Public Class ListContacts
                     m_oForms.CreateForm(oContactDetails, _
                     "Banks", _
                     "Edit Bank: " & mObject.Name, _
-                    Financials.Win.WinManager.GenericForm.genTabs.tabSummary, _
-                    Financials.Win.WinManager.GenericForm.genTabs.tabContacts, mObject.ContactID, DuplicateFormTypes.ftContact_Details)
+                    Financials.Win.WinManager.GenericForm.genTabs.Introduction, _
+                    Financials.Win.WinManager.GenericForm.genTabs.Advanced, mObject.ContactID, DuplicateFormTypes.ftContact_Details)
                 End If
                 ' The current company, which GetSelectedContacts returns for the company's own
                 ' contact row, opens in the company editor.
@@ -1685,8 +1685,8 @@ Public Class ListContacts
                     m_oForms.CreateForm(oCompanyDetails, _
                     "Companies", _
                     "Edit Company: " & mObject.Name, _
-                    Financials.Win.WinManager.GenericForm.genTabs.tabSummary, _
-                    Financials.Win.WinManager.GenericForm.genTabs.tabContacts, mObject.ContactID, DuplicateFormTypes.ftContact_Details)
+                    Financials.Win.WinManager.GenericForm.genTabs.Introduction, _
+                    Financials.Win.WinManager.GenericForm.genTabs.Advanced, mObject.ContactID, DuplicateFormTypes.ftContact_Details)
                 End If
 
             End If
@@ -1926,8 +1926,8 @@ Public Class ListContacts
             mReport.ReportDataSet = BRAROZO.SME.Reports.UI.Win.Tools.GetDataSet(Me.grdContactList)
             m_oForms.CreateForm(mReport, _
             "Generic", sReportTitle, _
-            Financials.Win.WinManager.GenericForm.genTabs.tabSummary, _
-            Financials.Win.WinManager.GenericForm.genTabs.tabContacts, "NO GUID", DuplicateFormTypes.ftContact_Details)
+            Financials.Win.WinManager.GenericForm.genTabs.Introduction, _
+            Financials.Win.WinManager.GenericForm.genTabs.Advanced, "NO GUID", DuplicateFormTypes.ftContact_Details)
 
         End If
 
@@ -2011,8 +2011,8 @@ Public Class ListContacts
 
             m_oForms.CreateForm(mReport, _
             "Generic", "Invoice List Report", _
-            Financials.Win.WinManager.GenericForm.genTabs.tabSummary, _
-            Financials.Win.WinManager.GenericForm.genTabs.tabContacts, "NO GUID", DuplicateFormTypes.ftContact_Details)
+            Financials.Win.WinManager.GenericForm.genTabs.Introduction, _
+            Financials.Win.WinManager.GenericForm.genTabs.Advanced, "NO GUID", DuplicateFormTypes.ftContact_Details)
 
         End If
 

@@ -113,7 +113,7 @@ Public Class LoadedCompanyDetails
             End If
 
             ' Any format other than ltdCo is shown as partnership or sole trader.
-            If AppEngine.NominalFormat = BRAROZO.SME.Financials.BusinessLogic.cHeader.nominalFormatEnum.ltdCo Then
+            If AppEngine.NominalFormat = BRAROZO.SME.NominalFormat.Limited Then
                 txtNomFormat.Text = "Limited Company"
             Else
                 txtNomFormat.Text = "Partnership / Soletrader"

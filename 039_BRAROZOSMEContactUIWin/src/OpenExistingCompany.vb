@@ -178,7 +178,7 @@ Public Class OpenExistingCompany
 
                     dbType = fncs.VerifyOldDatabase("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & txtPathFilename.Text) ' verifies the database version: 0=old, 1=new, 2=incorrect format
                     Select Case dbType
-                        Case Functions.Functions.DatabaseType.New_Database
+                        Case Functions.Functions.DatabaseType.NewDatabase
                             m_dbFile = txtPathFilename.Text
 
                             Dim sConn As String
@@ -204,12 +204,12 @@ Public Class OpenExistingCompany
                             _OpenSpecifiedCompany.Dispose()
                             _OpenSpecifiedCompany = Nothing
 
-                        Case Functions.Functions.DatabaseType.Invalid
+                        Case Functions.Functions.DatabaseType.InvalidFile
 
                             MsgBox("This file cannot be identified as a valid BRAROZO Bookeeping file,  Please re-check the path and filename to make sure it is valid", MsgBoxStyle.Information, "Invalid File")
                             txtPathFilename.Focus()
 
-                        Case Functions.Functions.DatabaseType.Old_Database
+                        Case Functions.Functions.DatabaseType.OldDatabase
 
                             MsgBox("This file is in the old format, please use the upgrade company option to open this file", MsgBoxStyle.Information, "Old Database")
                             txtPathFilename.Focus()

@@ -1280,7 +1280,7 @@ Public Class ReceiptsAndPayments
                 If Functions.Functions.isInvoiceUnallocated(objInvoice.Status) Then
                     objRecVATList.Populate(m_AppIFin.ConnectionBroker, False, objInvoice.InvoiceID, True)
                     For Each objRecTrans In objRecVATList
-                        If objRecTrans.VatLedger = ENUM_VAT_LEDGER.SALES_LEDGER Or objRecTrans.VatLedger = ENUM_VAT_LEDGER.PURCHASE_LEDGER Then
+                        If objRecTrans.VatLedger = SME.VatLedger.Sales Or objRecTrans.VatLedger = SME.VatLedger.Purchase Then
                             If Not arMiscVatCodes.Contains(objRecTrans.VATCode.Code) Then
                                 arMiscVatCodes.Add(objRecTrans.VATCode.Code)
                             End If

@@ -367,20 +367,20 @@ Public Class RegisterCompany
         oLicense.GetLicence(1)
 
         Select Case dbType
-            Case Functions.Functions.DatabaseType.V2
+            Case Functions.Functions.DatabaseType.NewDatabase
                 MsgBox("This company is already in the new database format, use Open Existing Company from the file menu instead", MsgBoxStyle.Critical, "No Migration Needed")
                 isSuccess = False
 
                 Exit Sub
 
-            Case Functions.Functions.DatabaseType.V1
+            Case Functions.Functions.DatabaseType.OldDatabase
 
                 ' The name check below uses And, not AndAlso, so _companyInfo.Name is read
                 ' even when Limit1 is not 1; the company must be set by this call.
                 appEngine.GetV1Info(sOldConnectionString, _companyInfo, _chartType, _nominalFormat, _VatRegistrationType, _nomPassword, _clientSyncMode, _companyNumber)
                 ' Migration is allowed for single user version
                 ' only for a companys with the same name as defined in the licence
-                If oLicense.Limit1 = 1 And dbType = Functions.Functions.DatabaseType.V1 And _
+                If oLicense.Limit1 = 1 And dbType = Functions.Functions.DatabaseType.OldDatabase And _
                     _companyInfo.Name.ToUpper <> oLicense.CompanyName.ToUpper Then
                     MsgBox("This companies name (" & _companyInfo.Name & ")" & vbNewLine & _
                            "does not match the name on your licence (" & oLicense.CompanyName & ")" & vbNewLine & _
@@ -390,7 +390,7 @@ Public Class RegisterCompany
                 End If
                 ' Fault 4777
                 ' Inform user if company file is being Reviewed but do not upgrade
-                If (_clientSyncMode <> ClientSyncMode.Normal) Then
+                If (_clientSyncMode <> SME.EditingMode.Normal) Then
                     ' Any mode other than Normal blocks the upgrade, not just one review
                     ' state.
                     MessageBox.Show("A company cannot be migrated if it is in Review Mode.", "Company Being Reviewed", MessageBoxButtons.OK, MessageBoxIcon.Error)

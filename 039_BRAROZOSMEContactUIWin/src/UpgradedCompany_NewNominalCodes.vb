@@ -292,7 +292,7 @@ Public Class UpgradedCompany_NewNominalCodes
         Dim lngCode As Long
 
         If InStr(nomCode, "/") = 0 Then
-            If Me.m_AppEngine.ChartType = ChartTypes.Summary Then
+            If Me.m_AppEngine.ChartType = ChartType.Summary Then
                 'if Financial, add 100
                 lngCode = Int32.Parse(nomCode) + 100
                 Return lngCode.ToString
@@ -303,7 +303,7 @@ Public Class UpgradedCompany_NewNominalCodes
             End If
         Else
             strCode = nomCode.Substring(0, InStr(nomCode, "/") - 1)
-            If Me.m_AppEngine.ChartType = ChartTypes.Summary Then
+            If Me.m_AppEngine.ChartType = ChartType.Summary Then
                 'if Financial, add 100
                 lngCode = Int32.Parse(strCode) + 100
                 outCode = Replace(nomCode, strCode, lngCode)
@@ -514,7 +514,7 @@ Public Class UpgradedCompany_NewNominalCodes
         Me.m_FormLoading = True
 
         ' The partner grid is only hidden here. SaveAccounts still validates and saves its rows.
-        If Me.m_AppEngine.NominalFormat = SME.NominalFormats.FixedDigit Then
+        If Me.m_AppEngine.NominalFormat = SME.NominalFormat.FixedDigit Then
             Me.Label4.Visible = False
             Me.grdPartnerships.Visible = False
             Me.Height = 416

@@ -570,7 +570,7 @@ Partial Public Class pContactDetails
     ''' </summary>
     Public Sub CancelSave()
         Dim frmGenericForm As BRAROZO.SME.Financials.Win.WinManager.GenericForm 'BC5252
-        Dim toolbar As BRAROZO.SME.UI.Win.ToolbarMaster 'BC5252
+        Dim toolbar As ToolbarMaster 'BC5252
         If Not m_oForms Is Nothing Then
             'BC5555
             Me.Contact1.txtEmail.Text = ""

@@ -27,13 +27,13 @@ Partial Public Class pContactDetails
     ''' code passes. The three arguments are used only for their types and must not be Nothing. Any
     ''' other object type gives False.
     ''' </summary>
-    Private Function DoesContactExist(ByVal cust As BRAROZO.SME.cCustomer, ByVal supp As BRAROZO.SME.cSupplier, ByVal bank As BRAROZO.SME.cBank) As Boolean
+    Private Function DoesContactExist(ByVal cust As BRAROZO.SME.Contact.cCustomer, ByVal supp As BRAROZO.SME.Contact.cSupplier, ByVal bank As BRAROZO.SME.Contact.cBank) As Boolean
 
         Dim bResult As Boolean = False
 
         If m_BObject.GetType Is cust.GetType() Then
             ' see if code exists for newly added contact
-            Dim m_oCustList As New BRAROZO.SME.cCustomerList
+            Dim m_oCustList As New BRAROZO.SME.Contact.cCustomerList
             m_oCustList.Populate(m_ConnectionString, m_BObject.Code.Trim)
             If m_oCustList.Count = 1 And m_BObject.ContactID = 0 Then
                 bResult = True
@@ -42,7 +42,7 @@ Partial Public Class pContactDetails
             End If
         ElseIf m_BObject.GetType Is supp.GetType Then
             ' see if code exists for newly added contact
-            Dim m_oSuppList As New BRAROZO.SME.cSupplierList
+            Dim m_oSuppList As New BRAROZO.SME.Contact.cSupplierList
             m_oSuppList.Populate(m_ConnectionString, m_BObject.Code.Trim)
             If m_oSuppList.Count = 1 And m_BObject.ContactID = 0 Then
                 bResult = True
@@ -51,7 +51,7 @@ Partial Public Class pContactDetails
             End If
         ElseIf m_BObject.GetType Is bank.GetType Then
             ' see if code exists for newly added contact
-            Dim m_oBankList As New BRAROZO.SME.cBankList
+            Dim m_oBankList As New BRAROZO.SME.Contact.cBankList
             m_oBankList.Populate(m_ConnectionString, m_BObject.Code.Trim)
             If m_oBankList.Count = 1 And m_BObject.ContactID = 0 Then
                 bResult = True

@@ -14,9 +14,9 @@ Partial Public Class pContactDetails
         Dim bHasChanged As Boolean
         Dim bIsSame As Boolean
         ' These instances only supply the types compared against in the dispatch below.
-        Dim oCustomer As New BRAROZO.SME.Contact.BusinessLogic.cCustomer(m_ConnectionString)
-        Dim oSupplier As New BRAROZO.SME.Contact.BusinessLogic.cSupplier(m_ConnectionString)
-        Dim oBank As New BRAROZO.SME.Contact.BusinessLogic.cBank(m_ConnectionString)
+        Dim oCustomer As New BRAROZO.SME.Contact.cCustomer(m_ConnectionString)
+        Dim oSupplier As New BRAROZO.SME.Contact.cSupplier(m_ConnectionString)
+        Dim oBank As New BRAROZO.SME.Contact.cBank(m_ConnectionString)
 
         If obj IsNot Nothing Then
             ' GetType Is matches the exact runtime type only. An object of a derived class fits
@@ -369,9 +369,9 @@ Partial Public Class pContactDetails
     End Function
 
     Private Function DataPresent(ByVal iContactType As eContactType) As Boolean
-        Dim oCustomer As New BRAROZO.SME.Contact.BusinessLogic.cCustomer(m_ConnectionString)
-        Dim oSupplier As New BRAROZO.SME.Contact.BusinessLogic.cSupplier(m_ConnectionString)
-        Dim oBank As New BRAROZO.SME.Contact.BusinessLogic.cBank(m_ConnectionString)
+        Dim oCustomer As New BRAROZO.SME.Contact.cCustomer(m_ConnectionString)
+        Dim oSupplier As New BRAROZO.SME.Contact.cSupplier(m_ConnectionString)
+        Dim oBank As New BRAROZO.SME.Contact.cBank(m_ConnectionString)
         ' For a new contact the code is read from the text box, otherwise from the codes combo.
         ' Any code entered counts as data.
         If NewContact = True Then
@@ -469,7 +469,7 @@ Partial Public Class pContactDetails
     End Function
 
     Public Sub RefreshContact(ByVal oContact As Object)
-        Dim oTestBank As New BRAROZO.SME.Contact.BusinessLogic.cBank(m_ConnectionString)
+        Dim oTestBank As New BRAROZO.SME.Contact.cBank(m_ConnectionString)
 #Region "Changing Contact Part 1"
         If oContact IsNot Nothing Then
 
