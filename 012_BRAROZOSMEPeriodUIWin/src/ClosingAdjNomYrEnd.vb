@@ -155,22 +155,22 @@ Public Class ClosingAdjNomYrEnd
         ' matches no case and returns the selection enum's zero value.
         Select Case AdjustmentType
             Case Is = AdjustType.AccruedExpenses
-                Return Ledger.UI.Win.NomCodeDropDown.NominalListSelection.AccruedExpenses
+                Return Ledger.UI.Win.NomCodeDropDown.NominalListSelection.ClosingAdjustments_AccruedExpenses
 
             Case Is = AdjustType.ClosingStocks
-                Return Ledger.UI.Win.NomCodeDropDown.NominalListSelection.ClosingStocks
+                Return Ledger.UI.Win.NomCodeDropDown.NominalListSelection.ClosingAdjustments_ClosingStock
 
             Case Is = AdjustType.ConsumableStocks
-                Return Ledger.UI.Win.NomCodeDropDown.NominalListSelection.ConsumableStocks
+                Return Ledger.UI.Win.NomCodeDropDown.NominalListSelection.ClosingAdjustments_ConsumableStock
 
             Case Is = AdjustType.DeferredIncome
-                Return Ledger.UI.Win.NomCodeDropDown.NominalListSelection.DeferredIncome
+                Return Ledger.UI.Win.NomCodeDropDown.NominalListSelection.ClosingAdjustments_DeferredIncome
 
             Case Is = AdjustType.PrepaidExpenses
-                Return Ledger.UI.Win.NomCodeDropDown.NominalListSelection.PrepaidExpenses
+                Return Ledger.UI.Win.NomCodeDropDown.NominalListSelection.ClosingAdjustments_PrePaidExpenses
 
             Case Is = AdjustType.WorkInProgress
-                Return Ledger.UI.Win.NomCodeDropDown.NominalListSelection.WorkInProgress
+                Return Ledger.UI.Win.NomCodeDropDown.NominalListSelection.ClosingAdjustments_WorkInProgress
 
         End Select
 
@@ -303,7 +303,8 @@ Public Class ClosingAdjNomYrEnd
             .Columns(KEY_NOMCODE).Style = Infragistics.Win.UltraWinGrid.ColumnStyle.DropDownValidate
             ' DropDownValidate rejects codes not in the drop-down list, and the rejection reaches
             ' grdClosingAdj_Error.
-            .Columns(KEY_NOMCODE).ValueList = NomCodeDropDown1.ultraDropNom
+            ' 016 declares ultraDropNom Friend, so the drop-down is taken from its Controls by name.
+            .Columns(KEY_NOMCODE).ValueList = NomCodeDropDown1.Controls("ultraDropNom")
             .Columns(KEY_NOMCODE).Header.Caption = "N/C"
             .Columns(KEY_NOMDESC).Header.Caption = "Nominal Account"
 

@@ -8,7 +8,7 @@ Imports BRAROZO.SME.Financials.Win.Events
 Imports BRAROZO.SME.Financials.Win.WinManager
 Imports BRAROZO.SME.Ledger.UI.Win
 Imports BRAROZO.SME.Period
-Imports YearEndReports
+Imports BRAROZO.SME.Period.YearEndReports
 Imports BRAROZO.SME.Reports.UI.Win
 Imports BRAROZO.SME.Functions
 Imports BRAROZO.SME.BackupRestore.UI.Win
@@ -424,13 +424,13 @@ Partial Public Class PeriodEnd
         ''Assuming all is set and dandy (i.e. button will be disabled if NOT fixed assets checkbox not selected.... PERHAPS)
         Dim oNominalRates As New NominalRates()
 
-        oNominalRates.nomGroup = GetNominalGroupLetter(3)
-        oNominalRates.nomSubGroup = GetNominalSubGroupLetter(19)
+        oNominalRates.nomGroup = BRAROZO.SME.Functions.Functions.GetNominalGroupLetter(3)
+        oNominalRates.nomSubGroup = BRAROZO.SME.Functions.Functions.GetNominalSubGroupLetter(19)
         oNominalRates.setAppEngine = m_AppIfin
         oNominalRates.WindowsManager = m_oForms
-        oNominalRates.setFormType = NominalRates.formUse.Depreciation
+        oNominalRates.setFormType = NominalRates.formUse.Fixed_Asset_Depreciation
 
-        m_oForms.CreateForm(oNominalRates, "Generic", "Fixed Assets", GenericForm.genTabs.Schedule, GenericForm.genTabs.None, "NO GUID", 0)
+        m_oForms.CreateForm(oNominalRates, "Generic", "Fixed Assets", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", 0)
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -481,29 +481,29 @@ Partial Public Class PeriodEnd
             nPeriod = p.PeriodId
         End If
 
-        plReport = New ManagementReport(ConnectString, m_AppIfin.CurrentCompany.Name, m_AppIfin.NominalFormat, ReportMode.DraftPeriodEnd, nPeriod)
+        plReport = New ManagementReport(ConnectString, m_AppIfin.CurrentCompany.Name, m_AppIfin.NominalFormat, ReportMode.Draft, nPeriod)
         r = New BalanceSheetReport(ConnectString, m_AppIfin.CurrentCompany.Name, ReportMode.Draft, m_AppIfin.RunDate.ToShortDateString(), m_AppIfin.NominalFormat, nPeriod)
         ' The capital accounts schedule is built only when NominalFormat is 2. Otherwise
         ' caSchedule stays Nothing and is skipped below.
         If m_AppIfin.NominalFormat = 2 Then
-            caSchedule = New YearEndReports.CapitalAccountsSchedule(ConnectString, m_AppIfin.CurrentCompany.Name, ReportMode.DraftPeriodEnd, nPeriod)
+            caSchedule = New YearEndReports.CapitalAccountsSchedule(ConnectString, m_AppIfin.CurrentCompany.Name, ReportMode.Draft, nPeriod)
         End If
 
         Dim reportControl As ReportViewerControl
         If plReport IsNot Nothing Then
             reportControl = New ReportViewerControl(plReport.Report)
-            m_oForms.CreateForm(reportControl, "Generic", "Management Accounts Report", GenericForm.genTabs.Schedule, GenericForm.genTabs.None, "NO GUID", 0)
+            m_oForms.CreateForm(reportControl, "Generic", "Management Accounts Report", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", 0)
         End If
 
         If r IsNot Nothing Then
             reportControl = New ReportViewerControl(r.Report)
-            m_oForms.CreateForm(reportControl, "Generic", "Balance Sheet Report", GenericForm.genTabs.Schedule, GenericForm.genTabs.None, "NO GUID", 0)
+            m_oForms.CreateForm(reportControl, "Generic", "Balance Sheet Report", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", 0)
         End If
 
         If m_AppIfin.NominalFormat = 2 Then
             If caSchedule IsNot Nothing Then
                 reportControl = New ReportViewerControl(caSchedule.Report)
-                m_oForms.CreateForm(reportControl, "Generic", "Capital Accounts Schedule", GenericForm.genTabs.Schedule, GenericForm.genTabs.None, "NO GUID", 0)
+                m_oForms.CreateForm(reportControl, "Generic", "Capital Accounts Schedule", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", 0)
             End If
         End If
     End Sub

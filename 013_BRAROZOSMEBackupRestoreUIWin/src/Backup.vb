@@ -232,22 +232,13 @@ Public Class Backup
         Dim root As String
         Try
 
-            ' Builds a WMI object path from the drive root. For example, "C:\Backups\Acme.FBF"
-            ' gives "C:\", then "C:", then win32_logicaldisk.deviceid="C:". Any failure along the
-            ' way is caught below and reported as "-1".
+            ' The drive root of the path, e.g. "C:\Backups\Acme.FBF" gives "C:\" ("/" on Linux).
+            ' Any failure is caught below and reported as "-1".
             root = System.IO.Path.GetPathRoot(FileName) 'get a drive letter
-            root = root.TrimEnd(New Char() {"\"c})
-            root = "win32_logicaldisk.deviceid=""" & root & """"
 
-            Dim disk_drive As New ManagementObject(root)
-            disk_drive.Get()
-
-            'gets the freespace property from the winmanagment object
-            Dim p As PropertyData = disk_drive.Properties("FreeSpace")
-
-            ' FreeSpace is a byte count, so it compares directly with the database file length in
-            ' the caller.
-            strFreeMem = p.Value.ToString()
+            ' The free space is a byte count, so it compares directly with the database file length
+            ' in the caller.
+            strFreeMem = New DriveInfo(root).AvailableFreeSpace.ToString()
 
             Return strFreeMem
         Catch ex As Exception

@@ -240,7 +240,7 @@ Public Class BackupsListView
                         Try
                             ' Only upgrade and file-not-found errors are shown here. Any other
                             ' exception goes on to the caller.
-                            Restore.RestoreFile(m_FileToRestore, m_AppEngine)
+                            BRAROZO.SME.BackupRestore.Restore.RestoreFile(m_FileToRestore, m_AppEngine)
                             MessageBox.Show("File """ & m_FileToRestore & """ successfully restored.", "Restore Completed", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
                         Catch ex As UpgradeException
                             Dim err As UpgradeException = CType(ex, UpgradeException)

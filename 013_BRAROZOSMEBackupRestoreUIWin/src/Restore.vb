@@ -86,7 +86,7 @@ Public Class Restore
     Private Sub btnBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBrowse.Click
         Dim dgBrowse As New OpenFileDialog
         Dim result As DialogResult
-        Dim oBackup As New Backup
+        Dim oBackup As New BRAROZO.SME.BackupRestore.Backup
         Dim defaultFilename As String
 
         With dgBrowse

@@ -128,9 +128,9 @@ Public Class RestoreAfterDisaster
         resultType = psFunctions.VerifyOldDatabase(ConnectionString)
         isDemoSet = False
         Select Case resultType
-            Case BRAROZO.SME.Functions.Functions.DatabaseType.Bookkeeping
+            Case BRAROZO.SME.Functions.Functions.DatabaseType.NewDatabase
                 isDemoSet = True
-            Case BRAROZO.SME.Functions.Functions.DatabaseType.OldFin
+            Case BRAROZO.SME.Functions.Functions.DatabaseType.OldDatabase
                 MsgBox("The file you are trying to restore is a Financials datafile." & _
                        Chr(13) & Chr(10) & "You will need to upgrade the datafile first in " & _
                        "order to continue.", MsgBoxStyle.ApplicationModal + MsgBoxStyle.Information, "Old Datafile Selected")
@@ -148,7 +148,7 @@ Public Class RestoreAfterDisaster
             Try
                 ' m_AppEngine is passed as it stands and is Nothing unless
                 ' SetApplicationEngine was called first.
-                Restore.RestoreFile(m_FileToRestore, m_AppEngine)
+                BRAROZO.SME.BackupRestore.Restore.RestoreFile(m_FileToRestore, m_AppEngine)
                 MessageBox.Show("File """ & m_FileToRestore & """ successfully restored.", "Restore Completed", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
             Catch exceptUpgrade As BRAROZO.SME.Financials.CustomExceptions.UpgradeException
                 MessageBox.Show(exceptUpgrade.UserFriendlyErrorMessage, "Restore Error", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)

@@ -45,13 +45,12 @@ namespace BRAROZO.SME.BackupRestore
             string sRight = "";
             switch (product)
             {
-                case BRAROZO.SME.Licensing.Products.SME:
+                case BRAROZO.SME.Licensing.Products.Financials:
                     // Both branches cut at the same offset, so the product setting does not change
                     // the result.
                     sLeft = connectString.Substring(0, (14 * 3) + 3);
                     sRight = connectString.Substring((14 * 3) + 3, connectString.Length - ((14 * 3) + 3));
                     break;
-                case BRAROZO.SME.Licensing.Products.Pro:
                 default:
                     sLeft = connectString.Substring(0, (14 * 3) + 3);
                     sRight = connectString.Substring((14 * 3) + 3, connectString.Length - ((14 * 3) + 3));

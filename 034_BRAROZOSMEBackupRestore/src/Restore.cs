@@ -67,9 +67,9 @@ namespace BRAROZO.SME.BackupRestore
 
                     // Get a reference to the users license based on the product.
                     License machLicence = new License();
-                    // The licence is always the SME product, whatever product the caller is
+                    // The licence is always the Financials product, whatever product the caller is
                     // running.
-                    machLicence.GetLicence(Convert.ToInt32(BRAROZO.SME.Licensing.Products.SME));
+                    machLicence.GetLicence(Convert.ToInt32(BRAROZO.SME.Licensing.Products.Financials));
                     machLicence.Companies.Populate(machLicence.LicenceID);
 
                     // Try find the company within the existing company list.
@@ -212,11 +212,11 @@ namespace BRAROZO.SME.BackupRestore
             theAppEngine.AttachCompany(connectionString, aCompany);
 
             // Charge License here
-            if (theAppEngine.CurrentCompany.CurrentMode == Contact.EditingMode.NOEDIT)
+            if (theAppEngine.CurrentCompany.CurrentMode == BRAROZO.SME.EditingMode.NOEDIT)
             {
                 // Charge license                              
                 theAppEngine.Licence = new License();
-                theAppEngine.Licence.GetLicence(Convert.ToInt32(BRAROZO.SME.Licensing.Products.SME));
+                theAppEngine.Licence.GetLicence(Convert.ToInt32(BRAROZO.SME.Licensing.Products.Financials));
 
                 // A GUID made only of spaces counts as missing and is replaced.
                 if (theAppEngine.CurrentCompany.CompanyGUID.Trim().Length <= 0)
