@@ -303,8 +303,7 @@ Public Class ClosingAdjNomYrEnd
             .Columns(KEY_NOMCODE).Style = Infragistics.Win.UltraWinGrid.ColumnStyle.DropDownValidate
             ' DropDownValidate rejects codes not in the drop-down list, and the rejection reaches
             ' grdClosingAdj_Error.
-            ' 016 declares ultraDropNom Friend, so the drop-down is taken from its Controls by name.
-            .Columns(KEY_NOMCODE).ValueList = NomCodeDropDown1.Controls("ultraDropNom")
+            .Columns(KEY_NOMCODE).ValueList = NomCodeDropDown1.ultraDropNom
             .Columns(KEY_NOMCODE).Header.Caption = "N/C"
             .Columns(KEY_NOMDESC).Header.Caption = "Nominal Account"
 

@@ -15,7 +15,7 @@ Partial Class NomCodeDropDown
     End Sub
 
     Private components As System.ComponentModel.IContainer
-    Friend WithEvents ultraDropNom As Infragistics.Win.UltraWinGrid.UltraDropDown
+    Public WithEvents ultraDropNom As Infragistics.Win.UltraWinGrid.UltraDropDown
 
     'NOTE: The following procedure is required by the Windows Form Designer
     'It can be modified using the Windows Form Designer.  

@@ -88,7 +88,6 @@ Public Class AuditTrailGrid
             Dim objAuditTrailList As New cAuditTrailList
             Dim objAuditTrailColl As New ArrayList
             Dim oFunctions As New BRAROZO.SME.Functions.Functions
-            Dim oDates As New Dates
 
             objAuditTrailList.Populate(m_ConnectionString)
 
@@ -183,7 +182,6 @@ Public Class AuditTrailGrid
         Try
             grdAuditTrail.DisplayLayout.AutoFitColumns = True
 
-            Dim oDates As New Dates
             Dim colNumber As Integer
 
             With grdAuditTrail.DisplayLayout.Bands(0)
@@ -665,7 +663,7 @@ ByVal e As Infragistics.Win.UltraWinGrid.FilterRowEventArgs) _
             rptDoc.SetDataSource(BRAROZO.SME.Reports.UI.Win.Tools.GetDataSet(grdAuditTrail).Tables(0))
 
             Dim repview As New BRAROZO.SME.Reports.UI.Win.ReportViewerControl(rptDoc)
-            m_oForms.CreateForm(repview, "Generic", "Audit Trails Report", GenericForm.genTabs.fgnGeneral, GenericForm.genTabs.fgnCustomTab, "NO GUID", BRAROZO.SME.DuplicateFormTypes.None)
+            m_oForms.CreateForm(repview, "Generic", "Audit Trails Report", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", BRAROZO.SME.DuplicateFormTypes.None)
 
 
         End If

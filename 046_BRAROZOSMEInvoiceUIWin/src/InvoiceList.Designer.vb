@@ -60,7 +60,7 @@ Partial Class InvoiceList
         Me.dateRangeChoices.HideTransactions = False
         Me.dateRangeChoices.Location = New System.Drawing.Point(8, 16)
         Me.dateRangeChoices.Name = "dateRangeChoices"
-        Me.dateRangeChoices.reportTypeNumber = BRAROZO.SME.Reports.UI.Win.DateSelector.OPT_BUTTONS.rbCurrent
+        Me.dateRangeChoices.reportTypeNumber = BRAROZO.SME.Reports.UI.Win.DateSelector.OPT_BUTTONS.BUTTON_CURRENT_PERIOD
         Me.dateRangeChoices.setAppEngine = Nothing
         Me.dateRangeChoices.Size = New System.Drawing.Size(688, 96)
         Me.dateRangeChoices.StartingDate = New Date(CType(0, Long))

@@ -239,7 +239,7 @@ Partial Public Class InvoiceList
         End If
 
         Me.PopulateInvTypeCombo()
-        SelectInvoices(Win.DateRangeChoice.CurrentPeriod, currPeriod, 0, 0, Nothing, Nothing)
+        SelectInvoices(Invoice.DateRangeChoice.CurrentPeriod, currPeriod, 0, 0, Nothing, Nothing)
 
 
         If Not bAlreadyLoaded Then
@@ -915,7 +915,7 @@ Partial Public Class InvoiceList
                         strGuid = "Trading Invoice: " & NewInvoiceScreen.InvoiceID
                         ' The window key is the type label plus the invoice ID, passed with
                         ' NoDuplicates. For example, invoice 42 gives "Trading Invoice: 42".
-                        m_oForms.CreateForm(NewInvoiceScreen, "Generic", strGuid, GenericForm.genTabs.Tab1, GenericForm.genTabs.NoTab, "NO GUID", BRAROZO.SME.DuplicateFormTypes.NoDuplicates)
+                        m_oForms.CreateForm(NewInvoiceScreen, "Generic", strGuid, GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", BRAROZO.SME.DuplicateFormTypes.NoDuplicates)
 
                     ElseIf m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).Type = BRAROZO.SME.InvoiceType.SalesService Then
                         'create the object
@@ -934,7 +934,7 @@ Partial Public Class InvoiceList
 
                         strGuid = "Service Invoice: " & NewInvoiceScreen.InvoiceID
 
-                        m_oForms.CreateForm(NewInvoiceScreen, "Generic", strGuid, GenericForm.genTabs.Tab1, GenericForm.genTabs.NoTab, "NO GUID", BRAROZO.SME.DuplicateFormTypes.NoDuplicates)
+                        m_oForms.CreateForm(NewInvoiceScreen, "Generic", strGuid, GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", BRAROZO.SME.DuplicateFormTypes.NoDuplicates)
 
                     ElseIf m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).Type = BRAROZO.SME.InvoiceType.SalesManual Then
                         'create the object
@@ -953,7 +953,7 @@ Partial Public Class InvoiceList
 
                         strGuid = "Manual Invoice: " & NewInvoiceScreen.InvoiceID
 
-                        m_oForms.CreateForm(NewInvoiceScreen, "Generic", strGuid, GenericForm.genTabs.Tab1, GenericForm.genTabs.NoTab, "NO GUID", BRAROZO.SME.DuplicateFormTypes.NoDuplicates)
+                        m_oForms.CreateForm(NewInvoiceScreen, "Generic", strGuid, GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", BRAROZO.SME.DuplicateFormTypes.NoDuplicates)
 
                     ElseIf m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).Type = BRAROZO.SME.InvoiceType.PurchaseManual Then
                         NewInvoiceScreen = New BRAROZO.SME.Invoice.UI.Win.ManualInvoice(Me.ConnectString, eInvoiceLedger.invoicePurchase)
@@ -971,7 +971,7 @@ Partial Public Class InvoiceList
 
                         strGuid = "Purchase Invoice: " & NewInvoiceScreen.InvoiceID
 
-                        m_oForms.CreateForm(NewInvoiceScreen, "Generic", strGuid, GenericForm.genTabs.Tab1, GenericForm.genTabs.NoTab, "NO GUID", BRAROZO.SME.DuplicateFormTypes.NoDuplicates)
+                        m_oForms.CreateForm(NewInvoiceScreen, "Generic", strGuid, GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", BRAROZO.SME.DuplicateFormTypes.NoDuplicates)
                     Else
                         ' Opening balance invoices can only be displayed: a modify request is
                         ' refused, and the screen is forced to be non-editable.
@@ -994,7 +994,7 @@ Partial Public Class InvoiceList
                             End If
 
                             strGuid = "Manual Invoice: " & NewInvoiceScreen.InvoiceID
-                            m_oForms.CreateForm(NewInvoiceScreen, "Generic", strGuid, GenericForm.genTabs.Tab1, GenericForm.genTabs.NoTab, "NO GUID", BRAROZO.SME.DuplicateFormTypes.NoDuplicates)
+                            m_oForms.CreateForm(NewInvoiceScreen, "Generic", strGuid, GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", BRAROZO.SME.DuplicateFormTypes.NoDuplicates)
 
                         Else
                             If m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).Type = BRAROZO.SME.InvoiceType.OpeningBalancePurchase Then
@@ -1016,7 +1016,7 @@ Partial Public Class InvoiceList
 
                                 strGuid = "Purchase Invoice: " & NewInvoiceScreen.InvoiceID
 
-                                m_oForms.CreateForm(NewInvoiceScreen, "Generic", strGuid, GenericForm.genTabs.Tab1, GenericForm.genTabs.NoTab, "NO GUID", BRAROZO.SME.DuplicateFormTypes.NoDuplicates)
+                                m_oForms.CreateForm(NewInvoiceScreen, "Generic", strGuid, GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", BRAROZO.SME.DuplicateFormTypes.NoDuplicates)
                             End If
                         End If
                     End If
@@ -1306,7 +1306,7 @@ Partial Public Class InvoiceList
 
                 CRViewer = New ReportViewerControl(oReportDocument)
 
-                m_oForms.CreateForm(CRViewer, "Generic", "Invoice:" & nInvoiceID.ToString, GenericForm.genTabs.Tab1, GenericForm.genTabs.NoTab, "NO GUID", BRAROZO.SME.DuplicateFormTypes.NoDuplicates)
+                m_oForms.CreateForm(CRViewer, "Generic", "Invoice:" & nInvoiceID.ToString, GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", BRAROZO.SME.DuplicateFormTypes.NoDuplicates)
 
             Else
                 If ColumnValue <> "" Or nInvoiceID <> 0 Then
@@ -1367,7 +1367,7 @@ Partial Public Class InvoiceList
             RptType.ReportDataSet = GetDataSet(Me.grdInvoiceList)
 
 
-            m_oForms.CreateForm(RptType, "Generic", "Invoice List Report", GenericForm.genTabs.Tab1, GenericForm.genTabs.NoTab, "NO GUID", BRAROZO.SME.DuplicateFormTypes.NoDuplicates)
+            m_oForms.CreateForm(RptType, "Generic", "Invoice List Report", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", BRAROZO.SME.DuplicateFormTypes.NoDuplicates)
         End If
 
     End Sub
@@ -1413,7 +1413,7 @@ Partial Public Class InvoiceList
 
     Private Sub cmdRefresh_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdRefresh.Click
         Dim nPeriod As Integer
-        Dim Range As Win.DateRangeChoice
+        Dim Range As Invoice.DateRangeChoice
         Dim nStartPeriod As Integer
         Dim nEndPeriod As Integer
         Dim dDateStart As Date
@@ -1428,18 +1428,18 @@ Partial Public Class InvoiceList
                 nPeriod = g_AppIFin.CurrentPurchasePeriodID
 
             End If
-            Range = Win.DateRangeChoice.CurrentPeriod
+            Range = Invoice.DateRangeChoice.CurrentPeriod
         ElseIf Me.dateRangeChoices.rbPeriodRange.Checked Then
             nStartPeriod = Me.dateRangeChoices.StartingPeriod
             nEndPeriod = Me.dateRangeChoices.EndingPeriod
-            Range = Win.DateRangeChoice.PeriodRange
+            Range = Invoice.DateRangeChoice.PeriodRange
         ElseIf Me.dateRangeChoices.rbDateRange.Checked Then
             dDateStart = Me.dateRangeChoices.StartingDate
             dDateEnd = Me.dateRangeChoices.EndingDate
-            Range = Win.DateRangeChoice.DateRange
+            Range = Invoice.DateRangeChoice.DateRange
         Else
-            ' With no option checked, NoSelection is passed together with all-default values.
-            Range = Win.DateRangeChoice.NoSelection
+            ' With no option checked, All is passed together with all-default values.
+            Range = Invoice.DateRangeChoice.All
         End If
 
         ' A new list object is created on every refresh and bound below. The list was filled

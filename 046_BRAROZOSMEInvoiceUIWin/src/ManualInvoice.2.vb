@@ -327,7 +327,7 @@ Partial Public Class ManualInvoice
         Me.ContactAccounts1.ConnectionString = ""
         Me.ContactAccounts1.ContactCode = Nothing
         Me.ContactAccounts1.ContactID = 0
-        Me.ContactAccounts1.ContactType = BRAROZO.SME.Contact.UI.Win.ContactAccounts.enumContactType.Customer
+        Me.ContactAccounts1.ContactType = BRAROZO.SME.Contact.UI.Win.ContactAccounts.enumContactType.Customers
         Me.ContactAccounts1.Location = New System.Drawing.Point(96, 16)
         Me.ContactAccounts1.Name = "ContactAccounts1"
         Me.ContactAccounts1.Size = New System.Drawing.Size(488, 24)

@@ -157,7 +157,7 @@ Partial Public Class ManualInvoice
 
             Me.NomCodeDropDown1 = New Ledger.UI.Win.NomCodeDropDown( _
                     g_AppIFin.ConnectionBroker, _
-                    Ledger.UI.Win.NomCodeDropDown.NominalListSelection.All_Nominals)
+                    Ledger.UI.Win.NomCodeDropDown.NominalListSelection.None)
 
             Me.VATCodeDropDown1 = New Ledger.UI.Win.VATCodeDropDown( _
                                                 g_AppIFin.ConnectionBroker)
@@ -317,8 +317,8 @@ Partial Public Class ManualInvoice
         Dim LookupCell As Infragistics.Win.UltraWinGrid.UltraGridCell
         Dim val As Object
         Dim RowEnumerator As RowEnumerator
-        Dim CellEnumerator As CellEnumerator
-        Dim LookupCellEnumerator As CellEnumerator
+        Dim CellEnumerator As IEnumerator
+        Dim LookupCellEnumerator As IEnumerator
 
         ' Find the cell that contains the backend id value
         RowEnumerator = Me.grdInvoice.Rows.GetEnumerator()

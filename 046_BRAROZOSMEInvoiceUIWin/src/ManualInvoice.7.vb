@@ -376,12 +376,12 @@ Partial Public Class ManualInvoice
             ' This runs after all lines are rewritten, so the validation sees the new indicator
             ' codes and ledgers.
             Select Case purInv.ECPurchaseFlagIsValid
-                Case ECPurchaseValidationResult.Valid
+                Case ECPurchaseValidationResult.GoodsFlagSet
                     purInv.IsECService = False
                 Case ECPurchaseValidationResult.Invalid
                     purInv.IsECService = False
                     Throw New ApplicationException("ECPurchaseValidationResult.Invalid")
-                Case ECPurchaseValidationResult.ValidWithEC
+                Case ECPurchaseValidationResult.ServiceFlagSet
                     purInv.IsECService = True
                 Case ECPurchaseValidationResult.Unassigned
                     purInv.IsECService = False

@@ -124,9 +124,9 @@ Partial Public Class ManualInvoice
 
         'Set contact type from Ledger
         If Me.InvoiceLedger = eInvoiceLedger.invoiceSales Then
-            ContactAccounts1.ContactType = Contact.UI.Win.ContactAccounts.enumContactType.Customer
+            ContactAccounts1.ContactType = Contact.UI.Win.ContactAccounts.enumContactType.Customers
         Else
-            ContactAccounts1.ContactType = Contact.UI.Win.ContactAccounts.enumContactType.Supplier
+            ContactAccounts1.ContactType = Contact.UI.Win.ContactAccounts.enumContactType.Suppliers
         End If
 
 

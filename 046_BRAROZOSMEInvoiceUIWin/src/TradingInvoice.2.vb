@@ -183,7 +183,7 @@ Partial Public Class TradingInvoice
         Me.ContactAccounts1.ConnectionString = ""
         Me.ContactAccounts1.ContactCode = Nothing
         Me.ContactAccounts1.ContactID = 0
-        Me.ContactAccounts1.ContactType = BRAROZO.SME.Contact.UI.Win.ContactAccounts.enumContactType.PLCustomer
+        Me.ContactAccounts1.ContactType = BRAROZO.SME.Contact.UI.Win.ContactAccounts.enumContactType.Customers
         Me.ContactAccounts1.Location = New System.Drawing.Point(368, 16)
         Me.ContactAccounts1.Name = "ContactAccounts1"
         Me.ContactAccounts1.Size = New System.Drawing.Size(408, 22)

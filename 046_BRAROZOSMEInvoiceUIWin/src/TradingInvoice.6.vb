@@ -40,7 +40,7 @@ Partial Public Class TradingInvoice
         oBin = New cBin
         m_ErrorOccurred = False
         m_Invoice.TransDate = dtEdInvDate.Value
-        If ValidatePostingDate(m_Invoice.TransDate, "Save Invoice") = False Then
+        If BRAROZO.SME.Functions.Functions.ValidatePostingDate(m_Invoice.TransDate, "Save Invoice") = False Then
             m_ErrorOccurred = True
             Exit Function
         End If

@@ -71,8 +71,8 @@ Partial Public Class TradingInvoice
         m_oForms.CreateForm(reportWindow, _
             "Generic", _
             "Invoice: " & CStr(nInvoiceID), _
-            GenericForm.genTabs.TRANSACTIONS, _
-            GenericForm.genTabs.NONE, _
+            GenericForm.genTabs.Introduction, _
+            GenericForm.genTabs.ShowAllTabs, _
             "NO GUID", _
             DuplicateFormTypes.singleInstance)
 

@@ -111,7 +111,7 @@ Partial Public Class TradingInvoice
             Me.txtNet.BackColor = SystemColors.Window
             Me.txtVAT.BackColor = SystemColors.Window
 
-            Me.NomCodeDropDown1 = New BRAROZO.SME.Ledger.UI.Win.NomCodeDropDown(g_AppIFin.ConnectionBroker, BRAROZO.SME.Ledger.UI.Win.NomCodeDropDown.NominalListSelection.All)
+            Me.NomCodeDropDown1 = New BRAROZO.SME.Ledger.UI.Win.NomCodeDropDown(g_AppIFin.ConnectionBroker, BRAROZO.SME.Ledger.UI.Win.NomCodeDropDown.NominalListSelection.None)
             Me.VATCodeDropDown1 = New BRAROZO.SME.Ledger.UI.Win.VATCodeDropDown(g_AppIFin.ConnectionBroker)
             Me.IndCodeDropDown1 = New BRAROZO.SME.Ledger.UI.Win.IndCodeDropDown(g_AppIFin.ConnectionBroker)
 

@@ -169,7 +169,7 @@ Partial Public Class TradingInvoice
 
         ' This must come after InitializeComponent, which creates ContactAccounts1. Before
         ' that call the field is Nothing and setting these properties would throw.
-        ContactAccounts1.ContactType = BRAROZO.SME.Contact.UI.Win.ContactAccounts.enumContactType.Customer
+        ContactAccounts1.ContactType = BRAROZO.SME.Contact.UI.Win.ContactAccounts.enumContactType.Customers
         ' The contact control is given the same connection string as the invoice, so customer
         ' lookups read the same database.
         ContactAccounts1.ConnectionString = ConnectionString

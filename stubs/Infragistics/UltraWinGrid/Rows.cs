@@ -286,7 +286,7 @@ namespace Infragistics.Win.UltraWinGrid
 
         public UltraGridRow Row { get; }
         public UltraGridColumn Column { get; }
-        public object ValueList => Column.ValueList;
+        public object ValueList { get => Column.ValueList; set { if (Column.ValueList != value) Column.ValueList = value; } }
 
         // Writing goes through BeforeCellUpdate to the bound item, then AfterCellUpdate.
         public object Value

@@ -1,0 +1,6 @@
+''' <summary>
+''' Key of the New button in the popup tools that the audit trail toolbar takes over.
+''' </summary>
+Public Enum NewButtonKey
+    tbNewButton
+End Enum
