@@ -12,17 +12,10 @@ namespace FinApp.Tests
     /// </summary>
     public class BusinessLogicQueriesTests
     {
-        static readonly string Bin = Path.GetDirectoryName(typeof(BusinessLogicQueriesTests).Assembly.Location);
-
         [Fact]
         public void CompanyDefaultIsAddedThenChanged()
         {
-            string dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
-            Directory.CreateDirectory(dir);
-            string file = Path.Combine(dir, "Books.mdb");
-            dataLayer.CreateNewDatabase(file, "", Path.Combine(Bin, "financials_schema.xsd"),
-                Path.Combine(Bin, "financials_data.xml"), Path.Combine(Bin, "financials_query.xml"));
-            string conn = GLOBALS.DBProvider + file + ";";
+            string conn = CompanyFile.New();
 
             cDefaults saved = new cDefaults(conn);
             saved.Type = 99;

@@ -19,16 +19,10 @@ namespace FinApp.Tests
         [Fact]
         public void EverySavedQueryTheCodeRunsLoadsIntoANewCompanyFile()
         {
-            string dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
-            Directory.CreateDirectory(dir);
-            string file = Path.Combine(dir, "Books.mdb");
-            dataLayer.CreateNewDatabase(file, "", Path.Combine(Bin, "financials_schema.xsd"),
-                Path.Combine(Bin, "financials_data.xml"), Path.Combine(Bin, "financials_query.xml"));
-
             // As UpgradeDatafile lists them: a saved query is a view or a procedure of the catalog.
             var loaded = new HashSet<string>(StringComparer.OrdinalIgnoreCase);
             ADODB.Connection cn = new ADODB.Connection();
-            cn.Open(GLOBALS.DBProvider + file + ";", "", "", 0);
+            cn.Open(CompanyFile.New(), "", "", 0);
             ADOX.Catalog cat = new ADOX.Catalog();
             cat.ActiveConnection = cn;
             foreach (ADOX.View v in cat.Views) loaded.Add(v.Name);

@@ -12,17 +12,10 @@ namespace FinApp.Tests
     /// </summary>
     public class StockTests
     {
-        static readonly string Bin = Path.GetDirectoryName(typeof(StockTests).Assembly.Location);
-
         [Fact]
         public void StockItemWithALevelInABinIsSavedAndReloaded()
         {
-            string dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
-            Directory.CreateDirectory(dir);
-            string file = Path.Combine(dir, "Books.acc");
-            dataLayer.CreateNewDatabase(file, "", Path.Combine(Bin, "financials_schema.xsd"),
-                Path.Combine(Bin, "financials_data.xml"), Path.Combine(Bin, "financials_query.xml"));
-            string conn = GLOBALS.DBProvider + file + ";";
+            string conn = CompanyFile.New();
 
             cBin bin = new cBin(conn);
             bin.Description = "Shelf A";
