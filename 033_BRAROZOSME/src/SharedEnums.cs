@@ -728,4 +728,38 @@ namespace BRAROZO.SME
 		Authorised = 1,
 		Posted = 1
 	}
+
+	/// <summary>
+	/// The number of digits in the nominal codes of a Traditional chart.
+	/// </summary>
+	public enum NominalCodeFormat
+	{
+		Three = 3,
+		Four = 4
+	}
+
+	/// <summary>
+	/// The kind of a remittance in its Type column; the engine writes 0 for a payment and 2 for one
+	/// against a credit note.
+	/// </summary>
+	public enum RemittanceType
+	{
+		UnallocatedCash = 1
+	}
+
+	/// <summary>
+	/// VAT codes named by their use; the numbers are codes of refVatCodes.
+	/// </summary>
+	public enum CodeType
+	{
+		SalesVAT = 1
+	}
+
+	/// <summary>
+	/// The VAT code a new fixed asset account takes (standard rated, as Functions.GetDefaultVATCode gives group A).
+	/// </summary>
+	public enum VATCodes
+	{
+		TOF = 1
+	}
 }

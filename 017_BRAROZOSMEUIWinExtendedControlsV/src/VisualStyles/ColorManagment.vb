@@ -183,4 +183,11 @@ Namespace VisualStyles
 
         End Sub
     End Class
+
+    ''' <summary>
+    ''' The window message a control receives when the system colours change.
+    ''' </summary>
+    Public Module WindowMessages
+        Public Const WM_SYSCOLORCHANGE As Integer = &H15
+    End Module
 End Namespace
