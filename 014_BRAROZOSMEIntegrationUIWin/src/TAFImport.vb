@@ -94,7 +94,7 @@ Public Class TAFImport
 
         ' This is created before ConfigureNominalMappingGrid, which uses its ultraDropNom as the
         ' nominal code value list.
-        NomCodeDropDown1 = New NomCodeDropDown(CStr(ConnectBroker), NomCodeDropDown.NominalListSelection.AllNominalCodes)
+        NomCodeDropDown1 = New NomCodeDropDown(CStr(ConnectBroker), NomCodeDropDown.NominalListSelection.None)
         ConfigureNominalMappingGrid()
 
         ' An empty list gets one blank row so the grid has a row to edit.
@@ -211,32 +211,17 @@ Public Class TAFImport
 
             varPath = OpenFileDialog1.FileName
 
-            Dim ImportFileString As String
-
-            If Header = True Then
-                ' The Jet text driver takes the folder as Data Source and the file as the table.
-                ' "C:\exports\tx.csv" gives Data Source "C:\exports" and table "\tx.csv". HDR=Yes
-                ' takes column names from the first line; HDR=No gives positional names that the
-                ' caller renames.
-                ImportFileString = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & varPath.Substring(0, varPath.LastIndexOf("\")) & ";Extended Properties=""Text;HDR=Yes"""
-            Else
-                ImportFileString = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & varPath.Substring(0, varPath.LastIndexOf("\")) & ";Extended Properties=""Text;HDR=No"""
-            End If
-
-            Dim sImportFile As New OleDbConnection(ImportFileString)
-            Dim da As OleDbDataAdapter = New OleDbDataAdapter("Select * from " & varPath.Substring(varPath.LastIndexOf("\")), sImportFile)
-
             ProgressMessage.Text = "Populating Grid Please Wait."
             ProgressBar.Refresh()
             ProgressMessage.Refresh()
 
-            sImportFile.Open()
-            da.Fill(ds, varPath.Substring(varPath.LastIndexOf("\")))
+            ' With Header the column names come from the first line; without, the columns get
+            ' positional names that the caller renames.
+            ds.Tables.Add(ReadCsvFile(varPath, Header))
             ProgressMessage.Text = "Populating Grid Please Wait.."
             ProgressBar.Refresh()
             ProgressMessage.Refresh()
 
-            sImportFile.Close()
             PopulateDataSet = True
 
         Else
@@ -247,6 +232,40 @@ Public Class TAFImport
         ProgressBar.Refresh()
         ProgressMessage.Refresh()
 
+    End Function
+
+    ''' <summary>
+    ''' Reads a comma-separated file into a table named after the file. Values are text, an empty
+    ''' field is null, and columns past the header (or all, without one) are named F1, F2...
+    ''' </summary>
+    Private Function ReadCsvFile(ByVal FilePath As String, ByVal Header As Boolean) As DataTable
+        Dim table As New DataTable(System.IO.Path.GetFileName(FilePath))
+        Dim fields() As String
+        Dim row As DataRow
+        Dim i As Integer
+
+        Using parser As New Microsoft.VisualBasic.FileIO.TextFieldParser(FilePath)
+            parser.SetDelimiters(",")
+            parser.HasFieldsEnclosedInQuotes = True
+            If Header And Not parser.EndOfData Then
+                For Each fieldName As String In parser.ReadFields()
+                    table.Columns.Add(fieldName)
+                Next
+            End If
+            Do While Not parser.EndOfData
+                fields = parser.ReadFields()
+                Do While table.Columns.Count < fields.Length
+                    table.Columns.Add("F" & (table.Columns.Count + 1))
+                Loop
+                row = table.NewRow()
+                For i = 0 To fields.Length - 1
+                    If fields(i) <> "" Then row(i) = fields(i)
+                Next
+                table.Rows.Add(row)
+            Loop
+        End Using
+
+        Return table
     End Function
 
     ''' <summary>
@@ -780,12 +799,13 @@ Public Class TAFImport
                     AST_TRDT = CStr(Row("Transaction Date"))
                 End If
 
-                ' The date is read as two digits each of day, month and year
+                ' The date is read as two digits each of day, month and year; the year is put in
+                ' the calendar's century window ("24" gives 2024).
                 Dim Day As Integer = Convert.ToInt32(AST_TRDT.Substring(0, 2))
                 Dim Month As Integer = Convert.ToInt32(AST_TRDT.Substring(2, 2))
                 Dim Year As Integer = Convert.ToInt32(AST_TRDT.Substring(4, 2))
 
-                Dim myDate As Date = New Date(Year, Month, Day)
+                Dim myDate As Date = New Date(Globalization.CultureInfo.CurrentCulture.Calendar.ToFourDigitYear(Year), Month, Day)
                 newInv.TransDate = myDate
 
                 ' A CN row goes through the same invoice path and only changes SubType. Its Net
@@ -823,12 +843,12 @@ Public Class TAFImport
                     AST_TRDT = CStr(Row("Transaction Date"))
                 End If
 
-                ' Same split as the invoice branch: "150324" gives 15, 3 and 24.
+                ' Same split as the invoice branch: "150324" gives 15, 3 and 2024.
                 Dim Day As Integer = Convert.ToInt32(AST_TRDT.Substring(0, 2))
                 Dim Month As Integer = Convert.ToInt32(AST_TRDT.Substring(2, 2))
                 Dim Year As Integer = Convert.ToInt32(AST_TRDT.Substring(4, 2))
 
-                Dim myDate As Date = New Date(Year, Month, Day)
+                Dim myDate As Date = New Date(Globalization.CultureInfo.CurrentCulture.Calendar.ToFourDigitYear(Year), Month, Day)
                 myReceipt.TransDate = myDate
                 ' A receipt takes only Net Value; the VAT Element column is not read here.
                 If Not Row.IsNull("Net Value") Then myReceipt.BaseValue = CDbl(Row("Net Value"))

@@ -1222,6 +1222,8 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 
 
 			this.ConnectionBroker	= pConnectionString;
+			// Posting checks a date against each ledger's current (first unended) period.
+			this.RefreshPeriods();
 		}
 
 		/// <summary>

@@ -221,7 +221,12 @@ namespace System.Data.OleDb
 			SqliteCommand command = jetCommand.Connection.Inner.CreateCommand();
 			command.CommandText = sql;
 			if (jetCommand.Connection.CurrentTransaction != null)
+			{
+				// As the provider does, a command outside the connection's pending transaction is refused.
+				if (jetCommand.Transaction == null)
+					throw new InvalidOperationException("Execute requires the command to have a transaction when the connection assigned to the command is in a pending local transaction.");
 				command.Transaction = jetCommand.Connection.CurrentTransaction.Inner;
+			}
 			OleDbParameterCollection values = jetCommand.Parameters;
 			if (values.Count < statement.Parameters.Count)
 				throw new OleDbException("No value given for one or more required parameters.", NoValueGiven);

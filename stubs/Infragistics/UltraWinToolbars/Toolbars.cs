@@ -466,7 +466,11 @@ namespace Infragistics.Win.UltraWinToolbars
             ToolBase tool = (ToolBase)list[index];
             UltraToolbarsManager m = Manager;
             list.RemoveAt(index);
-            if (manager != null) tool.Manager = null;
+            if (manager != null)
+            {
+                tool.Manager = null;
+                manager.RemoveInstances(tool.Key);
+            }
             m?.Invalidate();
         }
 
@@ -625,6 +629,15 @@ namespace Infragistics.Win.UltraWinToolbars
         public void EndInit() => Invalidate();
 
         internal void OnToolClick(ToolClickEventArgs e) => ToolClick?.Invoke(this, e);
+
+        // A tool removed from the manager leaves every toolbar and popup menu it was placed on.
+        internal void RemoveInstances(string key)
+        {
+            foreach (UltraToolbar toolbar in Toolbars)
+                if (toolbar.Tools.Exists(key)) toolbar.Tools.RemoveAt(toolbar.Tools.IndexOf(key));
+            foreach (ToolBase tool in Tools)
+                if (tool is PopupMenuTool popup && popup.Tools.Exists(key)) popup.Tools.RemoveAt(popup.Tools.IndexOf(key));
+        }
 
         internal void RegisterDockArea(UltraToolbarsDockArea area)
         {

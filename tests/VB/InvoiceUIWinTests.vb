@@ -1,6 +1,8 @@
+Imports System.Reflection
 Imports System.Windows.Forms
 Imports BRAROZO.Core.DataAccess
 Imports BRAROZO.SME
+Imports BRAROZO.SME.Codes
 Imports BRAROZO.SME.Contact
 Imports BRAROZO.SME.Financials.BusinessLogic
 Imports BRAROZO.SME.Financials.Win.WinManager
@@ -32,6 +34,8 @@ Public Class InvoiceUIWinTests
         Dim customer As New cCustomer(connect)
         customer.Code = "ACME"
         customer.Name = "Acme Ltd"
+        customer.EECCode = New cECCode(connect)
+        customer.EECCode.Code = "GB"
         customer.Addresses.Add(New cAddress(connect))
         customer.Save()
         Dim engine As New appEngine(connect, True)
@@ -40,6 +44,11 @@ Public Class InvoiceUIWinTests
         Using main As New Form
             main.IsMdiContainer = True
             main.Show()
+            ' FinApp makes one windows manager a run and the manager refuses a second in a process:
+            ' this test stands for a run of its own, so the count and the shared window list start afresh.
+            Dim instances As FieldInfo = GetType(finWindowsManager).GetField("m_InstancesOfMe", BindingFlags.NonPublic Or BindingFlags.Static)
+            instances.SetValue(Nothing, 0)
+            finWindowsManager.FormArray.Clear()
             Dim manager As New finWindowsManager(main)
             Dim toolbars As New UltraToolbarsManager
             toolbars.DockWithinContainer = main
@@ -77,6 +86,8 @@ Public Class InvoiceUIWinTests
                 Assert.Equal(20.0, CDbl(shown.Cells("BASEVATTOTAL").Value), 2)
             Finally
                 manager.Dispose()
+                instances.SetValue(Nothing, 0)
+                finWindowsManager.FormArray.Clear()
             End Try
         End Using
     End Sub

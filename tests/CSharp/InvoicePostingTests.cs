@@ -1,0 +1,84 @@
+using System;
+using System.Data.OleDb;
+using System.IO;
+using BRAROZO.Core.DataAccess;
+using BRAROZO.SME;
+using BRAROZO.SME.Contact;
+using BRAROZO.SME.Financials.BusinessLogic;
+using BRAROZO.SME.Invoice;
+using BRAROZO.SME.Period;
+using Xunit;
+
+namespace FinApp.Tests
+{
+    /// <summary>
+    /// Posting (041): a manual sales invoice raised and posted through appEngine as the manual
+    /// invoice screen (046) does, on a company made by appEngine.NewCompany; the nominal ledger
+    /// rows of the posting balance and the customer's balance rises by the invoice gross.
+    /// </summary>
+    public class InvoicePostingTests
+    {
+        [Fact]
+        public void PostedSalesInvoiceBalancesTheLedgerAndRaisesTheCustomerBalance()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
+            Directory.CreateDirectory(dir);
+            string file = Path.Combine(dir, "Books.mdb");
+            cCompany company = new cCompany();
+            company.Name = "Posting Test Ltd";
+            company = appEngine.NewCompany(company, file, "", "", true, ChartType.Standard, NominalFormat.Limited, null);
+            string connection = GLOBALS.DBProvider + file + ";";
+            appEngine.ImportCharts(connection);
+            new CalculatePeriodEndDates().Calculate(connection, PeriodEndType.Monthly, new DateTime(2026, 1, 31), true, false);
+            cCustomer customer = new cCustomer(connection);
+            customer.Code = "ACME";
+            customer.Name = "Acme Ltd";
+            cAddress address = new cAddress(connection);
+            address.Address1 = "1 High Street";
+            customer.Addresses.Add(address);
+            int contactId = customer.Save();
+
+            appEngine engine = new appEngine(connection, true);
+            cSalesInvoice invoice = engine.RaiseManualInvoice(InvoiceSubType.Regular);
+            invoice.TransDate = new DateTime(2026, 3, 31);
+            invoice.CurrCode = engine.GetCurrencyCode("GBP");
+            invoice.ConvRate = 1;
+            invoice.Contact.ContactID = contactId;
+            invoice.Reference = "1";
+            cTransactionLine line = new cTransactionLine(engine.ConnectionBroker, VatLedger.Vat_Ledger_Sales);
+            line.NominalAccount = engine.GetNominalAccount("4000");
+            line.VATCode = engine.GetVatCode(1);
+            line.BaseNet = 100;
+            line.BaseVat = line.DefaultVatAmount;
+            line.BaseGross = line.BaseNet + line.BaseVat;
+            invoice.Lines.Add(line);
+            invoice.TotalInvoice();
+
+            // -1 is a committed posting; 1 would be a date outside the ledger's open periods.
+            Assert.Equal(-1, engine.PostManualSalesInvoice(invoice, engine.LookupCodes.Counters.SalesCount, false));
+            Assert.True(invoice.InvoiceID > 0);
+
+            double debits = 0, credits = 0;
+            using (OleDbConnection conn = new OleDbConnection(connection))
+            {
+                conn.Open();
+                OleDbCommand select = new OleDbCommand("SELECT BaseAmount FROM tblNominalLedger WHERE TransNo = ?", conn);
+                select.Parameters.Add("pnTransNo", invoice.TransactionNumber);
+                OleDbDataReader read = select.ExecuteReader();
+                while (read.Read())
+                {
+                    double amount = Convert.ToDouble(read[0]);
+                    if (amount < 0) debits -= amount; else credits += amount;
+                }
+                read.Close();
+            }
+            Assert.Equal(120.0, debits, 2);
+            Assert.Equal(debits, credits, 2);
+
+            cCustomer posted = new cCustomer(connection);
+            posted.ContactID = contactId;
+            posted.Refresh();
+            Assert.Equal(120.0, posted.BalNow, 2);
+        }
+    }
+}
