@@ -10,7 +10,7 @@ Imports BRAROZO.SME.Financials.Win.Events
 Imports BRAROZO.SME.Financials.Win.WinManager
 Imports BRAROZO.SME.Financials.Win.Tools
 
-Partial Class StockList
+Partial Public Class StockList
 
     Public Sub New()
         MyBase.New()

@@ -136,6 +136,6 @@ Public Class EraseDatabase
         f.CloseAfterUse = True
         f.BringBackToFocus = Me.ParentForm
         Me.ParentForm.Hide()
-        m_oForms.CreateForm(f, "Generic", "Backup Database", BRAROZO.SME.Financials.Win.WinManager.GenericForm.genTabs.Maintenance, BRAROZO.SME.Financials.Win.WinManager.GenericForm.genTabs.None, "NO GUID", DuplicateFormTypes.AllowDuplicates)
+        m_oForms.CreateForm(f, "Generic", "Backup Database", BRAROZO.SME.Financials.Win.WinManager.GenericForm.genTabs.Introduction, BRAROZO.SME.Financials.Win.WinManager.GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.AllowDuplicates)
     End Sub
 End Class

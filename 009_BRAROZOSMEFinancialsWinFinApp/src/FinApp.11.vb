@@ -53,7 +53,7 @@ Partial Public Class FinApp
             If StrComp(groupkey, ExGroups.Nominal) = 0 Then
                 Dim pCheck As PasswordChecker
                 pCheck = New PasswordChecker(appFinancials, Me)
-                pCheck.PasswordType = global_constants.enumPasswordType.NominalCodePassword
+                pCheck.PasswordType = BRAROZO.SME.PasswordType.NominalPassword
                 pCheck.ConnectionStringToCheck = appFinancials.ConnectionBroker
                 okGetNominalPassword = pCheck.EnterNominalPassword
             Else
@@ -400,7 +400,7 @@ Partial Public Class FinApp
 
         i.WindowsManager = Me.m_oForms
         pCheck = New PasswordChecker(Me.appFinancials, Me)
-        pCheck.PasswordType = global_constants.enumPasswordType.NominalCodePassword
+        pCheck.PasswordType = BRAROZO.SME.PasswordType.NominalPassword
         pCheck.ConnectionStringToCheck = Me.appFinancials.ConnectionBroker
         If pCheck.EnterNominalPassword() Then
             Dim glcs As New StringConstants
@@ -419,7 +419,7 @@ Partial Public Class FinApp
 
         i.WindowsManager = Me.m_oForms
         pCheck = New PasswordChecker(Me.appFinancials, Me)
-        pCheck.PasswordType = global_constants.enumPasswordType.NominalCodePassword
+        pCheck.PasswordType = BRAROZO.SME.PasswordType.NominalPassword
         pCheck.ConnectionStringToCheck = Me.appFinancials.ConnectionBroker
         ' Same password gate as Period End. The lookup is by i.Name, not by the "Year End"
         ' caption.
@@ -439,7 +439,7 @@ Partial Public Class FinApp
 
         i.WindowsManager = Me.m_oForms
         pCheck = New PasswordChecker(Me.appFinancials, Me)
-        pCheck.PasswordType = global_constants.enumPasswordType.NominalCodePassword
+        pCheck.PasswordType = BRAROZO.SME.PasswordType.NominalPassword
         pCheck.ConnectionStringToCheck = Me.appFinancials.ConnectionBroker
         ' Same password gate as Period End, so VAT closing needs the Nominal password too.
         If pCheck.EnterNominalPassword() Then
@@ -468,7 +468,7 @@ Partial Public Class FinApp
             If Me.m_oForms.OpenForm(glcs.NO_GUID, vst.Name) = False Then
                 ' RefreshValues runs only for a newly created form. An already open VAT Statistics
                 ' window is brought up with whatever values it last showed.
-                Me.m_oForms.CreateForm(vst, ExGroups.Companies, "VAT Statistics", , BRAROZO.SME.Financials.Win.WinManager.GenericForm.genTabs.General)
+                Me.m_oForms.CreateForm(vst, ExGroups.Companies, "VAT Statistics", , BRAROZO.SME.Financials.Win.WinManager.GenericForm.genTabs.ShowAllTabs)
                 vst.RefreshValues()
             End If
         End If
@@ -590,9 +590,9 @@ Partial Public Class FinApp
 
         If Not Me.m_oForms Is Nothing Then
             ' The same open behaviour is passed to both OpenForm and CreateForm. Receive uses
-            ' OpenMultiAllow; dispatch uses OpenMultiAllowMDI.
-            If Me.m_oForms.OpenForm(glcs.NO_GUID, invStockIn.Name, enumOpenFormBehaviour.OpenMultiAllow) = False Then
-                Me.m_oForms.CreateForm(invStockIn, ExGroups.Stock, "Receive Goods", , , , enumOpenFormBehaviour.OpenMultiAllow)
+            ' AllowDuplicates; dispatch uses AllowDuplicateForms.
+            If Me.m_oForms.OpenForm(glcs.NO_GUID, invStockIn.Name, DuplicateFormTypes.AllowDuplicates) = False Then
+                Me.m_oForms.CreateForm(invStockIn, ExGroups.Stock, "Receive Goods", , , , DuplicateFormTypes.AllowDuplicates)
             End If
         End If
 
@@ -609,8 +609,8 @@ Partial Public Class FinApp
 
         If Not Me.m_oForms Is Nothing Then
             ' Uses the MDI variant of multi-open, unlike loadStockReceiveForm.
-            If Me.m_oForms.OpenForm(glcs.NO_GUID, invStockOut.Name, enumOpenFormBehaviour.OpenMultiAllowMDI) = False Then
-                Me.m_oForms.CreateForm(invStockOut, ExGroups.Stock, "Dispatch Goods", , , , enumOpenFormBehaviour.OpenMultiAllowMDI)
+            If Me.m_oForms.OpenForm(glcs.NO_GUID, invStockOut.Name, DuplicateFormTypes.AllowDuplicateForms) = False Then
+                Me.m_oForms.CreateForm(invStockOut, ExGroups.Stock, "Dispatch Goods", , , , DuplicateFormTypes.AllowDuplicateForms)
             End If
         End If
     End Sub

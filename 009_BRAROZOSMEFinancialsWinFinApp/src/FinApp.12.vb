@@ -634,7 +634,7 @@ Partial Public Class FinApp
 
         pPaymentsAndPayments = New Contact.UI.Win.ReceiptsAndPayments(Me.appFinancials.ConnectionBroker, 0)
         ' This entry always opens receipts against the sales ledger.
-        pPaymentsAndPayments.Ledger = Contact.UI.Win.ReceiptsAndPayments.enumLedgerType.Sales_Ledger
+        pPaymentsAndPayments.Ledger = Contact.UI.Win.ReceiptsAndPayments.enumLedgerType.Sales
 
         pPaymentsAndPayments.ConnectString = Me.appFinancials.ConnectionBroker
         pPaymentsAndPayments.AppEngine = Me.appFinancials

@@ -57,7 +57,7 @@ Partial Public Class FinApp
                 ' When OpenForm returns True, this new instance is not used, so it is disposed to
                 ' release its controls and window handles.
                 If m_oForms.OpenForm(strings.NO_GUID, myForm.Name, DuplicateFormTypes.BankReceipts) = False Then
-                    m_oForms.CreateForm(myForm, ExGroups.Banks, "Bank Receipts", GenericForm.genTabs.Main, GenericForm.genTabs.None, "NO GUID", DuplicateFormTypes.BankReceipts)
+                    m_oForms.CreateForm(myForm, ExGroups.Banks, "Bank Receipts", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.BankReceipts)
                 Else
                     myForm.Dispose()
                     myForm = Nothing
@@ -84,7 +84,7 @@ Partial Public Class FinApp
 
             If Not m_oForms Is Nothing Then
                 If m_oForms.OpenForm(Strings.NO_GUID, myForm.Name, DuplicateFormTypes.BankPayments) = False Then
-                    m_oForms.CreateForm(myForm, ExGroups.Banks, "Bank Payments", GenericForm.genTabs.Main, GenericForm.genTabs.None, "NO GUID", DuplicateFormTypes.BankPayments)
+                    m_oForms.CreateForm(myForm, ExGroups.Banks, "Bank Payments", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.BankPayments)
                 Else
                     myForm.Dispose()
                     myForm = Nothing
@@ -110,7 +110,7 @@ Partial Public Class FinApp
             Dim Strings As New StringConstants
             If Not m_oForms Is Nothing Then
                 If m_oForms.OpenForm(Strings.NO_GUID, myForm.Name, DuplicateFormTypes.MakePayments) = False Then
-                    m_oForms.CreateForm(myForm, ExGroups.Banks, "Purchase Payments", GenericForm.genTabs.Main, GenericForm.genTabs.None, "NO GUID", DuplicateFormTypes.MakePayments)
+                    m_oForms.CreateForm(myForm, ExGroups.Banks, "Purchase Payments", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.MakePayments)
                 Else
                     myForm.Dispose()
                     myForm = Nothing
@@ -130,7 +130,7 @@ Partial Public Class FinApp
         myForm.MDIParent = Me
         If Not m_oForms Is Nothing Then
             If m_oForms.OpenForm(Strings.NO_GUID, myForm.Name, DuplicateFormTypes.None) = False Then
-                m_oForms.CreateForm(myForm, ExGroups.Banks, "List Bank Accounts", GenericForm.genTabs.Main, GenericForm.genTabs.None, "NO GUID", DuplicateFormTypes.None)
+                m_oForms.CreateForm(myForm, ExGroups.Banks, "List Bank Accounts", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.None)
             End If
         End If
     End Sub
@@ -153,7 +153,7 @@ Partial Public Class FinApp
 
             If Not m_oForms Is Nothing Then
                 If m_oForms.OpenForm(Strings.NO_GUID, .Name, DuplicateFormTypes.None) = False Then
-                    m_oForms.CreateForm(myForm, ExGroups.Banks, "Bank Reconciliation", GenericForm.genTabs.Main, GenericForm.genTabs.None, "NO GUID", DuplicateFormTypes.None)
+                    m_oForms.CreateForm(myForm, ExGroups.Banks, "Bank Reconciliation", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.None)
                 End If
 
             End If
@@ -178,7 +178,7 @@ Partial Public Class FinApp
 
             If Not m_oForms Is Nothing Then
                 If m_oForms.OpenForm(Strings.NO_GUID, myForm.Name, DuplicateFormTypes.None) = False Then
-                    m_oForms.CreateForm(myForm, ExGroups.Banks, "Bank Transfer", GenericForm.genTabs.Main, GenericForm.genTabs.None, "Bank Transfer", DuplicateFormTypes.None)
+                    m_oForms.CreateForm(myForm, ExGroups.Banks, "Bank Transfer", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "Bank Transfer", DuplicateFormTypes.None)
                 End If
             End If
         End With
@@ -223,7 +223,7 @@ Partial Public Class FinApp
         frmListContacts.BusinessObject = BusinessObject
         ' m_oForms must already be set, because this handler calls CreateForm on it directly
         ' without creating it first.
-        m_oForms.CreateForm(frmListContacts, ExGroups.Customers, "List Customers", GenericForm.genTabs.Main, GenericForm.genTabs.None, "NO GUID", DuplicateFormTypes.None)
+        m_oForms.CreateForm(frmListContacts, ExGroups.Customers, "List Customers", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.None)
 
     End Sub
 
@@ -242,7 +242,7 @@ Partial Public Class FinApp
         contactDetails.NewContact = True
         contactDetails.BusinessObject = BusinessObject
 
-        m_oForms.CreateForm(contactDetails, ExGroups.Customers, "Customer", GenericForm.genTabs.Main, GenericForm.genTabs.None, "NO GUID", DuplicateFormTypes.None)
+        m_oForms.CreateForm(contactDetails, ExGroups.Customers, "Customer", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.None)
 
 
     End Sub
@@ -352,7 +352,7 @@ Partial Public Class FinApp
                 oCompCreationWizard.AppEngine = appFinancials
                 oCompCreationWizard.MigrationFile = True
                 oCompCreationWizard.CompanyNumber = CInt(objAr(1))
-                m_oForms.CreateForm(oCompCreationWizard, ExGroups.Companies, "Create A New Company", GenericForm.genTabs.Main, GenericForm.genTabs.None, "NO GUID", DuplicateFormTypes.None)
+                m_oForms.CreateForm(oCompCreationWizard, ExGroups.Companies, "Create A New Company", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.None)
                 ' This runs after CreateForm, so the wizard is already hosted by the windows
                 ' manager when it receives the migration settings.
                 oCompCreationWizard.GrabMigrationFile(dm, oRegisterComp.ChartType, oRegisterComp.NominalFormat, oRegisterComp.VatRegistrationType, oRegisterComp.FileToRegister, oRegisterComp.NominalPassword)
@@ -405,10 +405,10 @@ Partial Public Class FinApp
 
         myForm = New FixedAssetsPartnerships
 
-        myForm.setFormType = FixedAssetsPartnerships.formUse.FixedAsset
+        myForm.setFormType = FixedAssetsPartnerships.formUse.Fixed_Assets
         myForm.setAppEngine = appFinancials
         myForm.WindowsManager = m_oForms
-        m_oForms.CreateForm(myForm, ExGroups.Nominal, "Fixed Assets", GenericForm.genTabs.Main, GenericForm.genTabs.None, "NO GUID", DuplicateFormTypes.None)
+        m_oForms.CreateForm(myForm, ExGroups.Nominal, "Fixed Assets", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.None)
 
     End Sub
 
@@ -448,10 +448,10 @@ Partial Public Class FinApp
         If m_oForms Is Nothing Then
             m_oForms = New finWindowsManager(Me.ParentForm.ParentForm)
         End If
-        myForm.setFormType = FixedAssetsPartnerships.formUse.Partnership
+        myForm.setFormType = FixedAssetsPartnerships.formUse.Partners
         myForm.setAppEngine = appFinancials
         myForm.WindowsManager = m_oForms
-        m_oForms.CreateForm(myForm, ExGroups.Nominal, "Partnerships", GenericForm.genTabs.Main, GenericForm.genTabs.None, "NO GUID", DuplicateFormTypes.None)
+        m_oForms.CreateForm(myForm, ExGroups.Nominal, "Partnerships", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.None)
 
     End Sub
 
@@ -484,7 +484,7 @@ Partial Public Class FinApp
         myForm.setNomAcc = NomAcc
         myForm.Dock = DockStyle.Fill
 
-        m_oForms.CreateForm(myForm, ExGroups.Nominal, "New Nominal Account", GenericForm.genTabs.Main, GenericForm.genTabs.None, "NO GUID", DuplicateFormTypes.None)
+        m_oForms.CreateForm(myForm, ExGroups.Nominal, "New Nominal Account", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.None)
 
     End Sub
 
@@ -505,7 +505,7 @@ Partial Public Class FinApp
 
         If FixedAssets = True Then
 
-            myForm.setFormType = NominalRates.formUse.FixedAssetDepreciation
+            myForm.setFormType = NominalRates.formUse.Fixed_Asset_Depreciation
             myForm.setAppEngine = appFinancials
 
             myForm.nomGroup = Functions.Functions.GetNominalGroupLetter(NominalGroupIndex.Assets) ' Fixed Assets
@@ -517,12 +517,12 @@ Partial Public Class FinApp
                 ' Only the depreciation branch checks OpenForm first, so an already open
                 ' depreciation rates window is not created twice.
                 If Not m_oForms.OpenForm(Strings.NO_GUID, myForm.Name, DuplicateFormTypes.None) Then
-                    m_oForms.CreateForm(myForm, ExGroups.Nominal, "Fixed Assets - Depreciation Rates", GenericForm.genTabs.Main, GenericForm.genTabs.None, "NO GUID", DuplicateFormTypes.None)
+                    m_oForms.CreateForm(myForm, ExGroups.Nominal, "Fixed Assets - Depreciation Rates", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.None)
                 End If
             End If
 
         Else
-            myForm.setFormType = NominalRates.formUse.PartnershipShareofProfits
+            myForm.setFormType = NominalRates.formUse.Partners_Shares
             myForm.setAppEngine = appFinancials
 
             myForm.nomGroup = Functions.Functions.GetNominalGroupLetter(NominalGroupIndex.Capital)
@@ -531,7 +531,7 @@ Partial Public Class FinApp
             myForm.WindowsManager = m_oForms
             ' This branch calls CreateForm without an OpenForm check, so each call adds another
             ' window.
-            m_oForms.CreateForm(myForm, ExGroups.Nominal, "Capital : Partnerships - Share of profits", GenericForm.genTabs.Main, GenericForm.genTabs.None, "NO GUID", DuplicateFormTypes.None)
+            m_oForms.CreateForm(myForm, ExGroups.Nominal, "Capital : Partnerships - Share of profits", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.None)
         End If
     End Sub
 
@@ -598,7 +598,7 @@ Partial Public Class FinApp
         frmListSuppliers.AppEngine = appFinancials
         frmListSuppliers.BusinessObject = objSupp
 
-        m_oForms.CreateForm(frmListSuppliers, ExGroups.Suppliers, "List Suppliers", GenericForm.genTabs.Main, GenericForm.genTabs.None, "NO GUID", DuplicateFormTypes.None)
+        m_oForms.CreateForm(frmListSuppliers, ExGroups.Suppliers, "List Suppliers", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.None)
     End Sub
 
     Private Sub SupplierMenuNewSupplier_ToolClick(ByVal sender As System.Object, ByVal e As Infragistics.Win.UltraWinToolbars.ToolClickEventArgs) Handles SupplierMenuNewSupplier.ToolClick
@@ -615,7 +615,7 @@ Partial Public Class FinApp
         cDetailsSupp.NewContact = True
         cDetailsSupp.BusinessObject = c
 
-        m_oForms.CreateForm(cDetailsSupp, ExGroups.Suppliers, "Supplier", GenericForm.genTabs.Main, GenericForm.genTabs.None, "NO GUID", DuplicateFormTypes.None)
+        m_oForms.CreateForm(cDetailsSupp, ExGroups.Suppliers, "Supplier", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.None)
     End Sub
 
     Private Sub SupplierMenuMakePayment_ToolClick(ByVal sender As System.Object, ByVal e As Infragistics.Win.UltraWinToolbars.ToolClickEventArgs) Handles SupplierMenuMakePayment.ToolClick
@@ -637,7 +637,7 @@ Partial Public Class FinApp
         Dim dr As DialogResult
 
         Dim myReportOptions As ReportOptions
-        myReportOptions = New ReportOptions(ReportType.SalesDayBook, m_oForms, appFinancials)
+        myReportOptions = New ReportOptions(Reports.UI.Win.ReportType.SalesDayBook, m_oForms, appFinancials)
         dr = myReportOptions.ShowDialog()
         ' The explorer bar switches to Customers only when the options dialog returns OK.
         ' Cancelling leaves the current group selected.
@@ -651,7 +651,7 @@ Partial Public Class FinApp
         Dim dr As DialogResult
 
         Dim myReportOptions As ReportOptions
-        myReportOptions = New ReportOptions(ReportType.PurchaseDayBook, m_oForms, appFinancials)
+        myReportOptions = New ReportOptions(Reports.UI.Win.ReportType.PurchaseDayBook, m_oForms, appFinancials)
         dr = myReportOptions.ShowDialog()
         ' The purchase day book switches to Suppliers, and again only after OK.
         If dr = DialogResult.OK Then

@@ -59,7 +59,7 @@ Partial Public Class FinApp
 
         ' The Customers group is selected only when the report options are confirmed with OK.
         ' Cancelling leaves navigation unchanged.
-        Dim oReportOptions As New ReportOptions(ReportType.ReceiptsDaybook, m_oForms, appFinancials)
+        Dim oReportOptions As New ReportOptions(Reports.UI.Win.ReportType.ReceiptsDaybook, m_oForms, appFinancials)
 
         If oReportOptions.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             SelectGroup(ExGroups.Customers)
@@ -70,7 +70,7 @@ Partial Public Class FinApp
     Private Sub ReportingMenuPaymentsDayBook_ToolClick(ByVal sender As System.Object, ByVal e As Infragistics.Win.UltraWinToolbars.ToolClickEventArgs) Handles ReportingMenuPaymentsDayBook.ToolClick
 
         ' The Suppliers group is selected only on OK, the same as for the receipts day book.
-        Dim oReportOptions As New ReportOptions(ReportType.PaymentsDaybook, m_oForms, appFinancials)
+        Dim oReportOptions As New ReportOptions(Reports.UI.Win.ReportType.PaymentsDaybook, m_oForms, appFinancials)
 
         If oReportOptions.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             SelectGroup(ExGroups.Suppliers)
@@ -229,7 +229,7 @@ Partial Public Class FinApp
         ' The audit trail is filed under the Generic group. DoOverviewSettings keeps Generic tabs
         ' visible whatever category is current.
         m_oForms.CreateForm(CType(oAudit, Control), ExGroups.Generic, "Audit Trails", _
-                  GenericForm.genTabs.List, GenericForm.genTabs.NoTabs, "NO GUID", DuplicateFormTypes.NoDuplication)
+                  GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.NoDuplication)
 
     End Sub
 

@@ -140,12 +140,12 @@ Partial Public Class FinApp
             Case ExGroups.Stock
                 Dim FormsToObjects As New Stock.UI.Win.CommonStockFuncs(appFinancials)
                 FormsToObjects.AppEngine = appFinancials
-                FormsToObjects.LoadStockToolbar(tStandardMenuBar, UltraToolbarsManager1, Stock.UI.Win.CommonStockFuncs.FormType.Companies)
+                FormsToObjects.LoadStockToolbar(tStandardMenuBar, UltraToolbarsManager1, Stock.UI.Win.CommonStockFuncs.FormType.ListView)
 
             Case ExGroups.Nominal
                 Dim FormsToObjects As New Ledger.UI.Win.CommonLedgerFuncs(appFinancials)
                 FormsToObjects.AppEngine = appFinancials
-                FormsToObjects.LoadNominalToolbar(tStandardMenuBar, UltraToolbarsManager1, Ledger.UI.Win.CommonLedgerFuncs.FormType.Companies)
+                FormsToObjects.LoadNominalToolbar(tStandardMenuBar, UltraToolbarsManager1, Ledger.UI.Win.CommonLedgerFuncs.FormType.ListView)
 
         End Select
 
@@ -181,7 +181,7 @@ Partial Public Class FinApp
         bkForm.WindowsManager = m_oForms
         ' "NO GUID" and DuplicateFormTypes.NoType open it as a generic tab with no record or
         ' duplicate type attached.
-        m_oForms.CreateForm(bkForm, ExGroups.Generic, "Backup Database", WinManager.GenericForm.genTabs.First, WinManager.GenericForm.genTabs.Last, "NO GUID", DuplicateFormTypes.NoType)
+        m_oForms.CreateForm(bkForm, ExGroups.Generic, "Backup Database", WinManager.GenericForm.genTabs.Introduction, WinManager.GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.NoType)
 
 
     End Sub
@@ -193,7 +193,7 @@ Partial Public Class FinApp
         rsForm.AppEngine = appFinancials
         rsForm.pMDIParent = Me
         rsForm.WindowsManager = m_oForms
-        m_oForms.CreateForm(rsForm, ExGroups.Generic, "Restore Database", WinManager.GenericForm.genTabs.First, WinManager.GenericForm.genTabs.Last, "NO GUID", DuplicateFormTypes.NoType)
+        m_oForms.CreateForm(rsForm, ExGroups.Generic, "Restore Database", WinManager.GenericForm.genTabs.Introduction, WinManager.GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.NoType)
 
     End Sub
 
@@ -211,12 +211,21 @@ Partial Public Class FinApp
 
 #End Region
 
+    Private Function HasStatusPanel(ByVal sbPanel As StatusBarPanels) As Boolean
+        For Each panel As Infragistics.Win.UltraWinStatusBar.UltraStatusPanel In UltraStatusBar1.Panels
+            If String.Compare(panel.Key, sbPanel.ToString, True) = 0 Then Return True
+        Next
+        Return False
+    End Function
+
     Public Sub UpdateStatusBar(ByVal sTextToAdd As String, ByVal sbPanel As StatusBarPanels)
 
         Dim myPanel As New Infragistics.Win.UltraWinStatusBar.UltraStatusPanel
 
         ' Panels are looked up by the enum member's name, so each panel key must equal a
         ' StatusBarPanels name, e.g. StatusBarPanels.FormMode reads the panel keyed "FormMode".
+        ' Text for a panel the bar does not have (it has the four added at Load) is not shown.
+        If Not HasStatusPanel(sbPanel) Then Exit Sub
         myPanel = UltraStatusBar1.Panels.Item(sbPanel.ToString)
         myPanel.Text = ""
 
@@ -244,6 +253,7 @@ Partial Public Class FinApp
 
         Dim myPanel As New Infragistics.Win.UltraWinStatusBar.UltraStatusPanel
 
+        If Not HasStatusPanel(sbPanel) Then Exit Sub
         myPanel = UltraStatusBar1.Panels.Item(sbPanel.ToString)
         myPanel.Text = ""
         myPanel.Text = sTextToAdd
@@ -261,6 +271,7 @@ Partial Public Class FinApp
 
         Dim myPanel As New Infragistics.Win.UltraWinStatusBar.UltraStatusPanel
 
+        If Not HasStatusPanel(sbPanel) Then Exit Sub
         myPanel = UltraStatusBar1.Panels.Item(sbPanel.ToString)
         myPanel.Text = ""
         myPanel.Text = sTextToAdd
@@ -272,6 +283,7 @@ Partial Public Class FinApp
 
         Dim myPanel As New Infragistics.Win.UltraWinStatusBar.UltraStatusPanel
 
+        If Not HasStatusPanel(sbPanel) Then Exit Sub
         myPanel = UltraStatusBar1.Panels.Item(sbPanel.ToString)
         myPanel.Text = ""
         myPanel.Text = sTextToAdd
@@ -322,7 +334,7 @@ Partial Public Class FinApp
         RemoveHandler Win.Events.Events.OnDisableApplication, AddressOf DisableApplication
         RemoveHandler Win.Events.Events.OnStockNewItemEvent, AddressOf FinAppCreateRemoteStockItem
         ' Logged before the trace file is shut down so the line still reaches the file.
-        Torlator.Diagnostics.Logging.WriteLine("Shutting down trace to file", "Diagnostics", Torlator.Diagnostics.Logging.Configuration.INFO)
+        Torlator.Diagnostics.Logging.WriteLine("Shutting down trace to file", "Diagnostics", Torlator.Diagnostics.Logging.Configuration.Trace)
         If Torlator.Diagnostics.Logging.LoggingTraceToFileStarted Then
             Torlator.Diagnostics.Logging.ShutdownLoggingTraceToFile()
         End If
@@ -503,9 +515,9 @@ Partial Public Class FinApp
     End Sub
 
     Private Sub PurchaseInvoice()
-        Dim afForm As New Invoice.UI.Win.ManualInvoice(appFinancials.ConnectionBroker, Invoice.UI.Win.eInvoiceLedger.Purchase)
+        Dim afForm As New Invoice.UI.Win.ManualInvoice(appFinancials.ConnectionBroker, Invoice.UI.Win.eInvoiceLedger.invoicePurchase)
 
-        afForm.InvoiceLedger = Invoice.UI.Win.eInvoiceLedger.Purchase
+        afForm.InvoiceLedger = Invoice.UI.Win.eInvoiceLedger.invoicePurchase
         afForm.ConnectString = appFinancials.ConnectionBroker
         afForm.AppEngine = appFinancials
         afForm.Dock = DockStyle.Fill
@@ -516,14 +528,14 @@ Partial Public Class FinApp
         SelectGroup(ExGroups.Suppliers)
         ' DuplicateFormTypes.PurchInvoice is the type CreateForm uses to identify this kind of
         ' window.
-        m_oForms.CreateForm(afForm, ExGroups.Suppliers, "Purchase Invoicing", WinManager.GenericForm.genTabs.First, WinManager.GenericForm.genTabs.Last, "NO GUID", DuplicateFormTypes.PurchInvoice)
+        m_oForms.CreateForm(afForm, ExGroups.Suppliers, "Purchase Invoicing", WinManager.GenericForm.genTabs.Introduction, WinManager.GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.PurchInvoice)
     End Sub
 
     Private Sub SalesManualInvoice()
 
-        Dim afForm As New Invoice.UI.Win.ManualInvoice(appFinancials.ConnectionBroker, Invoice.UI.Win.eInvoiceLedger.Sales)
+        Dim afForm As New Invoice.UI.Win.ManualInvoice(appFinancials.ConnectionBroker, Invoice.UI.Win.eInvoiceLedger.invoiceSales)
 
-        afForm.InvoiceLedger = Invoice.UI.Win.eInvoiceLedger.Sales
+        afForm.InvoiceLedger = Invoice.UI.Win.eInvoiceLedger.invoiceSales
         afForm.ConnectString = appFinancials.ConnectionBroker
         afForm.AppEngine = appFinancials
         afForm.Dock = DockStyle.Fill
@@ -531,7 +543,7 @@ Partial Public Class FinApp
         afForm.ToolbarManager = UltraToolbarsManager1
         afForm.WindowsManager = m_oForms
         SelectGroup(ExGroups.Customers)
-        m_oForms.CreateForm(afForm, ExGroups.Customers, "Sales Manual Invoicing", WinManager.GenericForm.genTabs.First, WinManager.GenericForm.genTabs.Last, "NO GUID", DuplicateFormTypes.SalesInvoice)
+        m_oForms.CreateForm(afForm, ExGroups.Customers, "Sales Manual Invoicing", WinManager.GenericForm.genTabs.Introduction, WinManager.GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.SalesInvoice)
     End Sub
 
     Private Sub SalesTradingInvoice()
@@ -541,12 +553,12 @@ Partial Public Class FinApp
         tiForm.AppEngine = appFinancials
         ' Sales trading and service invoices share the TradingInvoice form. They differ only in
         ' InvoiceFormat and in the duplicate type passed to CreateForm.
-        tiForm.InvoiceFormat = Invoice.UI.Win.eInvoiceFormat.Sales
+        tiForm.InvoiceFormat = Invoice.UI.Win.eInvoiceFormat.invoiceTrading
         tiForm.Toolbar = tStandardMenuBar
         tiForm.ToolbarManager = UltraToolbarsManager1
         SelectGroup(ExGroups.Customers)
 
-        m_oForms.CreateForm(tiForm, ExGroups.Customers, "Sales Trading Invoice", WinManager.GenericForm.genTabs.First, WinManager.GenericForm.genTabs.Last, "NO GUID", DuplicateFormTypes.TradingInvoice)
+        m_oForms.CreateForm(tiForm, ExGroups.Customers, "Sales Trading Invoice", WinManager.GenericForm.genTabs.Introduction, WinManager.GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.TradingInvoice)
 
     End Sub
 
@@ -555,12 +567,12 @@ Partial Public Class FinApp
         tiForm.WindowsManager = m_oForms
         tiForm.ConnectString = appFinancials.ConnectionBroker
         tiForm.AppEngine = appFinancials
-        tiForm.InvoiceFormat = Invoice.UI.Win.eInvoiceFormat.Service
+        tiForm.InvoiceFormat = Invoice.UI.Win.eInvoiceFormat.invoiceService
         tiForm.Toolbar = tStandardMenuBar
         tiForm.ToolbarManager = UltraToolbarsManager1
         SelectGroup(ExGroups.Customers)
 
-        m_oForms.CreateForm(tiForm, ExGroups.Customers, "Sales Service Invoice", WinManager.GenericForm.genTabs.First, WinManager.GenericForm.genTabs.Last, "NO GUID", DuplicateFormTypes.ServiceInvoice)
+        m_oForms.CreateForm(tiForm, ExGroups.Customers, "Sales Service Invoice", WinManager.GenericForm.genTabs.Introduction, WinManager.GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.ServiceInvoice)
 
     End Sub
 

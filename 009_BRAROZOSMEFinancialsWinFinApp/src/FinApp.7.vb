@@ -276,11 +276,11 @@ Partial Public Class FinApp : Inherits System.Windows.Forms.Form
                     Dim currentVer As New Version(Application.ProductVersion)
 
                     ' holds the result of the version check
-                    Dim versionState As AutoUpdater.VersionState = AutoUpdater.VersionState.Unknown
+                    Dim versionState As AutoUpdater.VersionState = AutoUpdater.VersionState.Null
 
                     ' compare the current version with the one published in the update feed
                     versionState = AutoUpdater.IsLatestVersion(currentVer, AutoUpdateRSSUrl)
-                    If versionState = AutoUpdater.VersionState.OutOfDate Then
+                    If versionState = AutoUpdater.VersionState.NotLatest Then
                         ' a later version has been found, so show the user the upgrade dialog
                         Dim upd As New UpgradeDialog(AutoUpdater.UpgradeMessage, AutoUpdateInstallerUrl, versionState, IsAutoUpdateEnabled)
                         upd.ShowDialog()

@@ -514,7 +514,7 @@ Partial Public Class FinApp : Inherits System.Windows.Forms.Form
             ' uses the partnership nominal format. When appFinancials is Nothing, no partner item
             ' is shown.
             If Not appFinancials Is Nothing Then 'code added on 07/09/06
-                If appFinancials.NominalFormat = CompanyModule.ClassCompany.NominalCodeFormat.PartnershipAccountFormat Then
+                If appFinancials.NominalFormat = BRAROZO.SME.NominalFormat.Partnership Then
                     NMenuTop.Tools.AddTool("NominalMenuPartners")
                     NMenuTop.Tools("NominalMenuPartners").InstanceProps.IsFirstInGroup = True
                 End If
@@ -533,7 +533,7 @@ Partial Public Class FinApp : Inherits System.Windows.Forms.Form
 
             ' 27/08/08
             If Not appFinancials Is Nothing Then 'code added on 07/09/06
-                If appFinancials.NominalFormat = CompanyModule.ClassCompany.NominalCodeFormat.PartnershipAccountFormat Then
+                If appFinancials.NominalFormat = BRAROZO.SME.NominalFormat.Partnership Then
                     ' The Partners children are cleared and re-added only for partnership
                     ' companies, for the same reason as the Fixed Assets popup.
                     If NominalMenuPartners.Tools.Count > 0 Then

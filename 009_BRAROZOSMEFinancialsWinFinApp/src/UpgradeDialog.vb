@@ -80,21 +80,21 @@ Partial Public Class UpgradeDialog
 
     Private Sub ConfigureForm(ByVal VersionStatus As AutoUpdater.VersionState)
         Select Case _VersionStatus
-            Case AutoUpdater.VersionState.Same
+            Case AutoUpdater.VersionState.Latest
                 btnOK.Visible = False
                 btnCancel.Text = "OK"
                 ' Centres the lone button: width 88 moves it 44 + 10 = 54 pixels, from 168 to 114,
                 ' near the middle of the 314-wide client area.
                 btnCancel.Left -= Convert.ToInt32(btnCancel.Width / 2) + 10
                 Me.Text = "BRAROZO Bookkeeping is up to date"
-            Case AutoUpdater.VersionState.NoInternetConnection
+            Case AutoUpdater.VersionState.NotConnected
                 btnOK.Visible = False
                 btnCancel.Text = "OK"
                 btnCancel.Left -= Convert.ToInt32(btnCancel.Width / 2) + 10
                 Me.Text = "No internet connection found"
-            Case AutoUpdater.VersionState.Greater : Exit Select
-            ' WebRetrieve is rejected by throwing from the Load handler.
-            Case AutoUpdater.VersionState.WebRetrieve : Throw New System.ApplicationException("VersionState cannot be null")
+            Case AutoUpdater.VersionState.NotLatest : Exit Select
+            ' Null is rejected by throwing from the Load handler.
+            Case AutoUpdater.VersionState.Null : Throw New System.ApplicationException("VersionState cannot be null")
         End Select
     End Sub
 

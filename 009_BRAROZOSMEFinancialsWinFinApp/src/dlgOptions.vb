@@ -689,7 +689,7 @@ Public Class dlgOptions : Inherits System.Windows.Forms.Form
         Dim ConfigReadWriter As ConfigReaderWriter
         Dim installerUrl, feedUrl As String
         Dim bSuccess As Boolean
-        Dim latestVersion As Torlator.AutoUpdate.AutoUpdater.VersionState = Torlator.AutoUpdate.AutoUpdater.VersionState.Unknown
+        Dim latestVersion As Torlator.AutoUpdate.AutoUpdater.VersionState = Torlator.AutoUpdate.AutoUpdater.VersionState.Null
 
         ConfigReadWriter = New ConfigReaderWriter
         feedUrl = ConfigReadWriter.ReadXMLData("UserPreferences", "AutoUpdateRSSUrl", ConfigReaderWriter.ConfigFileType.User)

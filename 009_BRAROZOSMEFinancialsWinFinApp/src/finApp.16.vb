@@ -101,7 +101,7 @@ Partial Public Class FinApp
             ' A True result means a journal window is already open, so the control just built is
             ' disposed instead of shown.
             If Not m_oForms.OpenForm(strConsts.NO_GUID, jEntry.Name, DuplicateFormTypes.NoDuplicates) Then
-                m_oForms.CreateForm(jEntry, ExGroups.Nominal, "Journal Entries", WinManager.GenericForm.genTabs.Details, WinManager.GenericForm.genTabs.NoTabs, "NO GUID", DuplicateFormTypes.NoDuplicates)
+                m_oForms.CreateForm(jEntry, ExGroups.Nominal, "Journal Entries", WinManager.GenericForm.genTabs.Introduction, WinManager.GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.NoDuplicates)
             Else
                 jEntry.Dispose()
                 jEntry = Nothing
@@ -123,7 +123,7 @@ Partial Public Class FinApp
         auditGrid.ToolbarManager = UltraToolbarsManager1
         auditGrid.Toolbar = tStandardMenuBar
 
-        Me.m_oForms.CreateForm(auditGrid, ExGroups.Generic, "Audit Trails", WinManager.GenericForm.genTabs.Details, WinManager.GenericForm.genTabs.NoTabs, "NO GUID", DuplicateFormTypes.NoDuplicates)
+        Me.m_oForms.CreateForm(auditGrid, ExGroups.Generic, "Audit Trails", WinManager.GenericForm.genTabs.Introduction, WinManager.GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.NoDuplicates)
     End Sub
 
     ''' <summary>
@@ -153,7 +153,7 @@ Partial Public Class FinApp
             newstockitem.setStockLevelBO = liststio
             newstockitem.Dock = DockStyle.Fill
 
-            m_oForms.CreateForm(newstockitem, ExGroups.Stock, "Add New Stock Item", WinManager.GenericForm.genTabs.Details, WinManager.GenericForm.genTabs.NoTabs, "NO GUID", DuplicateFormTypes.NoDuplicates)
+            m_oForms.CreateForm(newstockitem, ExGroups.Stock, "Add New Stock Item", WinManager.GenericForm.genTabs.Introduction, WinManager.GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.NoDuplicates)
         End If
     End Sub
 
@@ -171,7 +171,7 @@ Partial Public Class FinApp
             ccw.WindowsManager = m_oForms
             ccw.AppEngine = Me.appFinancials
 
-            m_oForms.CreateForm(ccw, ExGroups.Companies, "Create A New Company", WinManager.GenericForm.genTabs.Details, WinManager.GenericForm.genTabs.NoTabs, "NO GUID", DuplicateFormTypes.NoDuplicates)
+            m_oForms.CreateForm(ccw, ExGroups.Companies, "Create A New Company", WinManager.GenericForm.genTabs.Introduction, WinManager.GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.NoDuplicates)
 
         End If
 

@@ -347,6 +347,15 @@ Public NotInheritable Class Images
     End Property
 
     ''' <summary>
+    ''' The product logo: the large BRAROZOAccts image.
+    ''' </summary>
+    Public Shared ReadOnly Property GetBRAROZOLogo() As Image
+        Get
+            Return Image(ImageName.BRAROZOAccts, ImageSize.Large)
+        End Get
+    End Property
+
+    ''' <summary>
     ''' With no size given, the 16×16 image is used.
     ''' </summary>
     Public Shared ReadOnly Property Image(ByVal imageName As ImageName) As Image

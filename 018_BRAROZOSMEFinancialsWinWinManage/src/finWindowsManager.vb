@@ -88,7 +88,7 @@ Public Class finWindowsManager
     ''' and name is already open, the new form and MyControl are disposed and the existing GUID
     ''' is returned, so callers must not use MyControl afterwards.
     ''' </summary>
-    Public Function CreateForm(ByVal MyControl As Control, ByVal FormCategory As String, ByVal FormName As String, ByVal AddToTab As GenericForm.genTabs, Optional ByVal HideTab As GenericForm.genTabs = GenericForm.genTabs.ShowAllTabs, Optional ByVal pGUID As String = "NO GUID", Optional ByVal FormType As DuplicateFormTypes = DuplicateFormTypes.None) As String
+    Public Function CreateForm(ByVal MyControl As Control, ByVal FormCategory As String, ByVal FormName As String, Optional ByVal AddToTab As GenericForm.genTabs = GenericForm.genTabs.Introduction, Optional ByVal HideTab As GenericForm.genTabs = GenericForm.genTabs.ShowAllTabs, Optional ByVal pGUID As String = "NO GUID", Optional ByVal FormType As DuplicateFormTypes = DuplicateFormTypes.None) As String
         RaiseEvent ShowHideMDIManager(False)
 
         Dim l_form As New GenericForm
@@ -115,7 +115,9 @@ Public Class finWindowsManager
             If m_AppMDI Is Nothing Then RaiseEvent SetMDIForm()
             l_form.MdiParent = m_AppMDI
         End If
-        l_form.WindowState = FormWindowState.Maximized
+        ' Docked, the child fills the MDI client through Dock alone: a maximized MDI child makes
+        ' Mono's MDI layout resize it without end.
+        If m_IsUndocked = True Then l_form.WindowState = FormWindowState.Maximized
         If m_IsUndocked = False Then
             l_form.Dock = DockStyle.Fill
         Else

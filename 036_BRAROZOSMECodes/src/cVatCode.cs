@@ -13,6 +13,8 @@ namespace BRAROZO.SME.Codes
 	[TypedCollectionAttribute(typeof(cVATCode))]
 	public class cVATCode  : cCode
 	{
+		/// <summary>The VAT codes whose rows are kept from editing (refVatCodes.VATCode).</summary>
+		public enum enumVATCode { EXEMPT = 2, NONVAT = 5, OUTSCOPE = 9 }
 		#region Class Variables
 		private bool bCancelDelete;
 		private bool newCode = false;

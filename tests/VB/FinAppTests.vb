@@ -2,6 +2,7 @@ Imports System.Reflection
 Imports System.Windows.Forms
 Imports BRAROZO.Core.DataAccess
 Imports BRAROZO.SME
+Imports BRAROZO.SME.Contact
 Imports BRAROZO.SME.Financials.BusinessLogic
 Imports BRAROZO.SME.Functions
 Imports BRAROZO.SME.Licensing
@@ -17,7 +18,8 @@ Public Class FinAppTests
     Public Sub MainWindowOpensTheLastCompanyWithItsMenus()
         Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) & "/"
         Directory.CreateDirectory(dir)
-        Dim file As String = dir & "Books.mdb"
+        ' The program keeps company files by Windows-style paths (MONO_IOMAP maps them).
+        Dim file As String = dir.TrimEnd("/"c) & "\Books.mdb"
         Dim company As New cCompany
         company.Name = "Main Window Ltd"
         appEngine.NewCompany(company, file, "", "", True, ChartType.Standard, NominalFormat.Limited, Nothing)
@@ -40,11 +42,25 @@ Public Class FinAppTests
             c.CreateFinancialsXML(user, False, "")
             c.WriteXMLData("UserPreferences", "SelectPreviousCompany", ConfigReaderWriter.ConfigFileType.User, "Y")
             c.WriteXMLData("LastCompanySelected", "LastSelection", ConfigReaderWriter.ConfigFileType.User, file)
-            New License().UpdateCentralDatabase()
+            ' The installer's empty licence file: the constructor makes bk.dat of it.
+            IO.File.WriteAllText(dir & "bktemp.dat", "")
 
+            ' Load asks its questions in message boxes (the evaluation licence, no registered company):
+            ' each is answered No, as a user who goes on with the evaluation would.
+            Dim answer As New Timer With {.Interval = 200}
+            AddHandler answer.Tick, Sub()
+                                        For Each f As Form In Application.OpenForms
+                                            If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible Then
+                                                f.DialogResult = DialogResult.No
+                                                Exit For
+                                            End If
+                                        Next
+                                    End Sub
+            answer.Start()
             Using main As New BRAROZO.SME.Financials.Win.FinApp.FinApp
                 main.Show()
                 Application.DoEvents()
+                answer.Stop()
                 Assert.Contains("Main Window Ltd", main.Text)
                 Dim bar As Infragistics.Win.UltraWinToolbars.UltraToolbar = CType(main.GetType().GetField("_MainMenuBar", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(main), Infragistics.Win.UltraWinToolbars.UltraToolbar)
                 Assert.True(bar.Tools.Exists("FileMenuTool"))

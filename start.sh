@@ -1,0 +1,20 @@
+#!/bin/bash
+# Starts the program (009) under Mono: builds it if it is not built, writes the settings files the
+# program reads and does not create to /usr/share/BRAROZO (Mono's CommonApplicationData; needs write
+# access there), as an installer would, and runs it, under Xvfb when there is no display.
+set -e
+cd "$(dirname "$0")"
+B=009_BRAROZOSMEFinancialsWinFinApp/src/bin/Debug
+S=009_BRAROZOSMEFinancialsWinFinApp/src/Settings
+D=/usr/share/BRAROZO
+[ -f $B/BRAROZO.SME.Financials.Win.FinApp.exe ] || dotnet build 009_BRAROZOSMEFinancialsWinFinApp/src/BRAROZO.SME.Financials.Win.FinApp.vbproj
+mkdir -p $D
+cp -n $S/Common.XML $S/Defaults.XML $S/FinancialsSettings.xml $S/bktemp.dat $D/
+export LANG=en_GB.UTF-8 MONO_IOMAP=all
+# The nominal charts the new-company wizard offers, made from the chart files by the program's data layer.
+[ -f $D/Charts.mdb ] || MONO_PATH=$B csharp -r:$B/BRAROZO.Core.DataAccess.dll -e "BRAROZO.Core.DataAccess.dataLayer.CreateNewDatabase(\"$D/Charts.mdb\", \"\", \"$S/Charts.xsd\", \"$S/Charts.xml\", \"$S/Charts_qry.xml\");"
+if [ -n "$DISPLAY" ]; then
+  exec mono $B/BRAROZO.SME.Financials.Win.FinApp.exe
+else
+  exec xvfb-run -a -s "-screen 0 1400x1050x24" mono $B/BRAROZO.SME.Financials.Win.FinApp.exe
+fi
