@@ -492,9 +492,7 @@ namespace BRAROZO.SME
         CashAccounting = 1,
         NonVatRegistered = 2,
         CashAcc = 1,
-        Partial = 3,
         StandVatAcc = 0,
-        Standard = 0,
-        Traders = 4
+        Standard = 0
     }
 }

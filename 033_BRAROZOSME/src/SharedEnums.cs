@@ -129,35 +129,35 @@ namespace BRAROZO.SME
 	}
 
 	/// <summary>
-	/// The kind of nominal chart a company is built with.
+	/// The kind of nominal chart a company is built with; the number is its place in the wizard's chart list.
 	/// </summary>
 	public enum ChartType
 	{
-		BRAROZOOriginal = 1,
-		BRAROZOSolutionOriginal = 1,
-		Standard = 2,
+		BRAROZOOriginal = 0,
+		BRAROZOSolutionOriginal = 0,
+		Standard = 1,
 		SERVICES = 3,
 		Service = 3,
-		Construction = 4,
+		Construction = 2,
 		Retail = 5,
-		Restaurant = 6,
+		Restaurant = 4,
 		Summary = 7,
 		Traditional = 8,
 		ChartOfAccounts = 9,
 		BrarozoChart = 10,
-		BRAROZO_SOFTWARE = 11,
-		ACCOUNTS_PACK = 12
+		BRAROZO_SOFTWARE = 0,
+		ACCOUNTS_PACK = 1
 	}
 
 	/// <summary>
-	/// How nominal codes are formed.
+	/// How nominal codes are formed; the wizard stores 1 for a limited company, 2 for a partnership or sole trader.
 	/// </summary>
 	public enum NominalFormat
 	{
-		Limited = 0,
-		Partnership = 1,
-		Numeric = 2,
-		FixedDigit = 3
+		Limited = 1,
+		Partnership = 2,
+		Numeric = 3,
+		FixedDigit = 4
 	}
 
 	/// <summary>

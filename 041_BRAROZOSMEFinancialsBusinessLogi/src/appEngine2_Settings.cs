@@ -986,22 +986,22 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 
 			DataPaths dataPath = new DataPaths();
 
-			// Mapping: Standard sets cashAccounting, Traders sets standardVatAccounting, and
-			// Partial sets nonVatRegistered. Any other registration value leaves all three flags
-			// false.
+			// Mapping: CashAccounting sets cashAccounting, Standard sets standardVatAccounting, and
+			// NonVatRegistered sets nonVatRegistered. Any other registration value leaves all three
+			// flags false.
 			switch (VatRegistrationType)
 			{
-				case VatRegistration.Standard:
+				case VatRegistration.CashAccounting:
 					sVat = false;
 					cAct = true;
 					nVat = false;
 					break;
-				case VatRegistration.Traders:
+				case VatRegistration.Standard:
 					sVat = true;
 					cAct = false;
 					nVat = false;
 					break;
-				case VatRegistration.Partial:
+				case VatRegistration.NonVatRegistered:
 					sVat = false;
 					cAct = false;
 					nVat = true;
@@ -1074,17 +1074,17 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 			
 			switch (VatRegistrationType)
 			{
-				case VatRegistration.Standard:
+				case VatRegistration.CashAccounting:
 					sVat = false;
 					cAct = true;
 					nVat = false;
 					break;
-				case VatRegistration.Traders:
+				case VatRegistration.Standard:
 					sVat = true;
 					cAct = false;
 					nVat = false;
 					break;
-				case VatRegistration.Partial:
+				case VatRegistration.NonVatRegistered:
 					sVat = false;
 					cAct = false;
 					nVat = true;

@@ -57,6 +57,7 @@ Public Class FinAppTests
                                         Next
                                     End Sub
             answer.Start()
+            OneWindowsManager.StartAfresh()
             Using main As New BRAROZO.SME.Financials.Win.FinApp.FinApp
                 main.Show()
                 Application.DoEvents()

@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports BRAROZO.Core.DataAccess
 Imports BRAROZO.SME
@@ -44,11 +43,7 @@ Public Class InvoiceUIWinTests
         Using main As New Form
             main.IsMdiContainer = True
             main.Show()
-            ' FinApp makes one windows manager a run and the manager refuses a second in a process:
-            ' this test stands for a run of its own, so the count and the shared window list start afresh.
-            Dim instances As FieldInfo = GetType(finWindowsManager).GetField("m_InstancesOfMe", BindingFlags.NonPublic Or BindingFlags.Static)
-            instances.SetValue(Nothing, 0)
-            finWindowsManager.FormArray.Clear()
+            OneWindowsManager.StartAfresh()
             Dim manager As New finWindowsManager(main)
             Dim toolbars As New UltraToolbarsManager
             toolbars.DockWithinContainer = main
@@ -86,8 +81,6 @@ Public Class InvoiceUIWinTests
                 Assert.Equal(20.0, CDbl(shown.Cells("BASEVATTOTAL").Value), 2)
             Finally
                 manager.Dispose()
-                instances.SetValue(Nothing, 0)
-                finWindowsManager.FormArray.Clear()
             End Try
         End Using
     End Sub

@@ -11,7 +11,7 @@ Public Class WindowsManagerTests
         Using main As New Form
             main.IsMdiContainer = True
             main.Show()
-            ' Only one manager may exist in a process, as in FinApp.
+            OneWindowsManager.StartAfresh()
             Dim manager As New finWindowsManager(main)
 
             Dim first As String = manager.CreateForm(New UserControl, "Customers", "Customer List", GenericForm.genTabs.Introduction)
