@@ -389,8 +389,8 @@ Partial Public Class FinApp
 			strDefaultSelection = ExGroups.Customers
 
 		End If
-		' Collapsing leaves only the group headers showing. When bDisableMe is True, that is
-		' the Companies header alone.
+		' Collapsing leaves the other groups as headers; in the navigation pane the selected
+		' group's contents stay in view. When bDisableMe is True, that is the Companies group alone.
 		If bDisableMe = True Then
 			UltraExplorerBar1.Groups.CollapseAll()
 		End If

@@ -482,10 +482,6 @@ Partial Public Class FinApp
             End If
         End If
 
-        ' The form is disposed explicitly once the settings are saved and the old file is
-        ' handled.
-        Me.Dispose()
-
     End Sub
 
     Private Sub UltraTabbedMdiManager1_TabDisplaying(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinTabbedMdi.MdiTabEventArgs) Handles UltraTabbedMdiManager1.TabDisplaying

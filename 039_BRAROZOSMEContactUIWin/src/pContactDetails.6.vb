@@ -51,17 +51,17 @@ Partial Public Class pContactDetails
 			'find the default button for this type of contact
 			For Each btnTool In popupTools
 				If m_BObject.GetType Is cCustomer.GetType Then
-					If btnTool.Key = ToolbuttonKey.NewCustomer.ToString Then
+					If btnTool.Key = ToolbuttonKey.btNewCustomer.ToString Then
 						defaultTool = btnTool
 						Exit For
 					End If
 				ElseIf m_BObject.GetType Is cSupplier.GetType Then
-					If btnTool.Key = ToolbuttonKey.NewSupplier.ToString Then
+					If btnTool.Key = ToolbuttonKey.btNewSupplier.ToString Then
 						defaultTool = btnTool
 						Exit For
 					End If
 				ElseIf m_BObject.GetType Is cBank.GetType Then
-					If btnTool.Key = ToolbuttonKey.NewBank.ToString Then
+					If btnTool.Key = ToolbuttonKey.btNewBank.ToString Then
 						defaultTool = btnTool
 						Exit For
 					End If

@@ -119,10 +119,10 @@ namespace Infragistics.Win.UltraWinExplorerBar
             bar.Arrange();
         }
 
-        // Only the headers stay in view: no group's container shows.
+        // Only the headers stay in view: no group's container shows; in the navigation pane the selected group's stays.
         public void CollapseAll()
         {
-            bar.Collapsed = true;
+            bar.Collapsed = bar.Style != UltraExplorerBarStyle.OutlookNavigationPane;
             bar.Arrange();
         }
 

@@ -677,6 +677,8 @@ namespace Infragistics.Win.UltraWinToolbars
                 dockWithinContainer.Controls.Add(area);
                 return;
             }
+            // A rebuild queued before the window closed finds no window left to draw in.
+            if (!topArea.IsHandleCreated) return;
             // The main menu bar first, then the toolbars in the order they came.
             var order = new ArrayList();
             foreach (UltraToolbar toolbar in Toolbars) if (toolbar.IsMainMenuBar) order.Add(toolbar);
