@@ -1265,6 +1265,10 @@ Public Class StockDetailsExisting
                     activeLoad.CreateSpecificToolbar(ToolsToInsert, Nothing, NewPopupButtonsToInsert, CommonStockFuncs.stockToolbar, CommonStockFuncs.stockToolbarManager)
                 Else
                     activeLoad.LoadStockToolbar(CommonStockFuncs.stockToolbar, CommonStockFuncs.stockToolbarManager, CommonStockFuncs.FormType.StockItemExisting)
+                    ' The DP handlers skip a screen whose form is not yet active, and Mono activates it only
+                    ' after Load, so the decimal places loaded then are applied here.
+                    StockPriceDPChangeHandler()
+                    StockQtyDPChangeHandler()
                     ToolsToInsert = activeLoad.collToolsToInsert
                     NewPopupButtonsToInsert = activeLoad.collPopupButtonsToInsert
 

@@ -774,6 +774,10 @@ Public Class StockDetailsNew
         Else
 
           oComFuncs.LoadStockToolbar(CommonStockFuncs.stockToolbar, CommonStockFuncs.stockToolbarManager, CommonStockFuncs.FormType.StockItemNew)
+          ' The DP handlers skip a screen whose form is not yet active, and Mono activates it only
+          ' after Load, so the decimal places loaded then are applied here.
+          StockPriceDPChangeHandler()
+          StockQtyDPChangeHandler()
           ToolsToInsert = oComFuncs.collToolsToInsert
           NewPopupButtonsToInsert = oComFuncs.collPopupButtonsToInsert
           localToolbarCreated = True

@@ -13,6 +13,7 @@ namespace BRAROZO.SME.Codes
 		{
 			exQueue = new ExceptionQueue();
 			exQueue.NewException += new ExceptionEnqueued(MessageEnqueued);
+			analysisCode = ""; accountDescription = "";
 		}
 
 		/// <summary>

@@ -133,7 +133,7 @@ Partial Public Class BankAccounts
             ' as Accounts array, and were created automatically when nominal 
             ' account was selected
             Dim i As Integer = 0
-            While i < oBankAccs.Length
+            While oBankAccs IsNot Nothing AndAlso i < oBankAccs.Length
                 ' Take each element separately
                 Dim bankAccount As New cBankAccount(m_connectionstring)
                 bankAccount = oBankAccs(i)
@@ -1333,8 +1333,8 @@ Partial Public Class BankAccounts
                         End If
                     Next
 
-                    ' An unknown code creates a new nominal in the Debtors / Sundry Debtors
-                    ' group. It is saved and then linked to the current account.
+                    ' An unknown code creates a new nominal in group C, sub-group F (bank and cash)
+                    ' of the chart. It is saved and then linked to the current account.
                     If Not bNominalCodeFound Then
                         If Me.NominalCodes.txtDescription.Text.Trim.Length > 0 Then
 

@@ -4,10 +4,13 @@ Imports BRAROZO.SME
 Imports BRAROZO.SME.Contact
 Imports BRAROZO.SME.Contact.UI.Win
 Imports BRAROZO.SME.Financials.BusinessLogic
+Imports BRAROZO.SME.Financials.Win.WinManager
 
 ''' <summary>
 ''' 039 ContactsListView: the customer list on a company file made by appEngine.NewCompany with the
-''' standard chart, after a customer is saved; LoadedCompanyDetails on a company made with the wizard's numbers.
+''' standard chart, after a customer is saved; LoadedCompanyDetails on a company made with the wizard's numbers;
+''' the new-customer screen saving a customer with the EC code a fresh company's defaults give;
+''' the bank screen saving a bank with one account on a chart bank nominal, and the Banks list.
 ''' </summary>
 Public Class ContactUIWinTests
 
@@ -65,6 +68,116 @@ Public Class ContactUIWinTests
             Assert.Equal("Limited Company", details.Controls("txtNomFormat").Text)
             Assert.Equal("Standard VAT Accounting", details.Controls("txtVATScheme").Text)
             Assert.Equal("Standard Chart", details.Controls("txtChart").Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NewCustomerScreenTakesTheCompanyDefaultsOfAFreshCompany()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Directory.CreateDirectory(dir)
+        Dim file As String = Path.Combine(dir, "Books.mdb")
+        Dim company As New cCompany
+        company.Name = "Defaults Test Ltd"
+        appEngine.NewCompany(company, file, "", "", True, ChartType.Standard, NominalFormat.Limited, Nothing)
+        Dim connect As String = GLOBALS.DBProvider & file & ";"
+        appEngine.ImportCharts(connect)
+        Dim engine As New appEngine(connect, True)
+
+        Using main As New Form
+            main.IsMdiContainer = True
+            main.Show()
+            OneWindowsManager.StartAfresh()
+            Dim manager As New finWindowsManager(main)
+            ToolbarMaster.m_ToolbarManager = New Infragistics.Win.UltraWinToolbars.UltraToolbarsManager
+            ToolbarMaster.m_ToolbarManager.DockWithinContainer = main
+            ToolbarMaster.m_Toolbar = ToolbarMaster.m_ToolbarManager.Toolbars.AddToolbar("Toolbar")
+            Try
+                Dim screen As New pContactDetails
+                screen.WindowsManager = manager
+                screen.AppEngine = engine
+                screen.NewContact = True
+                screen.BusinessObject = New cCustomer(connect)
+                manager.CreateForm(screen, "Customers", "Customer", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.None)
+                Assert.Equal("GB", screen.ucmbEECCode.Text)
+                screen.Controls.Find("GroupBox1", True)(0).Controls.OfType(Of TextBox)().Single(Function(t) t.MaxLength = 10).Text = "ACME"
+                screen.Contact1.txtName.Text = "Acme Ltd"
+                Assert.Equal(SaveReturnEnum.Succeeded, screen.SaveData(False))
+                Dim saved As New cCustomerList
+                saved.Populate(connect, "ACME")
+                Assert.Equal("GB", CType(Assert.Single(saved), cCustomer).EECCode.Code)
+            Finally
+                manager.Dispose()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BankScreenSavesABankWithAChartBankNominalAndTheBanksListShowsIt()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Directory.CreateDirectory(dir)
+        Dim file As String = Path.Combine(dir, "Books.mdb")
+        Dim company As New cCompany
+        company.Name = "Bank Test Ltd"
+        appEngine.NewCompany(company, file, "", "", True, ChartType.Standard, NominalFormat.Limited, Nothing)
+        Dim connect As String = GLOBALS.DBProvider & file & ";"
+        appEngine.ImportCharts(connect)
+        Dim engine As New appEngine(connect, True)
+
+        ' Message boxes are answered and their captions kept.
+        Dim seen As New List(Of String)
+        Dim answer As New Timer With {.Interval = 200}
+        AddHandler answer.Tick, Sub()
+                                    For Each f As Form In Application.OpenForms
+                                        If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible Then
+                                            seen.Add(f.Text)
+                                            f.DialogResult = DialogResult.OK
+                                            Exit For
+                                        End If
+                                    Next
+                                End Sub
+        Using main As New Form
+            main.IsMdiContainer = True
+            main.Show()
+            OneWindowsManager.StartAfresh()
+            Dim manager As New finWindowsManager(main)
+            ToolbarMaster.m_ToolbarManager = New Infragistics.Win.UltraWinToolbars.UltraToolbarsManager
+            ToolbarMaster.m_ToolbarManager.DockWithinContainer = main
+            ToolbarMaster.m_Toolbar = ToolbarMaster.m_ToolbarManager.Toolbars.AddToolbar("Toolbar")
+            answer.Start()
+            Try
+                Dim screen As New pContactDetails
+                screen.WindowsManager = manager
+                screen.AppEngine = engine
+                screen.NewContact = True
+                screen.BusinessObject = New cBank(connect)
+                manager.CreateForm(screen, "Banks", "Bank", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.None)
+                ' Saved before its Bank Accounts tab is opened, a bank asks for an account.
+                Assert.NotEqual(SaveReturnEnum.Succeeded, screen.SaveData(False))
+                Assert.Contains("Incomplete details", seen)
+
+                screen.tcContactInfo.SelectedTab = screen.TabPage2
+                screen.BankAccounts1.txtAccountNumber.Text = "12345678"
+                Dim codes As BRAROZO.SME.Ledger.UI.Win.NominalCodes = CType(screen.BankAccounts1.Controls("NominalCodes"), BRAROZO.SME.Ledger.UI.Win.NominalCodes)
+                codes.ucmbNominalCodes.Text = "6400"
+                codes.txtDescription.Text = "Bank current account"
+                screen.BankAccounts1.btnSaveDelete.PerformClick()
+                screen.tcContactInfo.SelectedTab = screen.TabPage1
+                screen.Controls.Find("GroupBox1", True)(0).Controls.OfType(Of TextBox)().Single(Function(t) t.MaxLength = 10).Text = "HSBC"
+                screen.Contact1.txtName.Text = "High Street Bank"
+                Assert.Equal(SaveReturnEnum.Succeeded, screen.SaveData(False))
+            Finally
+                answer.Stop()
+                manager.Dispose()
+            End Try
+        End Using
+
+        Using form As New Form
+            Dim list As New ContactsListView(form, New appEngine(connect, True))
+            list.BusinessObject = New cBank(connect)
+            form.Controls.Add(list)
+            form.Show()
+            Dim view As ListView = CType(list.Controls("lvCustList"), ListView)
+            Assert.Equal("HSBC", Assert.Single(view.Items.Cast(Of ListViewItem)).Text)
         End Using
     End Sub
 

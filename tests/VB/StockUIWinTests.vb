@@ -3,12 +3,14 @@ Imports BRAROZO.Core.DataAccess
 Imports BRAROZO.SME
 Imports BRAROZO.SME.Contact
 Imports BRAROZO.SME.Financials.BusinessLogic
+Imports BRAROZO.SME.Financials.Win.WinManager
 Imports BRAROZO.SME.Stock
 Imports BRAROZO.SME.Stock.UI.Win
+Imports Infragistics.Win.UltraWinToolbars
 
 ''' <summary>
 ''' 006 StockListView: the stock list opened on a company file made by appEngine.NewCompany,
-''' after a stock item was saved through cStock.
+''' after a stock item was saved through cStock or from the toolbar of the new stock item screen.
 ''' </summary>
 Public Class StockUIWinTests
 
@@ -40,6 +42,61 @@ Public Class StockUIWinTests
             Assert.Equal("WID01", row.Text)
             Assert.Equal("Widget", row.SubItems(1).Text)
             Assert.Equal(item.StockID, CType(row.Tag, cStock).StockID)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NewStockItemScreenSavesFromItsToolbar()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Directory.CreateDirectory(dir)
+        Dim file As String = Path.Combine(dir, "Books.mdb")
+        Dim company As New cCompany
+        company.Name = "Stock Screen Ltd"
+        appEngine.NewCompany(company, file, "", "", True, ChartType.Standard, NominalFormat.Limited, Nothing)
+        Dim connect As String = GLOBALS.DBProvider & file & ";"
+        appEngine.ImportCharts(connect)
+        Dim engine As New appEngine(connect, True)
+
+        Using main As New Form
+            main.IsMdiContainer = True
+            ' The Stock group's toolbar, as FinApp loads it before opening a stock screen.
+            Dim toolbars As New UltraToolbarsManager
+            toolbars.DockWithinContainer = main
+            Dim toolbar As UltraToolbar = toolbars.Toolbars.AddToolbar("Standard")
+            Call New CommonStockFuncs(engine).LoadStockToolbar(toolbar, toolbars, CommonStockFuncs.FormType.ListView)
+            main.Show()
+            OneWindowsManager.StartAfresh()
+            Dim manager As New finWindowsManager(main)
+            Try
+                Dim screen As New StockDetailsNew
+                screen.WindowsManager = manager
+                screen.setAppEngine = engine
+                screen.setStockBO = New cStock(connect)
+                screen.setStockLevelBO = New cStockLevelList
+                screen.Dock = DockStyle.Fill
+                manager.CreateForm(screen, "Stock", "Add New Stock Item", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.NoDuplicates)
+                Application.DoEvents()
+
+                screen.StockCodeDesc1.txtCode.Text = "WID02"
+                screen.StockCodeDesc1.txtDesc.Text = "Gadget"
+                screen.StockPrices1.txtSalePrice.Text = "9.99"
+                Assert.Equal("9.99", screen.StockPrices1.txtSalePrice.Text)
+                Dim items As List(Of ToolStripItem) = main.Controls.Cast(Of Control)().SelectMany(Function(area) area.Controls.OfType(Of ToolStrip)()).SelectMany(Function(strip) strip.Items.Cast(Of ToolStripItem)()).ToList()
+                Assert.Contains("Save and Close", items.Select(Function(i) i.Text))
+                items.Single(Function(i) i.Text = "Save").PerformClick()
+            Finally
+                manager.Dispose()
+            End Try
+        End Using
+
+        Dim list As New StockListView
+        list.setAppEngine = engine
+        Using form As New Form
+            form.Controls.Add(list)
+            form.Show()
+            Dim row As ListViewItem = Assert.Single(list.lvwStockRecs.Items.Cast(Of ListViewItem)())
+            Assert.Equal("WID02", row.Text)
+            Assert.Equal(9.99, CType(row.Tag, cStock).SalePrice)
         End Using
     End Sub
 
