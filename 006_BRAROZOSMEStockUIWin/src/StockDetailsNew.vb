@@ -774,10 +774,15 @@ Public Class StockDetailsNew
         Else
 
           oComFuncs.LoadStockToolbar(CommonStockFuncs.stockToolbar, CommonStockFuncs.stockToolbarManager, CommonStockFuncs.FormType.StockItemNew)
-          ' The DP handlers skip a screen whose form is not yet active, and Mono activates it only
-          ' after Load, so the decimal places loaded then are applied here.
+          ' The DP and code handlers skip a screen whose form is not yet active, and Mono activates
+          ' it only after Load, so the decimal places and defaults loaded then are applied here.
           StockPriceDPChangeHandler()
           StockQtyDPChangeHandler()
+          VATCodeModified()
+          NomCodeModified()
+          StockCatModified()
+          UnitModified()
+          ChangesMade = False
           ToolsToInsert = oComFuncs.collToolsToInsert
           NewPopupButtonsToInsert = oComFuncs.collPopupButtonsToInsert
           localToolbarCreated = True

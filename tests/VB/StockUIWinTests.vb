@@ -46,7 +46,7 @@ Public Class StockUIWinTests
     End Sub
 
     <Fact>
-    Public Sub NewStockItemScreenSavesFromItsToolbar()
+    Public Sub NewStockItemScreenSavesTwoItemsWithTheDefaultCodesShownAndRefusesAnEmptyDescription()
         Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         Directory.CreateDirectory(dir)
         Dim file As String = Path.Combine(dir, "Books.mdb")
@@ -57,6 +57,18 @@ Public Class StockUIWinTests
         appEngine.ImportCharts(connect)
         Dim engine As New appEngine(connect, True)
 
+        ' Message boxes are answered and their captions kept.
+        Dim seen As New List(Of String)
+        Dim answer As New Timer With {.Interval = 200}
+        AddHandler answer.Tick, Sub()
+                                    For Each f As Form In Application.OpenForms
+                                        If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible Then
+                                            seen.Add(f.Text)
+                                            f.DialogResult = DialogResult.OK
+                                            Exit For
+                                        End If
+                                    Next
+                                End Sub
         Using main As New Form
             main.IsMdiContainer = True
             ' The Stock group's toolbar, as FinApp loads it before opening a stock screen.
@@ -67,6 +79,7 @@ Public Class StockUIWinTests
             main.Show()
             OneWindowsManager.StartAfresh()
             Dim manager As New finWindowsManager(main)
+            answer.Start()
             Try
                 Dim screen As New StockDetailsNew
                 screen.WindowsManager = manager
@@ -76,28 +89,39 @@ Public Class StockUIWinTests
                 screen.Dock = DockStyle.Fill
                 manager.CreateForm(screen, "Stock", "Add New Stock Item", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.NoDuplicates)
                 Application.DoEvents()
+                Dim items As List(Of ToolStripItem) = main.Controls.Cast(Of Control)().SelectMany(Function(area) area.Controls.OfType(Of ToolStrip)()).SelectMany(Function(strip) strip.Items.Cast(Of ToolStripItem)()).ToList()
 
+                ' The defaults shown: VAT code 1 and nominal 4000.
+                Assert.Equal("1", screen.VatCombo1.cmbVAT.Text)
+                Assert.Equal("4000", screen.NomCodeCombo1.cmbNomCodes.Text)
                 screen.StockCodeDesc1.txtCode.Text = "WID02"
+                items.Single(Function(i) i.Text = "Save and New").PerformClick()
+                Assert.Contains("Save Stock", seen)
+                Assert.True(screen.errorSaving)
+
                 screen.StockCodeDesc1.txtDesc.Text = "Gadget"
                 screen.StockPrices1.txtSalePrice.Text = "9.99"
                 Assert.Equal("9.99", screen.StockPrices1.txtSalePrice.Text)
-                Dim items As List(Of ToolStripItem) = main.Controls.Cast(Of Control)().SelectMany(Function(area) area.Controls.OfType(Of ToolStrip)()).SelectMany(Function(strip) strip.Items.Cast(Of ToolStripItem)()).ToList()
-                Assert.Contains("Save and Close", items.Select(Function(i) i.Text))
+                items.Single(Function(i) i.Text = "Save and New").PerformClick()
+                Assert.False(screen.errorSaving)
+                screen.StockCodeDesc1.txtCode.Text = "WID03"
+                screen.StockCodeDesc1.txtDesc.Text = "Gizmo"
                 items.Single(Function(i) i.Text = "Save").PerformClick()
+                Assert.False(screen.errorSaving)
             Finally
+                answer.Stop()
                 manager.Dispose()
             End Try
         End Using
 
-        Dim list As New StockListView
-        list.setAppEngine = engine
-        Using form As New Form
-            form.Controls.Add(list)
-            form.Show()
-            Dim row As ListViewItem = Assert.Single(list.lvwStockRecs.Items.Cast(Of ListViewItem)())
-            Assert.Equal("WID02", row.Text)
-            Assert.Equal(9.99, CType(row.Tag, cStock).SalePrice)
-        End Using
+        Dim stock As New cStockList
+        stock.Populate(connect)
+        Assert.Equal(2, stock.Count)
+        Assert.Equal(9.99, stock("WID02").SalePrice)
+        For Each code As String In {"WID02", "WID03"}
+            Assert.Equal("1", stock(code).VatCode.Code)
+            Assert.Equal(engine.GetNominalAccount("4000").AccountID, stock(code).NominalAccount.AccountID)
+        Next
     End Sub
 
 End Class
