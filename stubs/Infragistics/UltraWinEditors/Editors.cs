@@ -49,7 +49,8 @@ namespace Infragistics.Win.UltraWinEditors
         protected NumberEditorBase() { value = Convert(0m); ShowValue(); }
 
         public Appearance Appearance { get; set; } = new Appearance();
-        public string FormatString { get; set; }
+        private string formatString;
+        public string FormatString { get => formatString; set { formatString = value; ShowValue(); } }
         public char PromptChar { get; set; }
         public string NullText { get; set; }
         public object MaxValue { get; set; }
