@@ -79,8 +79,8 @@ Public Class StockDP
         formLoading = True
         If Not mStockBObject Is Nothing Then
             If mStockBObject.StockID > 0 Then
-                nudPrices.Text = mStockBObject.DPPrices
-                nudQty.Text = mStockBObject.DPQuantity
+                nudPrices.Value = mStockBObject.DPPrices
+                nudQty.Value = mStockBObject.DPQuantity
                 m_Events.FireStockPriceDPChangeEvent()
                 m_Events.FireStockQtyDPChangeEvent()
             Else

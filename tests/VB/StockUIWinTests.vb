@@ -124,4 +124,62 @@ Public Class StockUIWinTests
         Next
     End Sub
 
+    <Fact>
+    Public Sub ExistingStockItemScreenShowsAndStoresPricesToTheirDecimalPlaces()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Directory.CreateDirectory(dir)
+        Dim file As String = Path.Combine(dir, "Books.mdb")
+        Dim company As New cCompany
+        company.Name = "Stock Prices Ltd"
+        appEngine.NewCompany(company, file, "", "", True, ChartType.Standard, NominalFormat.Limited, Nothing)
+        Dim connect As String = GLOBALS.DBProvider & file & ";"
+        appEngine.ImportCharts(connect)
+        Dim engine As New appEngine(connect, True)
+        Dim item As New cStock(connect)
+        item.Code = "WID04"
+        item.Description = "Sprocket"
+        item.Cost = 5
+        item.SalePrice = 9.99
+        item.DPPrices = 2
+        item.DPQuantity = 2
+        item.Save()
+
+        Using main As New Form
+            main.IsMdiContainer = True
+            Dim toolbars As New UltraToolbarsManager
+            toolbars.DockWithinContainer = main
+            Dim toolbar As UltraToolbar = toolbars.Toolbars.AddToolbar("Standard")
+            Call New CommonStockFuncs(engine).LoadStockToolbar(toolbar, toolbars, CommonStockFuncs.FormType.ListView)
+            main.Show()
+            OneWindowsManager.StartAfresh()
+            Dim manager As New finWindowsManager(main)
+            Try
+                ' Opened as the stock list opens an item.
+                Dim levels As New cStockLevelList
+                levels.PopulateByItem(connect, item.StockID)
+                Dim screen As New StockDetailsExisting
+                screen.WindowsManager = manager
+                screen.setAppEngine = engine
+                screen.setStockBO = item
+                screen.setStockLevelBO = levels
+                manager.CreateForm(screen, "Stock", "Stock Item: WID04", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, CStr(item.StockID), DuplicateFormTypes.None)
+                Application.DoEvents()
+
+                Assert.Equal("5.00", screen.StockPrices1.txtCostPrice.Text)
+                Assert.Equal("9.99", screen.StockPrices1.txtSalePrice.Text)
+                Assert.Equal("0.00", screen.txtCurrentLevel.Text)
+                screen.StockPrices1.txtSalePrice.Text = "11.49"
+                Dim items As List(Of ToolStripItem) = main.Controls.Cast(Of Control)().SelectMany(Function(area) area.Controls.OfType(Of ToolStrip)()).SelectMany(Function(strip) strip.Items.Cast(Of ToolStripItem)()).ToList()
+                items.Single(Function(i) i.Text = "Save").PerformClick()
+                Assert.Equal("11.49", screen.StockPrices1.txtSalePrice.Text)
+            Finally
+                manager.Dispose()
+            End Try
+        End Using
+
+        Dim stock As New cStockList
+        stock.Populate(connect)
+        Assert.Equal(11.49, stock("WID04").SalePrice)
+    End Sub
+
 End Class
