@@ -31,6 +31,7 @@ Partial Public Class FinApp
 
         codeTable = New Stock.UI.Win.StockCodes
         codeTable.Dock = DockStyle.Fill
+        codeTable.WindowsManager = m_oForms
 
         codeTable.setAppEngine = appFinancials
 

@@ -1,0 +1,48 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports BRAROZO.Core.DataAccess
+Imports BRAROZO.SME
+Imports BRAROZO.SME.Contact
+Imports BRAROZO.SME.Financials.BusinessLogic
+Imports BRAROZO.SME.Functions
+
+''' <summary>
+''' 009 FinApp: Stock > Stock Code Tables, opened from the main window's menu on the last company.
+''' </summary>
+Partial Public Class FinAppTests
+
+    <Fact>
+    Public Sub StockCodeTablesFromTheStockMenuSaveAndCloseWithTheProgramsWindowsManager()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) & "/"
+        Directory.CreateDirectory(dir)
+        Dim file As String = dir.TrimEnd("/"c) & "\Books.mdb"
+        Dim company As New cCompany
+        company.Name = "Code Tables Ltd"
+        appEngine.NewCompany(company, file, "", "", True, ChartType.Standard, NominalFormat.Limited, Nothing)
+        appEngine.ImportCharts(GLOBALS.DBProvider & file & ";")
+
+        Using New FreshSettings(dir)
+            Dim c As New ConfigReaderWriter
+            c.WriteXMLData("UserPreferences", "SelectPreviousCompany", ConfigReaderWriter.ConfigFileType.User, "Y")
+            c.WriteXMLData("LastCompanySelected", "LastSelection", ConfigReaderWriter.ConfigFileType.User, file)
+            Dim answer As Windows.Forms.Timer = AnswerNo()
+            Using main As New BRAROZO.SME.Financials.Win.FinApp.FinApp
+                main.Show()
+                Application.DoEvents()
+                answer.Stop()
+                Dim menuItem As Object = main.GetType().GetField("_StockMenuStockTables", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(main)
+                menuItem.GetType().GetMethod("PerformClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(menuItem, Nothing)
+                Application.DoEvents()
+                Dim codeTables As Form = Assert.Single(main.MdiChildren.Where(Function(f) f.Text = "View Stock Codes"))
+                Dim codes As BRAROZO.SME.Stock.UI.Win.StockCodes = CType(CType(codeTables, BRAROZO.SME.Financials.Win.WinManager.GenericForm).UserControl, BRAROZO.SME.Stock.UI.Win.StockCodes)
+                codes.ChangesMade = True
+
+                Dim items As List(Of ToolStripItem) = main.Controls.Cast(Of Control)().SelectMany(Function(area) area.Controls.OfType(Of ToolStrip)()).SelectMany(Function(strip) strip.Items.Cast(Of ToolStripItem)()).ToList()
+                items.Single(Function(i) i.Text = "Save and Close").PerformClick()
+                Application.DoEvents()
+                Assert.DoesNotContain(main.MdiChildren, Function(f) f.Text = "View Stock Codes")
+            End Using
+        End Using
+    End Sub
+
+End Class
