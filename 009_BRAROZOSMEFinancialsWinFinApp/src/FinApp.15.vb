@@ -211,21 +211,12 @@ Partial Public Class FinApp
 
 #End Region
 
-    Private Function HasStatusPanel(ByVal sbPanel As StatusBarPanels) As Boolean
-        For Each panel As Infragistics.Win.UltraWinStatusBar.UltraStatusPanel In UltraStatusBar1.Panels
-            If String.Compare(panel.Key, sbPanel.ToString, True) = 0 Then Return True
-        Next
-        Return False
-    End Function
-
     Public Sub UpdateStatusBar(ByVal sTextToAdd As String, ByVal sbPanel As StatusBarPanels)
 
         Dim myPanel As New Infragistics.Win.UltraWinStatusBar.UltraStatusPanel
 
         ' Panels are looked up by the enum member's name, so each panel key must equal a
         ' StatusBarPanels name, e.g. StatusBarPanels.FormMode reads the panel keyed "FormMode".
-        ' Text for a panel the bar does not have (it has the four added at Load) is not shown.
-        If Not HasStatusPanel(sbPanel) Then Exit Sub
         myPanel = UltraStatusBar1.Panels.Item(sbPanel.ToString)
         myPanel.Text = ""
 
@@ -253,7 +244,6 @@ Partial Public Class FinApp
 
         Dim myPanel As New Infragistics.Win.UltraWinStatusBar.UltraStatusPanel
 
-        If Not HasStatusPanel(sbPanel) Then Exit Sub
         myPanel = UltraStatusBar1.Panels.Item(sbPanel.ToString)
         myPanel.Text = ""
         myPanel.Text = sTextToAdd
@@ -271,7 +261,6 @@ Partial Public Class FinApp
 
         Dim myPanel As New Infragistics.Win.UltraWinStatusBar.UltraStatusPanel
 
-        If Not HasStatusPanel(sbPanel) Then Exit Sub
         myPanel = UltraStatusBar1.Panels.Item(sbPanel.ToString)
         myPanel.Text = ""
         myPanel.Text = sTextToAdd
@@ -283,7 +272,6 @@ Partial Public Class FinApp
 
         Dim myPanel As New Infragistics.Win.UltraWinStatusBar.UltraStatusPanel
 
-        If Not HasStatusPanel(sbPanel) Then Exit Sub
         myPanel = UltraStatusBar1.Panels.Item(sbPanel.ToString)
         myPanel.Text = ""
         myPanel.Text = sTextToAdd
