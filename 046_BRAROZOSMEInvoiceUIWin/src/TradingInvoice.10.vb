@@ -233,7 +233,7 @@ Partial Public Class TradingInvoice
         Dim grid As UltraGrid
 
         tran = New cTransactionLine
-        tran = CType(m_Invoice.Lines(e.Cell.Row.Index), cTransactionLine)
+        tran = CType(m_Invoice.Lines.Item(e.Cell.Row.Index), cTransactionLine)
         ' With no selection, or with an empty first cell, the code defaults to Goods for an EC
         ' customer and None for any other.
         If (IndCodeDropDown1.ultraDropInd.SelectedRow Is Nothing) Then

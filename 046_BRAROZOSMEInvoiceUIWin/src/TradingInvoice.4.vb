@@ -324,7 +324,7 @@ Partial Public Class TradingInvoice
             End If
             ' Needs an active grid row. ListIndex is that row's position in m_Invoice.Lines,
             ' so the line is read and written back at the same index.
-            tmp = m_Invoice.Lines(Me.grdInvoice.ActiveRow.ListIndex)
+            tmp = m_Invoice.Lines.Item(Me.grdInvoice.ActiveRow.ListIndex)
             tmp.Bin = oStockLevel.Bin
             m_Invoice.Lines(Me.grdInvoice.ActiveRow.ListIndex) = tmp
         End If

@@ -276,7 +276,7 @@ Partial Public Class TradingInvoice
         Next
 
         For Index = 0 To m_Invoice.Lines.Count - 1
-            Line = m_Invoice.Lines(Index)
+            Line = m_Invoice.Lines.Item(Index)
             If Line.VatCode.Code <> "" Then
 
                 ' VAT Code from 1 to 6 where array is 0 to 5

@@ -179,9 +179,9 @@ Partial Public Class TradingInvoice
         Dim oBin As New cBin
         If InvoiceFormat = eInvoiceFormat.invoiceService Then
             ' The cast must match the line type for the format, or DirectCast throws.
-            oTmpLine = DirectCast(m_Invoice.Lines(Me.grdInvoice.ActiveRow.ListIndex), cServiceLine)
+            oTmpLine = DirectCast(m_Invoice.Lines.Item(Me.grdInvoice.ActiveRow.ListIndex), cServiceLine)
         Else
-            oTmpLine = DirectCast(m_Invoice.Lines(Me.grdInvoice.ActiveRow.ListIndex), cGoodsLine)
+            oTmpLine = DirectCast(m_Invoice.Lines.Item(Me.grdInvoice.ActiveRow.ListIndex), cGoodsLine)
         End If
 
         oBin = Me.BinDropDown1.setBinBO
@@ -214,7 +214,7 @@ Partial Public Class TradingInvoice
 
                     Dim oNomAcct As cNominalAccount = Me.NomCodeDropDown1.SetNomAccount
 
-                    oTmpLine = m_Invoice.Lines(grdInvoice.ActiveRow.Index)
+                    oTmpLine = m_Invoice.Lines.Item(grdInvoice.ActiveRow.Index)
 
                     oTmpLine.NominalAccount = oNomAcct
 
@@ -254,7 +254,7 @@ Partial Public Class TradingInvoice
                     Dim oVATCode As cVATCode = Me.VATCodeDropDown1.SetVATCode
                     Dim oTmpLine As Object
 
-                    oTmpLine = m_Invoice.Lines(grdInvoice.ActiveRow.ListIndex)
+                    oTmpLine = m_Invoice.Lines.Item(grdInvoice.ActiveRow.ListIndex)
 
                     oTmpLine.VATCode = oVATCode
                     ' BaseVAT is recalculated from the new code, which overwrites the line's
@@ -290,9 +290,9 @@ Partial Public Class TradingInvoice
         Dim oTmpLine As Object
 
         If Me.InvoiceFormat = eInvoiceFormat.invoiceService Then
-            oTmpLine = DirectCast(m_Invoice.Lines(e.Cell.Row.Index), cServiceLine)
+            oTmpLine = DirectCast(m_Invoice.Lines.Item(e.Cell.Row.Index), cServiceLine)
         Else
-            oTmpLine = DirectCast(m_Invoice.Lines(e.Cell.Row.Index), cGoodsLine)
+            oTmpLine = DirectCast(m_Invoice.Lines.Item(e.Cell.Row.Index), cGoodsLine)
         End If
 
         ' Values are rounded to 4 decimal places before the total is calculated, e.g. 1.23456
@@ -312,9 +312,9 @@ Partial Public Class TradingInvoice
         Dim oTmpLine As Object
 
         If Me.InvoiceFormat = eInvoiceFormat.invoiceService Then
-            oTmpLine = DirectCast(m_Invoice.Lines(e.Cell.Row.Index), cServiceLine)
+            oTmpLine = DirectCast(m_Invoice.Lines.Item(e.Cell.Row.Index), cServiceLine)
         Else
-            oTmpLine = DirectCast(m_Invoice.Lines(e.Cell.Row.Index), cGoodsLine)
+            oTmpLine = DirectCast(m_Invoice.Lines.Item(e.Cell.Row.Index), cGoodsLine)
         End If
 
         ' The amount entered is stored as the price without the 4-place rounding used for price
@@ -334,7 +334,7 @@ Partial Public Class TradingInvoice
         ' An unrecognised nominal code leaves the line unchanged.
         NomAcct = g_AppIFin.GetNominalAccount(e.Cell.Value)
         If Not NomAcct Is Nothing Then
-            oTmpLine = m_Invoice.Lines(e.Cell.Row.Index)
+            oTmpLine = m_Invoice.Lines.Item(e.Cell.Row.Index)
             oTmpLine.NominalAccount = NomAcct
         End If
 
@@ -351,7 +351,7 @@ Partial Public Class TradingInvoice
             Dim CodeStockUnit As cStockUnit
             CodeStockUnit = g_AppIFin.GetStockUnit(e.Cell.Value)
             If Not CodeStockUnit Is Nothing Then
-                oTmpLine = DirectCast(m_Invoice.Lines(e.Cell.Row.Index), cGoodsLine)
+                oTmpLine = DirectCast(m_Invoice.Lines.Item(e.Cell.Row.Index), cGoodsLine)
                 oTmpLine.Units = CodeStockUnit
 
             End If

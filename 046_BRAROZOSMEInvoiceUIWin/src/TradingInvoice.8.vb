@@ -25,9 +25,9 @@ Partial Public Class TradingInvoice
         If Me.InvoiceFormat = eInvoiceFormat.invoiceService Then
             ' Grid row index is used as the line index, so grid rows and m_Invoice.Lines must stay
             ' in the same order. The line class depends on the invoice format.
-            oLine = CType(m_Invoice.Lines(e.Cell.Row.Index), cServiceLine)
+            oLine = CType(m_Invoice.Lines.Item(e.Cell.Row.Index), cServiceLine)
         Else
-            oLine = CType(m_Invoice.Lines(e.Cell.Row.Index), cGoodsLine)
+            oLine = CType(m_Invoice.Lines.Item(e.Cell.Row.Index), cGoodsLine)
         End If
         ' The typed description is stored on both the stock item and the line.
         oLine.Stock.Description = e.Cell.Value
@@ -38,9 +38,9 @@ Partial Public Class TradingInvoice
         Dim oLine As Object
 
         If Me.InvoiceFormat = eInvoiceFormat.invoiceService Then
-            oLine = CType(m_Invoice.Lines(e.Cell.Row.Index), cServiceLine)
+            oLine = CType(m_Invoice.Lines.Item(e.Cell.Row.Index), cServiceLine)
         Else
-            oLine = CType(m_Invoice.Lines(e.Cell.Row.Index), cGoodsLine)
+            oLine = CType(m_Invoice.Lines.Item(e.Cell.Row.Index), cGoodsLine)
         End If
 
         ' A code that is not numeric leaves the line unchanged, but totals and the VAT summary are

@@ -1,0 +1,164 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports BRAROZO.Core.DataAccess
+Imports BRAROZO.SME
+Imports BRAROZO.SME.Codes
+Imports BRAROZO.SME.Contact
+Imports BRAROZO.SME.Financials.BusinessLogic
+Imports BRAROZO.SME.Financials.Win.WinManager
+Imports BRAROZO.SME.Invoice.UI.Win
+Imports BRAROZO.SME.Stock
+Imports Infragistics.Win.UltraWinGrid
+Imports Infragistics.Win.UltraWinToolbars
+
+''' <summary>
+''' 046 TradingInvoice as Customer > Sales Trading Invoice and Sales Service Invoice open it: the
+''' account chosen, two lines entered in the grid and the invoice posted, on a company file made by
+''' appEngine.NewCompany.
+''' </summary>
+Public Class TradingInvoiceTests
+
+    Private Shared Function Find(Of T As Control)(ByVal parent As Control, ByVal name As String) As T
+        Return CType(parent.Controls.Find(name, True)(0), T)
+    End Function
+
+    Private Shared Function Scalar(ByVal connect As String, ByVal sql As String) As Double
+        Using connection As New System.Data.OleDb.OleDbConnection(connect)
+            connection.Open()
+            Return CDbl(New System.Data.OleDb.OleDbCommand(sql, connection).ExecuteScalar())
+        End Using
+    End Function
+
+    ' A key pressed in the grid, as the grid hands it to the screen's KeyDown handler.
+    Private Shared Sub Press(ByVal grid As UltraGrid, ByVal key As Keys)
+        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(grid, New Object() {New KeyEventArgs(key)})
+    End Sub
+
+    ' The row's item code picked from the cell's list, which then closes.
+    Private Shared Sub Pick(ByVal grid As UltraGrid, ByVal row As Integer, ByVal code As String)
+        grid.ActiveCell = grid.Rows(row).Cells("STOCKCODE")
+        Assert.True(grid.PerformAction(UltraGridAction.EnterEditMode))
+        Dim box As ComboBox = CType(CType(grid.Controls(0), DataGridView).EditingControl, ComboBox)
+        box.DroppedDown = True
+        box.SelectedIndex = box.FindStringExact(code)
+        box.DroppedDown = False
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Function NewCompany(ByVal name As String) As String
+        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Directory.CreateDirectory(dir)
+        Dim file As String = Path.Combine(dir, "Books.mdb")
+        Dim company As New cCompany
+        company.Name = name
+        appEngine.NewCompany(company, file, "", "", True, ChartType.Standard, NominalFormat.Limited, Nothing)
+        Dim connect As String = GLOBALS.DBProvider & file & ";"
+        appEngine.ImportCharts(connect)
+        Dim customer As New cCustomer(connect)
+        customer.Code = "ACME"
+        customer.Name = "Acme Ltd"
+        customer.EECCode = New cECCode(connect)
+        customer.EECCode.Code = "GB"
+        customer.Addresses.Add(New cAddress(connect))
+        customer.Save()
+        Return connect
+    End Function
+
+    ' The invoice screen opened as FinApp opens it, its account chosen; the grid is handed to enter.
+    Private Shared Sub EnterAndPost(ByVal connect As String, ByVal format As eInvoiceFormat, ByVal enter As Action(Of UltraGrid))
+        Dim engine As New appEngine(connect, True)
+        engine.RunDate = Date.Today
+        engine.DecrementStockLevels = True
+        ' Earlier invoices were numbered, so the screen asks for no starting number; invoices are
+        ' printed in batches, not one by one as they post.
+        engine.LookupCodes.Counters.InvoiceNo = 1
+        engine.PrintInvoicesBatch = True
+        Using main As New Form
+            main.IsMdiContainer = True
+            main.Show()
+            OneWindowsManager.StartAfresh()
+            Dim manager As New finWindowsManager(main)
+            Dim toolbars As New UltraToolbarsManager
+            toolbars.DockWithinContainer = main
+            Try
+                Dim screen As New TradingInvoice(engine.ConnectionBroker)
+                screen.WindowsManager = manager
+                screen.ConnectString = engine.ConnectionBroker
+                screen.AppEngine = engine
+                screen.InvoiceFormat = format
+                screen.Toolbar = toolbars.Toolbars.AddToolbar("Toolbar")
+                screen.ToolbarManager = toolbars
+                screen.Dock = DockStyle.Fill
+                manager.CreateForm(screen, "Customers", "Sales Trading Invoice", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.TradingInvoice)
+                Application.DoEvents()
+
+                Dim account As UltraCombo = Find(Of UltraCombo)(screen, "UltraCombo1")
+                account.SelectedRow = account.Rows(0)
+                account.ToggleDropdown()
+                account.ToggleDropdown()
+                enter(Find(Of UltraGrid)(screen, "grdInvoice"))
+                screen.ChangesMade = True
+                Assert.NotEqual(SaveReturnEnum.SAVE_ERR, screen.SaveData(False))
+            Finally
+                manager.Dispose()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TradingInvoiceOfTwoStockLinesPostsAndTakesTheGoodsOutOfStock()
+        Dim connect As String = NewCompany("Trading Ltd")
+        Dim bin As New cBin(connect)
+        bin.BinID = 1
+        bin.Refresh()
+        For Each code As String In New String() {"WIDGET", "GADGET"}
+            Dim item As New cStock(connect)
+            item.Code = code
+            item.Description = code
+            item.SalePrice = 10
+            item.Save()
+            Dim level As New cStockLevel(connect)
+            level.Bin = bin
+            level.StockID = item.StockID
+            level.CurrentLevel = 100
+            level.Save()
+        Next
+        EnterAndPost(connect, eInvoiceFormat.invoiceTrading,
+            Sub(grid)
+                Pick(grid, 0, "WIDGET")
+                grid.Rows(0).Cells("QUANTITY").Value = 3
+                grid.ActiveCell = grid.Rows(0).Cells("QUANTITY")
+                Press(grid, Keys.Down)
+                Pick(grid, 1, "GADGET")
+                grid.Rows(1).Cells("QUANTITY").Value = 2
+            End Sub)
+
+        Assert.Equal(50.0, Scalar(connect, "SELECT BaseTotalNet FROM tblInvoice"), 2)
+        Assert.Equal(0.0, Scalar(connect, "SELECT SUM(BaseAmount) FROM tblNominalLedger"), 2)
+        Assert.Equal(10.0, Scalar(connect, "SELECT SUM(InvVat) FROM tblVATTrans"), 2)
+        Assert.Equal(5.0, Scalar(connect, "SELECT SUM(Quantity) FROM tblStockTrans WHERE Type = 'INV'"), 2)
+        Assert.Equal(195.0, Scalar(connect, "SELECT SUM(CurrentLevel) FROM tblBinStock"), 2)
+    End Sub
+
+    <Fact(Skip:="Posts once a service invoice takes the sales ledger's period (PeriodEndLedger.pnLedger, branch i22)")>
+    Public Sub ServiceInvoiceOfTwoLinesPosts()
+        Dim connect As String = NewCompany("Service Ltd")
+
+        EnterAndPost(connect, eInvoiceFormat.invoiceService,
+            Sub(grid)
+                Pick(grid, 0, "*")
+                grid.Rows(0).Cells("STOCKDESC").Value = "Consulting"
+                grid.Rows(0).Cells("BASENET").Value = 200
+                grid.ActiveCell = grid.Rows(0).Cells("STOCKDESC")
+                Press(grid, Keys.Down)
+                Pick(grid, 1, "*")
+                grid.Rows(1).Cells("STOCKDESC").Value = "Installation"
+                grid.Rows(1).Cells("BASENET").Value = 50
+            End Sub)
+
+        Assert.Equal(250.0, Scalar(connect, "SELECT BaseTotalNet FROM tblInvoice"), 2)
+        Assert.Equal(0.0, Scalar(connect, "SELECT SUM(BaseAmount) FROM tblNominalLedger"), 2)
+        Assert.Equal(50.0, Scalar(connect, "SELECT SUM(InvVat) FROM tblVATTrans"), 2)
+    End Sub
+
+End Class
