@@ -34,8 +34,14 @@ Public Class InvoiceOptions
     End Sub
 
     Private Sub cmdSave_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdSave.Click
-        ' InvOptions writes its values to the engine when the shared save event is raised.
+        ' InvOptions writes its values to the engine when the shared save event is raised; the
+        ' engine then stores them in the company file.
         m_Events.FireSaveInvoiceOptionsEvent()
+        Try
+            appBookKeeping.SaveSessionSettings()
+        Catch ex As Exception
+            MessageBox.Show("The Invoice Options were not saved.", "Save Invoice Options", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Try
         Me.Close()
     End Sub
 
