@@ -1,8 +1,9 @@
 // Stand-in for CrystalDecisions.Windows.Forms (Crystal Reports WinForms viewer), over plain Windows
 // Forms: no layout is rendered. The viewer lists the report's parameters and record selection
-// formula (and those of its opened subreports) and shows each table of its data source in a grid.
+// formula (and those of its opened subreports) and shows the rows of each of its tables in a grid.
 using System;
 using System.Collections.Generic;
+using System.Data;
 using System.Windows.Forms;
 using CrystalDecisions.CrystalReports.Engine;
 
@@ -60,13 +61,6 @@ namespace CrystalDecisions.Windows.Forms
 		{
 		}
 
-		/// <summary>Reads the report source again.</summary>
-		public override void Refresh()
-		{
-			ShowReport();
-			base.Refresh();
-		}
-
 		private void ShowReport()
 		{
 			parameterList.Items.Clear();
@@ -95,16 +89,27 @@ namespace CrystalDecisions.Windows.Forms
 					parameterList.Items.Add(new ListViewItem(new string[] { name, "Sort " + (i + 1), sortFields[i].Field.Name + " " + sortFields[i].SortDirection }));
 			foreach (Table table in report.Database.Tables)
 			{
-				if (table.Data.Columns.Count == 0)
-					continue;
-				DataGridView grid = new DataGridView();
-				grid.Dock = DockStyle.Fill;
-				grid.ReadOnly = true;
-				grid.AllowUserToAddRows = false;
-				grid.AllowUserToDeleteRows = false;
-				grid.DataSource = report.SortedView(table.Data);
-				TabPage page = new TabPage(name + ": " + table.Data.TableName);
-				page.Controls.Add(grid);
+				Control shown;
+				try
+				{
+					DataTable data = table.Read();
+					if (data.Columns.Count == 0)
+						continue;
+					DataGridView grid = new DataGridView();
+					grid.ReadOnly = true;
+					grid.AllowUserToAddRows = false;
+					grid.AllowUserToDeleteRows = false;
+					grid.DataSource = report.SortedView(data);
+					shown = grid;
+				}
+				catch (Exception e)
+				{
+					// A table that cannot be read shows why, where its rows would be.
+					shown = new TextBox { Multiline = true, ReadOnly = true, Text = e.Message };
+				}
+				shown.Dock = DockStyle.Fill;
+				TabPage page = new TabPage(name + ": " + table.Name);
+				page.Controls.Add(shown);
 				tableTabs.TabPages.Add(page);
 			}
 			foreach (ReportDocument subreport in report.Subreports)

@@ -1,13 +1,18 @@
-// Stand-in for CrystalDecisions.CrystalReports.Engine (Crystal Reports runtime). No .rpt layout can
-// be read, so a document keeps what the code gives it: the file or resource it names, the
-// parameter values, the record selection formula, the data source (as DataTables), the opened
-// subreports, the log-on information and the print options. The viewer shows these, and
-// PrintToPrinter prints them as plain text through a PrintDocument.
+// Stand-in for CrystalDecisions.CrystalReports.Engine (Crystal Reports runtime). No layout is
+// rendered: a report's .rpt is a placeholder text file that names the tables the report reads, one
+// a line ('#' starts a comment, "[name]" starts the tables of the subreport of that name). A
+// document keeps what the code gives it: the file or resource it names, the parameter values, the
+// record selection formula, the data source (as DataTables), the opened subreports, the log-on
+// information and the print options. A table with no data source that ApplyLogOnInfo points at a
+// file reads its rows from there when shown: from the company file the saved query (or table) of
+// its name, run through the Jet stand-in, or from an XML data file the table of its name. The
+// viewer shows these, and PrintToPrinter prints them as plain text through a PrintDocument.
 using System;
 using System.Collections;
 using System.Collections.Generic;
 using System.ComponentModel;
 using System.Data;
+using System.Data.OleDb;
 using System.Drawing;
 using System.Drawing.Printing;
 using System.IO;
@@ -25,19 +30,41 @@ namespace CrystalDecisions.CrystalReports.Engine
 		private readonly List<KeyValuePair<string, object>> parameterValues = new List<KeyValuePair<string, object>>();
 		private readonly List<ReportDocument> subreports = new List<ReportDocument>();
 		private string subreportName;
+		private readonly Dictionary<string, List<string>> layout = new Dictionary<string, List<string>>(StringComparer.OrdinalIgnoreCase);
 		private Database database = new Database();
 		private PrintOptions printOptions = new PrintOptions();
 		private ReportDefinition reportDefinition = new ReportDefinition();
 		private DataDefinition dataDefinition = new DataDefinition();
 
 		/// <summary>
-		/// Records the layout file. A missing file is no error: no layout is read either way.
+		/// Records the layout file and lists the tables it names. A missing file is no error: the
+		/// report then has no tables until a data source is set.
 		/// </summary>
 		public void Load(string filename)
 		{
 			Clear();
 			filePath = filename ?? "";
 			isLoaded = true;
+			ReadLayout(filePath);
+		}
+
+		/// <summary>The tables of the report ("" in the placeholder) and of each subreport, by name.</summary>
+		internal void ReadLayout(string path)
+		{
+			path = path.Replace('\\', Path.DirectorySeparatorChar);
+			if (!File.Exists(path))
+				return;
+			List<string> tables = new List<string>();
+			layout[""] = tables;
+			foreach (string text in File.ReadAllLines(path))
+			{
+				string line = text.Trim();
+				if (line.StartsWith("[") && line.EndsWith("]"))
+					layout[line.Substring(1, line.Length - 2)] = tables = new List<string>();
+				else if (line.Length > 0 && !line.StartsWith("#"))
+					tables.Add(line);
+			}
+			database = new Database(layout[""]);
 		}
 
 		public string FilePath
@@ -95,7 +122,9 @@ namespace CrystalDecisions.CrystalReports.Engine
 
 		/// <summary>
 		/// Takes a DataSet, a DataTable or DataView, or a list of objects (one column per public
-		/// property); the rows are copied, as the report reads them at this point.
+		/// property); the rows are copied, as the report reads them at this point. The tables of a
+		/// DataSet go to the report's tables of their names, else in order; any other source to its
+		/// first table. A report with no tables takes the source's tables as they are.
 		/// </summary>
 		public void SetDataSource(object dataSource)
 		{
@@ -113,7 +142,16 @@ namespace CrystalDecisions.CrystalReports.Engine
 				tables.Add(TableFromList((IEnumerable)dataSource));
 			else
 				throw new ArgumentException("Unsupported data source: " + (dataSource == null ? "null" : dataSource.GetType().FullName));
-			database = new Database(tables);
+			if (database.Tables.Count == 0)
+			{
+				database = new Database(tables);
+				return;
+			}
+			for (int i = 0; i < tables.Count && i < database.Tables.Count; i++)
+			{
+				Table named = database.Tables.Find(tables[i].TableName);
+				(dataSource is DataSet && named != null ? named : database.Tables[i]).Data = tables[i];
+			}
 		}
 
 		private static DataTable TableFromList(IEnumerable list)
@@ -148,6 +186,9 @@ namespace CrystalDecisions.CrystalReports.Engine
 			subreport.subreportName = subreportName;
 			subreport.filePath = filePath;
 			subreport.isLoaded = true;
+			List<string> tables;
+			if (layout.TryGetValue(subreportName, out tables))
+				subreport.database = new Database(tables);
 			subreports.Add(subreport);
 			return subreport;
 		}
@@ -216,6 +257,7 @@ namespace CrystalDecisions.CrystalReports.Engine
 			recordSelectionFormula = "";
 			parameterValues.Clear();
 			subreports.Clear();
+			layout.Clear();
 			database = new Database();
 			printOptions = new PrintOptions();
 			reportDefinition = new ReportDefinition();
@@ -267,10 +309,10 @@ namespace CrystalDecisions.CrystalReports.Engine
 				text.Append("Record selection: ").Append(recordSelectionFormula).Append('\n');
 			foreach (Table table in database.Tables)
 			{
-				DataTable data = table.Data;
+				DataTable data = table.Read();
 				if (data.Columns.Count == 0)
 					continue;
-				text.Append('\n').Append(data.TableName).Append('\n');
+				text.Append('\n').Append(table.Name).Append('\n');
 				List<string> cells = new List<string>();
 				foreach (DataColumn column in data.Columns)
 					cells.Add(column.ColumnName);
@@ -291,11 +333,16 @@ namespace CrystalDecisions.CrystalReports.Engine
 		}
 	}
 
-	/// <summary>Base of the compiled report classes; the layout is named by ResourceName.</summary>
+	/// <summary>
+	/// Base of the compiled report classes; the layout is named by ResourceName. The compiled
+	/// classes carry their layout with them: here the placeholder of that name beside the class's
+	/// assembly.
+	/// </summary>
 	public abstract class ReportClass : ReportDocument
 	{
 		protected ReportClass()
 		{
+			ReadLayout(Path.Combine(Path.GetDirectoryName(GetType().Assembly.Location), ResourceName));
 		}
 
 		public abstract string ResourceName { get; set; }
@@ -319,13 +366,20 @@ namespace CrystalDecisions.CrystalReports.Engine
 			tables = new Tables(data);
 		}
 
+		internal Database(IList<string> names)
+		{
+			tables = new Tables(new List<DataTable>());
+			foreach (string name in names)
+				tables.Find(name, true);
+		}
+
 		public Tables Tables
 		{
 			get { return tables; }
 		}
 	}
 
-	/// <summary>One table per DataTable of the data source set.</summary>
+	/// <summary>The tables the layout names, or one per DataTable of a data source set on no layout.</summary>
 	public class Tables : IEnumerable
 	{
 		private readonly List<Table> tables = new List<Table>();
@@ -333,7 +387,7 @@ namespace CrystalDecisions.CrystalReports.Engine
 		internal Tables(IList<DataTable> data)
 		{
 			foreach (DataTable table in data)
-				tables.Add(new Table(table));
+				tables.Add(new Table(table.TableName, table));
 		}
 
 		public int Count
@@ -346,19 +400,21 @@ namespace CrystalDecisions.CrystalReports.Engine
 			get { return tables[index]; }
 		}
 
-		/// <summary>A table the data source did not bring is made, empty, as it is named.</summary>
+		/// <summary>A table the layout or data source did not bring is made, empty, as it is named.</summary>
 		public Table this[string tableName]
 		{
-			get
+			get { return Find(tableName, true); }
+		}
+
+		internal Table Find(string tableName, bool make = false)
+		{
+			Table table = tables.Find(t => string.Equals(t.Name, tableName, StringComparison.OrdinalIgnoreCase));
+			if (table == null && make)
 			{
-				Table table = tables.Find(t => string.Equals(t.Data.TableName, tableName, StringComparison.OrdinalIgnoreCase));
-				if (table == null)
-				{
-					table = new Table(new DataTable(tableName));
-					tables.Add(table);
-				}
-				return table;
+				table = new Table(tableName, null);
+				tables.Add(table);
 			}
+			return table;
 		}
 
 		public IEnumerator GetEnumerator()
@@ -369,13 +425,13 @@ namespace CrystalDecisions.CrystalReports.Engine
 
 	public class Table
 	{
-		private readonly DataTable data;
 		private readonly FieldDefinitions fields = new FieldDefinitions();
 		private TableLogOnInfo logOnInfo = new TableLogOnInfo();
 
-		internal Table(DataTable data)
+		internal Table(string name, DataTable data)
 		{
-			this.data = data;
+			Name = name;
+			Data = data;
 		}
 
 		public FieldDefinitions Fields
@@ -383,9 +439,30 @@ namespace CrystalDecisions.CrystalReports.Engine
 			get { return fields; }
 		}
 
-		internal DataTable Data
+		internal string Name { get; }
+
+		/// <summary>The rows of the data source set, or null.</summary>
+		internal DataTable Data { get; set; }
+
+		/// <summary>
+		/// The data source's rows; with none, those of the file the log-on information points
+		/// at, read now; with neither, no rows.
+		/// </summary>
+		internal DataTable Read()
 		{
-			get { return data; }
+			string server = logOnInfo.ConnectionInfo.ServerName;
+			if (Data != null || server.Length == 0)
+				return Data ?? new DataTable(Name);
+			if (server.Trim().EndsWith(".xml", StringComparison.OrdinalIgnoreCase))
+			{
+				DataSet file = new DataSet();
+				file.ReadXml(server.Trim().Replace('\\', Path.DirectorySeparatorChar));
+				return file.Tables.Contains(Name) ? file.Tables[Name] : new DataTable(Name);
+			}
+			DataTable rows = new DataTable(Name);
+			using (OleDbConnection connection = new OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" + server))
+				new OleDbDataAdapter(new OleDbCommand(Name, connection)).Fill(rows);
+			return rows;
 		}
 
 		/// <summary>A copy: changes count once given to ApplyLogOnInfo.</summary>

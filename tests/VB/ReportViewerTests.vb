@@ -1,0 +1,197 @@
+Imports System.Data
+Imports System.Windows.Forms
+Imports BRAROZO.Core.DataAccess
+Imports BRAROZO.SME
+Imports BRAROZO.SME.Contact
+Imports BRAROZO.SME.Financials.BusinessLogic
+Imports BRAROZO.SME.Financials.Win.WinManager
+Imports BRAROZO.SME.Invoice
+Imports BRAROZO.SME.Period
+Imports BRAROZO.SME.Reports.UI.Win
+Imports BRAROZO.SME.Stock
+
+''' <summary>
+''' 051 ReportViewer, one report of each family opened as the program opens it, on a company made by
+''' appEngine.NewCompany with a customer's sales invoice (100 net) and a supplier's purchase invoice
+''' (40 net) posted through appEngine, and 12 of a stock item costing 7.50 received into the default
+''' bin: the viewer shows the rows of the tables the report's layout names.
+''' </summary>
+Public Class ReportViewerTests
+
+    Private Shared Function Find(Of T As Control)(ByVal parent As Control) As T
+        For Each child As Control In parent.Controls
+            If TypeOf child Is T Then Return CType(child, T)
+            Dim found As T = Find(Of T)(child)
+            If found IsNot Nothing Then Return found
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>The rows the viewer shows for the report table of that name.</summary>
+    Private Shared Function Shown(ByVal viewer As Control, ByVal table As String) As DataTable
+        Dim page As TabPage = Find(Of TabControl)(viewer).TabPages.Cast(Of TabPage)().Single(Function(p) p.Text.EndsWith(": " & table))
+        Return CType(CType(page.Controls(0), DataGridView).DataSource, DataView).ToTable()
+    End Function
+
+    Private Shared Function Post(ByVal engine As appEngine, ByVal contact As cContact, ByVal sales As Boolean, ByVal net As Double) As Integer
+        Dim invoice As cTransaction
+        Dim line As cTransactionLine
+        If sales Then
+            invoice = engine.RaiseManualInvoice(InvoiceSubType.Regular)
+            line = New cTransactionLine(engine.ConnectionBroker, VatLedger.Vat_Ledger_Sales)
+            line.NominalAccount = engine.GetNominalAccount("4000")
+        Else
+            invoice = engine.RaisePurchaseInvoice(InvoiceSubType.Regular)
+            line = New cTransactionLine(engine.ConnectionBroker, VatLedger.Vat_Ledger_Purchases)
+            line.NominalAccount = engine.GetNominalAccount("5000")
+        End If
+        invoice.TransDate = New Date(2026, 3, 31)
+        invoice.CurrCode = engine.GetCurrencyCode("GBP")
+        invoice.ConvRate = 1
+        invoice.Contact.ContactID = contact.ContactID
+        invoice.Contact.Code = contact.Code
+        invoice.Reference = contact.Code & "1"
+        line.VATCode = engine.GetVatCode(1)
+        line.BaseNet = net
+        line.BaseVat = line.DefaultVatAmount
+        line.BaseGross = line.BaseNet + line.BaseVat
+        invoice.Lines.Add(line)
+        invoice.TotalInvoice()
+        If sales Then Return engine.PostManualSalesInvoice(CType(invoice, cSalesInvoice), 1, False)
+        Return engine.PostPurchaseInvoice(CType(invoice, cPurchaseInvoice), 1, False)
+    End Function
+
+    Private Shared Function NewCompany() As appEngine
+        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Directory.CreateDirectory(dir)
+        Dim file As String = Path.Combine(dir, "Books.mdb")
+        Dim company As New cCompany
+        company.Name = "Report Test Ltd"
+        company = appEngine.NewCompany(company, file, "", "", True, ChartType.Standard, NominalFormat.Limited, Nothing)
+        Dim connect As String = GLOBALS.DBProvider & file & ";"
+        appEngine.ImportCharts(connect)
+        ' Registered for standard VAT accounting, as the new-company wizard stores it.
+        Dim settings As New appEngine(connect, True)
+        settings.SetAppEngineSettings(company, VatRegistration.StandVatAcc, False, "", "", 1, 0, Date.Now, "user", "network", 1, False)
+        settings.SaveSettings(connect)
+        Call New CalculatePeriodEndDates().Calculate(connect, PeriodEndType.Monthly, New Date(2026, 1, 31), True, False)
+
+        Dim customer As New cCustomer(connect)
+        customer.Code = "ALPHA"
+        customer.Name = "Alpha Stores"
+        customer.Addresses.Add(New cAddress(connect))
+        customer.Save()
+        Dim supplier As New cSupplier(connect)
+        supplier.Code = "DELTA"
+        supplier.Name = "Delta Parts"
+        supplier.Addresses.Add(New cAddress(connect))
+        supplier.Save()
+        Dim engine As New appEngine(connect, True)
+        Assert.Equal(-1, Post(engine, customer, True, 100))
+        Assert.Equal(-1, Post(engine, supplier, False, 40))
+
+        Dim stock As New cStock(connect)
+        stock.Code = "WID01"
+        stock.Description = "Widget"
+        stock.Cost = 7.5
+        stock.NominalAccount = engine.GetNominalAccount("4000")
+        stock.Save()
+        Dim bin As New cBin(connect)
+        bin.BinID = 1
+        bin.Refresh()
+        Dim level As New cStockLevel(connect)
+        level.Bin = bin
+        level.StockID = stock.StockID
+        level.Save()
+        engine.ReceiveGoods(stock, bin, 12, New Date(2026, 3, 31), "GRN1", "GoodsIn", 0, 1)
+        engine = New appEngine(connect, True)
+        engine.RunDate = Date.Today
+        Return engine
+    End Function
+
+    ''' <summary>Opens a report window as the report option screens do, through the windows manager, and checks the viewer.</summary>
+    Private Shared Sub Check(ByVal open As Action(Of finWindowsManager), ByVal viewerShows As Action(Of ReportViewer))
+        Using main As New Form
+            main.IsMdiContainer = True
+            main.Show()
+            OneWindowsManager.StartAfresh()
+            Dim manager As New finWindowsManager(main)
+            Try
+                open(manager)
+                viewerShows(Find(Of ReportViewer)(main))
+            Finally
+                manager.Dispose()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TrialBalanceDebitsEqualCredits()
+        Dim engine As appEngine = NewCompany()
+        ' As 016's options pass them for a trial balance over all dates.
+        Dim arguments As New Collection
+        arguments.Add(DateSelector.OPT_BUTTONS.BUTTON_ALL_TRANS)
+        arguments.Add("All Transactions")
+        arguments.Add("")
+        arguments.Add("Date")
+        arguments.Add("01/01/1900")
+        arguments.Add(engine.RunDate)
+        Check(Sub(manager)
+                  Dim report As New ReportViewer
+                  report.nReportType = ReportViewer.eReportType.TrialBalanceActive
+                  report.setAppEngine = engine
+                  report.reportParameters = arguments
+                  manager.CreateForm(report, "Generic", "Trial Balance", GenericForm.genTabs.Introduction)
+              End Sub,
+              Sub(viewer)
+                  Dim rows As DataTable = Shown(viewer, "qrySelectTrialBalance")
+                  Assert.Equal(CDbl(rows.Compute("SUM(Debit)", "")), CDbl(rows.Compute("SUM(Credit)", "")), 2)
+                  Assert.Equal(120.0, CDbl(rows.Select("AnalysisCode1 = '1100'").Single()("Debit")), 2)
+              End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub StockValuationShowsTheLevelAndCost()
+        Dim engine As appEngine = NewCompany()
+        ' As 006's options pass them for every bin and category, not grouped.
+        Dim arguments As New Collection
+        arguments.Add(New Collection)
+        arguments.Add(New Collection)
+        arguments.Add(Nothing)
+        arguments.Add("None")
+        Check(Sub(manager)
+                  Dim report As New ReportViewer
+                  report.nReportType = ReportViewer.eReportType.StockValuation
+                  report.setAppEngine = engine
+                  report.reportParameters = arguments
+                  manager.CreateForm(report, "Generic", "Stock Valuation", GenericForm.genTabs.Introduction)
+              End Sub,
+              Sub(viewer)
+                  Assert.Equal(7.5, CDbl(Shown(viewer, "tblStock").Rows.Cast(Of DataRow)().Single()("Cost")), 2)
+                  Assert.Equal(12.0, CDbl(Shown(viewer, "tblBinStock").Rows.Cast(Of DataRow)().Single()("CurrentLevel")), 2)
+              End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Vat100ShowsTheBoxesOfThePostedInvoices()
+        Dim engine As appEngine = NewCompany()
+        Check(Sub(manager)
+                  Dim options As New Ledger.UI.Win.DateRangeVATReport
+                  options.setFormType = Ledger.UI.Win.DateRangeVATReport.formUse.VAT_100
+                  options.setAppEngine = engine
+                  options.WindowsManager = manager
+                  options.Show()
+                  CType(options.Controls.Find("rbAll", True)(0), RadioButton).Checked = True
+                  CType(options.Controls.Find("cmdOK", True)(0), Button).PerformClick()
+              End Sub,
+              Sub(viewer)
+                  Dim boxes As DataRow = Shown(viewer, "Table2").Rows.Cast(Of DataRow)().Single()
+                  Assert.Equal(20.0, CDbl(boxes("TotalBoxNo1")), 2)
+                  Assert.Equal(8.0, CDbl(boxes("TotalBoxNo4")), 2)
+                  Assert.Equal(12.0, CDbl(boxes("TotalBoxNo5")), 2)
+                  Assert.Equal(100.0, CDbl(boxes("TotalBoxNo6")), 2)
+                  Assert.Equal(40.0, CDbl(boxes("TotalBoxNo7")), 2)
+              End Sub)
+    End Sub
+
+End Class
