@@ -562,7 +562,7 @@ Public Class StockListView
     Protected Sub ReportStockAuditTrails()
         ' Audit trails open the viewer directly, without the options dialog that the other
         ' stock reports use.
-        LaunchReport(ReportViewer.eReportType.AuditTrails, "Report Stock Audit Trails")
+        LaunchReport(ReportViewer.eReportType.StockAuditTrails, "Report Stock Audit Trails")
 
     End Sub
 

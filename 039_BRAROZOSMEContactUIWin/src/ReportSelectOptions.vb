@@ -375,40 +375,40 @@ Public Class ReportSelectOptions
 
             Select Case formType
                 Case ReportType.Cust_Ledger
-                    RepView.nReportType = ReportType.Cust_Ledger
+                    RepView.nReportType = ReportViewer.eReportType.Customer_Ledger
                     m_oForms.CreateForm(RepView, "Generic", "Sales Ledger", CType(1, Financials.Win.WinManager.GenericForm.genTabs), CType(999, Financials.Win.WinManager.GenericForm.genTabs), "NO GUID", CType(0, SME.DuplicateFormTypes))
                 Case ReportType.Supp_Ledger
-                    RepView.nReportType = ReportType.Supp_Ledger
+                    RepView.nReportType = ReportViewer.eReportType.Supplier_Ledger
                     m_oForms.CreateForm(RepView, "Generic", "Purchase Ledger", CType(1, Financials.Win.WinManager.GenericForm.genTabs), CType(999, Financials.Win.WinManager.GenericForm.genTabs), "NO GUID", CType(0, SME.DuplicateFormTypes))
                 Case ReportType.Cust_Statement
-                    RepView.nReportType = ReportType.Cust_Statement
+                    RepView.nReportType = ReportViewer.eReportType.Customer_Statements
                     m_oForms.CreateForm(RepView, "Generic", "Sales Statement", CType(1, Financials.Win.WinManager.GenericForm.genTabs), CType(999, Financials.Win.WinManager.GenericForm.genTabs), "NO GUID", CType(0, SME.DuplicateFormTypes))
                 Case ReportType.Supp_Remiitance
-                    RepView.nReportType = ReportType.Supp_Remiitance
+                    RepView.nReportType = ReportViewer.eReportType.Supplier_Remittances
                     m_oForms.CreateForm(RepView, "Generic", "Purchase Remittance", CType(1, Financials.Win.WinManager.GenericForm.genTabs), CType(999, Financials.Win.WinManager.GenericForm.genTabs), "NO GUID", CType(0, SME.DuplicateFormTypes))
                 Case ReportType.Cust_History
-                    RepView.nReportType = ReportType.Cust_History
+                    RepView.nReportType = ReportViewer.eReportType.Customer_History
                     m_oForms.CreateForm(RepView, "Generic", "Customer History", CType(1, Financials.Win.WinManager.GenericForm.genTabs), CType(999, Financials.Win.WinManager.GenericForm.genTabs), "NO GUID", CType(0, SME.DuplicateFormTypes))
 
                 Case ReportType.Supp_History
-                    RepView.nReportType = ReportType.Supp_History
+                    RepView.nReportType = ReportViewer.eReportType.Supplier_History
                     m_oForms.CreateForm(RepView, "Generic", "Supplier History", CType(1, Financials.Win.WinManager.GenericForm.genTabs), CType(999, Financials.Win.WinManager.GenericForm.genTabs), "NO GUID", CType(0, SME.DuplicateFormTypes))
                 Case ReportType.Cust_List
-                    RepView.nReportType = ReportType.Cust_List
+                    RepView.nReportType = ReportViewer.eReportType.Customer_List
                     m_oForms.CreateForm(RepView, "Generic", "Customer List", CType(1, Financials.Win.WinManager.GenericForm.genTabs), CType(999, Financials.Win.WinManager.GenericForm.genTabs), "NO GUID", CType(0, SME.DuplicateFormTypes))
 
                 Case ReportType.Supp_List
-                    RepView.nReportType = ReportType.Supp_List
+                    RepView.nReportType = ReportViewer.eReportType.Supplier_List
                     m_oForms.CreateForm(RepView, "Generic", "Supplier List", CType(1, Financials.Win.WinManager.GenericForm.genTabs), CType(999, Financials.Win.WinManager.GenericForm.genTabs), "NO GUID", CType(0, SME.DuplicateFormTypes))
 
 
                 Case ReportType.Cust_List_Detailed, ReportType.Supp_List_Detailed
                     Dim sListTitle As String = "Supplier List"
                     If formType = ReportType.Cust_List_Detailed Then
-                        RepView.nReportType = ReportType.Cust_List_Detailed
+                        RepView.nReportType = ReportViewer.eReportType.CustomerListDetailed
                         sListTitle = "Customer List"
                     Else
-                        RepView.nReportType = ReportType.Supp_List_Detailed
+                        RepView.nReportType = ReportViewer.eReportType.SupplierListDetailed
                     End If
                     m_oForms.CreateForm(RepView, "Generic", sListTitle, CType(1, Financials.Win.WinManager.GenericForm.genTabs), CType(999, Financials.Win.WinManager.GenericForm.genTabs), "NO GUID", CType(0, SME.DuplicateFormTypes))
                 Case ReportType.Sales_Turnover, ReportType.Purchase_Turnover
@@ -417,14 +417,14 @@ Public Class ReportSelectOptions
                     ' and "Period Range" both end in "Range" and pick the range report. Keep those
                     ' labels and that order in step.
                     If Strings.Right(CStr(DatesColl.Item(5)), 5) = "Range" Then
-                        RepView.nReportType = ReportType.Sales_Supp_Turnover_Range
+                        RepView.nReportType = ReportViewer.eReportType.TurnoverComplex
                     Else
-                        RepView.nReportType = ReportType.Sales_Supp_Turnover
+                        RepView.nReportType = ReportViewer.eReportType.Turnover
                     End If
                     m_oForms.CreateForm(RepView, "Generic", "Turnover", CType(1, Financials.Win.WinManager.GenericForm.genTabs), CType(999, Financials.Win.WinManager.GenericForm.genTabs), "NO GUID", CType(0, SME.DuplicateFormTypes))
                 Case ReportType.Aged_Debtors, ReportType.Aged_Creditors
-                    RepView.nReportType = ReportType.Aged_Debtors
-                    ' Both aged reports use the Aged_Debtors report type. Debtor or creditor is
+                    RepView.nReportType = ReportViewer.eReportType.AgedDebtorsCreditors
+                    ' Both aged reports use the AgedDebtorsCreditors report type. Debtor or creditor is
                     ' told apart only by item 1 ("Debtor" or "Creditor"), which also gives the
                     ' title, e.g. "Aged Creditor".
                     m_oForms.CreateForm(RepView, "Generic", "Aged " & CStr(DatesColl.Item(1)), CType(1, Financials.Win.WinManager.GenericForm.genTabs), CType(999, Financials.Win.WinManager.GenericForm.genTabs), "NO GUID", CType(0, SME.DuplicateFormTypes))

@@ -17,7 +17,4 @@ Public Enum ReportType
     Nominal_Control_Accounts = 13
     Cust_List_Detailed = 14
     Supp_List_Detailed = 15
-    ' The turnover reports go to the report viewer by its own numbers (Turnover, TurnoverComplex).
-    Sales_Supp_Turnover = 27
-    Sales_Supp_Turnover_Range = 28
 End Enum

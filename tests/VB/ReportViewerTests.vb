@@ -126,6 +126,42 @@ Public Class ReportViewerTests
     End Sub
 
     <Fact>
+    Public Sub AgedDebtorsFromTheirOptionsShowTheCustomersBalance()
+        Dim engine As appEngine = NewCompany()
+        Check(Sub(manager)
+                  Dim options As New Contact.UI.Win.ReportSelectOptions
+                  options.WindowsManager = manager
+                  options.setAppEngine = engine
+                  options.setFormType = Contact.UI.Win.ReportType.Aged_Debtors
+                  options.Show()
+                  options.cmdOk.PerformClick()
+              End Sub,
+              Sub(viewer)
+                  Assert.Equal(ReportViewer.eReportType.AgedDebtorsCreditors, CType(viewer.nReportType, ReportViewer.eReportType))
+                  Dim debtor As DataRow = Shown(viewer, "Command").Select("Code = 'ALPHA'").Single()
+                  Assert.Equal(120.0, CDbl(debtor("Current")), 2)
+              End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SupplierListFromItsOptionsShowsTheSuppliers()
+        Dim engine As appEngine = NewCompany()
+        Check(Sub(manager)
+                  Dim options As New Contact.UI.Win.ReportSelectOptions
+                  options.WindowsManager = manager
+                  options.setAppEngine = engine
+                  options.setFormType = Contact.UI.Win.ReportType.Supp_List
+                  options.Show()
+                  options.cmdOk.PerformClick()
+              End Sub,
+              Sub(viewer)
+                  Assert.Equal(ReportViewer.eReportType.Supplier_List, CType(viewer.nReportType, ReportViewer.eReportType))
+                  Assert.Equal("Delta Parts", Shown(viewer, "tblContact").Select("Code = 'DELTA'").Single()("Name"))
+                  Assert.True(CBool(Shown(viewer, "tblBusinessRules").Select("Supplier").Single()("Supplier")))
+              End Sub)
+    End Sub
+
+    <Fact>
     Public Sub TrialBalanceDebitsEqualCredits()
         Dim engine As appEngine = NewCompany()
         ' As 016's options pass them for a trial balance over all dates.
