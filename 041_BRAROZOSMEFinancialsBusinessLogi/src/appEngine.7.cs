@@ -375,7 +375,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                             trLines.NominalAccount = GetNominalAccount(trLines.NominalAccount.AccountID);
                         // Audit amounts are the line net and VAT times the line's own ConvRate,
                         // with code 3 for purchases.
-                        atrail = new auditTrail(m_objConnection.ConnectionObject, m_objTransaction, ledgerItem.BatchRef, TransactionCode, objSupplier.Code,
+                        atrail = new auditTrail(m_objConnection.ConnectionObject, m_objTransaction, ledgerItem.BatchRef, TransactionCode, purchInvoice.Contact.Code,
                                                             ledgerItem.TransDate, trLines.NominalAccount.AnalysisCode, notes.Narrative, purchInvoice.Reference, trLines.VATCode.Code, trLines.BaseNet * trLines.ConvRate,
                                                             trLines.BaseVat * trLines.ConvRate, 0, 0);
                     }

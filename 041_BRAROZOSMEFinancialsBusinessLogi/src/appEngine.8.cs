@@ -328,7 +328,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                         // The audit line is written by the constructor. Amounts are converted by
                         // ConvRate, and credit notes already carry negative values.
                         auditTrail at = new auditTrail( m_objConnection.ConnectionObject, m_objTransaction,
-                            oLedgerItem.BatchRef, nTaFAnID, oCustomer.Code, oLedgerItem.TransDate,
+                            oLedgerItem.BatchRef, nTaFAnID, salesInvoice.Contact.Code, oLedgerItem.TransDate,
                             oLine1.NominalAccount.AnalysisCode,
                             oNote1.Narrative, salesInvoice.Reference,
                             oLine1.VATCode.Code, Convert.ToDouble( oLine1.BaseNet * oLine1.ConvRate ),
@@ -611,7 +611,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                         if ( oLine1.NominalAccount.AnalysisCode == "" )
                             oLine1.NominalAccount = GetNominalAccount( oLine1.NominalAccount.AccountID );
                         auditTrail at = new auditTrail( m_objConnection.ConnectionObject, m_objTransaction,
-                            oLedgerItem.BatchRef, nTaFAnID, oCustomer.Code, oLedgerItem.TransDate,
+                            oLedgerItem.BatchRef, nTaFAnID, salesInvoice.Contact.Code, oLedgerItem.TransDate,
                             oLine1.NominalAccount.AnalysisCode,
                             oNote1.Narrative, salesInvoice.InvoiceNumber.ToString(),
                             oLine1.VATCode.Code, oLine1.BaseNet * oLine1.ConvRate,

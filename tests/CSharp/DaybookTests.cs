@@ -1,0 +1,81 @@
+using System;
+using System.Data;
+using System.IO;
+using System.Linq;
+using BRAROZO.Core.DataAccess;
+using BRAROZO.SME;
+using BRAROZO.SME.Contact;
+using BRAROZO.SME.Financials.BusinessLogic;
+using BRAROZO.SME.Invoice;
+using BRAROZO.SME.Period;
+using Xunit;
+
+namespace FinApp.Tests
+{
+    /// <summary>
+    /// Day books (045 DaybookInvoiceReports) and the audit trail (041 cAuditTrailList) after a
+    /// manual sales invoice and a purchase invoice posted through appEngine as the invoice screens
+    /// post them, for contacts saved with no address.
+    /// </summary>
+    public class DaybookTests
+    {
+        private static void Post(appEngine engine, cTransaction invoice, cContact contact, VatLedger ledger, string nominal)
+        {
+            invoice.TransDate = new DateTime(2026, 3, 31);
+            invoice.CurrCode = engine.GetCurrencyCode("GBP");
+            invoice.ConvRate = 1;
+            invoice.Contact.ContactID = contact.ContactID;
+            invoice.Contact.Code = contact.Code;
+            invoice.Reference = contact.Code + "1";
+            cTransactionLine line = new cTransactionLine(engine.ConnectionBroker, ledger);
+            line.NominalAccount = engine.GetNominalAccount(nominal);
+            line.VATCode = engine.GetVatCode(1);
+            line.BaseNet = 100;
+            line.BaseVat = line.DefaultVatAmount;
+            line.BaseGross = line.BaseNet + line.BaseVat;
+            invoice.Lines.Add(line);
+            invoice.TotalInvoice();
+        }
+
+        [Fact]
+        public void DayBooksAndAuditTrailShowThePostedInvoices()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
+            Directory.CreateDirectory(dir);
+            string file = Path.Combine(dir, "Books.mdb");
+            cCompany company = new cCompany();
+            company.Name = "Daybook Test Ltd";
+            appEngine.NewCompany(company, file, "", "", true, ChartType.Standard, NominalFormat.Limited, null);
+            string connection = GLOBALS.DBProvider + file + ";";
+            appEngine.ImportCharts(connection);
+            new CalculatePeriodEndDates().Calculate(connection, PeriodEndType.Monthly, new DateTime(2026, 1, 31), true, false);
+            cCustomer customer = new cCustomer(connection);
+            customer.Code = "ALPHA";
+            customer.Name = "Alpha Stores";
+            customer.Save();
+            cSupplier supplier = new cSupplier(connection);
+            supplier.Code = "DELTA";
+            supplier.Name = "Delta Parts";
+            supplier.Save();
+
+            appEngine engine = new appEngine(connection, true);
+            cSalesInvoice sale = engine.RaiseManualInvoice(InvoiceSubType.Regular);
+            Post(engine, sale, customer, VatLedger.Vat_Ledger_Sales, "4000");
+            Assert.Equal(-1, engine.PostManualSalesInvoice(sale, 1, false));
+            cPurchaseInvoice purchase = engine.RaisePurchaseInvoice(InvoiceSubType.Regular);
+            Post(engine, purchase, supplier, VatLedger.Vat_Ledger_Purchases, "5000");
+            Assert.Equal(-1, engine.PostPurchaseInvoice(purchase, 1, false));
+
+            DataRow sold = new DaybookInvoiceReports(connection, DaybookInvoiceReports.DaybookLedger.DaybookLedger_Sales).DataTable.Rows.Cast<DataRow>().Single();
+            Assert.Equal(sale.InvoiceID, Convert.ToInt32(sold["InvoiceID"]));
+            DataRow bought = new DaybookInvoiceReports(connection, DaybookInvoiceReports.DaybookLedger.DaybookLedger_Purchase).DataTable.Rows.Cast<DataRow>().Single();
+            Assert.Equal(purchase.InvoiceID, Convert.ToInt32(bought["InvoiceID"]));
+
+            cAuditTrailList audit = new cAuditTrailList();
+            audit.Populate(connection);
+            auditTrail[] lines = audit.Cast<auditTrail>().ToArray();
+            Assert.Contains(lines, a => a.RecordCode == "ALPHA" && a.RecordType == (int)TransactionType.SalesManual);
+            Assert.Contains(lines, a => a.RecordCode == "DELTA" && a.RecordType == (int)TransactionType.PurchaseInvoice);
+        }
+    }
+}
