@@ -125,17 +125,33 @@ Public Class ReportViewerTests
         End Using
     End Sub
 
+    ''' <summary>The customer and supplier report options of that type, OK pressed as the user does.</summary>
+    Private Shared Function FromOptions(ByVal engine As appEngine, ByVal type As Contact.UI.Win.ReportType) As Action(Of finWindowsManager)
+        Return Sub(manager)
+                   Dim options As New Contact.UI.Win.ReportSelectOptions
+                   options.WindowsManager = manager
+                   options.setAppEngine = engine
+                   options.setFormType = type
+                   options.Show()
+                   options.cmdOk.PerformClick()
+               End Sub
+    End Function
+
+    ''' <summary>The report viewer of that type with the options' arguments, in a window of its own.</summary>
+    Private Shared Function Viewer(ByVal engine As appEngine, ByVal type As ReportViewer.eReportType, ByVal arguments As Collection) As Action(Of finWindowsManager)
+        Return Sub(manager)
+                   Dim report As New ReportViewer
+                   report.nReportType = type
+                   report.setAppEngine = engine
+                   report.reportParameters = arguments
+                   manager.CreateForm(report, "Generic", type.ToString(), GenericForm.genTabs.Introduction)
+               End Sub
+    End Function
+
     <Fact>
     Public Sub AgedDebtorsFromTheirOptionsShowTheCustomersBalance()
         Dim engine As appEngine = NewCompany()
-        Check(Sub(manager)
-                  Dim options As New Contact.UI.Win.ReportSelectOptions
-                  options.WindowsManager = manager
-                  options.setAppEngine = engine
-                  options.setFormType = Contact.UI.Win.ReportType.Aged_Debtors
-                  options.Show()
-                  options.cmdOk.PerformClick()
-              End Sub,
+        Check(FromOptions(engine, Contact.UI.Win.ReportType.Aged_Debtors),
               Sub(viewer)
                   Assert.Equal(ReportViewer.eReportType.AgedDebtorsCreditors, CType(viewer.nReportType, ReportViewer.eReportType))
                   Dim debtor As DataRow = Shown(viewer, "Command").Select("Code = 'ALPHA'").Single()
@@ -146,14 +162,7 @@ Public Class ReportViewerTests
     <Fact>
     Public Sub SupplierListFromItsOptionsShowsTheSuppliers()
         Dim engine As appEngine = NewCompany()
-        Check(Sub(manager)
-                  Dim options As New Contact.UI.Win.ReportSelectOptions
-                  options.WindowsManager = manager
-                  options.setAppEngine = engine
-                  options.setFormType = Contact.UI.Win.ReportType.Supp_List
-                  options.Show()
-                  options.cmdOk.PerformClick()
-              End Sub,
+        Check(FromOptions(engine, Contact.UI.Win.ReportType.Supp_List),
               Sub(viewer)
                   Assert.Equal(ReportViewer.eReportType.Supplier_List, CType(viewer.nReportType, ReportViewer.eReportType))
                   Assert.Equal("Delta Parts", Shown(viewer, "tblContact").Select("Code = 'DELTA'").Single()("Name"))
@@ -172,13 +181,7 @@ Public Class ReportViewerTests
         arguments.Add("Date")
         arguments.Add("01/01/1900")
         arguments.Add(engine.RunDate)
-        Check(Sub(manager)
-                  Dim report As New ReportViewer
-                  report.nReportType = ReportViewer.eReportType.TrialBalanceActive
-                  report.setAppEngine = engine
-                  report.reportParameters = arguments
-                  manager.CreateForm(report, "Generic", "Trial Balance", GenericForm.genTabs.Introduction)
-              End Sub,
+        Check(Viewer(engine, ReportViewer.eReportType.TrialBalanceActive, arguments),
               Sub(viewer)
                   Dim rows As DataTable = Shown(viewer, "qrySelectTrialBalance")
                   Assert.Equal(CDbl(rows.Compute("SUM(Debit)", "")), CDbl(rows.Compute("SUM(Credit)", "")), 2)
@@ -195,13 +198,7 @@ Public Class ReportViewerTests
         arguments.Add(New Collection)
         arguments.Add(Nothing)
         arguments.Add("None")
-        Check(Sub(manager)
-                  Dim report As New ReportViewer
-                  report.nReportType = ReportViewer.eReportType.StockValuation
-                  report.setAppEngine = engine
-                  report.reportParameters = arguments
-                  manager.CreateForm(report, "Generic", "Stock Valuation", GenericForm.genTabs.Introduction)
-              End Sub,
+        Check(Viewer(engine, ReportViewer.eReportType.StockValuation, arguments),
               Sub(viewer)
                   Assert.Equal(7.5, CDbl(Shown(viewer, "tblStock").Rows.Cast(Of DataRow)().Single()("Cost")), 2)
                   Assert.Equal(12.0, CDbl(Shown(viewer, "tblBinStock").Rows.Cast(Of DataRow)().Single()("CurrentLevel")), 2)
