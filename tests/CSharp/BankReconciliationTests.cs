@@ -1,0 +1,65 @@
+using System;
+using System.IO;
+using BRAROZO.Core.DataAccess;
+using BRAROZO.SME;
+using BRAROZO.SME.Contact;
+using BRAROZO.SME.Financials.BusinessLogic;
+using BRAROZO.SME.Invoice;
+using BRAROZO.SME.Ledger;
+using BRAROZO.SME.Period;
+using Xunit;
+
+namespace FinApp.Tests
+{
+    /// <summary>
+    /// Bank reconciliation (039 BankReconciliation over 045 cBankRecList): the lists the screen
+    /// loads from its start date of 31/12/1899 hold a posted bank payment, and a tick saved on it
+    /// is read back.
+    /// </summary>
+    public class BankReconciliationTests
+    {
+        [Fact]
+        public void ReconcileListsThePaymentAndStoresItsTick()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
+            Directory.CreateDirectory(dir);
+            string file = Path.Combine(dir, "Books.mdb");
+            cCompany company = new cCompany();
+            company.Name = "Reconcile Ltd";
+            appEngine.NewCompany(company, file, "", "", true, ChartType.Standard, NominalFormat.Limited, null);
+            string connection = GLOBALS.DBProvider + file + ";";
+            appEngine.ImportCharts(connection);
+            new CalculatePeriodEndDates().Calculate(connection, PeriodEndType.Monthly, new DateTime(2026, 1, 31), true, false);
+            appEngine engine = new appEngine(connection, true);
+            int bank = engine.GetNominalAccount("6400").AccountID;
+
+            cJournalList payments = new cJournalList();
+            cJournalItem payment = new cJournalItem(connection);
+            payment.TransDate = new DateTime(2026, 3, 31);
+            payment.NominalAccount = engine.GetNominalAccount("7500");
+            payment.VATCode = engine.GetVatCode(1);
+            payment.BaseAmount = 120;
+            payment.BaseVATAmount = 20;
+            payments.Add(payment);
+            Assert.Equal(-1, engine.PostBankTransaction(false, payments, bank, engine.LookupCodes.Counters.BankCount, false));
+
+            DateTime start = new DateTime(1899, 12, 31);
+            cBankRecList all = new cBankRecList();
+            all.Populate(connection, bank, start, true);
+            cBankRec row = (cBankRec)Assert.Single(all);
+            Assert.Equal(120.0, row.BaseAmount, 2);
+            Assert.False(row.Reconciled);
+            cBankRecList drillDown = new cBankRecList();
+            drillDown.Populate(connection, bank, start, false);
+            Assert.Single(drillDown);
+
+            cBankRec tick = new cBankRec(connection);
+            tick.LedgerID = row.LedgerID;
+            tick.Reconciled = true;
+            tick.Save();
+            cBankRecList saved = new cBankRecList();
+            saved.Populate(connection, bank, start, true);
+            Assert.True(((cBankRec)Assert.Single(saved)).Reconciled);
+        }
+    }
+}
