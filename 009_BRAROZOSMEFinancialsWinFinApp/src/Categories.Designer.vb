@@ -67,7 +67,6 @@ Partial Class Categories
         Me.ContactCategories1.Name = "ContactCategories1"
         Me.ContactCategories1.ReportUse = False
         Me.ContactCategories1.setAppEngine = Nothing
-        Me.ContactCategories1.setContactType = BRAROZO.SME.Contact.UI.Win.ContactCategories.ContactType.All
         Me.ContactCategories1.Size = New System.Drawing.Size(512, 374)
         Me.ContactCategories1.TabIndex = 2
         Me.ContactCategories1.Toolbar = Nothing

@@ -26,6 +26,7 @@ Public Class Categories
             If Not appBookKeeping Is Nothing Then
                 ContactCategories1.setAppEngine = appBookKeeping
                 ContactCategories1.ReportUse = False
+                ContactCategories1.setContactType = BRAROZO.SME.Contact.UI.Win.ContactCategories.ContactType.All
             End If
         End Set
     End Property
