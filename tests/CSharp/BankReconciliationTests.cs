@@ -14,12 +14,13 @@ namespace FinApp.Tests
     /// <summary>
     /// Bank reconciliation (039 BankReconciliation over 045 cBankRecList): the lists the screen
     /// loads from its start date of 31/12/1899 hold a posted bank payment, and a tick saved on it
-    /// is read back.
+    /// is read back; receipts paid in on one payslip are one row, their bank postings under it.
     /// </summary>
     public class BankReconciliationTests
     {
-        [Fact]
-        public void ReconcileListsThePaymentAndStoresItsTick()
+        static readonly DateTime start = new DateTime(1899, 12, 31);
+
+        static appEngine Company(out string connection)
         {
             string dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
             Directory.CreateDirectory(dir);
@@ -27,10 +28,17 @@ namespace FinApp.Tests
             cCompany company = new cCompany();
             company.Name = "Reconcile Ltd";
             appEngine.NewCompany(company, file, "", "", true, ChartType.Standard, NominalFormat.Limited, null);
-            string connection = GLOBALS.DBProvider + file + ";";
+            connection = GLOBALS.DBProvider + file + ";";
             appEngine.ImportCharts(connection);
             new CalculatePeriodEndDates().Calculate(connection, PeriodEndType.Monthly, new DateTime(2026, 1, 31), true, false);
-            appEngine engine = new appEngine(connection, true);
+            return new appEngine(connection, true);
+        }
+
+        [Fact]
+        public void ReconcileListsThePaymentAndStoresItsTick()
+        {
+            string connection;
+            appEngine engine = Company(out connection);
             int bank = engine.GetNominalAccount("6400").AccountID;
 
             cJournalList payments = new cJournalList();
@@ -43,7 +51,6 @@ namespace FinApp.Tests
             payments.Add(payment);
             Assert.Equal(-1, engine.PostBankTransaction(false, payments, bank, engine.LookupCodes.Counters.BankCount, false));
 
-            DateTime start = new DateTime(1899, 12, 31);
             cBankRecList all = new cBankRecList();
             all.Populate(connection, bank, start, true);
             cBankRec row = (cBankRec)Assert.Single(all);
@@ -60,6 +67,42 @@ namespace FinApp.Tests
             cBankRecList saved = new cBankRecList();
             saved.Populate(connection, bank, start, true);
             Assert.True(((cBankRec)Assert.Single(saved)).Reconciled);
+        }
+
+        [Fact]
+        public void ReceiptsOfOnePayslipAreOneRowWithTheirPostingsUnderIt()
+        {
+            string connection;
+            appEngine engine = Company(out connection);
+            cCustomer customer = new cCustomer(connection);
+            customer.Code = "ACME";
+            customer.Name = "Acme Ltd";
+            int id = customer.Save();
+            cBankAccount account = new cBankAccount(connection);
+            account.NominalAccount = engine.GetNominalAccount("6400");
+            foreach (double amount in new double[] { 50, 30 })
+            {
+                cReceipt receipt = new cReceipt(connection);
+                receipt.Customer.ContactID = id;
+                receipt.BankAccount = account;
+                receipt.TransDate = new DateTime(2026, 3, 31);
+                receipt.Reference = "R" + amount;
+                receipt.ConvRate = 1;
+                receipt.PaySlipNo = "PS1";
+                receipt.PaySlipIntNo = 1;
+                Assert.Equal(-1, engine.PostUnallocatedCashReceipt(receipt, amount, 0, engine.GetVatCode(9), false, 1));
+            }
+
+            cBankRecList payslips = new cBankRecList();
+            payslips.Populate(connection, account.NominalAccount.AccountID, start, true);
+            cBankRec payslip = (cBankRec)Assert.Single(payslips);
+            Assert.Equal(1, payslip.PaySlipIntNo);
+            Assert.Equal(-80.0, payslip.BaseAmount, 2);
+            cBankRecList postings = new cBankRecList();
+            postings.Populate(connection, account.NominalAccount.AccountID, start, false);
+            Assert.Equal(2, postings.Count);
+            foreach (cBankRec posting in postings)
+                Assert.Equal("PS1", posting.PaySlipNo);
         }
     }
 }
