@@ -652,11 +652,13 @@ namespace BRAROZO.SME
 	}
 
 	/// <summary>
-	/// The mode a company or record is being worked in.
+	/// The mode a company or record is being worked in. A company keeps its mode in refCounters.DBMode:
+	/// Update (Normal) when made, Imported (BeingReviewed) once exported to the accountant, Exported
+	/// in the review copy, Merged (ReviewComplete) once the review's changes are exported.
 	/// </summary>
 	public enum EditingMode
 	{
-		Normal = 0,
+		Normal = Update,
 		NOEDIT = 1,
 		Display = 2,
 		Update = 3,
@@ -671,24 +673,24 @@ namespace BRAROZO.SME
 		Exported = 12,
 		Imported = 13,
 		Deleting = 14,
-		editAdd = 15,
-		DBReview = 16,
+		editAdd = Normal,
+		DBReview = Exported,
 		ReadOnlyMode = 17,
-		BeingReviewed = 18,
-		BeingReviewedCopy = 19,
-		ReviewComplete = 20,
-		editView = 21,
+		BeingReviewed = Imported,
+		BeingReviewedCopy = Exported,
+		ReviewComplete = Merged,
+		editView = Exported,
 		Delete = 22,
-		DBRev_ChangedInRev = 23,
+		DBRev_ChangedInRev = Merged,
 		ClientSyncAdd = 24,
-		FromClient = 25,
-		FromAccountant = 26,
-		ExportedFromAccountant = 27,
-		OnClient = 28,
-		ForReview = 29,
-		BrowseMode = 30,
-		Viewing = 31,
-		editEdit = 32,
+		FromClient = Imported,
+		FromAccountant = Exported,
+		ExportedFromAccountant = Merged,
+		OnClient = Exported,
+		ForReview = Normal,
+		BrowseMode = Normal,
+		Viewing = Normal,
+		editEdit = Normal,
 		View_Fixed_Assets = 33,
 		emDatabaseView = 34,
 		emDatabaseSearch = 35,
