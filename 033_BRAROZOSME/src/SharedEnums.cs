@@ -98,7 +98,8 @@ namespace BRAROZO.SME
 	}
 
 	/// <summary>
-	/// The ledger a period end applies to.
+	/// The ledger a period end applies to; receipts, service invoices and the day books take the sales
+	/// ledger's periods, remittances the purchase ledger's.
 	/// </summary>
 	public enum PeriodEndLedger
 	{
@@ -121,11 +122,11 @@ namespace BRAROZO.SME
 		ST = 4,
 		Stock = 4,
 		pnStock = 4,
-		pnLedger = 5,
-		Ledger = 6,
-		PeriodPurchase = 7,
-		PeriodSalesPurchase = 8,
-		SalesInvoiceAndCashBook = 9
+		pnLedger = Sales,
+		Ledger = Sales,
+		PeriodPurchase = Purchase,
+		PeriodSalesPurchase = Sales,
+		SalesInvoiceAndCashBook = Sales
 	}
 
 	/// <summary>

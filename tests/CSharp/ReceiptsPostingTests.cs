@@ -1,0 +1,141 @@
+using System;
+using System.Data.OleDb;
+using System.IO;
+using BRAROZO.Core.DataAccess;
+using BRAROZO.SME;
+using BRAROZO.SME.Contact;
+using BRAROZO.SME.Financials.BusinessLogic;
+using BRAROZO.SME.Invoice;
+using BRAROZO.SME.Period;
+using Xunit;
+
+namespace FinApp.Tests
+{
+    /// <summary>
+    /// Bank > Sales Receipts and Bank > Purchase Payments (039 ReceiptsAndPayments) as the screen posts
+    /// them through appEngine: the contact's open invoices listed, a payment allocated to one, the
+    /// list posted and the shared transaction committed, on a company made by appEngine.NewCompany.
+    /// </summary>
+    public class ReceiptsPostingTests
+    {
+        static readonly DateTime Day = new DateTime(2026, 1, 31);
+
+        static string NewCompany()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
+            Directory.CreateDirectory(dir);
+            string file = Path.Combine(dir, "Books.mdb");
+            cCompany company = new cCompany();
+            company.Name = "Receipts Test Ltd";
+            appEngine.NewCompany(company, file, "", "", true, ChartType.Standard, NominalFormat.Limited, null);
+            string connection = GLOBALS.DBProvider + file + ";";
+            appEngine.ImportCharts(connection);
+            new CalculatePeriodEndDates().Calculate(connection, PeriodEndType.Monthly, new DateTime(2026, 1, 31), true, false);
+            return connection;
+        }
+
+        static int Count(string connection, string sql)
+        {
+            using (OleDbConnection conn = new OleDbConnection(connection))
+            {
+                conn.Open();
+                return Convert.ToInt32(new OleDbCommand(sql, conn).ExecuteScalar());
+            }
+        }
+
+        static void Fill(appEngine engine, cTransaction invoice, int contactId, string nominal, VatLedger ledger)
+        {
+            invoice.TransDate = Day;
+            invoice.CurrCode = engine.GetCurrencyCode("GBP");
+            invoice.ConvRate = 1;
+            invoice.Contact.ContactID = contactId;
+            invoice.Reference = "1";
+            cTransactionLine line = new cTransactionLine(engine.ConnectionBroker, ledger);
+            line.NominalAccount = engine.GetNominalAccount(nominal);
+            line.VATCode = engine.GetVatCode(1);
+            line.BaseNet = 100;
+            line.BaseVat = line.DefaultVatAmount;
+            line.BaseGross = line.BaseNet + line.BaseVat;
+            invoice.Lines.Add(line);
+            invoice.TotalInvoice();
+        }
+
+        [Fact]
+        public void SalesReceiptAllocatedToAnInvoiceIsPosted()
+        {
+            string connection = NewCompany();
+            cCustomer customer = new cCustomer(connection);
+            customer.Code = "ACME";
+            customer.Name = "Acme Ltd";
+            int contactId = customer.Save();
+            appEngine engine = new appEngine(connection, true);
+            cSalesInvoice raised = engine.RaiseManualInvoice(InvoiceSubType.Regular);
+            Fill(engine, raised, contactId, "4000", VatLedger.Vat_Ledger_Sales);
+            Assert.Equal(-1, engine.PostManualSalesInvoice(raised, engine.LookupCodes.Counters.SalesCount, false));
+
+            cSalesInvoiceList invoices = new cSalesInvoiceList();
+            invoices.Populate(connection, contactId, true, engine.CurrentSalesPeriodID);
+            Assert.Equal(1, invoices.Count);
+            cSalesInvoice invoice = (cSalesInvoice)invoices[0];
+            double[] paid = { invoice.BasePaid };
+            cReceipt receipt = new cReceipt(connection);
+            receipt.Customer = customer;
+            receipt.CurrencyCode = engine.GetCurrencyCode("GBP");
+            receipt.BankAccount.NominalAccount.AccountID = engine.GetNominalAccount("6400").AccountID;
+            receipt.ConvRate = 1;
+            receipt.Invoice = invoice;
+            receipt.TransDate = Day;
+            receipt.BaseValue = 120;
+            invoice.BasePaid = paid[0] + 120;
+            cReceiptList receipts = new cReceiptList();
+            receipts.Add(receipt);
+
+            double net = 0, vat = 0;
+            Assert.Equal(-1, engine.PostInvoiceListReceipts(0, invoices, receipts, engine.LookupCodes.Counters.BankCount, 1, 0, 0, ref net, ref vat, 0, paid));
+            double gross = 0;
+            Assert.False(engine.IsUnallocatedCashPresent(false, 120, net, vat, 0, ref gross));
+
+            Assert.Equal(1, Count(connection, "SELECT COUNT(*) FROM tblReceipts WHERE InvoiceID = " + raised.InvoiceID));
+            Assert.Equal(1, Count(connection, "SELECT COUNT(*) FROM tblInvoice WHERE BasePaid = 120 AND InvoiceID = " + raised.InvoiceID));
+        }
+
+        [Fact]
+        public void PurchasePaymentAllocatedToAnInvoiceIsPosted()
+        {
+            string connection = NewCompany();
+            cSupplier supplier = new cSupplier(connection);
+            supplier.Code = "SUPP";
+            supplier.Name = "Supplies Ltd";
+            int contactId = supplier.Save();
+            appEngine engine = new appEngine(connection, true);
+            cPurchaseInvoice raised = engine.RaisePurchaseInvoice(InvoiceSubType.Regular);
+            Fill(engine, raised, contactId, "5000", VatLedger.Vat_Ledger_Purchases);
+            Assert.Equal(-1, engine.PostPurchaseInvoice(raised, engine.LookupCodes.Counters.PurchCount, false));
+
+            cPurchaseInvoiceList invoices = new cPurchaseInvoiceList();
+            invoices.Populate(connection, contactId, true, engine.CurrentPurchasePeriodID);
+            Assert.Equal(1, invoices.Count);
+            cPurchaseInvoice invoice = (cPurchaseInvoice)invoices[0];
+            double[] paid = { invoice.BasePaid };
+            cRemittance payment = new cRemittance(connection);
+            payment.Supplier = supplier;
+            payment.CurrencyCode = engine.GetCurrencyCode("GBP");
+            payment.BankAccount.NominalAccount.AccountID = engine.GetNominalAccount("6400").AccountID;
+            payment.ConvRate = 1;
+            payment.Invoice = invoice;
+            payment.TransDate = Day;
+            payment.BaseValue = 120;
+            invoice.BasePaid = paid[0] + 120;
+            cRemittanceList payments = new cRemittanceList();
+            payments.Add(payment);
+
+            double net = 0, vat = 0;
+            Assert.Equal(-1, engine.PostInvoiceListPayments(1, invoices, payments, engine.LookupCodes.Counters.BankCount, 1, 0, 0, ref net, ref vat, 0, paid));
+            double gross = 0;
+            Assert.False(engine.IsUnallocatedCashPresent(false, 120, net, vat, 0, ref gross));
+
+            Assert.Equal(1, Count(connection, "SELECT COUNT(*) FROM tblRemittance WHERE InvoiceID = " + raised.InvoiceID));
+            Assert.Equal(1, Count(connection, "SELECT COUNT(*) FROM tblInvoice WHERE BasePaid = 120 AND InvoiceID = " + raised.InvoiceID));
+        }
+    }
+}
