@@ -25,6 +25,7 @@ namespace BRAROZO.SME.Ledger
 			connectString = connectBroker;
 			exQueue = new ExceptionQueue();
 			IsNew = true;
+			dtPeriod = vatTransPeriod.DefaultPeriodMaxDate;
 		}
 
 		public cVatTrans(String connectBroker, ExceptionEnqueued target)
@@ -34,6 +35,7 @@ namespace BRAROZO.SME.Ledger
 			exQueue.NewException += new ExceptionEnqueued(MessageEnqueued);
 			exQueue.NewException += target;
 			IsNew = true;
+			dtPeriod = vatTransPeriod.DefaultPeriodMaxDate;
 		}
 			
 		public bool CancelDelete

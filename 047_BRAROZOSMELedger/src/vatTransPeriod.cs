@@ -12,7 +12,7 @@ namespace BRAROZO.SME
 		public const int MinYear	= 1900;
 		public const int MinMonth	= 1;
 		public const int MinDay		= 1;
-		public const int MaxYear	= 9999;
+		public const int MaxYear	= 2099;
 		public const int MaxMonth	= 12;
 		public const int MaxDay		= 31;
 
