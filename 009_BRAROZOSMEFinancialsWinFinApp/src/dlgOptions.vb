@@ -273,13 +273,13 @@ Public Class dlgOptions : Inherits System.Windows.Forms.Form
 
         If Not ChangePassword1 Is Nothing Then
             ChangePassword1.ConnectionStringToCheck = appFinancials.ConnectionBroker
-            ChangePassword1.PasswordType = PasswordType.DB
+            ChangePassword1.PasswordType = PasswordType.NL
             ChangePassword1.AppEngine = appFinancials
         End If
 
         If Not ChangePassword2 Is Nothing Then
             ChangePassword2.ConnectionStringToCheck = appFinancials.ConnectionBroker
-            ChangePassword2.PasswordType = PasswordType.NL
+            ChangePassword2.PasswordType = PasswordType.DB
             ChangePassword2.AppEngine = appFinancials
         End If
 

@@ -532,10 +532,10 @@ namespace BRAROZO.SME
 	{
 		NominalPassword = 0,
 		DatabasePassword = 1,
-		DB = 2,
-		PasswordNominal = 3,
-		NL = 4,
-		NOMINAL = 5
+		DB = DatabasePassword,
+		PasswordNominal = NominalPassword,
+		NL = NominalPassword,
+		NOMINAL = NominalPassword
 	}
 
 	/// <summary>
