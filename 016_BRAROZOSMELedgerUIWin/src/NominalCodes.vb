@@ -236,11 +236,11 @@ Public Class NominalCodes
         End If
 
         If m_ShowForCustomers Then
-            tNominalList.Populate(m_ConnectionString, 0)
+            tNominalList.Populate(m_ConnectionString, NominalListFilter.Customer)
         End If
 
         If m_ShowForSuppliers Then
-            tNominalList.Populate(m_ConnectionString, 1)
+            tNominalList.Populate(m_ConnectionString, NominalListFilter.Supplier)
         End If
 
         Dim tempArray As New ArrayList

@@ -223,6 +223,10 @@ namespace Infragistics.Win.UltraWinGrid
             base.Dispose(disposing);
         }
 
+        // As the control does, the combo keeps the height of its text, whatever height its anchors give it.
+        protected override void SetBoundsCore(int x, int y, int width, int height, BoundsSpecified specified)
+            => base.SetBoundsCore(x, y, width, edit.PreferredHeight, specified);
+
         protected override void PlaceView()
         {
             var host = new ToolStripControlHost(View) { AutoSize = false, Margin = Padding.Empty, Padding = Padding.Empty };
