@@ -642,7 +642,9 @@ namespace Infragistics.Win.UltraWinGrid
                 string text = c.Values.GetText(v, ref index);
                 if (index >= 0) return text;
             }
-            if (!string.IsNullOrEmpty(c.Format) && v is IFormattable f) return f.ToString(c.Format, CultureInfo.CurrentCulture);
+            // A format the value's type does not take (such as "d" on a Single) shows the value as it is.
+            if (!string.IsNullOrEmpty(c.Format) && v is IFormattable f)
+                try { return f.ToString(c.Format, CultureInfo.CurrentCulture); } catch (FormatException) { }
             if (v is DateTime d && d.TimeOfDay == TimeSpan.Zero) return d.ToShortDateString();
             return Convert.ToString(v, CultureInfo.CurrentCulture);
         }

@@ -1,0 +1,108 @@
+Imports System.Windows.Forms
+Imports BRAROZO.SME.Financials.BusinessLogic
+Imports BRAROZO.SME
+Imports BRAROZO.SME.Ledger
+Imports BRAROZO.SME.Ledger.UI.Win
+
+''' <summary>
+''' The nominal screens that find their accounts by group and sub-group letter: Nominal > Fixed Assets
+''' (view, new, depreciation) and Period > Year End, on the standard chart, where the fixed assets sit
+''' on D/E with their depreciation on D/G.
+''' </summary>
+Partial Public Class PeriodUIWinTests
+
+    Private Shared Function Codes(ByVal grid As Infragistics.Win.UltraWinGrid.UltraGrid, ByVal key As String) As List(Of String)
+        Dim found As New List(Of String)
+        For i As Integer = 0 To grid.Rows.Count - 1
+            found.Add(CStr(grid.Rows(i).Cells(key).Value))
+        Next
+        Return found
+    End Function
+
+    <Fact>
+    Public Sub FixedAssetsViewListsTheAssetsWithTheirRates()
+        Dim engine As appEngine = NewEngine("Fixed Assets Ltd")
+        Using form As New Form
+            ' As Nominal > Fixed Assets > View Fixed Assets opens it.
+            Dim rates As New NominalRates
+            rates.setFormType = NominalRates.formUse.Fixed_Asset_Depreciation
+            rates.setAppEngine = engine
+            rates.nomGroup = BRAROZO.SME.Functions.Functions.GetNominalGroupLetter(NominalGroupIndex.Assets)
+            rates.nomSubGroup = BRAROZO.SME.Functions.Functions.GetNominalSubGroupLetter(NominalSubGroupIndex.FAD)
+            form.Controls.Add(rates)
+            form.Show()
+            Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = Find(Of Infragistics.Win.UltraWinGrid.UltraGrid)(rates, "grdNominalRates")
+            Assert.Equal(New String() {"0010", "0020", "0030", "0040", "0050"}, Codes(grid, "AnalysisCode").ToArray())
+            Assert.Equal("20", grid.Rows(1).Cells("NomRate").Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NewFixedAssetOffersAnAccountInEachSubGroupOfTheAssets()
+        Dim engine As appEngine = NewEngine("New Fixed Asset Ltd")
+        Using form As New Form
+            Dim asset As New FixedAssetsPartnerships
+            asset.setFormType = FixedAssetsPartnerships.formUse.Fixed_Assets
+            form.Controls.Add(asset)
+            asset.setAppEngine = engine
+            form.Show()
+            Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = Find(Of Infragistics.Win.UltraWinGrid.UltraGrid)(asset, "grdCodes")
+            Assert.Equal(New String() {"E", "G", "I"}, Codes(grid, "SubGroup").ToArray())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DepreciationAdjustmentOfAnAssetIsPostedBalanced()
+        Dim engine As appEngine = NewEngine("Depreciation Ltd")
+        engine.RunDate = #1/31/2026#
+        Dim answer As New Timer With {.Interval = 200}
+        AddHandler answer.Tick, Sub()
+                                    For Each f As Form In Application.OpenForms
+                                        If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible Then
+                                            f.DialogResult = DialogResult.Yes
+                                            Exit For
+                                        End If
+                                    Next
+                                End Sub
+        Using dialog As Form = DepreciationAdjuster.GetDialog(engine)
+            dialog.Show()
+            Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = Find(Of Infragistics.Win.UltraWinGrid.UltraGrid)(dialog, "UltraGrid1")
+            Dim assets As List(Of String) = Codes(grid, "Code")
+            Assert.Equal(New String() {"0011", "0021", "0031", "0041", "0051"}, assets.ToArray())
+            grid.Rows(assets.IndexOf("0021")).Cells("Adjustment").Value = 100.0
+            answer.Start()
+            Find(Of Button)(dialog, "Button3").PerformClick()
+            answer.Stop()
+        End Using
+        Dim connect As String = engine.ConnectionBroker
+        Assert.Equal(1, Count(connect, "SELECT COUNT(*) FROM tblNominalLedger l JOIN tblNominalList n ON n.NominalID = l.NominalID WHERE n.AnalysisCode1 = '0021' AND l.BaseAmount = 100"))
+        Assert.Equal(1, Count(connect, "SELECT COUNT(*) FROM tblNominalLedger l JOIN tblNominalList n ON n.NominalID = l.NominalID WHERE n.AnalysisCode1 = '8000' AND l.BaseAmount = -100"))
+    End Sub
+
+    <Fact>
+    Public Sub FinalYearEndClosesTheExpensesToProfitAndLoss()
+        Dim engine As appEngine = NewEngine("Year End Ltd")
+        ' Purchases of 500 paid from the bank.
+        Dim journals As New cJournalList
+        For Each line As KeyValuePair(Of String, Double) In New Dictionary(Of String, Double) From {{"5000", -500}, {"6400", 500}}
+            Dim journal As New cJournalItem(engine.ConnectionBroker)
+            journal.NominalAccount = engine.GetNominalAccount(line.Key)
+            journal.TransDate = #1/15/2026#
+            journal.BaseAmount = line.Value
+            journals.Add(journal)
+        Next
+        Assert.Equal(-1, engine.PostJournalEntries(journals, False))
+        Using form As New Form
+            Dim screen As New BRAROZO.SME.Period.UI.Win.NominalYearEnd(engine)
+            form.Controls.Add(screen)
+            form.Show()
+            screen.PerformYearEnd(False)
+        End Using
+        Dim connect As String = engine.ConnectionBroker
+        Dim yearEnd As String = "SELECT COUNT(*) FROM tblNominalLedger l JOIN tblNominalList n ON n.NominalID = l.NominalID WHERE date(l.TransDate) = '2026-12-31' AND "
+        Assert.Equal(1, Count(connect, yearEnd & "n.AnalysisCode1 = '5000' AND l.BaseAmount = 500"))
+        Assert.Equal(1, Count(connect, yearEnd & "n.AnalysisCode1 = '3200' AND l.BaseAmount = -500"))
+        Assert.Equal(0, Count(connect, "SELECT COUNT(*) FROM (SELECT SUM(BaseAmount) AS total FROM tblNominalLedger) WHERE round(total, 2) <> 0"))
+    End Sub
+
+End Class
