@@ -55,22 +55,14 @@ Partial Public Class PeriodUIWinTests
     Public Sub DepreciationAdjustmentOfAnAssetIsPostedBalanced()
         Dim engine As appEngine = NewEngine("Depreciation Ltd")
         engine.RunDate = #1/31/2026#
-        Dim answer As New Timer With {.Interval = 200}
-        AddHandler answer.Tick, Sub()
-                                    For Each f As Form In Application.OpenForms
-                                        If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible Then
-                                            f.DialogResult = DialogResult.Yes
-                                            Exit For
-                                        End If
-                                    Next
-                                End Sub
+        Dim answers As New Queue(Of DialogResult)(New DialogResult() {DialogResult.Yes})
         Using dialog As Form = DepreciationAdjuster.GetDialog(engine)
             dialog.Show()
             Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = Find(Of Infragistics.Win.UltraWinGrid.UltraGrid)(dialog, "UltraGrid1")
             Dim assets As List(Of String) = Codes(grid, "Code")
             Assert.Equal(New String() {"0011", "0021", "0031", "0041", "0051"}, assets.ToArray())
             grid.Rows(assets.IndexOf("0021")).Cells("Adjustment").Value = 100.0
-            answer.Start()
+            Dim answer As Timer = AnswerBoxes(answers)
             Find(Of Button)(dialog, "Button3").PerformClick()
             answer.Stop()
         End Using

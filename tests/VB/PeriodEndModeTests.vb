@@ -8,6 +8,21 @@ Imports BRAROZO.SME.Period.UI.Win
 ''' </summary>
 Partial Public Class PeriodUIWinTests
 
+    ' Answers each message box as it shows with the next of the answers; the queue keeps what is left.
+    Private Shared Function AnswerBoxes(ByVal answers As Queue(Of DialogResult)) As Timer
+        Dim timer As New Timer With {.Interval = 200}
+        AddHandler timer.Tick, Sub()
+                                   For Each f As Form In Application.OpenForms
+                                       If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible AndAlso answers.Count > 0 Then
+                                           f.DialogResult = answers.Dequeue()
+                                           Exit For
+                                       End If
+                                   Next
+                               End Sub
+        timer.Start()
+        Return timer
+    End Function
+
     <Fact>
     Public Sub PerformPeriodEndClosesTheTickedLedgerOfANewCompany()
         Dim engine As appEngine = NewEngine("Mode Test Ltd")
@@ -17,15 +32,6 @@ Partial Public Class PeriodUIWinTests
 
         ' Yes to "perform a period end?", No to the backup, OK to "Period End Complete".
         Dim answers As New Queue(Of DialogResult)(New DialogResult() {DialogResult.Yes, DialogResult.No, DialogResult.OK})
-        Dim answer As New Timer With {.Interval = 200}
-        AddHandler answer.Tick, Sub()
-                                    For Each f As Form In Application.OpenForms
-                                        If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible AndAlso answers.Count > 0 Then
-                                            f.DialogResult = answers.Dequeue()
-                                            Exit For
-                                        End If
-                                    Next
-                                End Sub
         Using form As New Form
             Dim screen As New PeriodEnd(engine)
             form.Controls.Add(screen)
@@ -33,7 +39,7 @@ Partial Public Class PeriodUIWinTests
             Dim perform As Button = Find(Of Button)(screen, "btnNext")
             Assert.True(perform.Enabled)
             Find(Of CheckBox)(screen, "chkSales").Checked = True
-            answer.Start()
+            Dim answer As Timer = AnswerBoxes(answers)
             perform.PerformClick()
             answer.Stop()
         End Using

@@ -50,15 +50,6 @@ Partial Public Class PeriodUIWinTests
         PostBankPayment(engine)
         ' OK to the draft's end; Yes, No to the backup and OK to the final's end.
         Dim answers As New Queue(Of DialogResult)(New DialogResult() {DialogResult.OK, DialogResult.Yes, DialogResult.No, DialogResult.OK})
-        Dim answer As New Timer With {.Interval = 200}
-        AddHandler answer.Tick, Sub()
-                                    For Each f As Form In Application.OpenForms
-                                        If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible AndAlso answers.Count > 0 Then
-                                            f.DialogResult = answers.Dequeue()
-                                            Exit For
-                                        End If
-                                    Next
-                                End Sub
         Dim connect As String = engine.ConnectionBroker
         engine.RunDate = #1/31/2026#
         Using form As New Form
@@ -66,7 +57,7 @@ Partial Public Class PeriodUIWinTests
             form.Controls.Add(screen)
             form.Show()
             Dim perform As Button = Find(Of Button)(screen, "btnOK")
-            answer.Start()
+            Dim answer As Timer = AnswerBoxes(answers)
             perform.PerformClick()
             Assert.Equal(2, Count(connect, "SELECT COUNT(*) FROM tblVATDraft WHERE date(Period) = '2026-01-31'"))
             Assert.Equal(2, Count(connect, "SELECT COUNT(*) FROM tblVATTrans WHERE date(Period) = '2099-12-31'"))
