@@ -140,7 +140,7 @@ Public Class TradingInvoiceTests
         Assert.Equal(195.0, Scalar(connect, "SELECT SUM(CurrentLevel) FROM tblBinStock"), 2)
     End Sub
 
-    <Fact(Skip:="Posts once a service invoice takes the sales ledger's period (PeriodEndLedger.pnLedger, branch i22)")>
+    <Fact>
     Public Sub ServiceInvoiceOfTwoLinesPosts()
         Dim connect As String = NewCompany("Service Ltd")
 
