@@ -7,7 +7,6 @@ Imports Infragistics.Win.UltraWinGrid
 Imports BRAROZO.SME.Reports.UI.Win
 Imports BRAROZO.SME.BackupRestore.UI.Win
 Imports BRAROZO.Core.DataAccess
-Imports Microsoft.VisualBasic.CompilerServices
 
 
 ''' <summary>

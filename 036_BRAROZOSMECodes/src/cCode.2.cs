@@ -38,6 +38,7 @@ namespace BRAROZO.SME.Codes
 		private int VatCode;
 		private int controlAccount;
 		private bool assigned;
+		private Dates dates;
 		private DateTime created;
 
 		private cNominalAccount oldCode = null;
@@ -615,6 +616,7 @@ namespace BRAROZO.SME.Codes
 		/// </summary>
 		private void PopulateDetails(string connectBroker,OleDbDataReader objReader)
 		{
+			Dates dates = new Dates();
 			cNominalAccount newNominalCode = new cNominalAccount(connectBroker);
 			// Each load replaces the list's contents rather than appending.
 			this.Clear();

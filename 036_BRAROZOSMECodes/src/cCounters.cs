@@ -145,6 +145,7 @@ namespace BRAROZO.SME.Codes
 		public	virtual		int		Initialise()
 		{
 			
+			Dates dates = new Dates();
 			try
 			{
 				LedgerTransNo = 0;

@@ -13,7 +13,6 @@ using BRAROZO.SME.Ledger;
 using BRAROZO.SME.Licensing;
 using BRAROZO.SME.Period;
 using BRAROZO.SME.Stock;
-using Dates = BRAROZO.SME.Functions.cDates;
 
 namespace BRAROZO.SME.Financials.BusinessLogic
 {

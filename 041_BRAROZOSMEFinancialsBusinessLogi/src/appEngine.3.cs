@@ -14,7 +14,6 @@ using BRAROZO.SME.Ledger;
 using BRAROZO.SME.Licensing;
 using BRAROZO.SME.Codes;
 using BRAROZO.SME.Financials.Win.Events;
-using Dates = BRAROZO.SME.Functions.cDates;
 
 namespace BRAROZO.SME.Financials.BusinessLogic 
 {

@@ -5,7 +5,6 @@ using BRAROZO.SME.Codes;
 using BRAROZO.SME.Contact;
 using BRAROZO.SME.Invoice;
 using BRAROZO.SME.Ledger;
-using Dates = BRAROZO.SME.Functions.cDates;
 
 namespace BRAROZO.SME.Financials.BusinessLogic {
     public partial class appEngine {

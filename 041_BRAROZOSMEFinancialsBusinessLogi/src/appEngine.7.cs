@@ -6,7 +6,6 @@ using System.Windows.Forms;
 
 using BRAROZO.Core.DataAccess;
 
-using Dates = BRAROZO.SME.Functions.cDates;
 using Numbers = BRAROZO.SME.Functions.cNumbers;
 
 using BRAROZO.SME.Codes;

@@ -15,7 +15,6 @@ using BRAROZO.SME.Period;
 using BRAROZO.SME.Stock;
 
 using BRAROZO.SME.Financials.Win.Events;
-using Dates = BRAROZO.SME.Functions.cDates;
 
 namespace BRAROZO.SME.Financials.BusinessLogic
 {

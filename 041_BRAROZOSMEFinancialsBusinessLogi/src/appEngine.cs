@@ -9,7 +9,6 @@ using BRAROZO.SME.Ledger;
 using System.Windows.Forms;
 using System.Data;
 using BRAROZO.SME.Codes;
-using Dates = BRAROZO.SME.Functions.cDates;
 
 namespace BRAROZO.SME.Financials.BusinessLogic
 {

@@ -6,7 +6,6 @@ using BRAROZO.SME.Codes;
 using BRAROZO.SME.Contact;
 using BRAROZO.SME.Financials.Win.Events;
 using BRAROZO.SME.ClientSynch;
-using Dates = BRAROZO.SME.Functions.cDates;
 
 namespace BRAROZO.SME.Financials.BusinessLogic
 {

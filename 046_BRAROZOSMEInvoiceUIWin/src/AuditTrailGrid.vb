@@ -88,6 +88,7 @@ Public Class AuditTrailGrid
             Dim objAuditTrailList As New cAuditTrailList
             Dim objAuditTrailColl As New ArrayList
             Dim oFunctions As New BRAROZO.SME.Functions.Functions
+            Dim oDates As New Dates
 
             objAuditTrailList.Populate(m_ConnectionString)
 
@@ -182,6 +183,7 @@ Public Class AuditTrailGrid
         Try
             grdAuditTrail.DisplayLayout.AutoFitColumns = True
 
+            Dim oDates As New Dates
             Dim colNumber As Integer
 
             With grdAuditTrail.DisplayLayout.Bands(0)
