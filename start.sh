@@ -16,5 +16,6 @@ export LANG=en_GB.UTF-8 MONO_IOMAP=all
 if [ -n "$DISPLAY" ]; then
   exec mono $B/BRAROZO.SME.Financials.Win.FinApp.exe
 else
-  exec xvfb-run -a -s "-screen 0 1400x1050x24" mono $B/BRAROZO.SME.Financials.Win.FinApp.exe
+  # A window manager in the display, as on a desktop: without one Mono never sets Form.ActiveForm.
+  exec xvfb-run -a -s "-screen 0 1400x1050x24" bash -c "openbox >/dev/null 2>&1 & exec mono $B/BRAROZO.SME.Financials.Win.FinApp.exe"
 fi
