@@ -48,7 +48,7 @@ Public Class ConfigReaderWriter
             Case ConfigFileType.FinancialsSettings
                 sFullFilename = System.Environment.GetFolderPath(CType(System.Environment.SpecialFolder.CommonApplicationData, Environment.SpecialFolder)) & sCompany & "\FinancialsSettings.xml"
             Case ConfigFileType.CommonFiles
-                sFullFilename = System.Environment.GetFolderPath(CType(System.Environment.SpecialFolder.CommonApplicationData, Environment.SpecialFolder)) & sCompany & "\Common.xml"
+                sFullFilename = System.Environment.GetFolderPath(CType(System.Environment.SpecialFolder.CommonApplicationData, Environment.SpecialFolder)) & sCompany & "\Common.XML"
             Case ConfigFileType.FinancialsUserPreferences
                 sFullFilename = System.Environment.GetFolderPath(CType(System.Environment.SpecialFolder.LocalApplicationData, Environment.SpecialFolder)) & sCompany & "\Financials.xml"
         End Select
