@@ -135,9 +135,9 @@ Public Class SelectedCompanyDetails
             'Path and replace with a squiggly (~=The Current
             'Users Home Directory)
             If strDataPath.Length > 40 Then
-                x = InStrRev(strDataPath, "\")
+                x = strDataPath.LastIndexOfAny(New Char() {"\"c, "/"c}) + 1
 
-                x = InStrRev(strDataPath, "\", x - 1)
+                x = strDataPath.LastIndexOfAny(New Char() {"\"c, "/"c}, x - 2) + 1
 
                 strDataPath = "~" & strDataPath.Substring(x - 1)
 

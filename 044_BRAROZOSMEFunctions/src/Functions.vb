@@ -1140,7 +1140,7 @@ Close_Connection:
         Dim fileNameSeparator As Integer
         Dim myString As String = Nothing
 
-        fileNameSeparator = connectString.LastIndexOfAny(New Char() {CType("\", Char), CType(":", Char)})
+        fileNameSeparator = connectString.LastIndexOfAny(New Char() {CType("\", Char), CType("/", Char), CType(":", Char)})
 
         If fileNameSeparator < 0 Then
 
@@ -1194,15 +1194,15 @@ Close_Connection:
     End Function
 
     Public Function GetFilename(ByVal sFullFilename As String)
-        Dim sSeparator As String = "\"
-        Dim sFilename As String = Mid(sFullFilename, InStrRev(sFullFilename, sSeparator, Compare:=vbTextCompare) + 1, Len(sFullFilename) - InStrRev(sFullFilename, sSeparator, Compare:=vbTextCompare))
+        Dim sSeparator As Integer = Math.Max(InStrRev(sFullFilename, "\"), InStrRev(sFullFilename, "/"))
+        Dim sFilename As String = Mid(sFullFilename, sSeparator + 1, Len(sFullFilename) - sSeparator)
 
         Return sFilename
 
     End Function
 
     Public Shared Function GetPath(ByVal sFullFilename As String) As String
-        Dim sPath As String = Mid(sFullFilename, 1, InStrRev(sFullFilename, "\", Compare:=vbTextCompare))
+        Dim sPath As String = Mid(sFullFilename, 1, Math.Max(InStrRev(sFullFilename, "\"), InStrRev(sFullFilename, "/")))
 
         Return sPath
 
