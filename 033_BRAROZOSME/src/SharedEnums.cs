@@ -693,7 +693,7 @@ namespace BRAROZO.SME
 		emDatabaseView = 34,
 		emDatabaseSearch = 35,
 		LOCKED_REVISION = 36,
-		Unlock = 37,
+		Unlock = Normal,
 		emLocked = 38
 	}
 
