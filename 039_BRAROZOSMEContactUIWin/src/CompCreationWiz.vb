@@ -1206,7 +1206,9 @@ Public Class CompCreationWiz
                 End If
 
                 ' The host form closes before True is returned. The caller still runs its clean-up
-                ' and, for migrated files, the follow-up dialogs.
+                ' and, for migrated files, the follow-up dialogs. The application is enabled again
+                ' first: a form whose MDI parent is disabled ignores Close under Mono.
+                m_Events.FireDisableApplication(False)
                 If Not Me.ParentForm Is Nothing Then Me.ParentForm.Close()
                 Return True
             End If

@@ -599,8 +599,8 @@ Partial Public Class CompanyDetails
 
     Private Sub FillExistingDetails()
 
-        Me.txtCompanyName.Text = Me.m_CompanyObj.Name
         Me.originalText = m_CompanyObj.Name
+        Me.txtCompanyName.Text = Me.m_CompanyObj.Name
         Me.txtEmail.Text = m_CompanyObj.Email
         Me.txtFax.Text = m_CompanyObj.Fax
 

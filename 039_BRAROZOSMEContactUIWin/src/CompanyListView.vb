@@ -632,9 +632,11 @@ Public Class CompanyListView
         Dim oCompany As BRAROZO.SME.Licensing.Company
         Dim Result As DialogResult
         oCompany = CType(GetSelectedItem, BRAROZO.SME.Licensing.Company)
-        ' VerifyPassword may replace m_AppEngine with an engine for the selected file.
+        ' VerifyPassword may replace m_AppEngine with an engine for the selected file; the
+        ' session's engine is put back, so that the reload below repoints the open session.
+        Dim SessionEngine As BRAROZO.SME.Financials.BusinessLogic.appEngine = m_AppEngine
         If VerifyPassword(oCompany) Then
-            m_AppEngine = Nothing
+            m_AppEngine = SessionEngine
             MsgBox("On the next screen choose the location and name for the data file", MsgBoxStyle.OkOnly, "Rename Data File")
             SaveFile.Filter = "BRAROZO Bookkeeping files (*.ACC)|*.ACC|All files (*.*)|*.*"
             SaveFile.DefaultExt = ".ACC"
