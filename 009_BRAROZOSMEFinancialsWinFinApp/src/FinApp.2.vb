@@ -36,7 +36,7 @@ Partial Public Class FinApp
     Private ReadOnly Property IsAutoUpdateEnabled() As Boolean
         Get
             Dim c As BRAROZO.SME.Functions.ConfigReaderWriter = New BRAROZO.SME.Functions.ConfigReaderWriter
-            Dim result As Boolean = c.ConvertToBoolean(c.ReadXMLData("UserPreferences", "AutoUpdate", BRAROZO.SME.Functions.ConfigReaderWriter.ConfigFileType.Application))
+            Dim result As Boolean = c.ConvertToBoolean(c.ReadXMLData("UserPreferences", "AutoUpdate", BRAROZO.SME.Functions.ConfigReaderWriter.ConfigFileType.User))
             c = Nothing
             Return result
         End Get
