@@ -10,7 +10,7 @@ D=/usr/share/BRAROZO
 [ -f $B/BRAROZO.SME.Financials.Win.FinApp.exe ] || dotnet build 009_BRAROZOSMEFinancialsWinFinApp/src/BRAROZO.SME.Financials.Win.FinApp.vbproj
 mkdir -p $D
 cp -n $S/Common.XML $S/Defaults.XML $S/FinancialsSettings.xml $S/bktemp.dat $D/
-export LANG=en_GB.UTF-8 MONO_IOMAP=all
+export LANG=en_GB.UTF-8 MONO_IOMAP=all MONO_HELP_VIEWER=xchm
 # The nominal charts the new-company wizard offers, made from the chart files by the program's data layer.
 [ -f $D/Charts.mdb ] || MONO_PATH=$B csharp -r:$B/BRAROZO.Core.DataAccess.dll -e "BRAROZO.Core.DataAccess.dataLayer.CreateNewDatabase(\"$D/Charts.mdb\", \"\", \"$S/Charts.xsd\", \"$S/Charts.xml\", \"$S/Charts_qry.xml\");"
 if [ -n "$DISPLAY" ]; then

@@ -491,10 +491,11 @@ Partial Public Class FinApp
         Dim strHelpFilePath As String
 
         ' The path comes from StartupPath, so the help file is found next to the executable
-        ' whatever the current directory is.
+        ' whatever the current directory is. Mono opens the file only through this overload
+        ' (the one with a HelpNavigator does nothing there); the viewer shows its contents.
         strHelpFilePath = System.Windows.Forms.Application.StartupPath + "\bkhelp.chm"
 
-        Help.ShowHelp(Me, strHelpFilePath, HelpNavigator.TableOfContents)
+        Help.ShowHelp(Me, strHelpFilePath)
 
     End Sub
     Private Sub HelpMenuSearch_ToolClick(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinToolbars.ToolClickEventArgs) Handles HelpMenuSearch.ToolClick
@@ -507,8 +508,8 @@ Partial Public Class FinApp
 
         Dim myHelp As Help
         ' ShowHelp is Shared, so calling it through a Help variable that was never assigned still
-        ' works. The empty keyword opens the Find page of the help file.
-        myHelp.ShowHelp(Me, strHelpFilePath, HelpNavigator.Find, "")
+        ' works. Mono opens the file only through this overload, and the viewer has its own search.
+        myHelp.ShowHelp(Me, strHelpFilePath)
 
     End Sub
     Private Sub HelpMenuAbout_ToolClick(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinToolbars.ToolClickEventArgs) Handles HelpMenuAbout.ToolClick
