@@ -1,0 +1,137 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports BRAROZO.Core.DataAccess
+Imports BRAROZO.SME
+Imports BRAROZO.SME.Contact
+Imports BRAROZO.SME.Contact.UI.Win
+Imports BRAROZO.SME.Financials.BusinessLogic
+Imports BRAROZO.SME.Functions
+Imports BRAROZO.SME.Licensing
+
+''' <summary>
+''' The company and licence files as the company list, Options and the locate dialog handle them: bk.dat's
+''' folder kept in Common.XML (written where License looks, and put back afterwards), company files named by
+''' the / paths Mono's file dialogs return, and a company file opened from the Open dialog.
+''' </summary>
+Public Class CompanyFilesWinTests
+
+    <Fact>
+    Public Sub TheLicenceIsReadFromTheFolderTheLocateDialogStores()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) & "/"
+        Directory.CreateDirectory(dir)
+        File.Create(dir & "bk.dat").Close()
+        Using New CommonFile("")
+            ' As LocateCentralDB (and Options > Move/Change Location) store the folder of the picked bk.dat.
+            Call New ConfigReaderWriter().WriteXMLData("configuration", "CommonFilesLocation", ConfigReaderWriter.ConfigFileType.AllUsers, dir)
+            Dim licence As New License
+            licence.UpdateCentralDatabase()
+            licence.GetLicence(1)
+            Assert.Equal(dir, licence.CentralDBPath)
+            Assert.Equal("BRAROZO Evaluation", licence.CompanyName)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ACompanyFilePickedInTheOpenDialogIsFoundByItsFolderAndName()
+        ' RefreshApplication and the window title take the file from the connection string this way.
+        Dim funcs As New BRAROZO.SME.Functions.Functions
+        Dim connect As String = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=/home/user/BRAROZO/Renamed.ACC"
+        Assert.Equal("/home/user/BRAROZO/", funcs.ExtractPathFromConnectionString(connect))
+        Assert.Equal("Renamed.ACC", funcs.ExtractFilenameFromConnectionString(connect))
+    End Sub
+
+    <Fact>
+    Public Sub TheSelectedCompanyShowsTheEndOfALongPath()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "renamed company files", Path.GetRandomFileName())
+        Directory.CreateDirectory(dir)
+        Dim file As String = Path.Combine(dir, "Renamed.ACC")
+        Dim company As New cCompany
+        company.Name = "Renamed Ltd"
+        appEngine.NewCompany(company, file, "", "", True, ChartType.Standard, NominalFormat.Limited, Nothing)
+        Dim entry As New Company
+        entry.CompanyName = "Renamed Ltd"
+        entry.DataPath = file
+        Using form As New Form
+            Dim details As New SelectedCompanyDetails
+            form.Controls.Add(details)
+            form.Show()
+            details.SelectionChanged(entry)
+            Assert.Equal("~/" & Path.GetFileName(dir) & "/Renamed.ACC", details.Controls.Find("DataPath", True)(0).Text)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Opening a file checks its version against Application.ProductVersion, which in the runner's own domain is the
+    ''' runner's ("2.9.3+..."): the job runs in a domain of its own, as BackupRestoreTests does.
+    ''' </summary>
+    <Fact>
+    Public Sub OpeningACompanyFileDeletedFromTheLicencePutsItBack()
+        Dim domain As AppDomain = AppDomain.CreateDomain("open", Nothing, New AppDomainSetup With {.ApplicationBase = Path.GetDirectoryName(GetType(CompanyFilesWinTests).Assembly.Location)})
+        Try
+            domain.DoCallBack(AddressOf DeleteFromTheLicenceAndOpen)
+            Assert.Equal("", CStr(domain.GetData("deleted")))
+            Assert.Equal("Reopened Ltd", CStr(domain.GetData("reopened")))
+        Finally
+            AppDomain.Unload(domain)
+        End Try
+    End Sub
+
+    Private Shared Sub DeleteFromTheLicenceAndOpen()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) & "/"
+        Directory.CreateDirectory(dir)
+        File.Create(dir & "bk.dat").Close()
+        Using New CommonFile(dir)
+            Dim licence As New License
+            licence.UpdateCentralDatabase()
+            Dim file As String = dir & "Books.ACC"
+            Dim company As New cCompany
+            company.Name = "Reopened Ltd"
+            company = appEngine.NewCompany(company, file, "", "", True, ChartType.Standard, NominalFormat.Limited, Nothing)
+            Dim connect As String = GLOBALS.DBProvider & file
+            appEngine.ImportCharts(connect)
+            Dim engine As New appEngine(connect, True)
+            engine.RegisterCurrentCompany(True, company, ChartType.Standard)
+            ' The wizard's last steps: the session settings saved with the company.
+            engine.SetAppEngineSettings(company, VatRegistration.StandVatAcc, False, "", "", 1, 0, Date.Now, "user", "network", 1, False)
+            engine.SaveSettings(connect)
+            ' A company in normal use, as the counters keep its mode.
+            engine.CurrentCompany.CurrentMode = EditingMode.Normal
+            engine.dispose()
+
+            ' Company list > Delete Company.
+            licence.GetLicence(1)
+            licence.GiveLicense(licence.FindCompany(engine.CompanyGuid))
+            licence.GetLicence(1)
+            AppDomain.CurrentDomain.SetData("deleted", If(licence.FindCompany(engine.CompanyGuid) Is Nothing, "", "still registered"))
+
+            ' File > Open An Existing Company, the file picked.
+            Dim funcs As New CommonContactFuncs(Nothing, Nothing)
+            funcs.OpenSpecifiedCompany("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & file)
+            funcs.Dispose()
+            licence.GetLicence(1)
+            Dim entry As Company = licence.FindCompany(engine.CompanyGuid)
+            AppDomain.CurrentDomain.SetData("reopened", If(entry Is Nothing, "", entry.CompanyName))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Common.XML with the given bk.dat folder, where License reads it; Dispose puts back what was there.
+    ''' </summary>
+    Private Class CommonFile
+        Implements IDisposable
+
+        Private ReadOnly file As String = New License().ConfigFilePath.Replace("\"c, "/"c)
+        Private ReadOnly saved As String
+
+        Public Sub New(ByVal dir As String)
+            saved = If(IO.File.Exists(file), IO.File.ReadAllText(file), Nothing)
+            Directory.CreateDirectory(Path.GetDirectoryName(file))
+            IO.File.WriteAllText(file, "<configuration><CommonFilesLocation>" & dir & "</CommonFilesLocation></configuration>")
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            If saved Is Nothing Then IO.File.Delete(file) Else IO.File.WriteAllText(file, saved)
+        End Sub
+    End Class
+
+End Class
