@@ -114,6 +114,57 @@ Public Class CompanyFilesWinTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub EditCompanyDetailsSavesAPhoneNumberWithoutTheLicenceQuestion()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) & "/"
+        Directory.CreateDirectory(dir)
+        File.Create(dir & "bk.dat").Close()
+        Using New CommonFile(dir)
+            Call New License().UpdateCentralDatabase()
+            Dim file As String = dir & "Books.ACC"
+            Dim company As New cCompany
+            company.Name = "Details Ltd"
+            company = appEngine.NewCompany(company, file, "", "", True, ChartType.Standard, NominalFormat.Limited, Nothing)
+            Dim connect As String = GLOBALS.DBProvider & file
+            appEngine.ImportCharts(connect)
+            Dim engine As New appEngine(connect, True)
+            engine.RegisterCurrentCompany(True, company, ChartType.Standard)
+            engine.Licence = New License
+            engine.Licence.GetLicence(1)
+
+            ' Message boxes are answered No and their captions kept.
+            Dim seen As New List(Of String)
+            Dim answer As New Timer With {.Interval = 200}
+            AddHandler answer.Tick, Sub()
+                                        For Each f As Form In Application.OpenForms
+                                            If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible Then
+                                                seen.Add(f.Text)
+                                                f.DialogResult = DialogResult.No
+                                                Exit For
+                                            End If
+                                        Next
+                                    End Sub
+            Using form As New Form
+                Dim details As New CompanyDetails
+                details.AppEngine = engine
+                details.BusinessObject = New cCompany(connect)
+                details.BusinessObject.Refresh()
+                form.Controls.Add(details)
+                form.Show()
+                answer.Start()
+                details.Controls.Find("txtTelephone", True)(0).Text = "01632 960123"
+                ' Save, as the Save tool raises it.
+                GetType(CompanyDetails).GetMethod("SaveCompany", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(details, Nothing)
+                answer.Stop()
+            End Using
+            Assert.Empty(seen)
+            Dim saved As New cCompany(connect)
+            saved.Refresh()
+            Assert.Equal("01632 960123", saved.Telephone)
+            Assert.Equal("Details Ltd", saved.Name)
+        End Using
+    End Sub
+
     ''' <summary>
     ''' Common.XML with the given bk.dat folder, where License reads it; Dispose puts back what was there.
     ''' </summary>
