@@ -3,13 +3,15 @@ Imports BRAROZO.SME.Functions
 
 ''' <summary>
 ''' 009 FinApp: what a start reads of the user's settings, and the help the Help menu opens. The user's
-''' Financials.xml follows XDG_DATA_HOME under Mono, pointed at a temporary folder.
+''' Financials.xml follows XDG_DATA_HOME under Mono, pointed at a temporary folder. The screens a FinApp makes
+''' stay subscribed to the shared events; as the run's process would end, the subscriptions are put back.
 ''' </summary>
 Public Class FinAppStartTests
 
     <Fact>
     Public Sub TheUpdateTickInOptionsIsWhatTheNextStartReads()
         Dim oldHome As String = Environment.GetEnvironmentVariable("XDG_DATA_HOME")
+        Dim subscribed As Dictionary(Of FieldInfo, Object) = SharedEvents()
         Environment.SetEnvironmentVariable("XDG_DATA_HOME", Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()))
         Try
             Dim config As New ConfigReaderWriter
@@ -24,6 +26,7 @@ Public Class FinAppStartTests
             End Using
         Finally
             Environment.SetEnvironmentVariable("XDG_DATA_HOME", oldHome)
+            PutBack(subscribed)
         End Try
     End Sub
 
@@ -35,6 +38,7 @@ Public Class FinAppStartTests
         File.WriteAllText(dir & "viewer", "#!/bin/sh" & vbLf & "echo ""$@"" > " & dir & "opened" & vbLf)
         Process.Start("chmod", "+x " & dir & "viewer").WaitForExit()
         Dim oldViewer As String = Environment.GetEnvironmentVariable("MONO_HELP_VIEWER")
+        Dim subscribed As Dictionary(Of FieldInfo, Object) = SharedEvents()
         Environment.SetEnvironmentVariable("MONO_HELP_VIEWER", dir & "viewer")
         Try
             Using main As New BRAROZO.SME.Financials.Win.FinApp.FinApp
@@ -49,7 +53,22 @@ Public Class FinAppStartTests
             End Using
         Finally
             Environment.SetEnvironmentVariable("MONO_HELP_VIEWER", oldViewer)
+            PutBack(subscribed)
         End Try
+    End Sub
+
+    Private Shared Function SharedEvents() As Dictionary(Of FieldInfo, Object)
+        Dim subscribed As New Dictionary(Of FieldInfo, Object)
+        For Each fi As FieldInfo In GetType(BRAROZO.SME.Financials.Win.Events.Events).GetFields(BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public)
+            If GetType([Delegate]).IsAssignableFrom(fi.FieldType) Then subscribed(fi) = fi.GetValue(Nothing)
+        Next
+        Return subscribed
+    End Function
+
+    Private Shared Sub PutBack(ByVal subscribed As Dictionary(Of FieldInfo, Object))
+        For Each fi As FieldInfo In subscribed.Keys
+            fi.SetValue(Nothing, subscribed(fi))
+        Next
     End Sub
 
 End Class
