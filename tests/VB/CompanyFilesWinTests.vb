@@ -81,24 +81,13 @@ Public Class CompanyFilesWinTests
         Directory.CreateDirectory(dir)
         File.Create(dir & "bk.dat").Close()
         Using New CommonFile(dir)
-            Dim licence As New License
-            licence.UpdateCentralDatabase()
-            Dim file As String = dir & "Books.ACC"
-            Dim company As New cCompany
-            company.Name = "Reopened Ltd"
-            company = appEngine.NewCompany(company, file, "", "", True, ChartType.Standard, NominalFormat.Limited, Nothing)
-            Dim connect As String = GLOBALS.DBProvider & file
-            appEngine.ImportCharts(connect)
-            Dim engine As New appEngine(connect, True)
-            engine.RegisterCurrentCompany(True, company, ChartType.Standard)
-            ' The wizard's last steps: the session settings saved with the company.
-            engine.SetAppEngineSettings(company, VatRegistration.StandVatAcc, False, "", "", 1, 0, Date.Now, "user", "network", 1, False)
-            engine.SaveSettings(connect)
+            Dim engine As appEngine = RegisteredCompany(dir, "Reopened Ltd")
             ' A company in normal use, as the counters keep its mode.
             engine.CurrentCompany.CurrentMode = EditingMode.Normal
             engine.dispose()
 
             ' Company list > Delete Company.
+            Dim licence As New License
             licence.GetLicence(1)
             licence.GiveLicense(licence.FindCompany(engine.CompanyGuid))
             licence.GetLicence(1)
@@ -106,7 +95,7 @@ Public Class CompanyFilesWinTests
 
             ' File > Open An Existing Company, the file picked.
             Dim funcs As New CommonContactFuncs(Nothing, Nothing)
-            funcs.OpenSpecifiedCompany("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & file)
+            funcs.OpenSpecifiedCompany("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & dir & "Books.ACC")
             funcs.Dispose()
             licence.GetLicence(1)
             Dim entry As Company = licence.FindCompany(engine.CompanyGuid)
@@ -120,15 +109,8 @@ Public Class CompanyFilesWinTests
         Directory.CreateDirectory(dir)
         File.Create(dir & "bk.dat").Close()
         Using New CommonFile(dir)
-            Call New License().UpdateCentralDatabase()
-            Dim file As String = dir & "Books.ACC"
-            Dim company As New cCompany
-            company.Name = "Details Ltd"
-            company = appEngine.NewCompany(company, file, "", "", True, ChartType.Standard, NominalFormat.Limited, Nothing)
-            Dim connect As String = GLOBALS.DBProvider & file
-            appEngine.ImportCharts(connect)
-            Dim engine As New appEngine(connect, True)
-            engine.RegisterCurrentCompany(True, company, ChartType.Standard)
+            Dim engine As appEngine = RegisteredCompany(dir, "Details Ltd")
+            Dim connect As String = engine.ConnectionBroker
             engine.Licence = New License
             engine.Licence.GetLicence(1)
 
@@ -164,6 +146,25 @@ Public Class CompanyFilesWinTests
             Assert.Equal("Details Ltd", saved.Name)
         End Using
     End Sub
+
+    ''' <summary>
+    ''' A company file made and registered in dir's bk.dat (Common.XML already pointing there), with the session
+    ''' settings the wizard's last steps save.
+    ''' </summary>
+    Private Shared Function RegisteredCompany(ByVal dir As String, ByVal name As String) As appEngine
+        Call New License().UpdateCentralDatabase()
+        Dim file As String = dir & "Books.ACC"
+        Dim company As New cCompany
+        company.Name = name
+        company = appEngine.NewCompany(company, file, "", "", True, ChartType.Standard, NominalFormat.Limited, Nothing)
+        Dim connect As String = GLOBALS.DBProvider & file
+        appEngine.ImportCharts(connect)
+        Dim engine As New appEngine(connect, True)
+        engine.RegisterCurrentCompany(True, company, ChartType.Standard)
+        engine.SetAppEngineSettings(company, VatRegistration.StandVatAcc, False, "", "", 1, 0, Date.Now, "user", "network", 1, False)
+        engine.SaveSettings(connect)
+        Return engine
+    End Function
 
     ''' <summary>
     ''' Common.XML with the given bk.dat folder, where License reads it; Dispose puts back what was there.
