@@ -103,6 +103,66 @@ Public Class CompanyFilesWinTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The reload after the rename checks the file's version against Application.ProductVersion: a domain of
+    ''' its own, as above. Message boxes are answered OK, and the save dialog is given the new name and saved.
+    ''' </summary>
+    <Fact>
+    Public Sub RenameDatafileMovesTheOpenSessionToTheNewFile()
+        Dim domain As AppDomain = AppDomain.CreateDomain("rename", Nothing, New AppDomainSetup With {.ApplicationBase = Path.GetDirectoryName(GetType(CompanyFilesWinTests).Assembly.Location)})
+        Try
+            domain.DoCallBack(AddressOf RenameTheOpenCompany)
+            Assert.EndsWith("Data Source=" & CStr(domain.GetData("renamed")), CStr(domain.GetData("session")))
+            Assert.False(CBool(domain.GetData("old file kept")))
+        Finally
+            AppDomain.Unload(domain)
+        End Try
+    End Sub
+
+    Private Shared Sub RenameTheOpenCompany()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) & "/"
+        Directory.CreateDirectory(dir)
+        File.Create(dir & "bk.dat").Close()
+        Dim renamed As String = dir & "Renamed.ACC"
+        Using New CommonFile(dir)
+            Dim engine As appEngine = RegisteredCompany(dir, "Renamed Ltd")
+            engine.Licence = New License
+            engine.Licence.GetLicence(1)
+            Dim answer As New Timer With {.Interval = 200}
+            AddHandler answer.Tick, Sub()
+                                        For Each f As Form In Application.OpenForms
+                                            If f.Visible AndAlso f.GetType().Name = "MessageBoxForm" Then
+                                                f.DialogResult = DialogResult.OK
+                                                Exit For
+                                            ElseIf f.Visible AndAlso f.Text = "Select the name and directory of the new datafile" Then
+                                                Controls(f).OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = renamed
+                                                Controls(f).OfType(Of Button)().First(Function(b) b.Text = "Save").PerformClick()
+                                                Exit For
+                                            End If
+                                        Next
+                                    End Sub
+            Using form As New Form
+                Dim list As New CompanyListView(form)
+                list.AppEngine = engine
+                list.License = engine.Licence
+                form.Controls.Add(list)
+                form.Show()
+                CType(list.Controls.Find("lvCompanyList", True)(0), ListView).Items.Cast(Of ListViewItem)().Single(Function(i) i.SubItems(1).Text.StartsWith(dir)).Selected = True
+                answer.Start()
+                ' The company list's right-click menu > Rename Datafile.
+                list.RenameCompany()
+                answer.Stop()
+            End Using
+            AppDomain.CurrentDomain.SetData("renamed", renamed)
+            AppDomain.CurrentDomain.SetData("session", engine.ConnectionBroker)
+            AppDomain.CurrentDomain.SetData("old file kept", File.Exists(dir & "Books.ACC"))
+        End Using
+    End Sub
+
+    Private Shared Function Controls(ByVal parent As Control) As IEnumerable(Of Control)
+        Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(Controls(c)))
+    End Function
+
     <Fact>
     Public Sub EditCompanyDetailsSavesAPhoneNumberWithoutTheLicenceQuestion()
         Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) & "/"
