@@ -17,9 +17,7 @@ Public Class CompanyFilesWinTests
 
     <Fact>
     Public Sub TheLicenceIsReadFromTheFolderTheLocateDialogStores()
-        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) & "/"
-        Directory.CreateDirectory(dir)
-        File.Create(dir & "bk.dat").Close()
+        Dim dir As String = FolderWithLicenceFile()
         Using New CommonFile("")
             ' As LocateCentralDB (and Options > Move/Change Location) store the folder of the picked bk.dat.
             Call New ConfigReaderWriter().WriteXMLData("configuration", "CommonFilesLocation", ConfigReaderWriter.ConfigFileType.AllUsers, dir)
@@ -66,20 +64,13 @@ Public Class CompanyFilesWinTests
     ''' </summary>
     <Fact>
     Public Sub OpeningACompanyFileDeletedFromTheLicencePutsItBack()
-        Dim domain As AppDomain = AppDomain.CreateDomain("open", Nothing, New AppDomainSetup With {.ApplicationBase = Path.GetDirectoryName(GetType(CompanyFilesWinTests).Assembly.Location)})
-        Try
-            domain.DoCallBack(AddressOf DeleteFromTheLicenceAndOpen)
-            Assert.Equal("", CStr(domain.GetData("deleted")))
-            Assert.Equal("Reopened Ltd", CStr(domain.GetData("reopened")))
-        Finally
-            AppDomain.Unload(domain)
-        End Try
+        Dim found As Object() = InOwnDomain(AddressOf DeleteFromTheLicenceAndOpen, "deleted", "reopened")
+        Assert.Equal("", CStr(found(0)))
+        Assert.Equal("Reopened Ltd", CStr(found(1)))
     End Sub
 
     Private Shared Sub DeleteFromTheLicenceAndOpen()
-        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) & "/"
-        Directory.CreateDirectory(dir)
-        File.Create(dir & "bk.dat").Close()
+        Dim dir As String = FolderWithLicenceFile()
         Using New CommonFile(dir)
             Dim engine As appEngine = RegisteredCompany(dir, "Reopened Ltd")
             ' A company in normal use, as the counters keep its mode.
@@ -109,20 +100,13 @@ Public Class CompanyFilesWinTests
     ''' </summary>
     <Fact>
     Public Sub RenameDatafileMovesTheOpenSessionToTheNewFile()
-        Dim domain As AppDomain = AppDomain.CreateDomain("rename", Nothing, New AppDomainSetup With {.ApplicationBase = Path.GetDirectoryName(GetType(CompanyFilesWinTests).Assembly.Location)})
-        Try
-            domain.DoCallBack(AddressOf RenameTheOpenCompany)
-            Assert.EndsWith("Data Source=" & CStr(domain.GetData("renamed")), CStr(domain.GetData("session")))
-            Assert.False(CBool(domain.GetData("old file kept")))
-        Finally
-            AppDomain.Unload(domain)
-        End Try
+        Dim found As Object() = InOwnDomain(AddressOf RenameTheOpenCompany, "renamed", "session", "old file kept")
+        Assert.EndsWith("Data Source=" & CStr(found(0)), CStr(found(1)))
+        Assert.False(CBool(found(2)))
     End Sub
 
     Private Shared Sub RenameTheOpenCompany()
-        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) & "/"
-        Directory.CreateDirectory(dir)
-        File.Create(dir & "bk.dat").Close()
+        Dim dir As String = FolderWithLicenceFile()
         Dim renamed As String = dir & "Renamed.ACC"
         Using New CommonFile(dir)
             Dim engine As appEngine = RegisteredCompany(dir, "Renamed Ltd")
@@ -165,9 +149,7 @@ Public Class CompanyFilesWinTests
 
     <Fact>
     Public Sub EditCompanyDetailsSavesAPhoneNumberWithoutTheLicenceQuestion()
-        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) & "/"
-        Directory.CreateDirectory(dir)
-        File.Create(dir & "bk.dat").Close()
+        Dim dir As String = FolderWithLicenceFile()
         Using New CommonFile(dir)
             Dim engine As appEngine = RegisteredCompany(dir, "Details Ltd")
             Dim connect As String = engine.ConnectionBroker
@@ -224,6 +206,26 @@ Public Class CompanyFilesWinTests
         engine.SetAppEngineSettings(company, VatRegistration.StandVatAcc, False, "", "", 1, 0, Date.Now, "user", "network", 1, False)
         engine.SaveSettings(connect)
         Return engine
+    End Function
+
+    Private Shared Function FolderWithLicenceFile() As String
+        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) & "/"
+        Directory.CreateDirectory(dir)
+        File.Create(dir & "bk.dat").Close()
+        Return dir
+    End Function
+
+    ''' <summary>
+    ''' Runs the job in a domain of its own and gives back the values it set under the names.
+    ''' </summary>
+    Private Shared Function InOwnDomain(ByVal job As CrossAppDomainDelegate, ByVal ParamArray names() As String) As Object()
+        Dim domain As AppDomain = AppDomain.CreateDomain("job", Nothing, New AppDomainSetup With {.ApplicationBase = Path.GetDirectoryName(GetType(CompanyFilesWinTests).Assembly.Location)})
+        Try
+            domain.DoCallBack(job)
+            Return names.Select(Function(n) domain.GetData(n)).ToArray()
+        Finally
+            AppDomain.Unload(domain)
+        End Try
     End Function
 
     ''' <summary>
