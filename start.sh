@@ -10,11 +10,12 @@ D=/usr/share/BRAROZO
 [ -f $B/BRAROZO.SME.Financials.Win.FinApp.exe ] || dotnet build 009_BRAROZOSMEFinancialsWinFinApp/src/BRAROZO.SME.Financials.Win.FinApp.vbproj
 mkdir -p $D
 cp -n $S/Common.XML $S/Defaults.XML $S/FinancialsSettings.xml $S/bktemp.dat $D/
-export LANG=en_GB.UTF-8 MONO_IOMAP=all
+export LANG=en_GB.UTF-8 MONO_IOMAP=all MONO_HELP_VIEWER=xchm
 # The nominal charts the new-company wizard offers, made from the chart files by the program's data layer.
 [ -f $D/Charts.mdb ] || MONO_PATH=$B csharp -r:$B/BRAROZO.Core.DataAccess.dll -e "BRAROZO.Core.DataAccess.dataLayer.CreateNewDatabase(\"$D/Charts.mdb\", \"\", \"$S/Charts.xsd\", \"$S/Charts.xml\", \"$S/Charts_qry.xml\");"
 if [ -n "$DISPLAY" ]; then
   exec mono $B/BRAROZO.SME.Financials.Win.FinApp.exe
 else
-  exec xvfb-run -a -s "-screen 0 1400x1050x24" mono $B/BRAROZO.SME.Financials.Win.FinApp.exe
+  # A window manager in the display, as on a desktop: without one Mono never sets Form.ActiveForm.
+  exec xvfb-run -a -s "-screen 0 1400x1050x24" bash -c "openbox >/dev/null 2>&1 & exec mono $B/BRAROZO.SME.Financials.Win.FinApp.exe"
 fi
