@@ -684,8 +684,8 @@ Public Class StockDetailsExisting
                         End If
                     Else
                         ' Tab or Enter in MaxLevel on the last row adds a new row once that row
-                        ' has a bin. This relies on cell index 13 holding the row's cBin.
-                        If grdBinLevels.ActiveCell.Row.HasNextSibling() = False And UCase(grdBinLevels.ActiveCell.Column.Key) = "MAXLEVEL" And CType(grdBinLevels.ActiveRow.Cells(13).Value, cBin).Description.Length > 0 Then
+                        ' has a bin.
+                        If grdBinLevels.ActiveCell.Row.HasNextSibling() = False And UCase(grdBinLevels.ActiveCell.Column.Key) = "MAXLEVEL" And CType(grdBinLevels.ActiveRow.Cells("Bin").Value, cBin).Description.Length > 0 Then
                             AddNewRow()
                         End If
                     End If

@@ -1051,7 +1051,7 @@ Public Class StockDetailsNew
         Else
           'if we are on the last row, last column, if there is data then add a new line
           If grdBinLevels.ActiveCell.Row.HasNextSibling = False And UCase(grdBinLevels.ActiveCell.Column.Key) = "MAXLEVEL" _
-             And CType(grdBinLevels.ActiveRow.Cells(13).Value, cBin).Description.Length > 0 Then
+             And CType(grdBinLevels.ActiveRow.Cells("Bin").Value, cBin).Description.Length > 0 Then
             'add a new row then
             AddNewRow()
 

@@ -179,11 +179,20 @@ namespace BRAROZO.SME
 		#endregion
 
 		#region ITypedList
+		/// <summary>
+		/// The properties the item class marks with DisplayPropertyCollection, in their order; all
+		/// of them where it marks none.
+		/// </summary>
 		public PropertyDescriptorCollection GetItemProperties(PropertyDescriptor[] listAccessors)
 		{
-			if(listAccessors == null || listAccessors.Length == 0)
-				return TypeDescriptor.GetProperties(itemType);
-			return TypeDescriptor.GetProperties(listAccessors[listAccessors.Length - 1].PropertyType);
+			if(listAccessors != null && listAccessors.Length > 0)
+				return TypeDescriptor.GetProperties(listAccessors[listAccessors.Length - 1].PropertyType);
+			PropertyDescriptorCollection all = TypeDescriptor.GetProperties(itemType);
+			ArrayList shown = new ArrayList();
+			foreach(PropertyDescriptor p in all)
+				if(p.Attributes[typeof(DisplayPropertyCollectionAttribute)] != null)
+					shown.Add(p);
+			return shown.Count == 0 ? all : new PropertyDescriptorCollection((PropertyDescriptor[])shown.ToArray(typeof(PropertyDescriptor)));
 		}
 
 		public string GetListName(PropertyDescriptor[] listAccessors)

@@ -77,6 +77,7 @@ namespace BRAROZO.SME.Stock
 		///<summary>
 		///Gets or sets the <see cref="bin">cBin</see> the level is held in; created on first read.
 		///</summary>
+		[DisplayPropertyCollectionAttribute(true)]
 		public cBin Bin
 		{
 			get
@@ -92,6 +93,7 @@ namespace BRAROZO.SME.Stock
 		public string Code{get{return(sCode);}set{sCode = value;}}
 		public string Description{get{return(sDesc);}set{sDesc = value;}}
 		public int PhysicalLevel{get{return(nPhysicalLevel);}set{nPhysicalLevel = value;}}
+		[DisplayPropertyCollectionAttribute(true)]
 		public bool NewRecord{get{return(bNewRecord);}set{bNewRecord = value;}}
 
 		public string ConnectionBroker

@@ -45,6 +45,8 @@ namespace Infragistics.Win.UltraWinGrid
 
         public UIElement UIElement => Grid?.MakeUIElement();
 
+        public UltraGridRow ActiveRow => Grid?.ActiveRow;
+
         // Filters are evaluated again on every row and the display follows.
         public void RefreshFilters() => Grid?.RefilterAndShow();
     }

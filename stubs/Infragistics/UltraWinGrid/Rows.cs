@@ -101,6 +101,7 @@ namespace Infragistics.Win.UltraWinGrid
         private bool hidden;
         private bool expanded;
         private Activation activation;
+        private bool inEdit;
 
         internal UltraGridRow(RowsCollection parentCollection, object listObject, int listIndex)
         {
@@ -207,10 +208,28 @@ namespace Infragistics.Win.UltraWinGrid
             return column.DefaultCellValue;
         }
 
+        // A bound item that is an IEditableObject is put in edit before its first cell is written (BeginEdit) and
+        // taken out when the row's update is committed (EndEdit), as a bound grid does.
         internal void SetValue(UltraGridColumn column, object value)
         {
-            if (column.Property != null) column.Property.SetValue(ListObject, value);
-            else unbound[column] = value;
+            if (column.Property == null)
+            {
+                unbound[column] = value;
+                return;
+            }
+            if (!inEdit && ListObject is System.ComponentModel.IEditableObject item)
+            {
+                item.BeginEdit();
+                inEdit = true;
+            }
+            column.Property.SetValue(ListObject, value);
+        }
+
+        internal void CommitEdit()
+        {
+            if (!inEdit) return;
+            inEdit = false;
+            ((System.ComponentModel.IEditableObject)ListObject).EndEdit();
         }
 
         internal IEnumerable<RowsCollection> ChildCollections()

@@ -28,6 +28,7 @@ namespace Infragistics.Win.UltraWinGrid
         private int updateDepth;
         private bool initializing, bindPending, layoutPending, rebuildPending, inLayoutEvent, syncing, committing, reloadPosted;
         private bool rowsDirty;
+        private int initializingRows;
         private readonly HashSet<Control> hookedEditors = new HashSet<Control>();
 
         public event InitializeLayoutEventHandler InitializeLayout;
@@ -161,8 +162,11 @@ namespace Infragistics.Win.UltraWinGrid
         public void UpdateData()
         {
             if (View.IsCurrentCellInEditMode) View.EndEdit();
-            foreach (UltraGridRow r in rows.Items)
+            foreach (UltraGridRow r in LoadedCollections().SelectMany(c => c.Items).ToList())
+            {
+                r.CommitEdit();
                 if (r.ListObject is DataRowView v && v.IsEdit) v.EndEdit();
+            }
         }
 
         // ---- binding -------------------------------------------------------------------------------------------
@@ -170,6 +174,7 @@ namespace Infragistics.Win.UltraWinGrid
         private void Bind()
         {
             if (View.IsCurrentCellInEditMode) View.CancelEdit();
+            activeRow?.CommitEdit();
             activeRow = null;
             activeCell = null;
             Selected.Rows.Clear();
@@ -192,8 +197,9 @@ namespace Infragistics.Win.UltraWinGrid
             rows = new RowsCollection(this, band0, null, list ?? new ArrayList());
             notifying = list as IBindingList;
             if (notifying != null) notifying.ListChanged += OnListChanged;
+            // As the control does, InitializeLayout comes only when there is a data source with columns to lay out.
             inLayoutEvent = true;
-            try { Fire(GridEventIds.InitializeLayout, () => InitializeLayout?.Invoke(this, new InitializeLayoutEventArgs(DisplayLayout))); }
+            try { if (band0.Columns.Count > 0) Fire(GridEventIds.InitializeLayout, () => InitializeLayout?.Invoke(this, new InitializeLayoutEventArgs(DisplayLayout))); }
             finally { inLayoutEvent = false; }
             LoadRows(rows);
             ApplyLayout(true);
@@ -307,8 +313,13 @@ namespace Infragistics.Win.UltraWinGrid
             return ReferenceEquals(a, b);
         }
 
+        // The values InitializeRow's handler writes initialise the row: they raise no BeforeCellUpdate or AfterCellUpdate.
         internal void FireInitializeRow(UltraGridRow row)
-            => Fire(GridEventIds.InitializeRow, () => InitializeRow?.Invoke(this, new InitializeRowEventArgs(row)));
+        {
+            initializingRows++;
+            try { Fire(GridEventIds.InitializeRow, () => InitializeRow?.Invoke(this, new InitializeRowEventArgs(row))); }
+            finally { initializingRows--; }
+        }
 
         internal bool Fire(GridEventIds id, Action raise) => EventManager.Fire(id, raise);
 
@@ -518,11 +529,7 @@ namespace Infragistics.Win.UltraWinGrid
             try
             {
                 if (View.IsCurrentCellInEditMode && View.RowCount != shown.Count) View.EndEdit();
-                if (View.RowCount != shown.Count)
-                {
-                    View.RowCount = 0;
-                    View.RowCount = shown.Count;
-                }
+                if (View.RowCount != shown.Count) View.RowCount = shown.Count;
                 View.ClearSelection();
                 foreach (UltraGridRow r in Selected.Rows)
                 {
@@ -699,10 +706,18 @@ namespace Infragistics.Win.UltraWinGrid
         internal bool UpdateCell(UltraGridCell cell, object value, bool fromUser, bool quiet = false)
         {
             object newValue;
-            try { newValue = ConvertForColumn(cell, value, fromUser); }
+            UltraGridColumn c = cell.Column;
+            try
+            {
+                newValue = ConvertForColumn(cell, value, fromUser);
+                // What the user gives outside the column's MinValue and MaxValue is refused.
+                if (fromUser && newValue != null && ((c.MinValue != null && FilterCondition.Compare(newValue, c.MinValue) < 0)
+                    || (c.MaxValue != null && FilterCondition.Compare(newValue, c.MaxValue) > 0)))
+                    throw new ArgumentOutOfRangeException(c.Key, value, "Value in the editor is not valid.");
+            }
             catch (Exception ex) { return DataError(cell, ex, value, fromUser && !quiet); }
             var before = new BeforeCellUpdateEventArgs(cell, newValue ?? DBNull.Value);
-            Fire(GridEventIds.BeforeCellUpdate, () => BeforeCellUpdate?.Invoke(this, before));
+            if (initializingRows == 0) Fire(GridEventIds.BeforeCellUpdate, () => BeforeCellUpdate?.Invoke(this, before));
             if (before.Cancel)
             {
                 InvalidateRow(cell.Row);
@@ -711,7 +726,7 @@ namespace Infragistics.Win.UltraWinGrid
             try { cell.Row.SetValue(cell.Column, newValue); }
             catch (Exception ex) { return DataError(cell, ex.InnerException ?? ex, value, fromUser && !quiet); }
             InvalidateRow(cell.Row);
-            Fire(GridEventIds.AfterCellUpdate, () => AfterCellUpdate?.Invoke(this, new CellEventArgs(cell)));
+            if (initializingRows == 0) Fire(GridEventIds.AfterCellUpdate, () => AfterCellUpdate?.Invoke(this, new CellEventArgs(cell)));
             return true;
         }
 
@@ -748,6 +763,7 @@ namespace Infragistics.Win.UltraWinGrid
                 Fire(GridEventIds.BeforeRowDeactivate, () => BeforeRowDeactivate?.Invoke(this, e));
                 if (e.Cancel) return false;
             }
+            activeRow?.CommitEdit();
             activeRow = row;
             if (activeCell != null && activeCell.Row != row) activeCell = null;
             if (!fromView) MoveViewTo(row, activeCell);
@@ -1226,7 +1242,11 @@ namespace Infragistics.Win.UltraWinGrid
                 return t == null ? new PropertyDescriptorCollection(null) : TypeDescriptor.GetProperties(t);
             }
             Type itemType = ItemType(list);
-            return itemType == null ? new PropertyDescriptorCollection(null) : TypeDescriptor.GetProperties(itemType);
+            if (itemType == null) return new PropertyDescriptorCollection(null);
+            // A list of simple values (strings, numbers, dates) shows as one column, "Value", holding each item.
+            if (itemType.IsPrimitive || itemType == typeof(string) || itemType == typeof(decimal) || itemType == typeof(DateTime))
+                return new PropertyDescriptorCollection(new PropertyDescriptor[] { new ValuePropertyDescriptor(itemType) });
+            return TypeDescriptor.GetProperties(itemType);
         }
 
         internal static Type ItemType(IList list)
@@ -1248,6 +1268,23 @@ namespace Infragistics.Win.UltraWinGrid
             }
             return null;
         }
+    }
+
+    // The "Value" column of a list of simple values: the item itself.
+    internal class ValuePropertyDescriptor : PropertyDescriptor
+    {
+        private readonly Type type;
+
+        internal ValuePropertyDescriptor(Type type) : base("Value", null) { this.type = type; }
+
+        public override Type ComponentType => type;
+        public override Type PropertyType => type;
+        public override bool IsReadOnly => true;
+        public override bool CanResetValue(object component) => false;
+        public override object GetValue(object component) => component;
+        public override void ResetValue(object component) { }
+        public override void SetValue(object component, object value) => throw new NotSupportedException();
+        public override bool ShouldSerializeValue(object component) => false;
     }
 
     // The DataGridView the rows are shown in; it hands each key to the grid before using it.
