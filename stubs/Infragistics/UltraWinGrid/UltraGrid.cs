@@ -89,6 +89,13 @@ namespace Infragistics.Win.UltraWinGrid
             return true;
         }
 
+        internal override bool MoveOn(Keys keyData)
+        {
+            if ((keyData & Keys.KeyCode) != Keys.Tab) return false;
+            PerformAction((keyData & Keys.Shift) != 0 ? UltraGridAction.PrevCellByTab : UltraGridAction.NextCellByTab);
+            return true;
+        }
+
         private UltraGridColumn FirstColumn(UltraGridBand band) => Columns(band).FirstOrDefault();
 
         // The band's columns a cell can be activated in, in screen order.

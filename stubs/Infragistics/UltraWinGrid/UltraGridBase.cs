@@ -272,6 +272,7 @@ namespace Infragistics.Win.UltraWinGrid
         private void LoadRows(RowsCollection coll)
         {
             coll.Loading = true;
+            Loads++;
             try
             {
                 coll.Items.Clear();
@@ -988,6 +989,10 @@ namespace Infragistics.Win.UltraWinGrid
 
         internal virtual bool HandleKey(Keys keyData) => false;
 
+        internal virtual bool MoveOn(Keys keyData) => false;
+
+        internal int Loads { get; private set; }
+
         private void OnCellValueNeeded(object sender, DataGridViewCellValueEventArgs e)
         {
             UltraGridCell cell = CellAt(e.RowIndex, e.ColumnIndex);
@@ -1103,8 +1108,10 @@ namespace Infragistics.Win.UltraWinGrid
             {
                 e.Control.TextChanged += (s, a) =>
                 {
-                    if (View.IsCurrentCellInEditMode && activeCell != null && View.EditingControl == s)
-                        Fire(GridEventIds.CellChange, () => CellChange?.Invoke(this, new CellEventArgs(activeCell)));
+                    if (!View.IsCurrentCellInEditMode || activeCell == null || View.EditingControl != s) return;
+                    // Text typed in a cell with a drop-down selects the drop-down's row it names, as the list follows the typing.
+                    (activeCell.Column.ValueList as UltraDropDown)?.SelectByText(((Control)s).Text);
+                    Fire(GridEventIds.CellChange, () => CellChange?.Invoke(this, new CellEventArgs(activeCell)));
                 };
                 e.Control.KeyPress += (s, a) => OnKeyPress(a);
                 e.Control.KeyUp += (s, a) => OnKeyUp(a);
@@ -1300,7 +1307,11 @@ namespace Infragistics.Win.UltraWinGrid
         protected override bool ProcessCmdKey(ref Message msg, Keys keyData)
         {
             const int WM_KEYDOWN = 0x100, WM_SYSKEYDOWN = 0x104;
+            int loads = owner.Loads;
             if ((msg.Msg == WM_KEYDOWN || msg.Msg == WM_SYSKEYDOWN) && owner.PreviewKey(keyData)) return true;
+            // A KeyDown handler that made the rows again (a line added on Tab) leaves the view's own handling of the key
+            // stale: the grid moves on from the active cell itself, as the control does after its KeyDown.
+            if (owner.Loads != loads && owner.MoveOn(keyData)) return true;
             return base.ProcessCmdKey(ref msg, keyData);
         }
     }
