@@ -9,7 +9,8 @@ Imports Infragistics.Win.UltraWinGrid
 
 ''' <summary>
 ''' Entry in the grids and lists as a user makes it, each through the screen's own code: search
-''' contacts, a year-end adjustment line, the VAT code table's rate limit, the invoice type combo.
+''' contacts, a year-end adjustment line, the VAT code table's rate limit, the invoice type combo,
+''' the company defaults dialog saved and closed.
 ''' </summary>
 Public Class GridEntryTests
 
@@ -72,6 +73,21 @@ Public Class GridEntryTests
             combo.cmbInvType.Text = "Credit Note"
             Assert.Equal("Credit Note", combo.cmbInvType.Value)
             Assert.Equal(1, combo.cmbInvType.SelectedRow.Index)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CompanyDefaultsSaveAndClose()
+        Dim engine As appEngine = NewEngine("Defaults Ltd")
+        Using dialog As New CompanyDefaults(engine.ConnectionBroker)
+            dialog.setAppEngine = engine
+            dialog.Show()
+            Application.DoEvents()
+            ' Closing a form validates every control on it under Mono, the invoice type combo on the unopened tab too.
+            Assert.True(dialog.ValidateChildren())
+            CType(dialog.Controls.Find("cmdSave", True).Single(), Button).PerformClick()
+            Application.DoEvents()
+            Assert.False(dialog.Visible)
         End Using
     End Sub
 

@@ -223,6 +223,28 @@ namespace Infragistics.Win.UltraWinGrid
             base.Dispose(disposing);
         }
 
+        // Validating and Validated come once each time the focus leaves the combo, as on Windows: Mono raises them again
+        // for a control the focus left earlier, and for every control of a form that closes.
+        private bool focusedSinceValidation;
+
+        protected override void OnEnter(EventArgs e)
+        {
+            focusedSinceValidation = true;
+            base.OnEnter(e);
+        }
+
+        protected override void OnValidating(CancelEventArgs e)
+        {
+            if (focusedSinceValidation) base.OnValidating(e);
+        }
+
+        protected override void OnValidated(EventArgs e)
+        {
+            if (!focusedSinceValidation) return;
+            focusedSinceValidation = false;
+            base.OnValidated(e);
+        }
+
         protected override void PlaceView()
         {
             var host = new ToolStripControlHost(View) { AutoSize = false, Margin = Padding.Empty, Padding = Padding.Empty };
