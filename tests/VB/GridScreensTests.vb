@@ -1,5 +1,6 @@
 Imports System.Reflection
 Imports System.Windows.Forms
+Imports BRAROZO.SME.Contact.UI.Win
 Imports BRAROZO.SME.Financials.BusinessLogic
 Imports BRAROZO.SME.Ledger.UI.Win
 Imports BRAROZO.SME.Stock.UI.Win
@@ -7,7 +8,7 @@ Imports Infragistics.Win.UltraWinGrid
 
 ''' <summary>
 ''' The grid screens' jobs, each through the screen's own code on a company file the program makes:
-''' stock code tables, journal entries.
+''' stock code tables, contact categories, journal entries.
 ''' </summary>
 Public Class GridScreensTests
 
@@ -34,6 +35,39 @@ Public Class GridScreensTests
             screen.SaveData(False)
         End Using
         Assert.Equal("Hardware", Scalar(engine, "SELECT Category FROM refStockCats WHERE Code = 'HW'"))
+    End Sub
+
+    ' Types a value in a cell as the user does: the cell enters edit mode, its editor takes the text (or the list
+    ' item), and the edit is left.
+    Private Shared Sub Type(ByVal grid As UltraGrid, ByVal cell As UltraGridCell, ByVal text As String)
+        grid.ActiveCell = cell
+        grid.PerformAction(UltraGridAction.EnterEditMode)
+        Dim editor As Control = CType(grid.Controls(0), DataGridView).EditingControl
+        If TypeOf editor Is ComboBox Then CType(editor, ComboBox).SelectedItem = text Else editor.Text = text
+        grid.PerformAction(UltraGridAction.ExitEditMode)
+    End Sub
+
+    <Fact>
+    Public Sub ContactCategoriesStoreATypedCategory()
+        Dim engine As appEngine = NewEngine("Categories Ltd")
+        Dim categories As New ContactCategories
+        categories.setAppEngine = engine
+        categories.ReportUse = False
+        categories.setContactType = ContactCategories.ContactType.Customer
+        Dim seen As New List(Of String)
+        Using form As Form = Show(categories), answer As Timer = AnswerOK(seen)
+            Dim grid As UltraGrid = GridCompany.Grid(categories, "grdCategories")
+            Dim row As UltraGridRow = grid.Rows(grid.Rows.Count - 1)
+            Type(grid, row.Cells("CODE"), "WHOL")
+            Type(grid, row.Cells("DESCRIPTION"), "Wholesale")
+            Type(grid, row.Cells("CATEGORYNO"), "1")
+            categories.SaveData(False)
+            Assert.Equal("C1", Scalar(engine, "SELECT Category FROM refCatCodes WHERE Code = 'WHOL'"))
+            Type(grid, grid.Rows(0).Cells("DESCRIPTION"), "Wholesale trade")
+            categories.SaveData(False)
+        End Using
+        Assert.Empty(seen)
+        Assert.Equal("Wholesale trade", Scalar(engine, "SELECT Description FROM refCatCodes WHERE Code = 'WHOL'"))
     End Sub
 
     <Fact>

@@ -116,7 +116,7 @@ namespace Infragistics.Win.UltraWinGrid
         public RowsCollection ParentCollection { get; }
         public UltraGridBand Band => ParentCollection.Band;
         public object ListObject { get; }
-        public int ListIndex { get; }
+        public int ListIndex { get; internal set; }
         public int Index => Position;
         public bool IsFilteredOut { get; internal set; }
         public Appearance Appearance { get; set; } = new Appearance();

@@ -66,6 +66,9 @@ namespace Infragistics.Win.UltraWinGrid
                 AutoGenerateColumns = false, AllowUserToResizeRows = false, MultiSelect = true, RowHeadersWidth = 24,
                 BackgroundColor = SystemColors.Window, EditMode = DataGridViewEditMode.EditOnKeystrokeOrF2,
             };
+            // The view has its binding context from the start: Mono's DataGridView makes it when a list cell's items are
+            // first used, and then moves the current cell back to the first cell.
+            View.BindingContext = new BindingContext();
             summaryLabel = new Label { Dock = DockStyle.Bottom, Visible = false, Height = 18, TextAlign = ContentAlignment.MiddleRight };
             HookView();
             PlaceView();
@@ -275,10 +278,19 @@ namespace Infragistics.Win.UltraWinGrid
             Loads++;
             try
             {
+                // The rows of items still in the list stay, with their unbound cells and settings.
+                var kept = coll.Items.ToList();
                 coll.Items.Clear();
                 IList list = coll.List;
                 if (list != null)
-                    for (int i = 0; i < list.Count; i++) coll.Items.Add(new UltraGridRow(coll, list[i], i));
+                    for (int i = 0; i < list.Count; i++)
+                    {
+                        UltraGridRow row = kept.FirstOrDefault(r => SameItem(r.ListObject, list[i]));
+                        if (row == null) row = new UltraGridRow(coll, list[i], i);
+                        else kept.Remove(row);
+                        row.ListIndex = i;
+                        coll.Items.Add(row);
+                    }
                 coll.Loaded = true;
                 if (coll == rows) rowsDirty = false;
                 SortCollection(coll);
@@ -326,6 +338,9 @@ namespace Infragistics.Win.UltraWinGrid
 
         internal void RefreshRows(RowsCollection coll, RefreshRow action)
         {
+            // Reloading the data ends the rows' pending edits first.
+            if (action == RefreshRow.ReloadData)
+                foreach (UltraGridRow r in coll.Items) r.CommitEdit();
             if (action == RefreshRow.ReloadData || !coll.Loaded || (coll.List != null && coll.List.Count != coll.Items.Count)) Reload(coll);
             else if (action == RefreshRow.FireInitializeRow) FireInitializeRows(coll);
             SortCollection(coll);
