@@ -190,6 +190,7 @@ namespace Infragistics.Win.UltraWinGrid
                 }
             };
             edit.KeyUp += (s, e) => OnKeyUp(e);
+            edit.GotFocus += (s, e) => focusedSinceValidation = true;
             edit.Click += (s, e) =>
             {
                 OnClick(e);
@@ -223,14 +224,15 @@ namespace Infragistics.Win.UltraWinGrid
             base.Dispose(disposing);
         }
 
-        // Validating and Validated come once each time the focus leaves the combo, as on Windows: Mono raises them again
-        // for a control the focus left earlier, and for every control of a form that closes.
+        // Validating and Validated come once each time the keyboard focus leaves the combo or its box, as on Windows: Mono
+        // raises them again for a control the focus left earlier (entering it again on its own), and for every control
+        // of a form that closes.
         private bool focusedSinceValidation;
 
-        protected override void OnEnter(EventArgs e)
+        protected override void OnGotFocus(EventArgs e)
         {
             focusedSinceValidation = true;
-            base.OnEnter(e);
+            base.OnGotFocus(e);
         }
 
         protected override void OnValidating(CancelEventArgs e)
