@@ -190,6 +190,7 @@ namespace Infragistics.Win.UltraWinGrid
                 }
             };
             edit.KeyUp += (s, e) => OnKeyUp(e);
+            edit.GotFocus += (s, e) => focusedSinceValidation = true;
             edit.Click += (s, e) =>
             {
                 OnClick(e);
@@ -226,6 +227,29 @@ namespace Infragistics.Win.UltraWinGrid
         // As the control does, the combo keeps the height of its text, whatever height its anchors give it.
         protected override void SetBoundsCore(int x, int y, int width, int height, BoundsSpecified specified)
             => base.SetBoundsCore(x, y, width, edit.PreferredHeight, specified);
+
+        // Validating and Validated come once each time the keyboard focus leaves the combo or its box, as on Windows: Mono
+        // raises them again for a control the focus left earlier (entering it again on its own), and for every control
+        // of a form that closes.
+        private bool focusedSinceValidation;
+
+        protected override void OnGotFocus(EventArgs e)
+        {
+            focusedSinceValidation = true;
+            base.OnGotFocus(e);
+        }
+
+        protected override void OnValidating(CancelEventArgs e)
+        {
+            if (focusedSinceValidation) base.OnValidating(e);
+        }
+
+        protected override void OnValidated(EventArgs e)
+        {
+            if (!focusedSinceValidation) return;
+            focusedSinceValidation = false;
+            base.OnValidated(e);
+        }
 
         protected override void PlaceView()
         {

@@ -28,6 +28,7 @@ namespace Infragistics.Win.UltraWinGrid
         private int updateDepth;
         private bool initializing, bindPending, layoutPending, rebuildPending, inLayoutEvent, syncing, committing, reloadPosted;
         private bool rowsDirty;
+        private int initializingRows;
         private readonly HashSet<Control> hookedEditors = new HashSet<Control>();
 
         public event InitializeLayoutEventHandler InitializeLayout;
@@ -65,6 +66,9 @@ namespace Infragistics.Win.UltraWinGrid
                 AutoGenerateColumns = false, AllowUserToResizeRows = false, MultiSelect = true, RowHeadersWidth = 24,
                 BackgroundColor = SystemColors.Window, EditMode = DataGridViewEditMode.EditOnKeystrokeOrF2,
             };
+            // The view has its binding context from the start: Mono's DataGridView makes it when a list cell's items are
+            // first used, and then moves the current cell back to the first cell.
+            View.BindingContext = new BindingContext();
             summaryLabel = new Label { Dock = DockStyle.Bottom, Visible = false, Height = 18, TextAlign = ContentAlignment.MiddleRight };
             HookView();
             PlaceView();
@@ -161,8 +165,11 @@ namespace Infragistics.Win.UltraWinGrid
         public void UpdateData()
         {
             if (View.IsCurrentCellInEditMode) View.EndEdit();
-            foreach (UltraGridRow r in rows.Items)
+            foreach (UltraGridRow r in LoadedCollections().SelectMany(c => c.Items).ToList())
+            {
+                r.CommitEdit();
                 if (r.ListObject is DataRowView v && v.IsEdit) v.EndEdit();
+            }
         }
 
         // ---- binding -------------------------------------------------------------------------------------------
@@ -170,6 +177,7 @@ namespace Infragistics.Win.UltraWinGrid
         private void Bind()
         {
             if (View.IsCurrentCellInEditMode) View.CancelEdit();
+            activeRow?.CommitEdit();
             activeRow = null;
             activeCell = null;
             Selected.Rows.Clear();
@@ -192,8 +200,9 @@ namespace Infragistics.Win.UltraWinGrid
             rows = new RowsCollection(this, band0, null, list ?? new ArrayList());
             notifying = list as IBindingList;
             if (notifying != null) notifying.ListChanged += OnListChanged;
+            // As the control does, InitializeLayout comes only when there is a data source with columns to lay out.
             inLayoutEvent = true;
-            try { Fire(GridEventIds.InitializeLayout, () => InitializeLayout?.Invoke(this, new InitializeLayoutEventArgs(DisplayLayout))); }
+            try { if (band0.Columns.Count > 0) Fire(GridEventIds.InitializeLayout, () => InitializeLayout?.Invoke(this, new InitializeLayoutEventArgs(DisplayLayout))); }
             finally { inLayoutEvent = false; }
             LoadRows(rows);
             ApplyLayout(true);
@@ -266,12 +275,22 @@ namespace Infragistics.Win.UltraWinGrid
         private void LoadRows(RowsCollection coll)
         {
             coll.Loading = true;
+            Loads++;
             try
             {
+                // The rows of items still in the list stay, with their unbound cells and settings.
+                var kept = coll.Items.ToList();
                 coll.Items.Clear();
                 IList list = coll.List;
                 if (list != null)
-                    for (int i = 0; i < list.Count; i++) coll.Items.Add(new UltraGridRow(coll, list[i], i));
+                    for (int i = 0; i < list.Count; i++)
+                    {
+                        UltraGridRow row = kept.FirstOrDefault(r => SameItem(r.ListObject, list[i]));
+                        if (row == null) row = new UltraGridRow(coll, list[i], i);
+                        else kept.Remove(row);
+                        row.ListIndex = i;
+                        coll.Items.Add(row);
+                    }
                 coll.Loaded = true;
                 if (coll == rows) rowsDirty = false;
                 SortCollection(coll);
@@ -307,13 +326,21 @@ namespace Infragistics.Win.UltraWinGrid
             return ReferenceEquals(a, b);
         }
 
+        // The values InitializeRow's handler writes initialise the row: they raise no BeforeCellUpdate or AfterCellUpdate.
         internal void FireInitializeRow(UltraGridRow row)
-            => Fire(GridEventIds.InitializeRow, () => InitializeRow?.Invoke(this, new InitializeRowEventArgs(row)));
+        {
+            initializingRows++;
+            try { Fire(GridEventIds.InitializeRow, () => InitializeRow?.Invoke(this, new InitializeRowEventArgs(row))); }
+            finally { initializingRows--; }
+        }
 
         internal bool Fire(GridEventIds id, Action raise) => EventManager.Fire(id, raise);
 
         internal void RefreshRows(RowsCollection coll, RefreshRow action)
         {
+            // Reloading the data ends the rows' pending edits first.
+            if (action == RefreshRow.ReloadData)
+                foreach (UltraGridRow r in coll.Items) r.CommitEdit();
             if (action == RefreshRow.ReloadData || !coll.Loaded || (coll.List != null && coll.List.Count != coll.Items.Count)) Reload(coll);
             else if (action == RefreshRow.FireInitializeRow) FireInitializeRows(coll);
             SortCollection(coll);
@@ -518,11 +545,7 @@ namespace Infragistics.Win.UltraWinGrid
             try
             {
                 if (View.IsCurrentCellInEditMode && View.RowCount != shown.Count) View.EndEdit();
-                if (View.RowCount != shown.Count)
-                {
-                    View.RowCount = 0;
-                    View.RowCount = shown.Count;
-                }
+                if (View.RowCount != shown.Count) View.RowCount = shown.Count;
                 View.ClearSelection();
                 foreach (UltraGridRow r in Selected.Rows)
                 {
@@ -701,10 +724,18 @@ namespace Infragistics.Win.UltraWinGrid
         internal bool UpdateCell(UltraGridCell cell, object value, bool fromUser, bool quiet = false)
         {
             object newValue;
-            try { newValue = ConvertForColumn(cell, value, fromUser); }
+            UltraGridColumn c = cell.Column;
+            try
+            {
+                newValue = ConvertForColumn(cell, value, fromUser);
+                // What the user gives outside the column's MinValue and MaxValue is refused.
+                if (fromUser && newValue != null && ((c.MinValue != null && FilterCondition.Compare(newValue, c.MinValue) < 0)
+                    || (c.MaxValue != null && FilterCondition.Compare(newValue, c.MaxValue) > 0)))
+                    throw new ArgumentOutOfRangeException(c.Key, value, "Value in the editor is not valid.");
+            }
             catch (Exception ex) { return DataError(cell, ex, value, fromUser && !quiet); }
             var before = new BeforeCellUpdateEventArgs(cell, newValue ?? DBNull.Value);
-            Fire(GridEventIds.BeforeCellUpdate, () => BeforeCellUpdate?.Invoke(this, before));
+            if (initializingRows == 0) Fire(GridEventIds.BeforeCellUpdate, () => BeforeCellUpdate?.Invoke(this, before));
             if (before.Cancel)
             {
                 InvalidateRow(cell.Row);
@@ -713,7 +744,7 @@ namespace Infragistics.Win.UltraWinGrid
             try { cell.Row.SetValue(cell.Column, newValue); }
             catch (Exception ex) { return DataError(cell, ex.InnerException ?? ex, value, fromUser && !quiet); }
             InvalidateRow(cell.Row);
-            Fire(GridEventIds.AfterCellUpdate, () => AfterCellUpdate?.Invoke(this, new CellEventArgs(cell)));
+            if (initializingRows == 0) Fire(GridEventIds.AfterCellUpdate, () => AfterCellUpdate?.Invoke(this, new CellEventArgs(cell)));
             return true;
         }
 
@@ -750,6 +781,7 @@ namespace Infragistics.Win.UltraWinGrid
                 Fire(GridEventIds.BeforeRowDeactivate, () => BeforeRowDeactivate?.Invoke(this, e));
                 if (e.Cancel) return false;
             }
+            activeRow?.CommitEdit();
             activeRow = row;
             if (activeCell != null && activeCell.Row != row) activeCell = null;
             if (!fromView) MoveViewTo(row, activeCell);
@@ -974,6 +1006,10 @@ namespace Infragistics.Win.UltraWinGrid
 
         internal virtual bool HandleKey(Keys keyData) => false;
 
+        internal virtual bool MoveOn(Keys keyData) => false;
+
+        internal int Loads { get; private set; }
+
         private void OnCellValueNeeded(object sender, DataGridViewCellValueEventArgs e)
         {
             UltraGridCell cell = CellAt(e.RowIndex, e.ColumnIndex);
@@ -1089,8 +1125,10 @@ namespace Infragistics.Win.UltraWinGrid
             {
                 e.Control.TextChanged += (s, a) =>
                 {
-                    if (View.IsCurrentCellInEditMode && activeCell != null && View.EditingControl == s)
-                        Fire(GridEventIds.CellChange, () => CellChange?.Invoke(this, new CellEventArgs(activeCell)));
+                    if (!View.IsCurrentCellInEditMode || activeCell == null || View.EditingControl != s) return;
+                    // Text typed in a cell with a drop-down selects the drop-down's row it names, as the list follows the typing.
+                    (activeCell.Column.ValueList as UltraDropDown)?.SelectByText(((Control)s).Text);
+                    Fire(GridEventIds.CellChange, () => CellChange?.Invoke(this, new CellEventArgs(activeCell)));
                 };
                 e.Control.KeyPress += (s, a) => OnKeyPress(a);
                 e.Control.KeyUp += (s, a) => OnKeyUp(a);
@@ -1228,7 +1266,11 @@ namespace Infragistics.Win.UltraWinGrid
                 return t == null ? new PropertyDescriptorCollection(null) : TypeDescriptor.GetProperties(t);
             }
             Type itemType = ItemType(list);
-            return itemType == null ? new PropertyDescriptorCollection(null) : TypeDescriptor.GetProperties(itemType);
+            if (itemType == null) return new PropertyDescriptorCollection(null);
+            // A list of simple values (strings, numbers, dates) shows as one column, "Value", holding each item.
+            if (itemType.IsPrimitive || itemType == typeof(string) || itemType == typeof(decimal) || itemType == typeof(DateTime))
+                return new PropertyDescriptorCollection(new PropertyDescriptor[] { new ValuePropertyDescriptor(itemType) });
+            return TypeDescriptor.GetProperties(itemType);
         }
 
         internal static Type ItemType(IList list)
@@ -1252,6 +1294,23 @@ namespace Infragistics.Win.UltraWinGrid
         }
     }
 
+    // The "Value" column of a list of simple values: the item itself.
+    internal class ValuePropertyDescriptor : PropertyDescriptor
+    {
+        private readonly Type type;
+
+        internal ValuePropertyDescriptor(Type type) : base("Value", null) { this.type = type; }
+
+        public override Type ComponentType => type;
+        public override Type PropertyType => type;
+        public override bool IsReadOnly => true;
+        public override bool CanResetValue(object component) => false;
+        public override object GetValue(object component) => component;
+        public override void ResetValue(object component) { }
+        public override void SetValue(object component, object value) => throw new NotSupportedException();
+        public override bool ShouldSerializeValue(object component) => false;
+    }
+
     // The DataGridView the rows are shown in; it hands each key to the grid before using it.
     internal class GridView : DataGridView
     {
@@ -1265,7 +1324,11 @@ namespace Infragistics.Win.UltraWinGrid
         protected override bool ProcessCmdKey(ref Message msg, Keys keyData)
         {
             const int WM_KEYDOWN = 0x100, WM_SYSKEYDOWN = 0x104;
+            int loads = owner.Loads;
             if ((msg.Msg == WM_KEYDOWN || msg.Msg == WM_SYSKEYDOWN) && owner.PreviewKey(keyData)) return true;
+            // A KeyDown handler that made the rows again (a line added on Tab) leaves the view's own handling of the key
+            // stale: the grid moves on from the active cell itself, as the control does after its KeyDown.
+            if (owner.Loads != loads && owner.MoveOn(keyData)) return true;
             return base.ProcessCmdKey(ref msg, keyData);
         }
     }
