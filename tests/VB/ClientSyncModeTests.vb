@@ -37,7 +37,7 @@ Partial Public Class FinAppTests
                 Application.DoEvents()
                 answer.Stop()
                 Dim field As Func(Of String, Object) = Function(name) main.GetType().GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(main)
-                Assert.Equal("Database Being Reviewed", CType(field("_UltraStatusBar1"), Infragistics.Win.UltraWinStatusBar.UltraStatusBar).Panels("ClientSync").Text)
+                Assert.Equal("Database Being Reviewed", CType(field("_UltraStatusBar1"), Infragistics.Win.UltraWinStatusBar.UltraStatusBar).Panels(BRAROZO.SME.Financials.Win.Events.StatusBarPanels.ClientSync.ToString).Text)
                 Assert.True(CType(field("_ToolsMenuClientSyncImport"), Infragistics.Win.UltraWinToolbars.ButtonTool).SharedProps.Enabled)
                 Assert.False(CType(field("_CustomerMenuNewCustomer"), Infragistics.Win.UltraWinToolbars.ButtonTool).SharedProps.Enabled)
             End Using
