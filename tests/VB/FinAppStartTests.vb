@@ -4,7 +4,8 @@ Imports BRAROZO.SME.Functions
 ''' <summary>
 ''' 009 FinApp: what a start reads of the user's settings, and the help the Help menu opens. The user's
 ''' Financials.xml follows XDG_DATA_HOME under Mono, pointed at a temporary folder. The screens a FinApp makes
-''' stay subscribed to the shared events; as the run's process would end, the subscriptions are put back.
+''' stay subscribed to the shared events and FinApp hooks its exception handler; as the run's process would end, the
+''' subscriptions are put back and the handler unhooked.
 ''' </summary>
 Public Class FinAppStartTests
 
@@ -69,6 +70,7 @@ Public Class FinAppStartTests
         For Each fi As FieldInfo In subscribed.Keys
             fi.SetValue(Nothing, subscribed(fi))
         Next
+        OneWindowsManager.UnhookExceptionHandler()
     End Sub
 
 End Class

@@ -102,7 +102,7 @@ Public Class FinAppTests
 
     ''' <summary>
     ''' Writes the settings a run reads, with the common files (bk.dat, made from the installer's empty
-    ''' bktemp.dat) in the given folder; Dispose puts the files back as they were.
+    ''' bktemp.dat) in the given folder; Dispose puts the files back as they were and unhooks FinApp's exception handler.
     ''' </summary>
     Private Class FreshSettings
         Implements IDisposable
@@ -129,6 +129,7 @@ Public Class FinAppTests
 
         Public Sub Dispose() Implements IDisposable.Dispose
             OneWindowsManager.StartAfresh()
+            OneWindowsManager.UnhookExceptionHandler()
             For Each f As String In saved.Keys
                 If saved(f) Is Nothing Then
                     If IO.File.Exists(f) Then IO.File.Delete(f)

@@ -21,6 +21,9 @@ Public Class GridEntryTests
         customer.Code = "ACME"
         customer.Name = "Acme Ltd"
         Assert.True(customer.Save() > 0)
+        ' The list puts its tools on the main window's toolbar, as the program has made it by then.
+        ToolbarMaster.m_ToolbarManager = New Infragistics.Win.UltraWinToolbars.UltraToolbarsManager
+        ToolbarMaster.m_Toolbar = ToolbarMaster.m_ToolbarManager.Toolbars.AddToolbar("Toolbar")
         Dim search As New ContactSearch
         search.AppEngine = engine
         search.ListContacts1.AppEngine = engine

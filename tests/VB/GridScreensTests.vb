@@ -63,7 +63,8 @@ Public Class GridScreensTests
             Type(grid, row.Cells("CATEGORYNO"), "1")
             categories.SaveData(False)
             Assert.Equal("C1", Scalar(engine, "SELECT Category FROM refCatCodes WHERE Code = 'WHOL'"))
-            Type(grid, grid.Rows(0).Cells("DESCRIPTION"), "Wholesale trade")
+            ' A new company has its own categories too: the typed one is found by its code.
+            Type(grid, grid.Rows.Cast(Of UltraGridRow)().Single(Function(r) r.Cells("CODE").Text = "WHOL").Cells("DESCRIPTION"), "Wholesale trade")
             categories.SaveData(False)
         End Using
         Assert.Empty(seen)

@@ -12,4 +12,14 @@ Friend Module OneWindowsManager
         finWindowsManager.FormArray.Clear()
     End Sub
 
+    ''' <summary>
+    ''' FinApp hooks the program's handler of unhandled exceptions, which shows each in a message box that waits for OK:
+    ''' as the run's process would end, it is unhooked, so that no later test waits on it.
+    ''' </summary>
+    Friend Sub UnhookExceptionHandler()
+        Dim handler As Type = GetType(BRAROZO.Torlator.ExceptionHandler.UnhandledExceptionManager)
+        RemoveHandler Windows.Forms.Application.ThreadException, CType([Delegate].CreateDelegate(GetType(Threading.ThreadExceptionEventHandler), handler.GetMethod("OnThreadException", BindingFlags.NonPublic Or BindingFlags.Static)), Threading.ThreadExceptionEventHandler)
+        RemoveHandler AppDomain.CurrentDomain.UnhandledException, CType([Delegate].CreateDelegate(GetType(UnhandledExceptionEventHandler), handler.GetMethod("OnUnhandledException", BindingFlags.NonPublic Or BindingFlags.Static)), UnhandledExceptionEventHandler)
+    End Sub
+
 End Module

@@ -4,6 +4,7 @@
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
+using System.Diagnostics;
 using System.Drawing;
 using System.Linq;
 using System.Windows.Forms;
@@ -172,7 +173,9 @@ namespace Infragistics.Win.UltraWinGrid
             edit.TextChanged += (s, e) =>
             {
                 OnTextChanged(e);
-                if (!settingText) MatchTypedText();
+                if (settingText) return;
+                focusedSinceValidation = true;
+                MatchTypedText();
             };
             edit.KeyDown += (s, e) =>
             {
@@ -190,7 +193,7 @@ namespace Infragistics.Win.UltraWinGrid
                 }
             };
             edit.KeyUp += (s, e) => OnKeyUp(e);
-            edit.GotFocus += (s, e) => focusedSinceValidation = true;
+            edit.GotFocus += (s, e) => Entered();
             edit.Click += (s, e) =>
             {
                 OnClick(e);
@@ -228,27 +231,44 @@ namespace Infragistics.Win.UltraWinGrid
         protected override void SetBoundsCore(int x, int y, int width, int height, BoundsSpecified specified)
             => base.SetBoundsCore(x, y, width, edit.PreferredHeight, specified);
 
-        // Validating and Validated come once each time the keyboard focus leaves the combo or its box, as on Windows: Mono
-        // raises them again for a control the focus left earlier (entering it again on its own), and for every control
-        // of a form that closes.
-        private bool focusedSinceValidation;
+        // Validating and Validated come once each time the keyboard focus leaves the combo or its box after it was entered
+        // or typed in, as on Windows: Mono raises them again for a control the focus left earlier, for every control of a
+        // form that closes, and for the focused combo itself when its form is activated or a container of it is selected
+        // again (the focus staying in it).
+        private bool focusedSinceValidation, leaving;
 
         protected override void OnGotFocus(EventArgs e)
         {
-            focusedSinceValidation = true;
+            Entered();
             base.OnGotFocus(e);
+        }
+
+        // When a form's window gets the focus back, Mono hands it on to the form's first control where Windows gives it back
+        // to the control that had it: the combo is not entered that way.
+        private void Entered()
+        {
+            if (!new StackTrace().GetFrames().Any(f => f.GetMethod().DeclaringType == typeof(Form) && f.GetMethod().Name == "WmSetFocus")) focusedSinceValidation = true;
         }
 
         protected override void OnValidating(CancelEventArgs e)
         {
-            if (focusedSinceValidation) base.OnValidating(e);
+            leaving = focusedSinceValidation && !FocusStays();
+            if (leaving) base.OnValidating(e);
         }
 
         protected override void OnValidated(EventArgs e)
         {
-            if (!focusedSinceValidation) return;
-            focusedSinceValidation = false;
+            if (!leaving) return;
+            leaving = focusedSinceValidation = false;
             base.OnValidated(e);
+        }
+
+        // The active controls followed down from the form end in the combo or its box: the focus does not leave it.
+        private bool FocusStays()
+        {
+            Control c = FindForm();
+            while (c is ContainerControl cc && cc.ActiveControl != null) c = cc.ActiveControl;
+            return c == this || Contains(c);
         }
 
         protected override void PlaceView()
