@@ -662,13 +662,13 @@ Close_Connection:
                 myStr = "B"
             Case NominalSubGroupIndex.EXPENSE_OVERHEAD_GENERAL_ADMIN
                 myStr = "C"
-            Case NominalSubGroupIndex.SALE_ACCOUNT
+            Case NominalSubGroupIndex.SALE_ACCOUNT, NominalSubGroupIndex.Sales_Revenue
                 myStr = "A"
             Case NominalSubGroupIndex.SALE_SERVICE
                 myStr = "B"
-            Case NominalSubGroupIndex.SALE_OTHER_INCOME
+            Case NominalSubGroupIndex.SALE_OTHER_INCOME, NominalSubGroupIndex.Other_Revenue
                 myStr = "C"
-            Case NominalSubGroupIndex.DEBTOR
+            Case NominalSubGroupIndex.DEBTOR, NominalSubGroupIndex.Debtors_Control
                 myStr = "A"
             Case NominalSubGroupIndex.SUNDRY_DEBITORS
                 myStr = "B"
@@ -678,7 +678,7 @@ Close_Connection:
                 myStr = "D"
             Case NominalSubGroupIndex.ASSETS_FIXED_CAPITAL
                 myStr = "E"
-            Case NominalSubGroupIndex.ASSET_BANK_CASH
+            Case NominalSubGroupIndex.ASSET_BANK_CASH, NominalSubGroupIndex.Petty_Cash
                 myStr = "F"
             Case NominalSubGroupIndex.ACC_DEPRECIATION
                 myStr = "G"
@@ -686,9 +686,9 @@ Close_Connection:
                 myStr = "H"
             Case NominalSubGroupIndex.ASSET_SUNDRY
                 myStr = "I"
-            Case NominalSubGroupIndex.CREDITORS_ADMIN
+            Case NominalSubGroupIndex.CREDITORS_ADMIN, NominalSubGroupIndex.PAYE, NominalSubGroupIndex.Payroll
                 myStr = "A"
-            Case NominalSubGroupIndex.CREDITORS_SUPPLIER
+            Case NominalSubGroupIndex.CREDITORS_SUPPLIER, NominalSubGroupIndex.Creditors_Control
                 myStr = "B"
             Case NominalSubGroupIndex.CREDITORS_CREDIT_CARD
                 myStr = "C"
@@ -700,7 +700,7 @@ Close_Connection:
                 myStr = "A"
             Case NominalSubGroupIndex.LOANS_VEHICLE_PLANT
                 myStr = "B"
-            Case NominalSubGroupIndex.LOAN_HIRE_PURCHASE
+            Case NominalSubGroupIndex.LOAN_HIRE_PURCHASE, NominalSubGroupIndex.Finance_Leases
                 myStr = "C"
             Case NominalSubGroupIndex.LOAN_LONG_TERM
                 myStr = "D"
@@ -716,7 +716,7 @@ Close_Connection:
                 myStr = "E"
             Case NominalSubGroupIndex.OVERHEAD_ACCOUNTANCY_ADMIN
                 myStr = "F"
-            Case NominalSubGroupIndex.COST_SALE_MATERIALS
+            Case NominalSubGroupIndex.COST_SALE_MATERIALS, NominalSubGroupIndex.Purchases_Cost_of_Sales
                 myStr = "A"
             Case NominalSubGroupIndex.COST_SALES_PLANT
                 myStr = "B"
@@ -732,7 +732,7 @@ Close_Connection:
                 myStr = "G"
             Case NominalSubGroupIndex.EXPENSES_GENERAL_ADMIN
                 myStr = "H"
-            Case NominalSubGroupIndex.EXPENSES_COST_SALES_AND_OVERHEAD_SUNDRY
+            Case NominalSubGroupIndex.EXPENSES_COST_SALES_AND_OVERHEAD_SUNDRY, NominalSubGroupIndex.Nominal_Suspense
                 myStr = "A"
             Case NominalSubGroupIndex.EXPENSES_FINANCIAL
                 myStr = "B"
@@ -756,17 +756,17 @@ Close_Connection:
                 myStr = "A"
             Case NominalSubGroupIndex.STOCK_SUPPLIER
                 myStr = "B"
-            Case NominalSubGroupIndex.STOCK_VAT
+            Case NominalSubGroupIndex.STOCK_VAT, NominalSubGroupIndex.VAT_Suspense
                 myStr = "C"
-            Case NominalSubGroupIndex.STOCK_GENERAL
+            Case NominalSubGroupIndex.STOCK_GENERAL, NominalSubGroupIndex.Work_to_Be_Invoiced
                 myStr = "D"
-            Case NominalSubGroupIndex.STOCK_EARNINGS
+            Case NominalSubGroupIndex.STOCK_EARNINGS, NominalSubGroupIndex.Profit_and_Loss
                 myStr = "E"
             Case NominalSubGroupIndex.CURRENT_YEARS_EARNING
                 myStr = "G"
-            Case NominalSubGroupIndex.ADJUSTMENT_PREPAYMENTS
+            Case NominalSubGroupIndex.ADJUSTMENT_PREPAYMENTS, NominalSubGroupIndex.Prepayments
                 myStr = "A"
-            Case NominalSubGroupIndex.ADJUSTMENT_ACCRUALS
+            Case NominalSubGroupIndex.ADJUSTMENT_ACCRUALS, NominalSubGroupIndex.Accruals
                 myStr = "B"
             Case NominalSubGroupIndex.CAPITAL_SHARE
                 myStr = "A"
@@ -774,7 +774,7 @@ Close_Connection:
                 myStr = "B"
             Case NominalSubGroupIndex.CAPITAL_REVALUATION_RESERVE
                 myStr = "C"
-            Case NominalSubGroupIndex.CAPITAL_OTHER_RESERVES
+            Case NominalSubGroupIndex.CAPITAL_OTHER_RESERVES, NominalSubGroupIndex.Capital__Other_Reserves
                 myStr = "D"
             Case NominalSubGroupIndex.CAPITAL_DRAWINGS
                 myStr = "E"

@@ -227,4 +227,71 @@ Public Class ReportViewerTests
               End Sub)
     End Sub
 
+    <Fact>
+    Public Sub ControlAccountsAndQuickFiguresShowTheSubGroupBalances()
+        Dim engine As appEngine = NewCompany()
+        Check(Viewer(engine, ReportViewer.eReportType.NominalControlAccounts, Nothing),
+              Sub(viewer)
+                  Dim rows As DataTable = Shown(viewer, "tblNominalControlAccounts")
+                  Assert.Equal(120.0, CDbl(rows.Select("Code = '1100'").Single()("Debits")), 2)
+                  Assert.Equal(48.0, CDbl(rows.Select("Code = '2100'").Single()("Credits")), 2)
+                  Assert.Equal(12.0, CDbl(rows.Select("Code = '2200'").Single()("Credits")), 2)
+              End Sub)
+        ' As 016's Quick Figures passes them: the stocks and work in progress typed.
+        Dim arguments As New Collection
+        arguments.Add("90.00")
+        arguments.Add("0.00")
+        Check(Viewer(engine, ReportViewer.eReportType.QuickFigures, arguments),
+              Sub(viewer)
+                  Dim rows As DataTable = Shown(viewer, "QuickFigures")
+                  Assert.Equal(100.0, CDbl(rows.Select("Description = 'Turnover'").Single()("Value")), 2)
+                  Assert.Equal(-40.0, CDbl(rows.Select("Description = 'Cost of Sales'").Single()("Value")), 2)
+                  Assert.Equal(150.0, CDbl(rows.Select("Description = 'Gross Profit'").Single()("Value")), 2)
+                  Assert.Equal(120.0, CDbl(rows.Select("Description = 'Debtors Control'").Single()("Value")), 2)
+                  Assert.Equal(-48.0, CDbl(rows.Select("Description = 'Creditors Control'").Single()("Value")), 2)
+              End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub FixedAssetsListEachFixedAssetAccount()
+        Dim engine As appEngine = NewCompany()
+        Check(Viewer(engine, ReportViewer.eReportType.FixedAssets, Nothing),
+              Sub(viewer)
+                  Dim rows As DataTable = Shown(viewer, "FixedAssets")
+                  Assert.Contains("Plant and machinery", rows.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("Description"))))
+                  Assert.Equal(8, rows.Rows.Count)
+              End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AuditTrailNamesJournalsAndBankReceipts()
+        Dim engine As appEngine = NewCompany()
+        Dim journal As New Ledger.cJournalList
+        For Each posting As KeyValuePair(Of String, Double) In {New KeyValuePair(Of String, Double)("7600", -25), New KeyValuePair(Of String, Double)("9998", 25)}
+            Dim item As New Ledger.cJournalItem(engine.ConnectionBroker)
+            item.NominalAccount = engine.GetNominalAccount(posting.Key)
+            item.BaseAmount = posting.Value
+            item.TransDate = New Date(2026, 3, 31)
+            item.BatchRef = "J1"
+            item.VATCode = engine.GetVatCode("9")
+            journal.Add(item)
+        Next
+        Assert.Equal(-1, engine.PostJournalEntries(journal, False))
+        Dim receipt As New Ledger.cJournalList
+        Dim income As New Ledger.cJournalItem(engine.ConnectionBroker)
+        income.NominalAccount = engine.GetNominalAccount("4900")
+        income.BaseAmount = 30
+        income.TransDate = New Date(2026, 3, 31)
+        income.VATCode = engine.GetVatCode("9")
+        receipt.Add(income)
+        Assert.Equal(-1, engine.PostBankTransaction(False, receipt, engine.GetNominalAccount("6400").AccountID, 1, True))
+
+        ' As the audit trail grid names each row's type.
+        Dim audit As New cAuditTrailList
+        audit.Populate(engine.ConnectionBroker)
+        Dim types As IEnumerable(Of String) = audit.Cast(Of auditTrail)().Select(Function(a) New Functions.Functions().getTransTypeString(a.RecordType))
+        Assert.Contains("Journal Entry", types)
+        Assert.Contains("Bank Receipt", types)
+    End Sub
+
 End Class
