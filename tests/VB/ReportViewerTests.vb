@@ -294,4 +294,22 @@ Public Class ReportViewerTests
         Assert.Contains("Bank Receipt", types)
     End Sub
 
+    <Fact>
+    Public Sub StatementsShowTheCompanyDetailsTheyRead()
+        Dim engine As appEngine = NewCompany()
+        ' As 039's statement options pass them: the statement lines, all transactions, no period range, paid hidden.
+        Dim lines As New DataTable("Statement")
+        For Each column As String In New String() {"InvoiceID", "ContactID", "PeriodID", "Code", "TransDate", "Reference"}
+            lines.Columns.Add(column)
+        Next
+        lines.Rows.Add(1, 2, 1, "ALPHA", "31/03/2026", "ALPHA1")
+        Dim arguments As New Collection
+        arguments.Add(lines)
+        arguments.Add(True)
+        arguments.Add(False)
+        arguments.Add(True)
+        Check(Viewer(engine, ReportViewer.eReportType.Customer_Statements, arguments),
+              Sub(viewer) Assert.Equal("Alpha Stores", Shown(viewer, "qrySelectActiveAddresses").Select("ContactID = 2").Single()("Name")))
+    End Sub
+
 End Class
