@@ -251,7 +251,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 				string strAuditDesc = "";
 				int nAuditType = 0;
 
-				TransactionType TransType = TransactionType.Receipt;
+				TransactionType TransType = TransactionType.SalesReceipt;
 
 				strAuditDesc = TransType.ToString();
 				nAuditType = (int)TransType;
