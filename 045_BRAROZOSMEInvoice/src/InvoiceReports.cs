@@ -144,7 +144,7 @@ namespace BRAROZO.SME.Invoice
 
 				CrystalDecisions.CrystalReports.Engine.Tables crTables;
 				CrystalDecisions.Shared.ConnectionInfo crConnectionInfo = new CrystalDecisions.Shared.ConnectionInfo();
-				CrystalDecisions.Shared.TableLogOnInfo crTableLogOnInfo;
+				CrystalDecisions.Shared.TableLogOnInfo crTableLogOnInfo = new CrystalDecisions.Shared.TableLogOnInfo();
 				string sDbPath = "";
 
 				sDbPath = functions.ReturnDatabasePathFromConnectionString(sConnectionString);
@@ -161,6 +161,12 @@ namespace BRAROZO.SME.Invoice
 					crTable.ApplyLogOnInfo(crTableLogOnInfo);
 
 				}
+				// The company details subreports read the same file.
+				foreach(CrystalDecisions.CrystalReports.Engine.Table crTable in subReportObject.Database.Tables)
+					crTable.ApplyLogOnInfo(crTableLogOnInfo);
+				if (bPrintCaptions)
+					foreach(CrystalDecisions.CrystalReports.Engine.Table crTable in subReportObject2.Database.Tables)
+						crTable.ApplyLogOnInfo(crTableLogOnInfo);
 			}
 		}
 		#endregion

@@ -312,4 +312,20 @@ Public Class ReportViewerTests
               Sub(viewer) Assert.Equal("Alpha Stores", Shown(viewer, "qrySelectActiveAddresses").Select("ContactID = 2").Single()("Name")))
     End Sub
 
+    <Fact>
+    Public Sub PrintedInvoiceShowsTheCompanyDetails()
+        Dim engine As appEngine = NewCompany()
+        Dim address As New cAddress(engine.ConnectionBroker)
+        address.ContactID = CType(engine.CurrentCompany, CContact).ContactID
+        address.Address1 = "1 High Street"
+        address.Save()
+        ' As the trading invoice screen prints the posted invoice, with captions.
+        Dim report As New CrystalDecisions.CrystalReports.Engine.ReportDocument
+        Dim invoice As New InvoiceReports.InvoiceReport(engine.ConnectionBroker, report, 1, "", InvoiceType.TradingInvoice, False, True, False, 0, 0, 0, False)
+        Using viewer As New ReportViewerControl(report)
+            viewer.Show()
+            Assert.Equal("1 High Street", Shown(viewer, "qrySelectPrintedInvoiceCoDetails").Rows(0)("Address1"))
+        End Using
+    End Sub
+
 End Class
