@@ -97,6 +97,7 @@ namespace FinApp.Tests
 
             Assert.Equal(1, Count(connection, "SELECT COUNT(*) FROM tblReceipts WHERE InvoiceID = " + raised.InvoiceID));
             Assert.Equal(1, Count(connection, "SELECT COUNT(*) FROM tblInvoice WHERE BasePaid = 120 AND InvoiceID = " + raised.InvoiceID));
+            Assert.Equal(1, Count(connection, "SELECT COUNT(*) FROM auditTrail WHERE Code = 'ACME' AND Type = " + (int)TransactionType.SalesReceipt));
         }
 
         [Fact]
