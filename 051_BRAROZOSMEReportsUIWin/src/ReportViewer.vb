@@ -1567,9 +1567,8 @@ Public Class ReportViewer
 #End Region ' NCA
 
     ''' <summary>
-    ''' Only the main document and the first two subreport slots are reconnected. A slot still
-    ''' holding its initial unloaded ReportDocument has an empty FilePath and is skipped; the
-    ''' third slot is not handled here.
+    ''' The main document and each subreport slot are reconnected. A slot still holding its
+    ''' initial unloaded ReportDocument has an empty FilePath and is skipped.
     ''' </summary>
     Public Sub ReportConnect()
         Dim reportTables As Tables = oReport.Database.Tables
@@ -1580,6 +1579,10 @@ Public Class ReportViewer
         End If
         If oSubReport2.FilePath <> "" Then
             reportTables = oSubReport2.Database.Tables
+            ConnectEachReport(reportTables)
+        End If
+        If oSubReport3.FilePath <> "" Then
+            reportTables = oSubReport3.Database.Tables
             ConnectEachReport(reportTables)
         End If
     End Sub

@@ -253,6 +253,18 @@ Public Class ReportViewerTests
     End Sub
 
     <Fact>
+    Public Sub StockCodeTablesShowTheUnits()
+        Dim engine As appEngine = NewCompany()
+        ' As 006's options pass them: categories, bins and units included.
+        Dim arguments As New Collection
+        arguments.Add(True)
+        arguments.Add(True)
+        arguments.Add(True)
+        Check(Viewer(engine, ReportViewer.eReportType.StockCodeTables, arguments),
+              Sub(viewer) Assert.NotEqual(0, Shown(viewer, "refStockUnits").Rows.Count))
+    End Sub
+
+    <Fact>
     Public Sub FixedAssetsListEachFixedAssetAccount()
         Dim engine As appEngine = NewCompany()
         Check(Viewer(engine, ReportViewer.eReportType.FixedAssets, Nothing),
