@@ -227,4 +227,117 @@ Public Class ReportViewerTests
               End Sub)
     End Sub
 
+    <Fact>
+    Public Sub ControlAccountsAndQuickFiguresShowTheSubGroupBalances()
+        Dim engine As appEngine = NewCompany()
+        Check(Viewer(engine, ReportViewer.eReportType.NominalControlAccounts, Nothing),
+              Sub(viewer)
+                  Dim rows As DataTable = Shown(viewer, "tblNominalControlAccounts")
+                  Assert.Equal(120.0, CDbl(rows.Select("Code = '1100'").Single()("Debits")), 2)
+                  Assert.Equal(48.0, CDbl(rows.Select("Code = '2100'").Single()("Credits")), 2)
+                  Assert.Equal(12.0, CDbl(rows.Select("Code = '2200'").Single()("Credits")), 2)
+              End Sub)
+        ' As 016's Quick Figures passes them: the stocks and work in progress typed.
+        Dim arguments As New Collection
+        arguments.Add("90.00")
+        arguments.Add("0.00")
+        Check(Viewer(engine, ReportViewer.eReportType.QuickFigures, arguments),
+              Sub(viewer)
+                  Dim rows As DataTable = Shown(viewer, "QuickFigures")
+                  Assert.Equal(100.0, CDbl(rows.Select("Description = 'Turnover'").Single()("Value")), 2)
+                  Assert.Equal(-40.0, CDbl(rows.Select("Description = 'Cost of Sales'").Single()("Value")), 2)
+                  Assert.Equal(150.0, CDbl(rows.Select("Description = 'Gross Profit'").Single()("Value")), 2)
+                  Assert.Equal(120.0, CDbl(rows.Select("Description = 'Debtors Control'").Single()("Value")), 2)
+                  Assert.Equal(-48.0, CDbl(rows.Select("Description = 'Creditors Control'").Single()("Value")), 2)
+              End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub StockCodeTablesShowTheUnits()
+        Dim engine As appEngine = NewCompany()
+        ' As 006's options pass them: categories, bins and units included.
+        Dim arguments As New Collection
+        arguments.Add(True)
+        arguments.Add(True)
+        arguments.Add(True)
+        Check(Viewer(engine, ReportViewer.eReportType.StockCodeTables, arguments),
+              Sub(viewer) Assert.NotEqual(0, Shown(viewer, "refStockUnits").Rows.Count))
+    End Sub
+
+    <Fact>
+    Public Sub FixedAssetsListEachFixedAssetAccount()
+        Dim engine As appEngine = NewCompany()
+        Check(Viewer(engine, ReportViewer.eReportType.FixedAssets, Nothing),
+              Sub(viewer)
+                  Dim rows As DataTable = Shown(viewer, "FixedAssets")
+                  Assert.Contains("Plant and machinery", rows.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("Description"))))
+                  Assert.Equal(8, rows.Rows.Count)
+              End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AuditTrailNamesJournalsAndBankReceipts()
+        Dim engine As appEngine = NewCompany()
+        Dim journal As New Ledger.cJournalList
+        For Each posting As KeyValuePair(Of String, Double) In {New KeyValuePair(Of String, Double)("7600", -25), New KeyValuePair(Of String, Double)("9998", 25)}
+            Dim item As New Ledger.cJournalItem(engine.ConnectionBroker)
+            item.NominalAccount = engine.GetNominalAccount(posting.Key)
+            item.BaseAmount = posting.Value
+            item.TransDate = New Date(2026, 3, 31)
+            item.BatchRef = "J1"
+            item.VATCode = engine.GetVatCode("9")
+            journal.Add(item)
+        Next
+        Assert.Equal(-1, engine.PostJournalEntries(journal, False))
+        Dim receipt As New Ledger.cJournalList
+        Dim income As New Ledger.cJournalItem(engine.ConnectionBroker)
+        income.NominalAccount = engine.GetNominalAccount("4900")
+        income.BaseAmount = 30
+        income.TransDate = New Date(2026, 3, 31)
+        income.VATCode = engine.GetVatCode("9")
+        receipt.Add(income)
+        Assert.Equal(-1, engine.PostBankTransaction(False, receipt, engine.GetNominalAccount("6400").AccountID, 1, True))
+
+        ' As the audit trail grid names each row's type.
+        Dim audit As New cAuditTrailList
+        audit.Populate(engine.ConnectionBroker)
+        Dim types As IEnumerable(Of String) = audit.Cast(Of auditTrail)().Select(Function(a) New Functions.Functions().getTransTypeString(a.RecordType))
+        Assert.Contains("Journal Entry", types)
+        Assert.Contains("Bank Receipt", types)
+    End Sub
+
+    <Fact>
+    Public Sub StatementsShowTheCompanyDetailsTheyRead()
+        Dim engine As appEngine = NewCompany()
+        ' As 039's statement options pass them: the statement lines, all transactions, no period range, paid hidden.
+        Dim lines As New DataTable("Statement")
+        For Each column As String In New String() {"InvoiceID", "ContactID", "PeriodID", "Code", "TransDate", "Reference"}
+            lines.Columns.Add(column)
+        Next
+        lines.Rows.Add(1, 2, 1, "ALPHA", "31/03/2026", "ALPHA1")
+        Dim arguments As New Collection
+        arguments.Add(lines)
+        arguments.Add(True)
+        arguments.Add(False)
+        arguments.Add(True)
+        Check(Viewer(engine, ReportViewer.eReportType.Customer_Statements, arguments),
+              Sub(viewer) Assert.Equal("Alpha Stores", Shown(viewer, "qrySelectActiveAddresses").Select("ContactID = 2").Single()("Name")))
+    End Sub
+
+    <Fact>
+    Public Sub PrintedInvoiceShowsTheCompanyDetails()
+        Dim engine As appEngine = NewCompany()
+        Dim address As New cAddress(engine.ConnectionBroker)
+        address.ContactID = CType(engine.CurrentCompany, CContact).ContactID
+        address.Address1 = "1 High Street"
+        address.Save()
+        ' As the trading invoice screen prints the posted invoice, with captions.
+        Dim report As New CrystalDecisions.CrystalReports.Engine.ReportDocument
+        Dim invoice As New InvoiceReports.InvoiceReport(engine.ConnectionBroker, report, 1, "", InvoiceType.TradingInvoice, False, True, False, 0, 0, 0, False)
+        Using viewer As New ReportViewerControl(report)
+            viewer.Show()
+            Assert.Equal("1 High Street", Shown(viewer, "qrySelectPrintedInvoiceCoDetails").Rows(0)("Address1"))
+        End Using
+    End Sub
+
 End Class
