@@ -377,6 +377,7 @@ Public Class StockDetailsExisting
                         Dim frmStockCodes As New StockCodes
                         If m_oForms Is Nothing Then m_oForms = New finWindowsManager(Me.ParentForm.ParentForm)
                         frmStockCodes.Dock = DockStyle.Fill
+                        frmStockCodes.WindowsManager = m_oForms
                         frmStockCodes.setAppEngine = appFinancials
                         m_oForms.CreateForm(frmStockCodes, "Stock", "View Stock Codes", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "Code Tables", DuplicateFormTypes.Normal)
                         ' Opens the code tables with the second tab active so a bin can be added.

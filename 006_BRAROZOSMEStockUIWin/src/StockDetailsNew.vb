@@ -280,6 +280,7 @@ Public Class StockDetailsNew
               End If
               errorSaving = True
               CodeTables.Dock = DockStyle.Fill
+              CodeTables.WindowsManager = m_oForms
               CodeTables.setAppEngine = appFinancials
               m_oForms.CreateForm(CodeTables, "Stock", "View Stock Codes", CType(1, GenericForm.genTabs), CType(999, GenericForm.genTabs), "Code Tables", CType(0, BRAROZO.SME.DuplicateFormTypes))
               CodeTables.tabCodeTables.ActiveTab = CodeTables.tabCodeTables.Tabs(1)

@@ -201,6 +201,7 @@ Public Class NominalAccountNew
                 If errorSaving = True Then
                     Exit Sub
                 End If
+                nomActivity.WindowsManager = m_oForms
                 nomActivity.setAppEngine = appBookkeeping
                 nomActivity.setNomAcc = nomAccount
                 ' The activity form is opened for the account just saved, using its code and

@@ -409,9 +409,9 @@ Public Class finWindowsManager
 
     End Sub
     Protected Sub FormInstanceClosed(pGForm As Form)
-        If pGForm Is m_ActiveForm Or pGForm.Text = "Sales Trading Invoice" Or pGForm.Text = "Sales Service Invoice" Then
+        If pGForm Is m_ActiveForm Or FormArray.Contains(pGForm) Then
             Dim MyForm As GenericForm = CType(pGForm, GenericForm)
-            If pGForm.Text <> "Sales Trading Invoice" Or pGForm.Text <> "Sales Service Invoice" Then
+            If pGForm Is m_ActiveForm Then
                 m_ActiveForm = Nothing
             End If
             On Error Resume Next
