@@ -335,7 +335,6 @@ Partial Public Class FinApp : Inherits System.Windows.Forms.Form
             filename = functs.ExtractFilenameFromConnectionString(connectionstring)
 
             result2 = DialogResult.Cancel
-            newLicense.GetLicence(1)
             Dim myFunctions As New BRAROZO.SME.Functions.Functions
 
             filename = folder & filename
@@ -343,6 +342,7 @@ Partial Public Class FinApp : Inherits System.Windows.Forms.Form
             ' before File.Exists.
             filename = myFunctions.StripSurroundingApostrophes(filename)
             If Not File.Exists(filename) Then
+                newLicense.GetLicence(1)
                 ' MsgBoxResult.Yes and DialogResult.Yes share the value 6, so this comparison
                 ' holds.
                 responseNoFile = MsgBox("The company database file does not exist, the original location was" & vbCrLf & filename & vbCrLf & "Would you like to locate the file yourself?", vbYesNo, "Company cannot be found")
