@@ -88,6 +88,10 @@ Public Class BinDropDown
             End Select
 
         Next
+        ' The cells this list serves hold the bin's description (the default bin, a level's bin), as
+        ' BinCombo's text does: with no member set the list gives its first column, the bin id.
+        cmbBin.ValueMember = "DESCRIPTION"
+        cmbBin.DisplayMember = "DESCRIPTION"
 
     End Sub
 

@@ -39,7 +39,7 @@ Public Class GridScreensTests
 
     ' Types a value in a cell as the user does: the cell enters edit mode, its editor takes the text (or the list
     ' item), and the edit is left.
-    Private Shared Sub Type(ByVal grid As UltraGrid, ByVal cell As UltraGridCell, ByVal text As String)
+    Friend Shared Sub Type(ByVal grid As UltraGrid, ByVal cell As UltraGridCell, ByVal text As String)
         grid.ActiveCell = cell
         grid.PerformAction(UltraGridAction.EnterEditMode)
         Dim editor As Control = CType(grid.Controls(0), DataGridView).EditingControl

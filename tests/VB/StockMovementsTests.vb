@@ -1,0 +1,119 @@
+Imports System.Windows.Forms
+Imports BRAROZO.SME
+Imports BRAROZO.SME.Financials.BusinessLogic
+Imports BRAROZO.SME.Financials.Win.WinManager
+Imports BRAROZO.SME.Stock
+Imports BRAROZO.SME.Stock.UI.Win
+Imports Infragistics.Win.UltraWinGrid
+Imports Infragistics.Win.UltraWinToolbars
+
+''' <summary>
+''' 006 StockMovements (Receive and Dispatch Goods) and StockDetailsNew, each opened by the
+''' program's windows manager on a company with a second bin: stock codes and bins picked by
+''' name in the grids as the user picks them.
+''' </summary>
+Public Class StockMovementsTests
+
+    Private Shared Function EngineWithAShelf() As appEngine
+        Dim engine As appEngine = NewEngine("Stock Movements Ltd")
+        Dim bins As New cBinList
+        bins.Populate(engine.ConnectionBroker)
+        Dim shelf As New cBin(engine.ConnectionBroker)
+        shelf.Description = "Back shelf"
+        shelf.HasChanged = True
+        bins.Add(shelf)
+        bins.Update()
+        ' As the screens that add a bin do, the program's list of bins is read again.
+        CType(engine.LookupCodes.Bins, ArrayList).Clear()
+        engine.LookupCodes.Bins.Populate(engine.ConnectionBroker)
+        Return engine
+    End Function
+
+    ' The main window with the Stock group's toolbar, as FinApp loads it before opening a stock screen.
+    Private Shared Function Main(ByVal engine As appEngine) As Form
+        Dim form As New Form With {.IsMdiContainer = True}
+        Dim toolbars As New UltraToolbarsManager With {.DockWithinContainer = form}
+        Call New CommonStockFuncs(engine).LoadStockToolbar(toolbars.Toolbars.AddToolbar("Standard"), toolbars, CommonStockFuncs.FormType.ListView)
+        form.Show()
+        OneWindowsManager.StartAfresh()
+        Return form
+    End Function
+
+    Private Shared Function Open(ByVal manager As finWindowsManager, ByVal screen As Control, ByVal caption As String) As UltraGrid
+        manager.CreateForm(screen, "Stock", caption, GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.None)
+        Application.DoEvents()
+        Return GridCompany.Grid(screen, If(TypeOf screen Is StockMovements, "grdStockMoves", "grdBinLevels"))
+    End Function
+
+    <Fact>
+    Public Sub ReceiveAndDispatchGoodsMoveTheLevelOfTheBinPickedByName()
+        Dim engine As appEngine = EngineWithAShelf()
+        Dim connect As String = engine.ConnectionBroker
+        Dim item As New cStock(connect)
+        item.Code = "BOLT"
+        item.Description = "Bolt"
+        item.Save()
+        For Each name As String In {"Default bin", "Back shelf"}
+            Dim level As New cStockLevel(connect)
+            level.Bin = engine.GetBin(name)
+            level.StockID = item.StockID
+            level.Save()
+        Next
+
+        Dim seen As New List(Of String)
+        Using main As Form = StockMovementsTests.Main(engine), answer As Timer = AnswerOK(seen)
+            Dim manager As New finWindowsManager(main)
+            Try
+                For Each move As String In {"IN", "OUT"}
+                    Dim screen As New StockMovements
+                    screen.setAppEngine = engine
+                    screen.setFormType = move
+                    screen.WindowsManager = manager
+                    Dim grid As UltraGrid = Open(manager, screen, If(move = "IN", "Receive Goods", "Dispatch Goods"))
+                    Dim row As UltraGridRow = grid.Rows(0)
+                    GridScreensTests.Type(grid, row.Cells("Code"), "BOLT")
+                    Assert.Equal("BOLT", row.Cells("Code").Text)
+                    Assert.Equal("Bolt", row.Cells("Description").Text)
+                    GridScreensTests.Type(grid, row.Cells("Quantity"), If(move = "IN", "8", "3"))
+                    GridScreensTests.Type(grid, row.Cells("Bin"), "Back shelf")
+                    screen.SaveData(False)
+                    Assert.False(screen.errorSaving)
+                    screen.ParentForm.Close()
+                Next
+            Finally
+                manager.Dispose()
+            End Try
+        End Using
+        Assert.Empty(seen)
+        Dim shelfID As Integer = engine.GetBin("Back shelf").BinID
+        Assert.Equal(5.0, CDbl(Scalar(engine, "SELECT CurrentLevel FROM tblBinStock WHERE BinID = " & shelfID)))
+        Assert.Equal(0.0, CDbl(Scalar(engine, "SELECT CurrentLevel FROM tblBinStock WHERE BinID <> " & shelfID)))
+        Assert.Equal(2, CInt(Scalar(engine, "SELECT COUNT(*) FROM tblStockTrans WHERE BinID = " & shelfID & " AND ((Type = 'IN' AND Quantity = 8) OR (Type = 'OUT' AND Quantity = 3))")))
+    End Sub
+
+    <Fact>
+    Public Sub NewStockItemBinCellShowsAndStoresTheBinPickedByName()
+        Dim engine As appEngine = EngineWithAShelf()
+        Using main As Form = StockMovementsTests.Main(engine)
+            Dim manager As New finWindowsManager(main)
+            Try
+                Dim screen As New StockDetailsNew
+                screen.WindowsManager = manager
+                screen.setAppEngine = engine
+                screen.setStockBO = New cStock(engine.ConnectionBroker)
+                screen.setStockLevelBO = New cStockLevelList
+                Dim grid As UltraGrid = Open(manager, screen, "Add New Stock Item")
+                screen.StockCodeDesc1.txtCode.Text = "NUT"
+                screen.StockCodeDesc1.txtDesc.Text = "Nut"
+                GridScreensTests.Type(grid, grid.Rows(0).Cells("Bin Name"), "Back shelf")
+                Assert.Equal("Back shelf", grid.Rows(0).Cells("Bin Name").Text)
+                screen.SaveData(False)
+                Assert.False(screen.errorSaving)
+            Finally
+                manager.Dispose()
+            End Try
+        End Using
+        Assert.Equal(engine.GetBin("Back shelf").BinID, CInt(Scalar(engine, "SELECT BinID FROM tblBinStock WHERE StockID = (SELECT StockID FROM tblStock WHERE StockCode = 'NUT')")))
+    End Sub
+
+End Class
