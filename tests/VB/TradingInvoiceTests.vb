@@ -22,7 +22,7 @@ Public Class TradingInvoiceTests
         Return CType(parent.Controls.Find(name, True)(0), T)
     End Function
 
-    Private Shared Function Scalar(ByVal connect As String, ByVal sql As String) As Double
+    Friend Shared Function Scalar(ByVal connect As String, ByVal sql As String) As Double
         Using connection As New System.Data.OleDb.OleDbConnection(connect)
             connection.Open()
             Return CDbl(New System.Data.OleDb.OleDbCommand(sql, connection).ExecuteScalar())
@@ -30,12 +30,12 @@ Public Class TradingInvoiceTests
     End Function
 
     ' A key pressed in the grid, as the grid hands it to the screen's KeyDown handler.
-    Private Shared Sub Press(ByVal grid As UltraGrid, ByVal key As Keys)
+    Friend Shared Sub Press(ByVal grid As UltraGrid, ByVal key As Keys)
         GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(grid, New Object() {New KeyEventArgs(key)})
     End Sub
 
     ' The row's item code picked from the cell's list, which then closes.
-    Private Shared Sub Pick(ByVal grid As UltraGrid, ByVal row As Integer, ByVal code As String)
+    Friend Shared Sub Pick(ByVal grid As UltraGrid, ByVal row As Integer, ByVal code As String)
         grid.ActiveCell = grid.Rows(row).Cells("STOCKCODE")
         Assert.True(grid.PerformAction(UltraGridAction.EnterEditMode))
         Dim box As ComboBox = CType(CType(grid.Controls(0), DataGridView).EditingControl, ComboBox)
@@ -45,7 +45,7 @@ Public Class TradingInvoiceTests
         Application.DoEvents()
     End Sub
 
-    Private Shared Function NewCompany(ByVal name As String) As String
+    Friend Shared Function NewCompany(ByVal name As String) As String
         Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         Directory.CreateDirectory(dir)
         Dim file As String = Path.Combine(dir, "Books.mdb")
@@ -65,7 +65,7 @@ Public Class TradingInvoiceTests
     End Function
 
     ' The invoice screen opened as FinApp opens it, its account chosen; the grid is handed to enter.
-    Private Shared Sub EnterAndPost(ByVal connect As String, ByVal format As eInvoiceFormat, ByVal enter As Action(Of UltraGrid))
+    Friend Shared Sub EnterAndPost(ByVal connect As String, ByVal format As eInvoiceFormat, ByVal enter As Action(Of UltraGrid))
         Dim engine As New appEngine(connect, True)
         engine.RunDate = Date.Today
         engine.DecrementStockLevels = True
@@ -151,12 +151,18 @@ Public Class TradingInvoiceTests
                 grid.Rows(0).Cells("BASENET").Value = 200
                 grid.ActiveCell = grid.Rows(0).Cells("STOCKDESC")
                 Press(grid, Keys.Down)
+                ' The list opened and closed once with nothing picked gives the line the item picked before.
+                grid.ActiveCell = grid.Rows(1).Cells("STOCKCODE")
+                grid.PerformAction(UltraGridAction.EnterEditMode)
+                CType(CType(grid.Controls(0), DataGridView).EditingControl, ComboBox).DroppedDown = True
+                CType(CType(grid.Controls(0), DataGridView).EditingControl, ComboBox).DroppedDown = False
                 Pick(grid, 1, "*")
                 grid.Rows(1).Cells("STOCKDESC").Value = "Installation"
                 grid.Rows(1).Cells("BASENET").Value = 50
             End Sub)
 
         Assert.Equal(250.0, Scalar(connect, "SELECT BaseTotalNet FROM tblInvoice"), 2)
+        Assert.Equal(1.0, Scalar(connect, "SELECT COUNT(*) FROM tblSalesDetail WHERE [Desc] = 'Consulting'"), 2)
         Assert.Equal(0.0, Scalar(connect, "SELECT SUM(BaseAmount) FROM tblNominalLedger"), 2)
         Assert.Equal(50.0, Scalar(connect, "SELECT SUM(InvVat) FROM tblVATTrans"), 2)
     End Sub

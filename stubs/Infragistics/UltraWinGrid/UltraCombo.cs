@@ -135,12 +135,13 @@ namespace Infragistics.Win.UltraWinGrid
         // The grid columns that take their values from this drop-down.
         internal readonly List<UltraGridColumn> Users = new List<UltraGridColumn>();
 
-        // A grid cell opens this list: BeforeDropDown, and the row of the cell's value becomes the selected one.
+        // A grid cell opens this list: BeforeDropDown, and the row of the cell's value becomes the selected one, with
+        // RowSelected (a row picked again after the list was filled anew is then the row of the list's new item).
         internal void OpenedFor(UltraGridCell cell)
         {
             FireBeforeDropDown();
             UltraGridRow r = FindByValue(cell.Value);
-            if (r != null) SelectRowCore(r, false);
+            if (r != null) SelectRowCore(r, true);
         }
 
         internal void ClosedFor(UltraGridCell cell) => AfterCloseUp?.Invoke(this, new DropDownEventArgs());
