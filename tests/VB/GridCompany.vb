@@ -46,14 +46,14 @@ Friend Module GridCompany
         End Using
     End Function
 
-    ''' <summary>Closes each message box the screen shows with OK, and keeps its text.</summary>
-    Friend Function AnswerOK(ByVal seen As List(Of String)) As Timer
+    ''' <summary>Closes each message box the screen shows with OK (or the reply given), and keeps its text.</summary>
+    Friend Function AnswerOK(ByVal seen As List(Of String), Optional ByVal reply As DialogResult = DialogResult.OK) As Timer
         Dim answer As New Timer With {.Interval = 200}
         AddHandler answer.Tick, Sub()
                                     For Each f As Form In Application.OpenForms
                                         If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible Then
                                             seen.Add(String.Join(" ", f.GetType().GetFields(Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Select(Function(fi) TryCast(fi.GetValue(f), String))))
-                                            f.DialogResult = DialogResult.OK
+                                            f.DialogResult = reply
                                             Exit For
                                         End If
                                     Next

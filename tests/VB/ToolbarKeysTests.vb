@@ -50,7 +50,7 @@ Public Class ToolbarKeysTests
     End Function
 
     ''' <summary>An MDI window with one toolbar and the windows manager, as FinApp has them.</summary>
-    Private Class Host
+    Friend Class Host
         Implements IDisposable
 
         Public ReadOnly Main As New Form
