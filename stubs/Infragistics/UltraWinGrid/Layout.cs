@@ -627,6 +627,8 @@ namespace Infragistics.Win.UltraWinGrid
 
         public ColumnFilter this[string key] => this[band.Columns[key]];
 
+        public ColumnFilter this[int index] => this[band.Columns[index]];
+
         public ColumnFilter this[UltraGridColumn column]
         {
             get
