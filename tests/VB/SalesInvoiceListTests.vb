@@ -29,6 +29,8 @@ Public Class SalesInvoiceListTests
         ' As in TradingInvoiceTests.EnterAndPost: no starting number asked, invoices printed in batches.
         engine.LookupCodes.Counters.InvoiceNo = 1
         engine.PrintInvoicesBatch = True
+        ' The footer the new-company wizard stores (blank); this company file was made without the wizard.
+        engine.InvoiceFooter = ""
         Dim list As New InvoiceList(InvoiceList.enumLedgerType.Sales)
         list.AppEngine = engine
         list.ConnectString = connect
@@ -68,6 +70,15 @@ Public Class SalesInvoiceListTests
         Assert.Equal(-100.0, TradingInvoiceTests.Scalar(connect, "SELECT BaseTotalNet FROM tblInvoice WHERE SubType = 4"), 2)
         Assert.Equal(180.0, TradingInvoiceTests.Scalar(connect, "SELECT BalNow FROM tblBalances"), 2)
         Assert.Equal(0.0, TradingInvoiceTests.Scalar(connect, "SELECT SUM(BaseAmount) FROM tblNominalLedger"), 2)
+    End Sub
+
+    <Fact>
+    Public Sub PrintedServiceInvoiceOpensInTheReportViewer()
+        Dim connect As String = PostedInvoice("Print Ltd")
+        Using host As New ToolbarKeysTests.Host
+            FromList(host, connect, Sub(ev) ev.FirePrintInvoiceOnInvoiceList())
+            Assert.NotNull(Opened(Of BRAROZO.SME.Reports.UI.Win.ReportViewerControl)())
+        End Using
     End Sub
 
     <Fact>
