@@ -12,7 +12,7 @@ Public Class FinAppStartTests
     <Fact>
     Public Sub TheUpdateTickInOptionsIsWhatTheNextStartReads()
         Dim oldHome As String = Environment.GetEnvironmentVariable("XDG_DATA_HOME")
-        Dim subscribed As Dictionary(Of FieldInfo, Object) = SharedEvents()
+        Dim subscribed As Dictionary(Of FieldInfo, Object) = OneWindowsManager.SharedEvents()
         Environment.SetEnvironmentVariable("XDG_DATA_HOME", Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()))
         Try
             Dim config As New ConfigReaderWriter
@@ -27,7 +27,7 @@ Public Class FinAppStartTests
             End Using
         Finally
             Environment.SetEnvironmentVariable("XDG_DATA_HOME", oldHome)
-            PutBack(subscribed)
+            OneWindowsManager.PutBack(subscribed)
         End Try
     End Sub
 
@@ -39,7 +39,7 @@ Public Class FinAppStartTests
         File.WriteAllText(dir & "viewer", "#!/bin/sh" & vbLf & "echo ""$@"" > " & dir & "opened" & vbLf)
         Process.Start("chmod", "+x " & dir & "viewer").WaitForExit()
         Dim oldViewer As String = Environment.GetEnvironmentVariable("MONO_HELP_VIEWER")
-        Dim subscribed As Dictionary(Of FieldInfo, Object) = SharedEvents()
+        Dim subscribed As Dictionary(Of FieldInfo, Object) = OneWindowsManager.SharedEvents()
         Environment.SetEnvironmentVariable("MONO_HELP_VIEWER", dir & "viewer")
         Try
             Using main As New BRAROZO.SME.Financials.Win.FinApp.FinApp
@@ -54,23 +54,8 @@ Public Class FinAppStartTests
             End Using
         Finally
             Environment.SetEnvironmentVariable("MONO_HELP_VIEWER", oldViewer)
-            PutBack(subscribed)
+            OneWindowsManager.PutBack(subscribed)
         End Try
-    End Sub
-
-    Private Shared Function SharedEvents() As Dictionary(Of FieldInfo, Object)
-        Dim subscribed As New Dictionary(Of FieldInfo, Object)
-        For Each fi As FieldInfo In GetType(BRAROZO.SME.Financials.Win.Events.Events).GetFields(BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public)
-            If GetType([Delegate]).IsAssignableFrom(fi.FieldType) Then subscribed(fi) = fi.GetValue(Nothing)
-        Next
-        Return subscribed
-    End Function
-
-    Private Shared Sub PutBack(ByVal subscribed As Dictionary(Of FieldInfo, Object))
-        For Each fi As FieldInfo In subscribed.Keys
-            fi.SetValue(Nothing, subscribed(fi))
-        Next
-        OneWindowsManager.UnhookExceptionHandler()
     End Sub
 
 End Class

@@ -102,12 +102,13 @@ Public Class FinAppTests
 
     ''' <summary>
     ''' Writes the settings a run reads, with the common files (bk.dat, made from the installer's empty
-    ''' bktemp.dat) in the given folder; Dispose puts the files back as they were and unhooks FinApp's exception handler.
+    ''' bktemp.dat) in the given folder; Dispose puts the files and the shared events' subscriptions back as they were.
     ''' </summary>
     Private Class FreshSettings
         Implements IDisposable
 
         Private ReadOnly saved As New Dictionary(Of String, String)
+        Private ReadOnly subscribed As Dictionary(Of FieldInfo, Object) = OneWindowsManager.SharedEvents()
 
         Public Sub New(ByVal dir As String)
             Dim c As New ConfigReaderWriter
@@ -129,7 +130,7 @@ Public Class FinAppTests
 
         Public Sub Dispose() Implements IDisposable.Dispose
             OneWindowsManager.StartAfresh()
-            OneWindowsManager.UnhookExceptionHandler()
+            OneWindowsManager.PutBack(subscribed)
             For Each f As String In saved.Keys
                 If saved(f) Is Nothing Then
                     If IO.File.Exists(f) Then IO.File.Delete(f)

@@ -22,4 +22,23 @@ Friend Module OneWindowsManager
         RemoveHandler AppDomain.CurrentDomain.UnhandledException, CType([Delegate].CreateDelegate(GetType(UnhandledExceptionEventHandler), handler.GetMethod("OnUnhandledException", BindingFlags.NonPublic Or BindingFlags.Static)), UnhandledExceptionEventHandler)
     End Sub
 
+    ''' <summary>
+    ''' The screens a FinApp makes stay subscribed to the shared events: as the run's process would end, the subscriptions
+    ''' taken here are put back and FinApp's exception handler unhooked.
+    ''' </summary>
+    Friend Function SharedEvents() As Dictionary(Of FieldInfo, Object)
+        Dim subscribed As New Dictionary(Of FieldInfo, Object)
+        For Each fi As FieldInfo In GetType(BRAROZO.SME.Financials.Win.Events.Events).GetFields(BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public)
+            If GetType([Delegate]).IsAssignableFrom(fi.FieldType) Then subscribed(fi) = fi.GetValue(Nothing)
+        Next
+        Return subscribed
+    End Function
+
+    Friend Sub PutBack(ByVal subscribed As Dictionary(Of FieldInfo, Object))
+        For Each fi As FieldInfo In subscribed.Keys
+            fi.SetValue(Nothing, subscribed(fi))
+        Next
+        UnhookExceptionHandler()
+    End Sub
+
 End Module
