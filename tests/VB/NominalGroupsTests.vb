@@ -32,7 +32,7 @@ Partial Public Class PeriodUIWinTests
             form.Controls.Add(rates)
             form.Show()
             Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = Find(Of Infragistics.Win.UltraWinGrid.UltraGrid)(rates, "grdNominalRates")
-            Assert.Equal(New String() {"0010", "0020", "0030", "0040", "0050"}, Codes(grid, "AnalysisCode").ToArray())
+            Assert.Equal(New String() {"0011", "0021", "0031", "0041", "0051"}, Codes(grid, "AnalysisCode").ToArray())
             Assert.Equal("20", grid.Rows(1).Cells("NomRate").Text)
         End Using
     End Sub
@@ -55,20 +55,31 @@ Partial Public Class PeriodUIWinTests
     Public Sub DepreciationAdjustmentOfAnAssetIsPostedBalanced()
         Dim engine As appEngine = NewEngine("Depreciation Ltd")
         engine.RunDate = #1/31/2026#
+        ' Plant and machinery of 1000 bought from the bank; the chart gives its depreciation 20%.
+        Dim purchase As New cJournalList
+        For Each line As KeyValuePair(Of String, Double) In New Dictionary(Of String, Double) From {{"0020", -1000}, {"6400", 1000}}
+            Dim journal As New cJournalItem(engine.ConnectionBroker)
+            journal.NominalAccount = engine.GetNominalAccount(line.Key)
+            journal.TransDate = #1/15/2026#
+            journal.BaseAmount = line.Value
+            purchase.Add(journal)
+        Next
+        Assert.Equal(-1, engine.PostJournalEntries(purchase, False))
         Dim answers As New Queue(Of DialogResult)(New DialogResult() {DialogResult.Yes})
         Using dialog As Form = DepreciationAdjuster.GetDialog(engine)
             dialog.Show()
             Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = Find(Of Infragistics.Win.UltraWinGrid.UltraGrid)(dialog, "UltraGrid1")
             Dim assets As List(Of String) = Codes(grid, "Code")
             Assert.Equal(New String() {"0011", "0021", "0031", "0041", "0051"}, assets.ToArray())
-            grid.Rows(assets.IndexOf("0021")).Cells("Adjustment").Value = 100.0
+            Assert.Equal(20.0, CDbl(grid.Rows(assets.IndexOf("0021")).Cells("Rate").Value))
+            Assert.Equal(200.0, CDbl(grid.Rows(assets.IndexOf("0021")).Cells("Adjustment").Value))
             Dim answer As Timer = AnswerBoxes(answers)
             Find(Of Button)(dialog, "Button3").PerformClick()
             answer.Stop()
         End Using
         Dim connect As String = engine.ConnectionBroker
-        Assert.Equal(1, Count(connect, "SELECT COUNT(*) FROM tblNominalLedger l JOIN tblNominalList n ON n.NominalID = l.NominalID WHERE n.AnalysisCode1 = '0021' AND l.BaseAmount = 100"))
-        Assert.Equal(1, Count(connect, "SELECT COUNT(*) FROM tblNominalLedger l JOIN tblNominalList n ON n.NominalID = l.NominalID WHERE n.AnalysisCode1 = '8000' AND l.BaseAmount = -100"))
+        Assert.Equal(1, Count(connect, "SELECT COUNT(*) FROM tblNominalLedger l JOIN tblNominalList n ON n.NominalID = l.NominalID WHERE n.AnalysisCode1 = '0021' AND l.BaseAmount = 200"))
+        Assert.Equal(1, Count(connect, "SELECT COUNT(*) FROM tblNominalLedger l JOIN tblNominalList n ON n.NominalID = l.NominalID WHERE n.AnalysisCode1 = '8000' AND l.BaseAmount = -200"))
     End Sub
 
     <Fact>
