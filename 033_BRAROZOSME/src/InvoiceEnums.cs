@@ -440,7 +440,7 @@ namespace BRAROZO.SME
         InputVAT = 3,
         NotExempt = 6,
         OutputVAT = 4,
-        VATOnOutput = 7
+        VATOnOutput = OutputVAT
     }
     public enum VatLedger
     {
@@ -479,8 +479,8 @@ namespace BRAROZO.SME
         VatControlAccountRC = 33,
         VatPaidCash = 34,
         VatPaidInvoice = 35,
-        VatPurchases = 36,
-        VatSales = 37,
+        VatPurchases = NominalInput,
+        VatSales = NominalOutput,
         Vat_Ledger_Purchases = 38,
         Vat_Ledger_Sales = 39,
         cPurchase = 40,
