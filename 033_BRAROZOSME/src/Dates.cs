@@ -3,7 +3,7 @@ using System;
 namespace BRAROZO.SME
 {
 	/// <summary>
-	/// Date helper of the codes, the business logic and the audit trail grid (each creates one as Dates).
+	/// Date helper of the codes, the contacts, the business logic and the audit trail grid (each creates one as Dates).
 	/// </summary>
 	public class Dates
 	{

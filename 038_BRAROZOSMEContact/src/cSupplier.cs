@@ -54,7 +54,7 @@ namespace BRAROZO.SME.Contact
 		private cECCode objECCode;
 		private cCurrencyCode currCode;
 		private double dPurchCreditLimit, dSalesCreditLimit;
-		private DateTime dtLastInv;
+		private DateTime dtLastInv = new Dates().NoDateSet;
 		private cNominalAccount nominalAccount;
 		private double dBalTM, dBalM1, dBalM2, dBalM3, dBalNow;
 		private double dToYTD, dToLY, dToAT, dToTM, dToEE;
