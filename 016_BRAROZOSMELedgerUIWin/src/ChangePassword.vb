@@ -76,8 +76,8 @@ Public Class ChangePassword
 #Region "Sub - Private - txtEnterOldPassword_Validating"
     ''' <summary>
     ''' A blank old password is not checked here, matching the note that says to leave it empty when
-    ''' no password is set. The check runs again in CheckStepIsComplete. e.Cancel is never set, so
-    ''' focus is returned by hand instead.
+    ''' no password is set. The check runs again in CheckStepIsComplete. A wrong password keeps the
+    ''' focus in the box through e.Cancel.
     ''' </summary>
     Private Sub txtEnterOldPassword_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtEnterOldPassword.Validating
 
@@ -88,7 +88,7 @@ Public Class ChangePassword
                 txtEnterOldPassword.SelectionStart = 0
                 txtEnterOldPassword.SelectionLength = Len(txtEnterOldPassword.Text)
 
-                txtEnterOldPassword.Focus()
+                e.Cancel = True
 
                 ' The new and confirm boxes are cleared after a wrong old password, so they must
                 ' be retyped.
@@ -124,7 +124,7 @@ Public Class ChangePassword
             MsgBox("Incorrect Password. Please enter again.", MsgBoxStyle.Exclamation, "Passwords Do Not Match")
             txtConfirmPassword.SelectionStart = 0
             txtConfirmPassword.SelectionLength = Len(txtConfirmPassword.Text)
-            txtConfirmPassword.Focus()
+            e.Cancel = True
         End If
 
         ' When PasswordsMatch reports CONFIRM_EMPTY while the new box has text, the confirm
