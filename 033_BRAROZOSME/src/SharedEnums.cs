@@ -27,30 +27,32 @@ namespace BRAROZO.SME
 	}
 
 	/// <summary>
-	/// The sub-kind of an invoice, stored as a number in its SubType column; 4 is a credit note.
+	/// The sub-kind of an invoice, stored as a number in its SubType column as 044's GetInvoiceSubTypeDesc reads it: 0 a
+	/// standard invoice, 1 on-going, 2 recurring, 3 a quote (the templates 045 posts no VAT for), 4 a credit note.
 	/// </summary>
 	public enum InvoiceSubType
 	{
-		Invoice = 1,
-		Normal = 1,
-		Regular = 1,
-		Sale = 1,
-		subSales = 1,
+		Invoice = 0,
+		Normal = 0,
+		Regular = 0,
+		subSales = 0,
+		Standard = 0,
+		INV_SUBTYPE_None = 0,
+		Quote_NonGoods = 0,
+		Ongoing = 1,
+		Purchase_NonGoods = 1,
+		Recurring = 2,
+		Sale_Credit = 2,
+		Quotation = 3,
+		Quote = 3,
+		Sale = 3,
 		CREDIT_NOTE = 4,
 		Credit = 4,
 		CreditNote = 4,
 		INV_SUBTYPE_Credit = 4,
 		istCreditNote = 4,
-		Quotation = 5,
-		Quote = 5,
-		Ongoing = 6,
-		Recurring = 7,
-		PurchaseRefund = 8,
-		Purchase_NonGoods = 9,
-		Sale_Credit = 10,
-		Quote_NonGoods = 11,
-		Sale_NonGoods = 12,
-		INV_SUBTYPE_None = 13,
+		Sale_NonGoods = 4,
+		PurchaseRefund = 4,
 		Unknown = 14,
 		Pro_forma = 15,
 		Receipt = 16,
@@ -61,8 +63,7 @@ namespace BRAROZO.SME
 		inv_TaxPaid = 21,
 		inv_MiscellaneousFees = 22,
 		inv_ClientPayments = 23,
-		subListings = 24,
-		Standard = 25
+		subListings = 24
 	}
 
 	/// <summary>
