@@ -15,7 +15,7 @@ Imports Infragistics.Win.UltraWinToolbars
 ''' </summary>
 Public Class InvoiceGridTests
 
-    Private Shared Sub Type(ByVal grid As UltraGrid, ByVal cell As UltraGridCell, ByVal text As String)
+    Friend Shared Sub Type(ByVal grid As UltraGrid, ByVal cell As UltraGridCell, ByVal text As String)
         grid.ActiveCell = cell
         grid.PerformAction(UltraGridAction.EnterEditMode)
         CType(grid.Controls(0), DataGridView).EditingControl.Text = text
