@@ -253,7 +253,7 @@ namespace Infragistics.Win.UltraWinGrid
 
         protected override void PlaceView()
         {
-            var host = new ToolStripControlHost(View) { AutoSize = false, Margin = Padding.Empty, Padding = Padding.Empty };
+            var host = new ToolStripControlHost(View) { AutoSize = false, Margin = Padding.Empty, Padding = Padding.Empty, ControlAlign = ContentAlignment.TopLeft };
             popup.Items.Add(host);
         }
 
