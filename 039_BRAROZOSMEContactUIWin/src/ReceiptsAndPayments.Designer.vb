@@ -242,7 +242,6 @@ Partial Class ReceiptsAndPayments
         '
         'txtRemaining
         '
-        Me.txtRemaining.Anchor = System.Windows.Forms.AnchorStyles.None
         Me.txtRemaining.DecimalPlaces = 2
         Me.txtRemaining.Location = New System.Drawing.Point(98, 61)
         Me.txtRemaining.Name = "txtRemaining"
@@ -257,7 +256,6 @@ Partial Class ReceiptsAndPayments
         '
         'txtAllocated
         '
-        Me.txtAllocated.Anchor = System.Windows.Forms.AnchorStyles.None
         Me.txtAllocated.DecimalPlaces = 2
         Me.txtAllocated.Location = New System.Drawing.Point(98, 37)
         Me.txtAllocated.Name = "txtAllocated"
@@ -272,7 +270,6 @@ Partial Class ReceiptsAndPayments
         '
         'txtBalance
         '
-        Me.txtBalance.Anchor = System.Windows.Forms.AnchorStyles.None
         Me.txtBalance.DecimalPlaces = 2
         Me.txtBalance.Location = New System.Drawing.Point(98, 13)
         Me.txtBalance.Name = "txtBalance"
@@ -329,7 +326,6 @@ Partial Class ReceiptsAndPayments
         '
         'txtPaySlipTotal
         '
-        Me.txtPaySlipTotal.Anchor = System.Windows.Forms.AnchorStyles.None
         Me.txtPaySlipTotal.DecimalPlaces = 2
         Me.txtPaySlipTotal.Location = New System.Drawing.Point(98, 61)
         Me.txtPaySlipTotal.Name = "txtPaySlipTotal"
@@ -344,7 +340,6 @@ Partial Class ReceiptsAndPayments
         '
         'txtDiscount
         '
-        Me.txtDiscount.Anchor = System.Windows.Forms.AnchorStyles.None
         Me.txtDiscount.DecimalPlaces = 2
         Me.txtDiscount.Location = New System.Drawing.Point(98, 37)
         Me.txtDiscount.Name = "txtDiscount"
@@ -357,7 +352,6 @@ Partial Class ReceiptsAndPayments
         '
         'txtAmount
         '
-        Me.txtAmount.Anchor = System.Windows.Forms.AnchorStyles.None
         Me.txtAmount.DecimalPlaces = 2
         Me.txtAmount.Location = New System.Drawing.Point(98, 13)
         Me.txtAmount.Name = "txtAmount"

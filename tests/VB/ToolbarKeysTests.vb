@@ -17,7 +17,7 @@ Imports Infragistics.Win.UltraWinToolbars
 ''' </summary>
 Public Class ToolbarKeysTests
 
-    Private Shared Function NewEngine() As appEngine
+    Friend Shared Function NewEngine() As appEngine
         Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         Directory.CreateDirectory(dir)
         Dim file As String = Path.Combine(dir, "Books.mdb")
@@ -34,7 +34,7 @@ Public Class ToolbarKeysTests
     End Function
 
     ' A bank with one current account on the chart's bank nominal, as the bank screen saves it.
-    Private Shared Function NewBankAccount(ByVal engine As appEngine) As cBankAccount
+    Friend Shared Function NewBankAccount(ByVal engine As appEngine) As cBankAccount
         Dim bank As New cBank(engine.ConnectionBroker)
         bank.Code = "BANK"
         bank.Name = "First Bank"
@@ -50,7 +50,7 @@ Public Class ToolbarKeysTests
     End Function
 
     ''' <summary>An MDI window with one toolbar and the windows manager, as FinApp has them.</summary>
-    Private Class Host
+    Friend Class Host
         Implements IDisposable
 
         Public ReadOnly Main As New Form
