@@ -1,0 +1,40 @@
+Imports BRAROZO.SME.Contact.UI.Win
+Imports BRAROZO.SME.Financials.BusinessLogic
+Imports Infragistics.Win.UltraWinGrid
+
+''' <summary>
+''' 039 BankReceiptsAndPayments, Bank > Bank Payment, opened through the windows manager as FinApp
+''' opens it: the bank picked from its list, a batch saved with Save and New, a second one with Save
+''' and Close.
+''' </summary>
+Public Class BankReceiptsAndPaymentsWinTests
+
+    <Fact>
+    Public Sub TwoBatchesOfBankPaymentsArePosted()
+        Dim engine As appEngine = ToolbarKeysTests.NewEngine()
+        ToolbarKeysTests.NewBankAccount(engine)
+        Using host As New ToolbarKeysTests.Host
+            Dim screen As New BankReceiptsAndPayments(engine.ConnectionBroker, BankReceiptsAndPayments.enumLedgerType.Purchase)
+            screen.Ledger = BankReceiptsAndPayments.enumLedgerType.Purchase
+            screen.ConnectString = engine.ConnectionBroker
+            screen.AppEngine = engine
+            screen.Toolbar = host.Toolbar
+            screen.ToolbarManager = host.Toolbars
+            screen.WindowsManager = host.Manager
+            host.Open(screen)
+            ReceiptsAndPaymentsWinTests.Pick(screen.Controls.Find("BankAccountDropDown1", True)(0))
+            Dim grid As UltraGrid = CType(screen.Controls.Find("grdReceipts", True)(0), UltraGrid)
+            Dim events As New BRAROZO.SME.Financials.Win.Events.Events
+            For Each total As Double In {120.0, 60.0}
+                grid.Rows(0).Cells("NOMINALCODE").Value = "7100"
+                grid.Rows(0).Cells("TAXCODE").Value = "1"
+                grid.Rows(0).Cells("BASEAMOUNT").Value = total
+                If total > 100 Then events.FireSaveAndNewReceipt() Else events.FireSaveAndCloseReceipt()
+            Next
+        End Using
+        Assert.Equal(180.0, CDbl(GridCompany.Scalar(engine, "SELECT SUM(BaseAmount) FROM tblNominalLedger WHERE NominalID = (SELECT NominalID FROM tblNominalList WHERE AnalysisCode1 = '6400')")), 2)
+        Assert.Equal(0.0, CDbl(GridCompany.Scalar(engine, "SELECT SUM(BaseAmount) FROM tblNominalLedger")), 2)
+        Assert.Equal("First Bank", GridCompany.Scalar(engine, "SELECT Name FROM tblContact WHERE Code = 'BANK'"))
+    End Sub
+
+End Class
