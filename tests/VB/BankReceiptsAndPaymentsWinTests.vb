@@ -16,12 +16,7 @@ Public Class BankReceiptsAndPaymentsWinTests
         Using host As New ToolbarKeysTests.Host
             Dim screen As New BankReceiptsAndPayments(engine.ConnectionBroker, BankReceiptsAndPayments.enumLedgerType.Purchase)
             screen.Ledger = BankReceiptsAndPayments.enumLedgerType.Purchase
-            screen.ConnectString = engine.ConnectionBroker
-            screen.AppEngine = engine
-            screen.Toolbar = host.Toolbar
-            screen.ToolbarManager = host.Toolbars
-            screen.WindowsManager = host.Manager
-            host.Open(screen)
+            ReceiptsAndPaymentsWinTests.Open(host, screen, engine)
             ReceiptsAndPaymentsWinTests.Pick(screen.Controls.Find("BankAccountDropDown1", True)(0))
             Dim grid As UltraGrid = CType(screen.Controls.Find("grdReceipts", True)(0), UltraGrid)
             Dim events As New BRAROZO.SME.Financials.Win.Events.Events

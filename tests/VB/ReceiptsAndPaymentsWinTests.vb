@@ -54,17 +54,22 @@ Public Class ReceiptsAndPaymentsWinTests
         Return list
     End Function
 
+    ' Opens the screen through the windows manager with the company's engine and the host's toolbar, as FinApp does.
+    Friend Shared Sub Open(ByVal host As ToolbarKeysTests.Host, ByVal screen As Object, ByVal engine As appEngine)
+        screen.ConnectString = engine.ConnectionBroker
+        screen.AppEngine = engine
+        screen.Toolbar = host.Toolbar
+        screen.ToolbarManager = host.Toolbars
+        screen.WindowsManager = host.Manager
+        host.Open(screen)
+    End Sub
+
     Private Shared Function Receive(ByVal ledger As ReceiptsAndPayments.enumLedgerType) As appEngine
         Dim engine As appEngine = PostInvoice(ledger = ReceiptsAndPayments.enumLedgerType.Sales)
         Using host As New ToolbarKeysTests.Host
             Dim screen As New ReceiptsAndPayments(engine.ConnectionBroker, ledger)
             screen.Ledger = ledger
-            screen.ConnectString = engine.ConnectionBroker
-            screen.AppEngine = engine
-            screen.Toolbar = host.Toolbar
-            screen.ToolbarManager = host.Toolbars
-            screen.WindowsManager = host.Manager
-            host.Open(screen)
+            Open(host, screen, engine)
             ' The bank's list shows its account inside the list that drops down.
             Dim list As Control = Pick(screen.Controls.Find("BankAccountDropDown1", True)(0))
             Assert.True(list.Parent.ClientRectangle.Contains(list.Bounds), list.Bounds.ToString())
