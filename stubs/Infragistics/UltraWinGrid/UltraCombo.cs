@@ -165,6 +165,8 @@ namespace Infragistics.Win.UltraWinGrid
 
         public UltraCombo()
         {
+            // The text box takes the keys: Tab passes over the combo itself to its box, and focus given to the combo goes on to the box.
+            SetStyle(ControlStyles.Selectable, false);
             Controls.Add(edit);
             Controls.Add(button);
             Height = edit.PreferredHeight;
@@ -237,6 +239,7 @@ namespace Infragistics.Win.UltraWinGrid
         {
             focusedSinceValidation = true;
             base.OnGotFocus(e);
+            edit.Focus();
         }
 
         protected override void OnValidating(CancelEventArgs e)
