@@ -64,8 +64,9 @@ Public Class ReceiptsAndPaymentsWinTests
         host.Open(screen)
     End Sub
 
-    Private Shared Function Receive(ByVal ledger As ReceiptsAndPayments.enumLedgerType) As appEngine
-        Dim engine As appEngine = PostInvoice(ledger = ReceiptsAndPayments.enumLedgerType.Sales)
+    ' Opens the screen, picks the bank and the contact from their lists, types the amount and allocates it all to the
+    ' contact's invoice, then Save and Close.
+    Private Shared Sub Allocate(ByVal engine As appEngine, ByVal ledger As ReceiptsAndPayments.enumLedgerType, ByVal value As Double)
         Using host As New ToolbarKeysTests.Host
             Dim screen As New ReceiptsAndPayments(engine.ConnectionBroker, ledger)
             screen.Ledger = ledger
@@ -77,11 +78,16 @@ Public Class ReceiptsAndPaymentsWinTests
             ' The amount box stands beside its label.
             Dim amount As Control = screen.Controls.Find("txtAmount", True)(0)
             Assert.Equal(screen.Controls.Find("Label5", True)(0).Top, amount.Top)
-            amount.Text = "120"
+            amount.Text = value.ToString()
             Dim grid As UltraGrid = CType(screen.Controls.Find("grdReceipts", True)(0), UltraGrid)
-            grid.Rows(0).Cells("THISENTRY").Value = 120.0
+            grid.Rows(0).Cells("THISENTRY").Value = value
             Call New BRAROZO.SME.Financials.Win.Events.Events().FireSaveAndCloseReceipt()
         End Using
+    End Sub
+
+    Private Shared Function Receive(ByVal ledger As ReceiptsAndPayments.enumLedgerType) As appEngine
+        Dim engine As appEngine = PostInvoice(ledger = ReceiptsAndPayments.enumLedgerType.Sales)
+        Allocate(engine, ledger, 120.0)
         Assert.Equal(120.0, CDbl(GridCompany.Scalar(engine, "SELECT BasePaid FROM tblInvoice")), 2)
         Assert.Equal(0.0, CDbl(GridCompany.Scalar(engine, "SELECT SUM(BaseAmount) FROM tblNominalLedger")), 2)
         Return engine
@@ -97,6 +103,19 @@ Public Class ReceiptsAndPaymentsWinTests
     Public Sub PurchasePaymentIsAllocatedToTheInvoice()
         Dim engine As appEngine = Receive(ReceiptsAndPayments.enumLedgerType.Purchase)
         Assert.Equal(120.0, CDbl(GridCompany.Scalar(engine, "SELECT BaseValue FROM tblRemittance WHERE InvoiceID = 1")), 2)
+    End Sub
+
+    ' A receipt of part of the invoice leaves it owing the rest; a second one, on the screen opened again, adds to what
+    ' was paid.
+    <Fact>
+    Public Sub PartReceiptsAddUpOnTheInvoice()
+        Dim engine As appEngine = PostInvoice(True)
+        Allocate(engine, ReceiptsAndPayments.enumLedgerType.Sales, 40.0)
+        Assert.Equal(40.0, CDbl(GridCompany.Scalar(engine, "SELECT BasePaid FROM tblInvoice")), 2)
+        Allocate(engine, ReceiptsAndPayments.enumLedgerType.Sales, 80.0)
+        Assert.Equal(120.0, CDbl(GridCompany.Scalar(engine, "SELECT BasePaid FROM tblInvoice")), 2)
+        Assert.Equal(2, CInt(GridCompany.Scalar(engine, "SELECT COUNT(*) FROM tblReceipts WHERE InvoiceID = 1")))
+        Assert.Equal(0.0, CDbl(GridCompany.Scalar(engine, "SELECT SUM(BaseAmount) FROM tblNominalLedger")), 2)
     End Sub
 
 End Class
