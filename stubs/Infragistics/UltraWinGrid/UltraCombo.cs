@@ -167,6 +167,8 @@ namespace Infragistics.Win.UltraWinGrid
 
         public UltraCombo()
         {
+            // The text box takes the keys: Tab passes over the combo itself to its box, and focus given to the combo goes on to the box.
+            SetStyle(ControlStyles.Selectable, false);
             Controls.Add(edit);
             Controls.Add(button);
             Height = edit.PreferredHeight;
@@ -242,6 +244,7 @@ namespace Infragistics.Win.UltraWinGrid
         {
             Entered();
             base.OnGotFocus(e);
+            edit.Focus();
         }
 
         // When a form's window gets the focus back, Mono hands it on to the form's first control where Windows gives it back
@@ -274,7 +277,7 @@ namespace Infragistics.Win.UltraWinGrid
 
         protected override void PlaceView()
         {
-            var host = new ToolStripControlHost(View) { AutoSize = false, Margin = Padding.Empty, Padding = Padding.Empty };
+            var host = new ToolStripControlHost(View) { AutoSize = false, Margin = Padding.Empty, Padding = Padding.Empty, ControlAlign = ContentAlignment.TopLeft };
             popup.Items.Add(host);
         }
 
