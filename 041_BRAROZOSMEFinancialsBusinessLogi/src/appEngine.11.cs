@@ -118,6 +118,20 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 
             AddJournalsToYearEndProcessingList(JournalListForYearEndTransfers, AccountList, DestinationAccount, nPeriodID, sBatchRef, TransDate, bDraft);
 
+            // The chart keeps its income, expense detail and overheads in groups of their own, which no
+            // block above names; each of their sub-groups is closed the same way.
+            foreach (NominalGroupIndex group in new NominalGroupIndex[] { NominalGroupIndex.INCOME, NominalGroupIndex.EXPENSE_DETAIL, NominalGroupIndex.EXPENSE_OVERHEAD })
+            {
+                cNominalSubGroupsList subGroups = new cNominalSubGroupsList();
+                subGroups.Populate(this.ConnectionBroker, Functions.GetNominalGroupLetter(group));
+                foreach (cNominalSubGroups subGroup in subGroups)
+                {
+                    ((ArrayList)AccountList).Clear();
+                    AccountList.Populate(this.ConnectionBroker, Functions.GetNominalGroupLetter(group), subGroup.SubGroup, false);
+                    AddJournalsToYearEndProcessingList(JournalListForYearEndTransfers, AccountList, DestinationAccount, nPeriodID, sBatchRef, TransDate, bDraft);
+                }
+            }
+
             ((ArrayList)AccountList).Clear();
             // PartnersCapitalAc and PropriatorsCapitalAc are separate groups, and this list mixes
             // them. Each block must pair the group with the subgroup that belongs to it, or

@@ -85,9 +85,9 @@ Partial Public Class PeriodUIWinTests
     <Fact>
     Public Sub FinalYearEndClosesTheExpensesToProfitAndLoss()
         Dim engine As appEngine = NewEngine("Year End Ltd")
-        ' Purchases of 500 paid from the bank.
+        ' Purchases of 500 and rent of 200 paid from the bank, sales of 1000 paid into it.
         Dim journals As New cJournalList
-        For Each line As KeyValuePair(Of String, Double) In New Dictionary(Of String, Double) From {{"5000", -500}, {"6400", 500}}
+        For Each line As KeyValuePair(Of String, Double) In New Dictionary(Of String, Double) From {{"5000", -500}, {"7300", -200}, {"4000", 1000}, {"6400", -300}}
             Dim journal As New cJournalItem(engine.ConnectionBroker)
             journal.NominalAccount = engine.GetNominalAccount(line.Key)
             journal.TransDate = #1/15/2026#
@@ -105,6 +105,10 @@ Partial Public Class PeriodUIWinTests
         Dim yearEnd As String = "SELECT COUNT(*) FROM tblNominalLedger l JOIN tblNominalList n ON n.NominalID = l.NominalID WHERE date(l.TransDate) = '2026-12-31' AND "
         Assert.Equal(1, Count(connect, yearEnd & "n.AnalysisCode1 = '5000' AND l.BaseAmount = 500"))
         Assert.Equal(1, Count(connect, yearEnd & "n.AnalysisCode1 = '3200' AND l.BaseAmount = -500"))
+        Assert.Equal(1, Count(connect, yearEnd & "n.AnalysisCode1 = '7300' AND l.BaseAmount = 200"))
+        Assert.Equal(1, Count(connect, yearEnd & "n.AnalysisCode1 = '4000' AND l.BaseAmount = -1000"))
+        Assert.Equal(0, Count(connect, "SELECT COUNT(*) FROM (SELECT SUM(l.BaseAmount) AS total FROM tblNominalLedger l JOIN tblNominalList n ON n.NominalID = l.NominalID WHERE n.[Group] IN ('A', 'B', 'G', 'J', 'K') GROUP BY l.NominalID) WHERE round(total, 2) <> 0"))
+        Assert.Equal(300, Count(connect, "SELECT CAST(SUM(l.BaseAmount) AS INTEGER) FROM tblNominalLedger l JOIN tblNominalList n ON n.NominalID = l.NominalID WHERE n.AnalysisCode1 = '3200'"))
         Assert.Equal(0, Count(connect, "SELECT COUNT(*) FROM (SELECT SUM(BaseAmount) AS total FROM tblNominalLedger) WHERE round(total, 2) <> 0"))
     End Sub
 
