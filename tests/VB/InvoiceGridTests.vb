@@ -18,7 +18,9 @@ Public Class InvoiceGridTests
     Friend Shared Sub Type(ByVal grid As UltraGrid, ByVal cell As UltraGridCell, ByVal text As String)
         grid.ActiveCell = cell
         grid.PerformAction(UltraGridAction.EnterEditMode)
-        CType(grid.Controls(0), DataGridView).EditingControl.Text = text
+        ' The keys go to the cell's editor as a user types them.
+        CType(grid.Controls(0), DataGridView).EditingControl.Focus()
+        SendKeys.SendWait(text)
         GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(grid, New Object() {New KeyEventArgs(Keys.Tab)})
     End Sub
 

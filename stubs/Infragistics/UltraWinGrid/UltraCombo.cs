@@ -124,7 +124,7 @@ namespace Infragistics.Win.UltraWinGrid
 
         internal void SelectByText(string text)
         {
-            UltraGridRow r = FindByText(text);
+            UltraGridRow r = FindByText(text) ?? FindByValue(text);
             if (r != null) SelectRowCore(r, true);
         }
     }

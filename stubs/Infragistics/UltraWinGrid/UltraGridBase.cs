@@ -1119,7 +1119,8 @@ namespace Infragistics.Win.UltraWinGrid
             UltraGridCell cell = activeCell;
             if (e.Control is ComboBox cb && cell != null)
             {
-                ComboBoxStyle style = cell.Column.Style == ColumnStyle.DropDownList ? ComboBoxStyle.DropDownList : ComboBoxStyle.DropDown;
+                // A drop-down grid takes typed text whatever the style (Mono's list box would select by the last key alone).
+                ComboBoxStyle style = cell.Column.Style == ColumnStyle.DropDownList && !(cell.Column.ValueList is UltraDropDown) ? ComboBoxStyle.DropDownList : ComboBoxStyle.DropDown;
                 if (cb.DropDownStyle != style) cb.DropDownStyle = style;
                 int index = cb.FindStringExact(FormatValue(cell));
                 if (index >= 0) cb.SelectedIndex = index;
@@ -1130,7 +1131,7 @@ namespace Infragistics.Win.UltraWinGrid
                 {
                     if (!View.IsCurrentCellInEditMode || activeCell == null || View.EditingControl != s) return;
                     // Text typed in a cell with a drop-down selects the drop-down's row it names, as the list follows the typing.
-                    (activeCell.Column.ValueList as UltraDropDown)?.SelectByText(((Control)s).Text);
+                    SelectInList(((Control)s).Text);
                     Fire(GridEventIds.CellChange, () => CellChange?.Invoke(this, new CellEventArgs(activeCell)));
                 };
                 e.Control.KeyPress += (s, a) => OnKeyPress(a);
@@ -1140,7 +1141,7 @@ namespace Infragistics.Win.UltraWinGrid
                     combo.DropDown += (s, a) => (activeCell?.Column.ValueList as UltraDropDown)?.OpenedFor(activeCell);
                     combo.SelectedIndexChanged += (s, a) =>
                     {
-                        if (View.EditingControl == combo && activeCell != null) (activeCell.Column.ValueList as UltraDropDown)?.SelectByText(combo.Text);
+                        if (View.EditingControl == combo && activeCell != null) SelectInList(combo.Text);
                     };
                     combo.DropDownClosed += (s, a) =>
                     {
@@ -1150,6 +1151,14 @@ namespace Infragistics.Win.UltraWinGrid
                     };
                 }
             }
+        }
+
+        // The screens' handlers of the selection refresh the rows: the cell stays in edit, as the list is still in use.
+        private void SelectInList(string text)
+        {
+            committing = true;
+            try { (activeCell.Column.ValueList as UltraDropDown)?.SelectByText(text); }
+            finally { committing = false; }
         }
 
         private static IEnumerable<string> ListTexts(UltraGridColumn column)
