@@ -874,7 +874,13 @@ namespace Infragistics.Win.UltraWinGrid
             if (activeCell == null) return false;
             MoveViewTo(activeCell.Row, activeCell);
             if (View.IsCurrentCellInEditMode) return true;
-            try { return View.BeginEdit(true); }
+            try
+            {
+                // The editor takes the keys of a grid that has the focus (Mono's BeginEdit leaves the focus on the view).
+                bool editing = View.BeginEdit(true);
+                if (editing && ContainsFocus) View.EditingControl?.Focus();
+                return editing;
+            }
             catch (Exception) { return false; }
         }
 
@@ -1124,6 +1130,8 @@ namespace Infragistics.Win.UltraWinGrid
                 if (cb.DropDownStyle != style) cb.DropDownStyle = style;
                 int index = cb.FindStringExact(FormatValue(cell));
                 if (index >= 0) cb.SelectedIndex = index;
+                // Typing replaces the cell's text, as in a text cell (Mono's combo editor leaves the caret at the start).
+                if (style == ComboBoxStyle.DropDown) cb.SelectAll();
             }
             if (hookedEditors.Add(e.Control))
             {
