@@ -219,6 +219,8 @@ namespace Infragistics.Win.UltraWinGrid
             };
             popup.Closed += (s, e) =>
             {
+                // Mono's Close, unlike Escape, leaves the keyboard captured by the list: the keys would go nowhere.
+                typeof(ToolStrip).GetProperty("KeyboardActive", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)?.SetValue(popup, false);
                 edit.Focus();
                 AfterCloseUp?.Invoke(this, EventArgs.Empty);
             };
