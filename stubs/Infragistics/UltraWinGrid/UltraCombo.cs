@@ -124,7 +124,7 @@ namespace Infragistics.Win.UltraWinGrid
 
         internal void SelectByText(string text)
         {
-            UltraGridRow r = FindByText(text);
+            UltraGridRow r = FindByText(text) ?? FindByValue(text);
             if (r != null) SelectRowCore(r, true);
         }
     }
@@ -219,6 +219,8 @@ namespace Infragistics.Win.UltraWinGrid
             };
             popup.Closed += (s, e) =>
             {
+                // Mono's Close, unlike Escape, leaves the keyboard captured by the list: the keys would go nowhere.
+                typeof(ToolStrip).GetProperty("KeyboardActive", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)?.SetValue(popup, false);
                 edit.Focus();
                 AfterCloseUp?.Invoke(this, EventArgs.Empty);
             };
