@@ -268,6 +268,7 @@ Partial Public Class ManualInvoice
             ' Does nothing until m_oForms exists. Any exception raised here is reported by
             ' SaveInvoice as the company no longer existing.
             RefreshLists(m_Invoice, m_oForms)
+            m_Invoice.Contact.Refresh()
             m_Events.FireRefreshContactScreen(m_Invoice.Contact)
         End If
 
