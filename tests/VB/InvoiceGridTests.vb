@@ -24,10 +24,9 @@ Public Class InvoiceGridTests
         GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(grid, New Object() {New KeyEventArgs(Keys.Tab)})
     End Sub
 
-    <Fact>
-    Public Sub ManualInvoiceTakesTwoTypedLines()
-        Dim engine As appEngine = NewEngine("Invoice Grid Ltd")
-        Dim connect As String = engine.ConnectionBroker
+    ' Saves the customer, opens the screen, chooses the customer if asked; the test then enters the invoice.
+    Friend Shared Function Enter(ByVal name As String, ByVal choose As Boolean, ByVal entry As Action(Of ManualInvoice, UltraGrid)) As appEngine
+        Dim connect As String = NewEngine(name).ConnectionBroker
         Dim customer As New cCustomer(connect)
         customer.Code = "ACME"
         customer.Name = "Acme Ltd"
@@ -35,9 +34,8 @@ Public Class InvoiceGridTests
         customer.EECCode.Code = "GB"
         customer.Addresses.Add(New cAddress(connect))
         customer.Save()
-        engine = New appEngine(connect, True)
+        Dim engine As New appEngine(connect, True)
         engine.RunDate = Date.Today
-
         Using main As New Form
             main.IsMdiContainer = True
             main.Show()
@@ -54,15 +52,27 @@ Public Class InvoiceGridTests
                 screen.ToolbarManager = toolbars
                 screen.Dock = DockStyle.Fill
                 manager.CreateForm(screen, "Customers", "Sales Manual Invoicing", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.SalesInvoice)
-                Dim account As UltraCombo = CType(screen.Controls.Find("UltraCombo1", True)(0), UltraCombo)
-                account.SelectedRow = account.Rows(0)
-                account.ToggleDropdown()
-                account.ToggleDropdown()
-                Dim grid As UltraGrid = CType(screen.Controls.Find("grdInvoice", True)(0), UltraGrid)
+                If choose Then
+                    Dim account As UltraCombo = CType(screen.Controls.Find("UltraCombo1", True)(0), UltraCombo)
+                    account.SelectedRow = account.Rows(0)
+                    account.ToggleDropdown()
+                    account.ToggleDropdown()
+                End If
                 ' The user tabs on from the account to the reference, then types the lines.
                 screen.Controls.Find("txtRef", True)(0).Focus()
                 Application.DoEvents()
+                entry(screen, CType(screen.Controls.Find("grdInvoice", True)(0), UltraGrid))
+            Finally
+                manager.Dispose()
+            End Try
+        End Using
+        Return engine
+    End Function
 
+    <Fact>
+    Public Sub ManualInvoiceTakesTwoTypedLines()
+        Dim engine As appEngine = Enter("Invoice Grid Ltd", True,
+            Sub(screen, grid)
                 Type(grid, grid.Rows(0).Cells("BASENET"), "100")
                 Assert.Equal(100.0, CDbl(grid.Rows(0).Cells("BASENET").Value))
                 Type(grid, grid.Rows(0).Cells("BASEVAT"), "20")
@@ -70,10 +80,7 @@ Public Class InvoiceGridTests
                 Type(grid, grid.Rows(1).Cells("BASENET"), "50")
                 Assert.Equal(50.0, CDbl(grid.Rows(1).Cells("BASENET").Value))
                 Assert.NotEqual(SaveReturnEnum.SaveFail, screen.SaveData(False))
-            Finally
-                manager.Dispose()
-            End Try
-        End Using
+            End Sub)
         Assert.Equal(150.0, CDbl(Scalar(engine, "SELECT SUM(BaseNet) FROM tblInvoiceLine")))
     End Sub
 

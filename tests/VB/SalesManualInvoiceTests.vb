@@ -14,53 +14,9 @@ Imports Infragistics.Win.UltraWinToolbars
 ''' </summary>
 Public Class SalesManualInvoiceTests
 
-    ' Saves the customer, opens the screen, chooses the customer if asked; the test then enters the invoice.
-    Private Shared Function Enter(ByVal name As String, ByVal choose As Boolean, ByVal entry As Action(Of ManualInvoice, UltraGrid)) As appEngine
-        Dim connect As String = NewEngine(name).ConnectionBroker
-        Dim customer As New cCustomer(connect)
-        customer.Code = "ACME"
-        customer.Name = "Acme Ltd"
-        customer.EECCode = New cECCode(connect)
-        customer.EECCode.Code = "GB"
-        customer.Addresses.Add(New cAddress(connect))
-        customer.Save()
-        Dim engine As New appEngine(connect, True)
-        engine.RunDate = Date.Today
-        Using main As New Form
-            main.IsMdiContainer = True
-            main.Show()
-            OneWindowsManager.StartAfresh()
-            Dim manager As New finWindowsManager(main)
-            Dim toolbars As New UltraToolbarsManager
-            toolbars.DockWithinContainer = main
-            Try
-                Dim screen As New ManualInvoice(connect, eInvoiceLedger.invoiceSales)
-                screen.ConnectString = connect
-                screen.AppEngine = engine
-                screen.WindowsManager = manager
-                screen.Toolbar = toolbars.Toolbars.AddToolbar("Toolbar")
-                screen.ToolbarManager = toolbars
-                screen.Dock = DockStyle.Fill
-                manager.CreateForm(screen, "Customers", "Sales Manual Invoicing", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.SalesInvoice)
-                If choose Then
-                    Dim account As UltraCombo = CType(screen.Controls.Find("UltraCombo1", True)(0), UltraCombo)
-                    account.SelectedRow = account.Rows(0)
-                    account.ToggleDropdown()
-                    account.ToggleDropdown()
-                End If
-                screen.Controls.Find("txtRef", True)(0).Focus()
-                Application.DoEvents()
-                entry(screen, CType(screen.Controls.Find("grdInvoice", True)(0), UltraGrid))
-            Finally
-                manager.Dispose()
-            End Try
-        End Using
-        Return engine
-    End Function
-
     <Fact>
     Public Sub CreditNoteTakesTheCustomersBalanceDown()
-        Dim engine As appEngine = Enter("Sales Credit Ltd", True,
+        Dim engine As appEngine = InvoiceGridTests.Enter("Sales Credit Ltd", True,
             Sub(screen, grid)
                 Dim type As UltraCombo = CType(screen.Controls.Find("cmbInvType", True)(0), UltraCombo)
                 type.SelectedRow = type.Rows(1)
@@ -76,7 +32,7 @@ Public Class SalesManualInvoiceTests
     <Fact>
     Public Sub WithNoCustomerTheScreenAsksForAnAccount()
         Dim seen As New List(Of String)
-        Dim engine As appEngine = Enter("No Customer Ltd", False,
+        Dim engine As appEngine = InvoiceGridTests.Enter("No Customer Ltd", False,
             Sub(screen, grid)
                 ' The grid takes no line until an account is chosen.
                 Assert.Equal(0, grid.Rows.Count)
