@@ -92,6 +92,28 @@ Public Class StockMovementsTests
     End Sub
 
     <Fact>
+    Public Sub ReceivedAndDispatchedFractionsStayInTheBinLevelAndTurnover()
+        Dim engine As appEngine = NewEngine("Stock Fractions Ltd")
+        Dim item As New cStock(engine.ConnectionBroker)
+        item.Code = "BOLT"
+        item.Description = "Bolt"
+        item.SalePrice = 22.98
+        item.Save()
+        Dim bin As cBin = engine.GetBin("Default bin")
+        ' As Receive and Dispatch Goods post them, the dispatch adjusting the turnover at the sale price.
+        engine.ReceiveGoods(item, bin, 7.5, #3/31/2026#, "GRN1", "IN", 0, 1)
+        engine.ReceiveGoods(item, bin, 1, #3/31/2026#, "GRN2", "IN", 0, 2)
+        engine.ShipGoods(item, bin, 2.5, #3/31/2026#, "DN1", "OUT", 0, True, item.SalePrice * 2.5, 3)
+
+        Dim levels As New cStockLevelList
+        levels.PopulateByItem(engine.ConnectionBroker, item.StockID)
+        Dim level As cStockLevel = CType(Assert.Single(levels), cStockLevel)
+        Assert.Equal(6.0, level.CurrentLevel)
+        Assert.Equal(2.5, level.QtyTP)
+        Assert.Equal(57.45, level.ToTP, 2)
+    End Sub
+
+    <Fact>
     Public Sub NewStockItemBinCellShowsAndStoresTheBinPickedByName()
         Dim engine As appEngine = EngineWithAShelf()
         Using main As Form = StockMovementsTests.Main(engine)
