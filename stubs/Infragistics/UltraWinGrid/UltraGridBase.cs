@@ -672,7 +672,10 @@ namespace Infragistics.Win.UltraWinGrid
             return Convert.ToString(v, CultureInfo.CurrentCulture);
         }
 
-        internal string CellText(UltraGridCell cell) => IsEditing(cell) ? View.EditingControl.Text : FormatValue(cell);
+        // A check box being edited has no editing control: its text is its edited state, as the click left it.
+        internal string CellText(UltraGridCell cell) => IsEditing(cell) ? View.EditingControl.Text
+            : cell != null && cell == activeCell && View.IsCurrentCellInEditMode && View.CurrentCell is DataGridViewCheckBoxCell box
+                ? Convert.ToString(box.EditedFormattedValue, CultureInfo.CurrentCulture) : FormatValue(cell);
 
         internal void SetCellText(UltraGridCell cell, string text)
         {
@@ -964,9 +967,10 @@ namespace Infragistics.Win.UltraWinGrid
             View.CurrentCellChanged += OnCurrentCellChanged;
             View.SelectionChanged += OnSelectionChanged;
             View.EditingControlShowing += OnEditingControlShowing;
-            View.CurrentCellDirtyStateChanged += (s, e) =>
+            // Mono's check box cell toggles on a click without making the current cell dirty (no CurrentCellDirtyStateChanged).
+            View.CellContentClick += (s, e) =>
             {
-                if (View.IsCurrentCellDirty && View.CurrentCell is DataGridViewCheckBoxCell && activeCell != null)
+                if (View.IsCurrentCellInEditMode && View.CurrentCell is DataGridViewCheckBoxCell && activeCell != null)
                     Fire(GridEventIds.CellChange, () => CellChange?.Invoke(this, new CellEventArgs(activeCell)));
             };
             View.CellClick += (s, e) =>
