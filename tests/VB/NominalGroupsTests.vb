@@ -112,4 +112,23 @@ Partial Public Class PeriodUIWinTests
         Assert.Equal(0, Count(connect, "SELECT COUNT(*) FROM (SELECT SUM(BaseAmount) AS total FROM tblNominalLedger) WHERE round(total, 2) <> 0"))
     End Sub
 
+    <Fact>
+    Public Sub NewNominalAccountShowsTheTypeAndSubTypePickedByTheirDescriptions()
+        Dim engine As appEngine = NewEngine("Nominal Types Ltd")
+        Using form As New Form
+            ' As Nominal > Create New Nominal Account opens it.
+            Dim screen As New NominalAccountNew
+            screen.setAppEngine = engine
+            screen.setNomAcc = New BRAROZO.SME.Codes.cNominalAccount(engine.ConnectionBroker)
+            form.Controls.Add(screen)
+            form.Show()
+            Dim type As Infragistics.Win.UltraWinGrid.UltraCombo = Find(Of Infragistics.Win.UltraWinGrid.UltraCombo)(screen, "cmbType")
+            type.SelectedRow = type.Rows(1)
+            Assert.Equal("Income", type.Text)
+            Dim subType As Infragistics.Win.UltraWinGrid.UltraCombo = Find(Of Infragistics.Win.UltraWinGrid.UltraCombo)(screen, "cmbSubType")
+            subType.SelectedRow = subType.Rows(1)
+            Assert.Equal("Service income", subType.Text)
+        End Using
+    End Sub
+
 End Class

@@ -1,5 +1,6 @@
 // Stand-in for Infragistics.Win.UltraWinGrid.UltraCombo and UltraDropDown (Infragistics WinForms grid): a list of bound rows
-// to pick one from. DisplayMember names the column whose text shows, ValueMember the column whose value is the value.
+// to pick one from. DisplayMember names the column whose text shows (the ValueMember's where it is empty), ValueMember the
+// column whose value is the value.
 // The combo is a text box with a button that drops the rows down; the drop-down serves as a grid column's list of values.
 using System;
 using System.Collections.Generic;
@@ -82,7 +83,7 @@ namespace Infragistics.Win.UltraWinGrid
 
         internal string RowText(UltraGridRow row)
         {
-            UltraGridColumn c = MemberColumn(displayMember);
+            UltraGridColumn c = MemberColumn(displayMember.Length > 0 ? displayMember : valueMember);
             return row == null || c == null ? string.Empty : FormatValue(row.Cells[c]);
         }
 
@@ -191,8 +192,7 @@ namespace Infragistics.Win.UltraWinGrid
                 if (!e.Handled && dropDownStyle == UltraComboStyle.DropDownList && !char.IsControl(e.KeyChar))
                 {
                     e.Handled = true;
-                    UltraGridRow r = Rows.Cast<UltraGridRow>().FirstOrDefault(x => x.IsShown && RowText(x).StartsWith(e.KeyChar.ToString(), StringComparison.CurrentCultureIgnoreCase));
-                    if (r != null) SelectRowCore(r, true);
+                    SelectByKey(e.KeyChar);
                 }
             };
             edit.KeyUp += (s, e) => OnKeyUp(e);
@@ -216,6 +216,19 @@ namespace Infragistics.Win.UltraWinGrid
                     e.Handled = true;
                     popup.Close();
                 }
+            };
+            // While the list is open Mono gives its keys to the list alone (no characters): a typed letter or digit selects its
+            // row, and Tab closes the list and goes on to the next control, as from the box.
+            popup.PreviewKeyDown += (s, e) =>
+            {
+                Keys k = e.KeyCode;
+                if (k >= Keys.NumPad0 && k <= Keys.NumPad9) SelectByKey((char)('0' + (k - Keys.NumPad0)));
+                else if (k >= Keys.D0 && k <= Keys.Z && !e.Control && !e.Alt) SelectByKey((char)k);
+                else if (k == Keys.Tab) BeginInvoke(new Action(() =>
+                {
+                    popup.Close();
+                    FindForm()?.SelectNextControl(edit, !e.Shift, true, true, true);
+                }));
             };
             popup.Closed += (s, e) =>
             {
@@ -349,6 +362,12 @@ namespace Infragistics.Win.UltraWinGrid
             popup.Show(this, new Point(0, Height));
             View.Focus();
             AfterDropDown?.Invoke(this, EventArgs.Empty);
+        }
+
+        private void SelectByKey(char key)
+        {
+            UltraGridRow r = Rows.Cast<UltraGridRow>().FirstOrDefault(x => x.IsShown && RowText(x).StartsWith(key.ToString(), StringComparison.CurrentCultureIgnoreCase));
+            if (r != null) SelectRowCore(r, true);
         }
 
         private void HandleEditKey(KeyEventArgs e)
