@@ -115,13 +115,13 @@ Partial Public Class PeriodUIWinTests
     <Fact>
     Public Sub NewNominalAccountShowsTheTypeAndSubTypePickedByTheirDescriptions()
         Dim engine As appEngine = NewEngine("Nominal Types Ltd")
-        Using form As New Form
+        Using host As New ToolbarKeysTests.Host
             ' As Nominal > Create New Nominal Account opens it.
             Dim screen As New NominalAccountNew
+            screen.WindowsManager = host.Manager
             screen.setAppEngine = engine
             screen.setNomAcc = New BRAROZO.SME.Codes.cNominalAccount(engine.ConnectionBroker)
-            form.Controls.Add(screen)
-            form.Show()
+            host.Open(screen)
             Dim type As Infragistics.Win.UltraWinGrid.UltraCombo = Find(Of Infragistics.Win.UltraWinGrid.UltraCombo)(screen, "cmbType")
             type.SelectedRow = type.Rows(1)
             Assert.Equal("Income", type.Text)
