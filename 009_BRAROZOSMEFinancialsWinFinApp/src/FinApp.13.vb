@@ -505,7 +505,7 @@ Partial Public Class FinApp
 
         If FixedAssets = True Then
 
-            myForm.setFormType = NominalRates.formUse.Fixed_Asset_Depreciation
+            myForm.setFormType = NominalRates.formUse.Fixed_Asset_View
             myForm.setAppEngine = appFinancials
 
             myForm.nomGroup = Functions.Functions.GetNominalGroupLetter(NominalGroupIndex.Assets) ' Fixed Assets
@@ -522,7 +522,7 @@ Partial Public Class FinApp
             End If
 
         Else
-            myForm.setFormType = NominalRates.formUse.Partners_Shares
+            myForm.setFormType = NominalRates.formUse.Partners_View
             myForm.setAppEngine = appFinancials
 
             myForm.nomGroup = Functions.Functions.GetNominalGroupLetter(NominalGroupIndex.Capital)

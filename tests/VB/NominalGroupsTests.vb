@@ -112,4 +112,33 @@ Partial Public Class PeriodUIWinTests
         Assert.Equal(0, Count(connect, "SELECT COUNT(*) FROM (SELECT SUM(BaseAmount) AS total FROM tblNominalLedger) WHERE round(total, 2) <> 0"))
     End Sub
 
+    <Fact>
+    Public Sub FinalYearEndSharesThePartnershipProfitBetweenThePartners()
+        Dim engine As appEngine = NewEngine("Year End Partners", NominalFormat.Partnership)
+        ' The company's nominal format, as the wizard's settings give it on opening.
+        engine.NominalFormat = NominalFormat.Partnership
+        ' Sales of 1000 paid into the bank; the chart shares the profit 50/50 on 3003 and 3013.
+        Dim journals As New cJournalList
+        For Each line As KeyValuePair(Of String, Double) In New Dictionary(Of String, Double) From {{"4000", 1000}, {"6400", -1000}}
+            Dim journal As New cJournalItem(engine.ConnectionBroker)
+            journal.NominalAccount = engine.GetNominalAccount(line.Key)
+            journal.TransDate = #1/15/2026#
+            journal.BaseAmount = line.Value
+            journals.Add(journal)
+        Next
+        Assert.Equal(-1, engine.PostJournalEntries(journals, False))
+        Using form As New Form
+            Dim screen As New BRAROZO.SME.Period.UI.Win.NominalYearEnd(engine)
+            form.Controls.Add(screen)
+            form.Show()
+            screen.PerformYearEnd(False)
+        End Using
+        Dim connect As String = engine.ConnectionBroker
+        Dim balance As String = "SELECT CAST(SUM(l.BaseAmount) AS INTEGER) FROM tblNominalLedger l JOIN tblNominalList n ON n.NominalID = l.NominalID WHERE n.AnalysisCode1 = "
+        Assert.Equal(500, Count(connect, balance & "'3002'"))
+        Assert.Equal(500, Count(connect, balance & "'3012'"))
+        Assert.Equal(0, Count(connect, balance & "'3200'"))
+        Assert.Equal(0, Count(connect, "SELECT COUNT(*) FROM (SELECT SUM(BaseAmount) AS total FROM tblNominalLedger) WHERE round(total, 2) <> 0"))
+    End Sub
+
 End Class

@@ -22,13 +22,13 @@ Public Class PeriodUIWinTests
         Return Nothing
     End Function
 
-    Private Shared Function NewEngine(ByVal name As String) As appEngine
+    Private Shared Function NewEngine(ByVal name As String, Optional ByVal format As NominalFormat = NominalFormat.Limited) As appEngine
         Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         Directory.CreateDirectory(dir)
         Dim file As String = Path.Combine(dir, "Books.mdb")
         Dim company As New cCompany
         company.Name = name
-        appEngine.NewCompany(company, file, "", "", True, ChartType.Standard, NominalFormat.Limited, Nothing)
+        appEngine.NewCompany(company, file, "", "", True, ChartType.Standard, format, Nothing)
         Dim connect As String = GLOBALS.DBProvider & file & ";"
         appEngine.ImportCharts(connect)
         ' A year of monthly periods, as the company wizard makes them.

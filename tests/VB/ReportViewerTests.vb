@@ -340,4 +340,26 @@ Public Class ReportViewerTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub PeriodEndReportsShowTheProfitOfThePostedInvoices()
+        Dim engine As appEngine = NewCompany()
+        ' As Period > Period End > Print Reports builds them for the current year, on a fresh draft ledger.
+        TableOperations.DropTable(engine.ConnectionBroker, "tblDraftLedger")
+        engine.CreateDraftNominalLedgerTable()
+        Dim accounts As New YearEndReports.ManagementReport(engine.ConnectionBroker, "Report Test Ltd", engine.NominalFormat, ReportMode.Draft, -1)
+        Using viewer As New ReportViewerControl(accounts.Report)
+            viewer.Show()
+            Dim rows As DataTable = Shown(viewer, "ManagementAccs")
+            Assert.Equal(100.0, CDbl(rows.Select("SubGroupDesc = 'Sales'").Single()("BalTY")))
+            Assert.Equal(40.0, CDbl(rows.Select("SubGroupDesc = 'Purchases'").Single()("BalTY")))
+        End Using
+        Dim sheet As New YearEndReports.BalanceSheetReport(engine.ConnectionBroker, "Report Test Ltd", ReportMode.Draft, engine.RunDate.ToShortDateString(), engine.NominalFormat, -1)
+        Using viewer As New ReportViewerControl(sheet.Report)
+            viewer.Show()
+            Dim rows As DataTable = Shown(viewer, "BalanceSheet")
+            Assert.Equal(60.0, CDbl(rows.Select("SubGroupDesc = 'Profit & Loss'").Single()("BalTY")))
+            Assert.Equal(48.0, CDbl(rows.Select("SubGroupDesc = 'Supplier Creditors'").Single()("BalTY")))
+        End Using
+    End Sub
+
 End Class
