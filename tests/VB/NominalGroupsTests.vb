@@ -47,7 +47,7 @@ Partial Public Class PeriodUIWinTests
             asset.setAppEngine = engine
             form.Show()
             Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = Find(Of Infragistics.Win.UltraWinGrid.UltraGrid)(asset, "grdCodes")
-            Assert.Equal(New String() {"E", "G", "I"}, Codes(grid, "SubGroup").ToArray())
+            Assert.Equal(New String() {"E", "G", "H", "I"}, Codes(grid, "SubGroup").ToArray())
         End Using
     End Sub
 
@@ -139,6 +139,46 @@ Partial Public Class PeriodUIWinTests
         Assert.Equal(500, Count(connect, balance & "'3012'"))
         Assert.Equal(0, Count(connect, balance & "'3200'"))
         Assert.Equal(0, Count(connect, "SELECT COUNT(*) FROM (SELECT SUM(BaseAmount) AS total FROM tblNominalLedger) WHERE round(total, 2) <> 0"))
+    End Sub
+
+    <Fact>
+    Public Sub DepreciationIsChargedOnceAYearOnTheReducedValue()
+        Dim engine As appEngine = NewEngine("Depreciation Years Ltd")
+        engine.RunDate = #1/31/2026#
+        ' Plant and machinery of 1000 bought from the bank, depreciated at the chart's 20%.
+        Dim purchase As New cJournalList
+        For Each line As KeyValuePair(Of String, Double) In New Dictionary(Of String, Double) From {{"0020", -1000}, {"6400", 1000}}
+            Dim journal As New cJournalItem(engine.ConnectionBroker)
+            journal.NominalAccount = engine.GetNominalAccount(line.Key)
+            journal.TransDate = #1/15/2026#
+            journal.BaseAmount = line.Value
+            purchase.Add(journal)
+        Next
+        Assert.Equal(-1, engine.PostJournalEntries(purchase, False))
+        Dim proposed As New List(Of Double)
+        For run As Integer = 1 To 3
+            If run = 3 Then
+                ' The year ended, and the next year's periods made, as the period end makes them.
+                Using form As New Form
+                    Dim screen As New BRAROZO.SME.Period.UI.Win.NominalYearEnd(engine)
+                    form.Controls.Add(screen)
+                    form.Show()
+                    screen.PerformYearEnd(False)
+                End Using
+                Call New BRAROZO.SME.Period.CalculatePeriodEndDates().Calculate(engine.ConnectionBroker, PeriodEndType.Monthly, #1/31/2027#, True, False)
+                Dim nextYear As New BRAROZO.SME.Period.cPeriod(engine.ConnectionBroker)
+                engine.CurrentNominalPeriodID = nextYear.GetYearEndPeriodID()
+            End If
+            Dim answer As Timer = AnswerBoxes(New Queue(Of DialogResult)(New DialogResult() {DialogResult.Yes, DialogResult.OK}))
+            Using dialog As Form = DepreciationAdjuster.GetDialog(engine)
+                dialog.Show()
+                Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = Find(Of Infragistics.Win.UltraWinGrid.UltraGrid)(dialog, "UltraGrid1")
+                proposed.Add(CDbl(grid.Rows(Codes(grid, "Code").IndexOf("0021")).Cells("Adjustment").Value))
+                Find(Of Button)(dialog, "Button3").PerformClick()
+            End Using
+            answer.Stop()
+        Next
+        Assert.Equal(New Double() {200, 0, 160}, proposed.ToArray())
     End Sub
 
 End Class
