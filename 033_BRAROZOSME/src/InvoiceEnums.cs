@@ -408,7 +408,7 @@ namespace BRAROZO.SME
         TAF_TYPE_UCSREC = 25,
         TAF_TYPE_YEE_JNL = 22,
         VATDrawer = 49,
-        Year_End_Adjustment = 50,
+        Year_End_Adjustment = TAF_TYPE_YEE_JNL,
         eBR = 51,
         eCP = 52,
         eCR = 53,
