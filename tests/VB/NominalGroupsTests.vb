@@ -25,7 +25,7 @@ Partial Public Class PeriodUIWinTests
         Using form As New Form
             ' As Nominal > Fixed Assets > View Fixed Assets opens it.
             Dim rates As New NominalRates
-            rates.setFormType = NominalRates.formUse.Fixed_Asset_Depreciation
+            rates.setFormType = NominalRates.formUse.Fixed_Asset_View
             rates.setAppEngine = engine
             rates.nomGroup = BRAROZO.SME.Functions.Functions.GetNominalGroupLetter(NominalGroupIndex.Assets)
             rates.nomSubGroup = BRAROZO.SME.Functions.Functions.GetNominalSubGroupLetter(NominalSubGroupIndex.FAD)

@@ -12,7 +12,7 @@ Imports BRAROZO.SME.Ledger.UI.Win
 ''' </summary>
 Partial Public Class ToolbarKeysTests
 
-    Private Shared Function ToolItem(ByVal parent As Control, ByVal caption As String) As ToolStripItem
+    Friend Shared Function ToolItem(ByVal parent As Control, ByVal caption As String) As ToolStripItem
         For Each child As Control In parent.Controls
             If TypeOf child Is ToolStrip Then
                 For Each item As ToolStripItem In DirectCast(child, ToolStrip).Items
