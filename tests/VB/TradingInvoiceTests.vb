@@ -131,6 +131,10 @@ Public Class TradingInvoiceTests
                 Press(grid, Keys.Down)
                 Pick(grid, 1, "GADGET")
                 grid.Rows(1).Cells("QUANTITY").Value = 2
+                ' The VAT summary under the lines shows their goods and VAT at the standard rate.
+                Dim summary As UltraGridRow = Assert.Single(Find(Of UltraGrid)(grid.FindForm(), "grdVATSummary").Rows.Cast(Of UltraGridRow)())
+                Assert.Equal("50.00 ", summary.Cells("Goods").Text)
+                Assert.Equal("10.00 ", summary.Cells("VAT").Text)
             End Sub)
 
         Assert.Equal(50.0, Scalar(connect, "SELECT BaseTotalNet FROM tblInvoice"), 2)

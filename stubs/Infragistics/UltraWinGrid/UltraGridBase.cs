@@ -341,7 +341,9 @@ namespace Infragistics.Win.UltraWinGrid
             // Reloading the data ends the rows' pending edits first.
             if (action == RefreshRow.ReloadData)
                 foreach (UltraGridRow r in coll.Items) r.CommitEdit();
-            if (action == RefreshRow.ReloadData || !coll.Loaded || (coll.List != null && coll.List.Count != coll.Items.Count)) Reload(coll);
+            // A list that tells of no changes is read again when it holds other items than the rows show.
+            if (action == RefreshRow.ReloadData || !coll.Loaded || (coll.List != null && (coll.List.Count != coll.Items.Count
+                || coll.Items.Any(r => !SameItem(r.ListObject, coll.List[r.ListIndex]))))) Reload(coll);
             else if (action == RefreshRow.FireInitializeRow) FireInitializeRows(coll);
             SortCollection(coll);
             FilterCollection(coll);
