@@ -60,6 +60,8 @@ Public Class BankAccountActivityTests
                 If Not row.IsFilteredOut Then shown.Add(row)
             Next
             Assert.StartsWith("1: 01/01/2026", Assert.Single(shown).Cells("Period").Text)
+            ' The running balance the screen works out as it sorts the rows by date.
+            Assert.Equal("120.00 Cr", shown(0).Cells("Balance").Text)
         End Using
     End Sub
 

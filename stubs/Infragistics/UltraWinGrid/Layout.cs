@@ -425,11 +425,18 @@ namespace Infragistics.Win.UltraWinGrid
             get => sortIndicator;
             set
             {
-                sortIndicator = value;
-                if (value == SortIndicator.Ascending || value == SortIndicator.Descending) Band.SortedColumns.Include(this);
-                else Band.SortedColumns.Remove(this);
-                Band.Grid?.ResortAndShow();
+                if (Band.Grid?.SortChange(Band, false) == false) return;
+                Sort(value);
+                Band.Grid?.SortChange(Band, true);
             }
+        }
+
+        internal void Sort(SortIndicator value)
+        {
+            sortIndicator = value;
+            if (value == SortIndicator.Ascending || value == SortIndicator.Descending) Band.SortedColumns.Include(this);
+            else Band.SortedColumns.Remove(this);
+            Band.Grid?.ResortAndShow();
         }
 
         internal void SetSortIndicator(SortIndicator value) => sortIndicator = value;

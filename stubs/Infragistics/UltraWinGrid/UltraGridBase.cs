@@ -336,6 +336,17 @@ namespace Infragistics.Win.UltraWinGrid
 
         internal bool Fire(GridEventIds id, Action raise) => EventManager.Fire(id, raise);
 
+        // A sort indicator set in code raises BeforeSortChange (which may cancel) and then AfterSortChange on a grid, as
+        // the control does, but not within InitializeLayout.
+        internal bool SortChange(UltraGridBand band, bool after)
+        {
+            if (!(this is UltraGrid) || inLayoutEvent) return true;
+            if (after) return Fire(GridEventIds.AfterSortChange, () => AfterSortChange?.Invoke(this, new BandEventArgs(band)));
+            var e = new BeforeSortChangeEventArgs();
+            Fire(GridEventIds.BeforeSortChange, () => BeforeSortChange?.Invoke(this, e));
+            return !e.Cancel;
+        }
+
         internal void RefreshRows(RowsCollection coll, RefreshRow action)
         {
             // Reloading the data ends the rows' pending edits first.
@@ -1196,7 +1207,7 @@ namespace Infragistics.Win.UltraWinGrid
                 if (action == HeaderClickAction.SortSingle || (ModifierKeys & Keys.Control) == 0)
                     foreach (UltraGridColumn other in band.SortedColumns.Items.ToList())
                         if (other != c) { other.SetSortIndicator(SortIndicator.None); band.SortedColumns.Remove(other); }
-                c.SortIndicator = next;
+                c.Sort(next);
                 ApplyLayout(false);
                 Fire(GridEventIds.AfterSortChange, () => AfterSortChange?.Invoke(this, new BandEventArgs(band)));
             }
