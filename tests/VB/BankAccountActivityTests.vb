@@ -65,4 +65,40 @@ Public Class BankAccountActivityTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub TransferShowsTheSourceBanksBalanceInPounds()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Directory.CreateDirectory(dir)
+        Dim file As String = Path.Combine(dir, "Books.mdb")
+        Dim company As New cCompany
+        company.Name = "Transfer Test Ltd"
+        appEngine.NewCompany(company, file, "", "", True, ChartType.Standard, NominalFormat.Limited, Nothing)
+        Dim connect As String = GLOBALS.DBProvider & file & ";"
+        appEngine.ImportCharts(connect)
+        Dim engine As New appEngine(connect, True)
+        Dim bank As New cBank(connect)
+        bank.Code = "HSBC"
+        bank.Name = "High Street Bank"
+        Dim account As New cBankAccount(connect)
+        account.ContactID = bank.Save()
+        account.NominalAccount = engine.GetNominalAccount("6400")
+        account.CurrentBalance = 97.5
+        account.Save()
+        engine.RunDate = Date.Today
+
+        Using form As New Form
+            Dim transfer As New BRAROZO.SME.Contact.UI.Win.BankTransfer
+            transfer.setAppEngine = engine
+            transfer.Dock = DockStyle.Fill
+            form.Controls.Add(transfer)
+            form.Show()
+            ' The bank picked from the From list.
+            Dim source As UltraCombo = Find(Of UltraCombo)(transfer.Controls.Find("cmbBankAccSource", True).Single())
+            source.SelectedRow = source.Rows(0)
+            source.ToggleDropdown()
+            source.ToggleDropdown()
+            Assert.Equal("97.50 ", transfer.txtBalSource.Text)
+        End Using
+    End Sub
+
 End Class

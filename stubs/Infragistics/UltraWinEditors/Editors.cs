@@ -62,7 +62,7 @@ namespace Infragistics.Win.UltraWinEditors
             set
             {
                 object old = this.value;
-                this.value = value == null || value is DBNull ? Convert(0m) : Convert(System.Convert.ToDecimal(value, CultureInfo.CurrentCulture));
+                this.value = value == null || value is DBNull ? Convert(0m) : Take(value);
                 ShowValue();
                 if (!Equals(old, this.value)) ValueChanged?.Invoke(this, EventArgs.Empty);
             }
@@ -77,6 +77,9 @@ namespace Infragistics.Win.UltraWinEditors
 
         // The number as the editor's type holds it.
         protected abstract object Convert(decimal number);
+
+        // A value given in code, as the editor holds it.
+        protected virtual object Take(object given) => Convert(System.Convert.ToDecimal(given, CultureInfo.CurrentCulture));
 
         // Holds the value again in the editor's type, as after a change of type.
         protected void Reconvert()
@@ -137,6 +140,9 @@ namespace Infragistics.Win.UltraWinEditors
 
         protected override object Convert(decimal number) =>
             numericType == NumericType.Double ? (object)(double)number : (int)Math.Round(number);
+
+        // As the control does, a number given in code is held as given (a text is read as the type's number).
+        protected override object Take(object given) => given is string ? base.Take(given) : given;
     }
 
     public class UltraCurrencyEditor : NumberEditorBase
