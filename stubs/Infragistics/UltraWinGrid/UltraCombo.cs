@@ -7,6 +7,7 @@ using System.ComponentModel;
 using System.Diagnostics;
 using System.Drawing;
 using System.Linq;
+using System.Reflection;
 using System.Windows.Forms;
 
 namespace Infragistics.Win.UltraWinGrid
@@ -267,6 +268,19 @@ namespace Infragistics.Win.UltraWinGrid
             if (!leaving) return;
             leaving = focusedSinceValidation = false;
             base.OnValidated(e);
+        }
+
+        // A box that refuses what was typed, shown as the combo is left, ends its modal loop under Mono by clearing the
+        // application context of the modal dialog behind (Application.RunLoop clears it for the last form it enabled again),
+        // after which Mono brings that dialog back over each window activated, as if it were one of the windows the dialog
+        // disabled: the window the combo is on could no longer keep the keyboard. The dialogs keep their context.
+        protected override void OnLeave(EventArgs e)
+        {
+            FieldInfo context = typeof(Form).GetField("context", BindingFlags.NonPublic | BindingFlags.Instance);
+            var modal = Application.OpenForms.Cast<Form>().Where(f => f.Modal && context != null).ToDictionary(f => f, f => context.GetValue(f));
+            base.OnLeave(e);
+            foreach (KeyValuePair<Form, object> m in modal)
+                if (context.GetValue(m.Key) == null) context.SetValue(m.Key, m.Value);
         }
 
         // The active controls followed down from the form end in the combo or its box: the focus does not leave it.
