@@ -520,9 +520,13 @@ namespace Infragistics.Win.UltraWinToolbars
             return text.ToString();
         }
 
-        internal ToolStrip CreateStrip()
+        // The main menu bar refills the menu strip it is given, if any.
+        internal ToolStrip CreateStrip(MenuStrip menuStrip)
         {
-            ToolStrip strip = IsMainMenuBar ? new MenuStrip() : new ToolStrip();
+            ToolStrip strip = IsMainMenuBar ? menuStrip ?? new MenuStrip() : new ToolStrip();
+            // The items go; a menu open now only leaves the strip, as Mono's keyboard menu mode may hold it.
+            for (int i = strip.Items.Count - 1; i >= 0; i--)
+                if (strip.Items[i] is ToolStripDropDownItem open && open.DropDown.Visible) strip.Items.RemoveAt(i); else strip.Items[i].Dispose();
             strip.Dock = DockStyle.Top;
             strip.GripStyle = ToolStripGripStyle.Hidden;
             strip.Name = Key;
@@ -590,6 +594,7 @@ namespace Infragistics.Win.UltraWinToolbars
         private bool visible = true;
         private bool rebuildPending;
         private string shown;
+        private MenuStrip menuStrip;
 
         public UltraToolbarsManager()
         {
@@ -644,6 +649,7 @@ namespace Infragistics.Win.UltraWinToolbars
             if (area.DockedPosition != DockedPosition.Top || topArea == area) return;
             topArea = area;
             shown = null;
+            menuStrip = null;
             area.HandleCreated += (s, e) => Rebuild();
             Invalidate();
         }
@@ -689,14 +695,17 @@ namespace Infragistics.Win.UltraWinToolbars
             if (describe == shown) return;
             shown = describe;
             topArea.SuspendLayout();
-            while (topArea.Controls.Count > 0) topArea.Controls[0].Dispose();
+            // The menu strip is kept, as Mono's keyboard menu mode may hold it; the other strips are made again.
+            while (topArea.Controls.Count > 0)
+                if (topArea.Controls[0] == menuStrip) topArea.Controls.RemoveAt(0); else topArea.Controls[0].Dispose();
             int height = 0;
             if (visible)
             {
                 // Docked to the top in reverse, so the first shows uppermost.
                 for (int i = order.Count - 1; i >= 0; i--)
                 {
-                    ToolStrip strip = ((UltraToolbar)order[i]).CreateStrip();
+                    ToolStrip strip = ((UltraToolbar)order[i]).CreateStrip(menuStrip);
+                    if (strip is MenuStrip menu) menuStrip = menu;
                     topArea.Controls.Add(strip);
                     height += strip.PreferredSize.Height;
                 }
