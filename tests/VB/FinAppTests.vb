@@ -86,6 +86,33 @@ Public Class FinAppTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' FinApp started on fresh settings with a new company file as the last company (the company's connection string
+    ''' is handed to the job with the main window).
+    ''' </summary>
+    Private Shared Sub OnLastCompany(ByVal name As String, ByVal job As Action(Of BRAROZO.SME.Financials.Win.FinApp.FinApp, String))
+        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) & "/"
+        Directory.CreateDirectory(dir)
+        Dim file As String = dir.TrimEnd("/"c) & "\Books.mdb"
+        Dim company As New cCompany
+        company.Name = name
+        appEngine.NewCompany(company, file, "", "", True, ChartType.Standard, NominalFormat.Limited, Nothing)
+        appEngine.ImportCharts(GLOBALS.DBProvider & file & ";")
+
+        Using New FreshSettings(dir)
+            Dim c As New ConfigReaderWriter
+            c.WriteXMLData("UserPreferences", "SelectPreviousCompany", ConfigReaderWriter.ConfigFileType.User, "Y")
+            c.WriteXMLData("LastCompanySelected", "LastSelection", ConfigReaderWriter.ConfigFileType.User, file)
+            Dim answer As Windows.Forms.Timer = AnswerNo()
+            Using main As New BRAROZO.SME.Financials.Win.FinApp.FinApp
+                main.Show()
+                Application.DoEvents()
+                answer.Stop()
+                job(main, GLOBALS.DBProvider & file & ";")
+            End Using
+        End Using
+    End Sub
+
     Private Shared Function AnswerNo() As Windows.Forms.Timer
         Dim answer As New Windows.Forms.Timer With {.Interval = 200}
         AddHandler answer.Tick, Sub()

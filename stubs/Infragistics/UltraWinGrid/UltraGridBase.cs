@@ -553,11 +553,11 @@ namespace Infragistics.Win.UltraWinGrid
                     if (i >= 0) View.Rows[i].Selected = true;
                 }
                 MoveViewTo(activeRow, activeCell);
+                // No row is active until one is chosen: the view shows none as current.
+                if (activeRow == null) View.CurrentCell = null;
             }
             catch (Exception) { }
             finally { syncing = wasSyncing; }
-            // The row the screen shows as current is the active row.
-            if (activeRow == null && View.CurrentCell != null && !syncing) OnCurrentCellChanged(View, EventArgs.Empty);
             View.Invalidate();
             ShowSummaries();
         }

@@ -122,6 +122,7 @@ namespace Infragistics.Win.UltraWinTabbedMdi
         private readonly MdiTabGroupSettings groupSettings = new MdiTabGroupSettings();
         private readonly MdiTabSettings groupTabSettings = new MdiTabSettings();
         private Form mdiParent;
+        private Form activated;
 
         public UltraTabbedMdiManager() { }
 
@@ -186,6 +187,16 @@ namespace Infragistics.Win.UltraWinTabbedMdi
 
         private void OnMdiChildActivate(object sender, EventArgs e) => Sync();
 
+        // As on Windows, closing the active child activates the one behind it: Mono makes that the active child, but when
+        // the keyboard had moved to it already its activation raised no Activated, unless the keyboard is taken back first.
+        private void OnChildClosed(object sender, FormClosedEventArgs e)
+        {
+            Form behind = mdiParent.ActiveMdiChild;
+            if (e.CloseReason == CloseReason.MdiFormClosing || behind == null || behind == activated) return;
+            mdiParent.ActiveControl = behind.Parent;
+            behind.Activate();
+        }
+
         // Brings the tabs in line with the parent's MDI children: a tab for each new child, none for children gone.
         private void Sync()
         {
@@ -201,6 +212,10 @@ namespace Infragistics.Win.UltraWinTabbedMdi
                 if (known) continue;
                 var added = new MdiTab(this, child);
                 tabs.Add(added);
+                // What the closing leaves active already: none while the closing child is the active one, until one is activated.
+                child.FormClosing += (s, e) => activated = mdiParent.ActiveMdiChild == child ? null : mdiParent.ActiveMdiChild;
+                child.Activated += (s, e) => activated = child;
+                child.FormClosed += OnChildClosed;
                 if (!Enabled) continue;
                 TabDisplaying?.Invoke(this, new MdiTabEventArgs(added));
                 TabDisplayed?.Invoke(this, new MdiTabEventArgs(added));
