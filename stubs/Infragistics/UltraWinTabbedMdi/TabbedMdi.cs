@@ -187,8 +187,9 @@ namespace Infragistics.Win.UltraWinTabbedMdi
 
         private void OnMdiChildActivate(object sender, EventArgs e) => Sync();
 
-        // As on Windows, closing the active child activates the one behind it: Mono makes that the active child, but when
-        // the keyboard had moved to it already its activation raised no Activated, unless the keyboard is taken back first.
+        // As on Windows, closing a child activates the one behind it (Mono's first shown child). Mono raises its Activated
+        // only when the keyboard was not on it yet: if none was raised since the closing began, the keyboard is taken back
+        // and the child activated again.
         private void OnChildClosed(object sender, FormClosedEventArgs e)
         {
             Form behind = mdiParent.ActiveMdiChild;
@@ -212,8 +213,7 @@ namespace Infragistics.Win.UltraWinTabbedMdi
                 if (known) continue;
                 var added = new MdiTab(this, child);
                 tabs.Add(added);
-                // What the closing leaves active already: none while the closing child is the active one, until one is activated.
-                child.FormClosing += (s, e) => activated = mdiParent.ActiveMdiChild == child ? null : mdiParent.ActiveMdiChild;
+                child.FormClosing += (s, e) => activated = null;
                 child.Activated += (s, e) => activated = child;
                 child.FormClosed += OnChildClosed;
                 if (!Enabled) continue;
