@@ -45,4 +45,34 @@ Partial Public Class FinAppTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub StockCodeTablesDeleteRowDeletesTheRowWhoseSelectorWasClicked()
+        OnLastCompany("Code Rows Ltd",
+            Sub(main, connect)
+                For Each code As String In New String() {"HW", "SW"}
+                    Dim category As New BRAROZO.SME.Codes.cStockCategory(connect)
+                    category.Code = code
+                    category.Category = code & " goods"
+                    category.Save()
+                Next
+                Dim menuItem As Object = main.GetType().GetField("_StockMenuStockTables", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(main)
+                menuItem.GetType().GetMethod("PerformClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(menuItem, Nothing)
+                Application.DoEvents()
+                Dim codes As BRAROZO.SME.Stock.UI.Win.StockCodes = CType(CType(Assert.Single(main.MdiChildren.Where(Function(f) f.Text = "View Stock Codes")), BRAROZO.SME.Financials.Win.WinManager.GenericForm).UserControl, BRAROZO.SME.Stock.UI.Win.StockCodes)
+                Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = GridCompany.Grid(codes, "grdCategory")
+                ' The first row is active as the screen opens: a click on the second row's selector, then Delete Row, answered Yes.
+                Dim view As DataGridView = CType(grid.Controls(0), DataGridView)
+                Dim second As Drawing.Rectangle = view.GetRowDisplayRectangle(1, False)
+                GetType(Control).GetMethod("OnMouseClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(view, New Object() {New MouseEventArgs(MouseButtons.Left, 1, second.X + 5, second.Y + second.Height \ 2, 0)})
+                Application.DoEvents()
+                Using answer As Timer = AnswerOK(New List(Of String), DialogResult.Yes)
+                    main.Controls.Cast(Of Control)().SelectMany(Function(area) area.Controls.OfType(Of ToolStrip)()).SelectMany(Function(strip) strip.Items.Cast(Of ToolStripItem)()).Single(Function(i) i.Text = "Delete Row").PerformClick()
+                End Using
+                Using conn As New System.Data.OleDb.OleDbConnection(connect)
+                    conn.Open()
+                    Assert.Equal("HW", New System.Data.OleDb.OleDbCommand("SELECT Code FROM refStockCats", conn).ExecuteScalar())
+                End Using
+            End Sub)
+    End Sub
+
 End Class

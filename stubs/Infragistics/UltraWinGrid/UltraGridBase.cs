@@ -975,9 +975,12 @@ namespace Infragistics.Win.UltraWinGrid
                     View.BeginEdit(true);
             };
             View.ColumnHeaderMouseClick += OnColumnHeaderMouseClick;
-            View.RowHeaderMouseClick += (s, e) =>
+            // A click on a row selector makes its row active (Mono's view raises no RowHeaderMouseClick).
+            View.MouseClick += (s, e) =>
             {
-                UltraGridRow r = ShownRow(e.RowIndex);
+                DataGridView.HitTestInfo hit = View.HitTest(e.X, e.Y);
+                UltraGridRow r = hit.Type == DataGridViewHitTestType.RowHeader ? ShownRow(hit.RowIndex) : null;
+                if (r != null && e.Button == MouseButtons.Left) SetActiveRow(r, false);
                 if (r != null && e.Button == MouseButtons.Left && r.HasChild()) r.Expanded = !r.Expanded;
             };
             View.ColumnWidthChanged += (s, e) =>
