@@ -566,11 +566,11 @@ namespace Infragistics.Win.UltraWinGrid
                     if (i >= 0) View.Rows[i].Selected = true;
                 }
                 MoveViewTo(activeRow, activeCell);
+                // No row is active until one is chosen: the view shows none as current.
+                if (activeRow == null) View.CurrentCell = null;
             }
             catch (Exception) { }
             finally { syncing = wasSyncing; }
-            // The row the screen shows as current is the active row.
-            if (activeRow == null && View.CurrentCell != null && !syncing) OnCurrentCellChanged(View, EventArgs.Empty);
             View.Invalidate();
             ShowSummaries();
         }
@@ -992,9 +992,12 @@ namespace Infragistics.Win.UltraWinGrid
                     View.BeginEdit(true);
             };
             View.ColumnHeaderMouseClick += OnColumnHeaderMouseClick;
-            View.RowHeaderMouseClick += (s, e) =>
+            // A click on a row selector makes its row active (Mono's view raises no RowHeaderMouseClick).
+            View.MouseClick += (s, e) =>
             {
-                UltraGridRow r = ShownRow(e.RowIndex);
+                DataGridView.HitTestInfo hit = View.HitTest(e.X, e.Y);
+                UltraGridRow r = hit.Type == DataGridViewHitTestType.RowHeader ? ShownRow(hit.RowIndex) : null;
+                if (r != null && e.Button == MouseButtons.Left) SetActiveRow(r, false);
                 if (r != null && e.Button == MouseButtons.Left && r.HasChild()) r.Expanded = !r.Expanded;
             };
             View.ColumnWidthChanged += (s, e) =>

@@ -122,6 +122,7 @@ namespace Infragistics.Win.UltraWinTabbedMdi
         private readonly MdiTabGroupSettings groupSettings = new MdiTabGroupSettings();
         private readonly MdiTabSettings groupTabSettings = new MdiTabSettings();
         private Form mdiParent;
+        private Form activated;
 
         public UltraTabbedMdiManager() { }
 
@@ -186,6 +187,17 @@ namespace Infragistics.Win.UltraWinTabbedMdi
 
         private void OnMdiChildActivate(object sender, EventArgs e) => Sync();
 
+        // As on Windows, closing a child activates the one behind it (Mono's first shown child). Mono raises its Activated
+        // only when the keyboard was not on it yet: if none was raised since the closing began, the keyboard is taken back
+        // and the child activated again.
+        private void OnChildClosed(object sender, FormClosedEventArgs e)
+        {
+            Form behind = mdiParent.ActiveMdiChild;
+            if (e.CloseReason == CloseReason.MdiFormClosing || behind == null || behind == activated) return;
+            mdiParent.ActiveControl = behind.Parent;
+            behind.Activate();
+        }
+
         // Brings the tabs in line with the parent's MDI children: a tab for each new child, none for children gone.
         private void Sync()
         {
@@ -201,6 +213,9 @@ namespace Infragistics.Win.UltraWinTabbedMdi
                 if (known) continue;
                 var added = new MdiTab(this, child);
                 tabs.Add(added);
+                child.FormClosing += (s, e) => activated = null;
+                child.Activated += (s, e) => activated = child;
+                child.FormClosed += OnChildClosed;
                 if (!Enabled) continue;
                 TabDisplaying?.Invoke(this, new MdiTabEventArgs(added));
                 TabDisplayed?.Invoke(this, new MdiTabEventArgs(added));
