@@ -1,6 +1,7 @@
 // Stand-in for CrystalDecisions.Windows.Forms (Crystal Reports WinForms viewer), over plain Windows
 // Forms: no layout is rendered. The viewer lists the report's parameters and record selection
-// formula (and those of its opened subreports) and shows the rows of each of its tables in a grid.
+// formula (and those of its opened subreports) and shows the rows of each of its tables that the
+// report's selection keeps in a grid.
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -92,7 +93,7 @@ namespace CrystalDecisions.Windows.Forms
 				Control shown;
 				try
 				{
-					DataTable data = table.Read();
+					DataTable data = report.Rows(table);
 					if (data.Columns.Count == 0)
 						continue;
 					DataGridView grid = new DataGridView();

@@ -1,9 +1,11 @@
 // Stand-in for CrystalDecisions.CrystalReports.Engine (Crystal Reports runtime). No layout is
 // rendered: a report's .rpt is a placeholder text file that names the tables the report reads, one
-// a line ('#' starts a comment, "[name]" starts the tables of the subreport of that name). A
-// document keeps what the code gives it: the file or resource it names, the parameter values, the
-// record selection formula, the data source (as DataTables), the opened subreports, the log-on
-// information and the print options. A table with no data source that ApplyLogOnInfo points at a
+// a line ('#' starts a comment, "[name]" starts the tables of the subreport of that name), the
+// links between them ("table.column = table.column") and the layout's own selection ("select:"
+// and its formula). A document keeps what the code gives it: the file or resource it names, the
+// parameter values, the record selection formula, the data source (as DataTables), the opened
+// subreports, the log-on information and the print options; the rows shown are those the record
+// selection and the layout's own selection keep. A table with no data source that ApplyLogOnInfo points at a
 // file reads its rows from there when shown: from the company file the saved query (or table) of
 // its name, run through the Jet stand-in, or from an XML data file the table of its name. The
 // viewer shows these, and PrintToPrinter prints them as plain text through a PrintDocument.
@@ -31,6 +33,8 @@ namespace CrystalDecisions.CrystalReports.Engine
 		private readonly List<ReportDocument> subreports = new List<ReportDocument>();
 		private string subreportName;
 		private readonly Dictionary<string, List<string>> layout = new Dictionary<string, List<string>>(StringComparer.OrdinalIgnoreCase);
+		private readonly List<string[]> links = new List<string[]>();
+		private string layoutSelection = "";
 		private Database database = new Database();
 		private PrintOptions printOptions = new PrintOptions();
 		private ReportDefinition reportDefinition = new ReportDefinition();
@@ -48,23 +52,42 @@ namespace CrystalDecisions.CrystalReports.Engine
 			ReadLayout(filePath);
 		}
 
-		/// <summary>The tables of the report ("" in the placeholder) and of each subreport, by name.</summary>
+		/// <summary>The lines of the report ("" in the placeholder) and of each subreport, by name.</summary>
 		internal void ReadLayout(string path)
 		{
 			path = path.Replace('\\', Path.DirectorySeparatorChar);
 			if (!File.Exists(path))
 				return;
-			List<string> tables = new List<string>();
-			layout[""] = tables;
+			List<string> lines = new List<string>();
+			layout[""] = lines;
 			foreach (string text in File.ReadAllLines(path))
 			{
 				string line = text.Trim();
 				if (line.StartsWith("[") && line.EndsWith("]"))
-					layout[line.Substring(1, line.Length - 2)] = tables = new List<string>();
+					layout[line.Substring(1, line.Length - 2)] = lines = new List<string>();
 				else if (line.Length > 0 && !line.StartsWith("#"))
-					tables.Add(line);
+					lines.Add(line);
 			}
-			database = new Database(layout[""]);
+			UseLayout(layout[""]);
+		}
+
+		/// <summary>A layout's tables, its links (each as table, column, table, column) and its own selection.</summary>
+		private void UseLayout(List<string> lines)
+		{
+			List<string> tables = new List<string>();
+			foreach (string line in lines)
+				if (line.StartsWith("select:", StringComparison.OrdinalIgnoreCase))
+					layoutSelection = line.Substring("select:".Length).Trim();
+				else if (line.Contains("="))
+				{
+					string[] sides = line.Split('=');
+					int first = sides[0].IndexOf('.'), second = sides[1].IndexOf('.');
+					links.Add(new string[] { sides[0].Substring(0, first).Trim(), sides[0].Substring(first + 1).Trim(),
+						sides[1].Substring(0, second).Trim(), sides[1].Substring(second + 1).Trim() });
+				}
+				else
+					tables.Add(line);
+			database = new Database(tables);
 		}
 
 		public string FilePath
@@ -186,9 +209,9 @@ namespace CrystalDecisions.CrystalReports.Engine
 			subreport.subreportName = subreportName;
 			subreport.filePath = filePath;
 			subreport.isLoaded = true;
-			List<string> tables;
-			if (layout.TryGetValue(subreportName, out tables))
-				subreport.database = new Database(tables);
+			List<string> lines;
+			if (layout.TryGetValue(subreportName, out lines))
+				subreport.UseLayout(lines);
 			subreports.Add(subreport);
 			return subreport;
 		}
@@ -258,6 +281,8 @@ namespace CrystalDecisions.CrystalReports.Engine
 			parameterValues.Clear();
 			subreports.Clear();
 			layout.Clear();
+			links.Clear();
+			layoutSelection = "";
 			database = new Database();
 			printOptions = new PrintOptions();
 			reportDefinition = new ReportDefinition();
@@ -292,6 +317,91 @@ namespace CrystalDecisions.CrystalReports.Engine
 			get { return subreports; }
 		}
 
+		/// <summary>
+		/// The table's rows that the record selection formula and the layout's own selection keep,
+		/// all its rows where there is neither. The report's records are its tables' rows joined on
+		/// the layout's links, in the layout's order (a row with no row to link to keeps its record,
+		/// the other table's fields empty; tables with no link are crossed); a row is kept when a
+		/// record it is in is selected.
+		/// </summary>
+		internal DataTable Rows(Table table)
+		{
+			List<string> formulas = new List<string>();
+			foreach (string formula in new string[] { recordSelectionFormula, layoutSelection })
+				if (formula.Trim().Length > 0)
+					formulas.Add("(" + formula + ")");
+			if (formulas.Count == 0)
+				return table.Read();
+			SelectionFormula selection = new SelectionFormula(string.Join(" AND ", formulas.ToArray()), Parameter);
+			List<Table> tables = new List<Table>();
+			List<DataTable> data = new List<DataTable>();
+			foreach (Table each in database.Tables)
+			{
+				tables.Add(each);
+				data.Add(each.Read());
+			}
+			List<DataRow[]> records = new List<DataRow[]> { new DataRow[tables.Count] };
+			for (int i = 0; i < tables.Count; i++)
+			{
+				List<DataRow[]> joined = new List<DataRow[]>();
+				foreach (DataRow[] record in records)
+				{
+					int before = joined.Count;
+					foreach (DataRow row in data[i].Rows)
+						if (Linked(tables, record, i, row))
+						{
+							DataRow[] with = (DataRow[])record.Clone();
+							with[i] = row;
+							joined.Add(with);
+						}
+					if (joined.Count == before)
+						joined.Add(record);
+				}
+				records = joined;
+			}
+			int index = tables.IndexOf(table);
+			HashSet<DataRow> kept = new HashSet<DataRow>();
+			foreach (DataRow[] record in records)
+				if (record[index] != null && selection.Selects((name, column) => Field(tables, data, record, name, column)))
+					kept.Add(record[index]);
+			DataTable rows = data[index].Clone();
+			foreach (DataRow row in data[index].Rows)
+				if (kept.Contains(row))
+					rows.ImportRow(row);
+			return rows;
+		}
+
+		/// <summary>Whether the row of table i matches the record's rows of the tables before it on each link between them.</summary>
+		private bool Linked(List<Table> tables, DataRow[] record, int i, DataRow row)
+		{
+			foreach (string[] link in links)
+				for (int side = 0; side < 4; side += 2)
+				{
+					int other = tables.FindIndex(t => string.Equals(t.Name, link[2 - side], StringComparison.OrdinalIgnoreCase));
+					if (!string.Equals(tables[i].Name, link[side], StringComparison.OrdinalIgnoreCase) || other < 0 || other >= i)
+						continue;
+					if (record[other] == null || !SelectionFormula.Compares(row[link[side + 1]], "=", record[other][link[3 - side]]))
+						return false;
+				}
+			return true;
+		}
+
+		/// <summary>A field of the record: empty where the record has no row of that table.</summary>
+		private static object Field(List<Table> tables, List<DataTable> data, DataRow[] record, string name, string column)
+		{
+			int index = tables.FindIndex(t => string.Equals(t.Name, name, StringComparison.OrdinalIgnoreCase));
+			if (index < 0 || !data[index].Columns.Contains(column))
+				throw new ArgumentException("The record selection names the field {" + name + "." + column + "}, which the report's tables do not have.");
+			return record[index] == null ? DBNull.Value : record[index][column];
+		}
+
+		/// <summary>The value set for a parameter, empty where none is.</summary>
+		private object Parameter(string name)
+		{
+			int index = parameterValues.FindIndex(p => string.Equals(p.Key, name, StringComparison.OrdinalIgnoreCase));
+			return index < 0 || parameterValues[index].Value == null ? DBNull.Value : parameterValues[index].Value;
+		}
+
 		/// <summary>The content as text: name, parameters, selection formula, then each table.</summary>
 		internal string ToText()
 		{
@@ -309,7 +419,7 @@ namespace CrystalDecisions.CrystalReports.Engine
 				text.Append("Record selection: ").Append(recordSelectionFormula).Append('\n');
 			foreach (Table table in database.Tables)
 			{
-				DataTable data = table.Read();
+				DataTable data = Rows(table);
 				if (data.Columns.Count == 0)
 					continue;
 				text.Append('\n').Append(table.Name).Append('\n');

@@ -160,12 +160,20 @@ Public Class ReportViewerTests
     End Sub
 
     <Fact>
+    Public Sub AgedCreditorsFromTheirOptionsShowOnlyTheSuppliers()
+        Dim engine As appEngine = NewCompany()
+        Check(FromOptions(engine, Contact.UI.Win.ReportType.Aged_Creditors),
+              Sub(viewer) Assert.Equal({"DELTA"}, Shown(viewer, "Command").Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("Code")))))
+    End Sub
+
+    <Fact>
     Public Sub SupplierListFromItsOptionsShowsTheSuppliers()
         Dim engine As appEngine = NewCompany()
         Check(FromOptions(engine, Contact.UI.Win.ReportType.Supp_List),
               Sub(viewer)
                   Assert.Equal(ReportViewer.eReportType.Supplier_List, CType(viewer.nReportType, ReportViewer.eReportType))
                   Assert.Equal("Delta Parts", Shown(viewer, "tblContact").Select("Code = 'DELTA'").Single()("Name"))
+                  Assert.Empty(Shown(viewer, "tblContact").Select("Code = 'ALPHA'"))
                   Assert.True(CBool(Shown(viewer, "tblBusinessRules").Select("Supplier").Single()("Supplier")))
               End Sub)
     End Sub
@@ -309,6 +317,10 @@ Public Class ReportViewerTests
     <Fact>
     Public Sub StatementsShowTheCompanyDetailsTheyRead()
         Dim engine As appEngine = NewCompany()
+        Dim address As New cAddress(engine.ConnectionBroker)
+        address.ContactID = CType(engine.CurrentCompany, CContact).ContactID
+        address.Address1 = "1 High Street"
+        address.Save()
         ' As 039's statement options pass them: the statement lines, all transactions, no period range, paid hidden.
         Dim lines As New DataTable("Statement")
         For Each column As String In New String() {"InvoiceID", "ContactID", "PeriodID", "Code", "TransDate", "Reference"}
@@ -321,7 +333,7 @@ Public Class ReportViewerTests
         arguments.Add(False)
         arguments.Add(True)
         Check(Viewer(engine, ReportViewer.eReportType.Customer_Statements, arguments),
-              Sub(viewer) Assert.Equal("Alpha Stores", Shown(viewer, "qrySelectActiveAddresses").Select("ContactID = 2").Single()("Name")))
+              Sub(viewer) Assert.Equal("Report Test Ltd", Shown(viewer, "qrySelectActiveAddresses").Select("Address1 = '1 High Street'").Single()("Name")))
     End Sub
 
     <Fact>
@@ -337,6 +349,7 @@ Public Class ReportViewerTests
         Using viewer As New ReportViewerControl(report)
             viewer.Show()
             Assert.Equal("1 High Street", Shown(viewer, "qrySelectPrintedInvoiceCoDetails").Rows(0)("Address1"))
+            Assert.Equal({1}, Shown(viewer, "tblInvoice").Rows.Cast(Of DataRow)().Select(Function(r) CInt(r("InvoiceID"))))
         End Using
     End Sub
 
