@@ -345,9 +345,9 @@ namespace ADOX
 				case DataTypeEnum.adLongVarWChar: type = "MEMO COLLATE NOCASE"; break;
 				default: type = "VARCHAR(" + (DefinedSize > 0 ? DefinedSize : 255) + ") COLLATE NOCASE"; break;
 			}
-			// Jet keeps a Yes/No field at No when it is given no value
+			// Jet keeps a Yes/No field at No when it is given no value, also one added to a table with rows
 			bool yesNo = NotNull && Type == DataTypeEnum.adBoolean;
-			if (yesNo && Default == null) Default = "0";
+			if (Type == DataTypeEnum.adBoolean && Default == null) Default = "0";
 			return JetSql.Quote(Name) + " " + type + (NotNull ? " NOT NULL" : "") + (yesNo ? " ON CONFLICT REPLACE" : "") + (Default != null ? " DEFAULT " + Default : "");
 		}
 	}
