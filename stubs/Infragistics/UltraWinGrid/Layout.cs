@@ -581,13 +581,19 @@ namespace Infragistics.Win.UltraWinGrid
 
         public FilterCondition Add(FilterComparisionOperator op, object compareValue) => Add(new FilterCondition(filter.Column, op, compareValue));
 
+        // The grid filters its rows again on each change, as the column's filter then reads.
         public FilterCondition Add(FilterCondition condition)
         {
             list.Add(condition);
+            filter.Column.Band.Grid?.RefilterAndShow();
             return condition;
         }
 
-        public void Clear() => list.Clear();
+        public void Clear()
+        {
+            list.Clear();
+            filter.Column.Band.Grid?.RefilterAndShow();
+        }
 
         public IEnumerator GetEnumerator() => list.GetEnumerator();
     }
