@@ -315,6 +315,27 @@ Public Class ReportViewerTests
     End Sub
 
     <Fact>
+    Public Sub AuditTrailDateRangeKeepsTheRowsInTheRange()
+        Dim engine As appEngine = NewCompany()
+        ' The folder the screen writes its rows to, as the program's installer makes it.
+        Directory.CreateDirectory(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), Application.CompanyName))
+        Dim audit As New Invoice.UI.Win.AuditTrailGrid
+        audit.AppEngine = engine
+        Using form As Form = GridCompany.Show(audit)
+            Dim shown As Func(Of Date, Date, Integer) =
+                Function(fromDate, toDate)
+                    CType(audit.Controls.Find("rbDateRange", True)(0), RadioButton).Checked = True
+                    CType(audit.Controls.Find("dateFrom", True)(0), Infragistics.Win.UltraWinSchedule.UltraCalendarCombo).Value = fromDate
+                    CType(audit.Controls.Find("dateTo", True)(0), Infragistics.Win.UltraWinSchedule.UltraCalendarCombo).Value = toDate
+                    CType(audit.Controls.Find("cmdUpdate", True)(0), Button).PerformClick()
+                    Return GridCompany.Grid(audit, "grdAuditTrail").Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow)().Count(Function(r) Not r.IsFilteredOut)
+                End Function
+            Assert.Equal(2, shown(#3/1/2026#, #3/31/2026#))
+            Assert.Equal(0, shown(#4/1/2026#, #3/1/2026#))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub StatementsShowTheCompanyDetailsTheyRead()
         Dim engine As appEngine = NewCompany()
         Dim address As New cAddress(engine.ConnectionBroker)
