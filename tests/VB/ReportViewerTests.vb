@@ -214,6 +214,27 @@ Public Class ReportViewerTests
     End Sub
 
     <Fact>
+    Public Sub StockValuationOfABinShowsThatBinsStock()
+        Dim engine As appEngine = NewCompany()
+        Dim shelf As New cBin(engine.ConnectionBroker)
+        shelf.Description = "Shelf A1"
+        shelf.Save()
+        ' As 006's options pass them for the default bin chosen, every category.
+        Dim bins As New Collection
+        bins.Add(1)
+        Dim arguments As New Collection
+        arguments.Add(bins)
+        arguments.Add(New Collection)
+        arguments.Add("Filter By: Bin")
+        arguments.Add("None")
+        Check(Viewer(engine, ReportViewer.eReportType.StockValuation, arguments),
+              Sub(viewer)
+                  Assert.Equal("WID01", Shown(viewer, "tblStock").Rows.Cast(Of DataRow)().Single()("StockCode"))
+                  Assert.Equal(1, CInt(Shown(viewer, "tblBin").Rows.Cast(Of DataRow)().Single()("BinID")))
+              End Sub)
+    End Sub
+
+    <Fact>
     Public Sub Vat100ShowsTheBoxesOfThePostedInvoices()
         Dim engine As appEngine = NewCompany()
         Check(Sub(manager)
