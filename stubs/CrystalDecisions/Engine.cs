@@ -343,17 +343,33 @@ namespace CrystalDecisions.CrystalReports.Engine
 			List<DataRow[]> records = new List<DataRow[]> { new DataRow[tables.Count] };
 			for (int i = 0; i < tables.Count; i++)
 			{
+				// The rows by their value in the table's first link to a table before it, so that a
+				// record finds at once the rows that may link to it.
+				string[] first = links.Find(l => (Same(l[0], tables[i].Name) && Before(tables, l[2], i)) || (Same(l[2], tables[i].Name) && Before(tables, l[0], i)));
+				int side = first != null && Same(first[0], tables[i].Name) ? 0 : 2;
+				int other = first == null ? -1 : tables.FindIndex(t => Same(t.Name, first[2 - side]));
+				Dictionary<string, List<DataRow>> byKey = new Dictionary<string, List<DataRow>>();
+				foreach (DataRow row in data[i].Rows)
+				{
+					string key = first == null ? "" : Key(row[first[side + 1]]);
+					if (!byKey.ContainsKey(key))
+						byKey[key] = new List<DataRow>();
+					byKey[key].Add(row);
+				}
 				List<DataRow[]> joined = new List<DataRow[]>();
 				foreach (DataRow[] record in records)
 				{
 					int before = joined.Count;
-					foreach (DataRow row in data[i].Rows)
-						if (Linked(tables, record, i, row))
-						{
-							DataRow[] with = (DataRow[])record.Clone();
-							with[i] = row;
-							joined.Add(with);
-						}
+					List<DataRow> candidates;
+					string wanted = first == null ? "" : record[other] == null ? null : Key(record[other][first[3 - side]]);
+					if (wanted != null && byKey.TryGetValue(wanted, out candidates))
+						foreach (DataRow row in candidates)
+							if (Linked(tables, record, i, row))
+							{
+								DataRow[] with = (DataRow[])record.Clone();
+								with[i] = row;
+								joined.Add(with);
+							}
 					if (joined.Count == before)
 						joined.Add(record);
 				}
@@ -371,14 +387,31 @@ namespace CrystalDecisions.CrystalReports.Engine
 			return rows;
 		}
 
+		private static bool Same(string name, string other)
+		{
+			return string.Equals(name, other, StringComparison.OrdinalIgnoreCase);
+		}
+
+		private static bool Before(List<Table> tables, string name, int i)
+		{
+			int index = tables.FindIndex(t => Same(t.Name, name));
+			return index >= 0 && index < i;
+		}
+
+		/// <summary>A linked value as the link compares it: text ignoring case, numbers as written.</summary>
+		private static string Key(object value)
+		{
+			return value is string ? ((string)value).ToUpperInvariant() : Convert.ToString(value, System.Globalization.CultureInfo.InvariantCulture);
+		}
+
 		/// <summary>Whether the row of table i matches the record's rows of the tables before it on each link between them.</summary>
 		private bool Linked(List<Table> tables, DataRow[] record, int i, DataRow row)
 		{
 			foreach (string[] link in links)
 				for (int side = 0; side < 4; side += 2)
 				{
-					int other = tables.FindIndex(t => string.Equals(t.Name, link[2 - side], StringComparison.OrdinalIgnoreCase));
-					if (!string.Equals(tables[i].Name, link[side], StringComparison.OrdinalIgnoreCase) || other < 0 || other >= i)
+					int other = tables.FindIndex(t => Same(t.Name, link[2 - side]));
+					if (!Same(tables[i].Name, link[side]) || other < 0 || other >= i)
 						continue;
 					if (record[other] == null || !SelectionFormula.Compares(row[link[side + 1]], "=", record[other][link[3 - side]]))
 						return false;
@@ -389,7 +422,7 @@ namespace CrystalDecisions.CrystalReports.Engine
 		/// <summary>A field of the record: empty where the record has no row of that table.</summary>
 		private static object Field(List<Table> tables, List<DataTable> data, DataRow[] record, string name, string column)
 		{
-			int index = tables.FindIndex(t => string.Equals(t.Name, name, StringComparison.OrdinalIgnoreCase));
+			int index = tables.FindIndex(t => Same(t.Name, name));
 			if (index < 0 || !data[index].Columns.Contains(column))
 				throw new ArgumentException("The record selection names the field {" + name + "." + column + "}, which the report's tables do not have.");
 			return record[index] == null ? DBNull.Value : record[index][column];
