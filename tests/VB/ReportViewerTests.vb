@@ -160,12 +160,20 @@ Public Class ReportViewerTests
     End Sub
 
     <Fact>
+    Public Sub AgedCreditorsFromTheirOptionsShowOnlyTheSuppliers()
+        Dim engine As appEngine = NewCompany()
+        Check(FromOptions(engine, Contact.UI.Win.ReportType.Aged_Creditors),
+              Sub(viewer) Assert.Equal({"DELTA"}, Shown(viewer, "Command").Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("Code")))))
+    End Sub
+
+    <Fact>
     Public Sub SupplierListFromItsOptionsShowsTheSuppliers()
         Dim engine As appEngine = NewCompany()
         Check(FromOptions(engine, Contact.UI.Win.ReportType.Supp_List),
               Sub(viewer)
                   Assert.Equal(ReportViewer.eReportType.Supplier_List, CType(viewer.nReportType, ReportViewer.eReportType))
                   Assert.Equal("Delta Parts", Shown(viewer, "tblContact").Select("Code = 'DELTA'").Single()("Name"))
+                  Assert.Empty(Shown(viewer, "tblContact").Select("Code = 'ALPHA'"))
                   Assert.True(CBool(Shown(viewer, "tblBusinessRules").Select("Supplier").Single()("Supplier")))
               End Sub)
     End Sub
@@ -202,6 +210,27 @@ Public Class ReportViewerTests
               Sub(viewer)
                   Assert.Equal(7.5, CDbl(Shown(viewer, "tblStock").Rows.Cast(Of DataRow)().Single()("Cost")), 2)
                   Assert.Equal(12.0, CDbl(Shown(viewer, "tblBinStock").Rows.Cast(Of DataRow)().Single()("CurrentLevel")), 2)
+              End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub StockValuationOfABinShowsThatBinsStock()
+        Dim engine As appEngine = NewCompany()
+        Dim shelf As New cBin(engine.ConnectionBroker)
+        shelf.Description = "Shelf A1"
+        shelf.Save()
+        ' As 006's options pass them for the default bin chosen, every category.
+        Dim bins As New Collection
+        bins.Add(1)
+        Dim arguments As New Collection
+        arguments.Add(bins)
+        arguments.Add(New Collection)
+        arguments.Add("Filter By: Bin")
+        arguments.Add("None")
+        Check(Viewer(engine, ReportViewer.eReportType.StockValuation, arguments),
+              Sub(viewer)
+                  Assert.Equal("WID01", Shown(viewer, "tblStock").Rows.Cast(Of DataRow)().Single()("StockCode"))
+                  Assert.Equal(1, CInt(Shown(viewer, "tblBin").Rows.Cast(Of DataRow)().Single()("BinID")))
               End Sub)
     End Sub
 
@@ -307,8 +336,33 @@ Public Class ReportViewerTests
     End Sub
 
     <Fact>
+    Public Sub AuditTrailDateRangeKeepsTheRowsInTheRange()
+        Dim engine As appEngine = NewCompany()
+        ' The folder the screen writes its rows to, as the program's installer makes it.
+        Directory.CreateDirectory(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), Application.CompanyName))
+        Dim audit As New Invoice.UI.Win.AuditTrailGrid
+        audit.AppEngine = engine
+        Using form As Form = GridCompany.Show(audit)
+            Dim shown As Func(Of Date, Date, Integer) =
+                Function(fromDate, toDate)
+                    CType(audit.Controls.Find("rbDateRange", True)(0), RadioButton).Checked = True
+                    CType(audit.Controls.Find("dateFrom", True)(0), Infragistics.Win.UltraWinSchedule.UltraCalendarCombo).Value = fromDate
+                    CType(audit.Controls.Find("dateTo", True)(0), Infragistics.Win.UltraWinSchedule.UltraCalendarCombo).Value = toDate
+                    CType(audit.Controls.Find("cmdUpdate", True)(0), Button).PerformClick()
+                    Return GridCompany.Grid(audit, "grdAuditTrail").Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow)().Count(Function(r) Not r.IsFilteredOut)
+                End Function
+            Assert.Equal(2, shown(#3/1/2026#, #3/31/2026#))
+            Assert.Equal(0, shown(#4/1/2026#, #3/1/2026#))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub StatementsShowTheCompanyDetailsTheyRead()
         Dim engine As appEngine = NewCompany()
+        Dim address As New cAddress(engine.ConnectionBroker)
+        address.ContactID = CType(engine.CurrentCompany, CContact).ContactID
+        address.Address1 = "1 High Street"
+        address.Save()
         ' As 039's statement options pass them: the statement lines, all transactions, no period range, paid hidden.
         Dim lines As New DataTable("Statement")
         For Each column As String In New String() {"InvoiceID", "ContactID", "PeriodID", "Code", "TransDate", "Reference"}
@@ -321,7 +375,7 @@ Public Class ReportViewerTests
         arguments.Add(False)
         arguments.Add(True)
         Check(Viewer(engine, ReportViewer.eReportType.Customer_Statements, arguments),
-              Sub(viewer) Assert.Equal("Alpha Stores", Shown(viewer, "qrySelectActiveAddresses").Select("ContactID = 2").Single()("Name")))
+              Sub(viewer) Assert.Equal("Report Test Ltd", Shown(viewer, "qrySelectActiveAddresses").Select("Address1 = '1 High Street'").Single()("Name")))
     End Sub
 
     <Fact>
@@ -337,6 +391,7 @@ Public Class ReportViewerTests
         Using viewer As New ReportViewerControl(report)
             viewer.Show()
             Assert.Equal("1 High Street", Shown(viewer, "qrySelectPrintedInvoiceCoDetails").Rows(0)("Address1"))
+            Assert.Equal({1}, Shown(viewer, "tblInvoice").Rows.Cast(Of DataRow)().Select(Function(r) CInt(r("InvoiceID"))))
         End Using
     End Sub
 
