@@ -27,7 +27,7 @@ Partial Public Class FinApp
     Private Shared ReadOnly Property UpgradeDatabase() As Boolean
         Get
             Dim c As BRAROZO.SME.Functions.ConfigReaderWriter = New BRAROZO.SME.Functions.ConfigReaderWriter
-            Dim result As Boolean = c.ConvertToBoolean(c.ReadXMLData("UserPreferences", "UpgradeCentralDB", BRAROZO.SME.Functions.ConfigReaderWriter.ConfigFileType.Application))
+            Dim result As Boolean = c.ConvertToBoolean(c.ReadXMLData("UserPreferences", "UpgradeCentralDB", BRAROZO.SME.Functions.ConfigReaderWriter.ConfigFileType.User))
             c = Nothing
             Return result
         End Get

@@ -2,21 +2,17 @@ Imports System.Reflection
 Imports BRAROZO.SME.Functions
 
 ''' <summary>
-''' 009 FinApp: what a start reads of the user's settings, and the help the Help menu opens. The user's
-''' Financials.xml follows XDG_DATA_HOME under Mono, pointed at a temporary folder. The screens a FinApp makes
-''' stay subscribed to the shared events and FinApp hooks its exception handler; as the run's process would end, the
-''' subscriptions are put back and the handler unhooked.
+''' 009 FinApp: what a start reads of the user's settings, and the help the Help menu opens, on fresh settings
+''' (FinAppTests.FreshSettings), which puts the settings files and the shared events' subscriptions back after.
 ''' </summary>
 Public Class FinAppStartTests
 
     <Fact>
     Public Sub TheUpdateTickInOptionsIsWhatTheNextStartReads()
-        Dim oldHome As String = Environment.GetEnvironmentVariable("XDG_DATA_HOME")
-        Dim subscribed As Dictionary(Of FieldInfo, Object) = OneWindowsManager.SharedEvents()
-        Environment.SetEnvironmentVariable("XDG_DATA_HOME", Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()))
-        Try
+        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) & "/"
+        Directory.CreateDirectory(dir)
+        Using New FinAppTests.FreshSettings(dir)
             Dim config As New ConfigReaderWriter
-            config.CreateFinancialsXML(config.GetXMLFilename(ConfigReaderWriter.ConfigFileType.User), True, "")
             Using main As New BRAROZO.SME.Financials.Win.FinApp.FinApp
                 Dim enabled As PropertyInfo = GetType(BRAROZO.SME.Financials.Win.FinApp.FinApp).GetProperty("IsAutoUpdateEnabled", BindingFlags.Instance Or BindingFlags.NonPublic)
                 ' Options > User Preferences, "check for a newer version at startup", as OK writes it.
@@ -25,10 +21,22 @@ Public Class FinAppStartTests
                 config.WriteXMLData("UserPreferences", "AutoUpdate", ConfigReaderWriter.ConfigFileType.User, config.ConvertFromBoolean(True))
                 Assert.True(CBool(enabled.GetValue(main)))
             End Using
-        Finally
-            Environment.SetEnvironmentVariable("XDG_DATA_HOME", oldHome)
-            OneWindowsManager.PutBack(subscribed)
-        End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TheCentralUpgradeTickInOptionsIsWhatTheNextStartReads()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) & "/"
+        Directory.CreateDirectory(dir)
+        Using New FinAppTests.FreshSettings(dir)
+            Dim config As New ConfigReaderWriter
+            Dim upgrade As PropertyInfo = GetType(BRAROZO.SME.Financials.Win.FinApp.FinApp).GetProperty("UpgradeDatabase", BindingFlags.Static Or BindingFlags.NonPublic)
+            ' Options > "Run upgrade of central database", as OK writes it.
+            config.WriteXMLData("UserPreferences", "UpgradeCentralDB", ConfigReaderWriter.ConfigFileType.User, config.ConvertFromBoolean(False))
+            Assert.False(CBool(upgrade.GetValue(Nothing)))
+            config.WriteXMLData("UserPreferences", "UpgradeCentralDB", ConfigReaderWriter.ConfigFileType.User, config.ConvertFromBoolean(True))
+            Assert.True(CBool(upgrade.GetValue(Nothing)))
+        End Using
     End Sub
 
     <Fact>
@@ -39,10 +47,9 @@ Public Class FinAppStartTests
         File.WriteAllText(dir & "viewer", "#!/bin/sh" & vbLf & "echo ""$@"" > " & dir & "opened" & vbLf)
         Process.Start("chmod", "+x " & dir & "viewer").WaitForExit()
         Dim oldViewer As String = Environment.GetEnvironmentVariable("MONO_HELP_VIEWER")
-        Dim subscribed As Dictionary(Of FieldInfo, Object) = OneWindowsManager.SharedEvents()
         Environment.SetEnvironmentVariable("MONO_HELP_VIEWER", dir & "viewer")
         Try
-            Using main As New BRAROZO.SME.Financials.Win.FinApp.FinApp
+            Using settings As New FinAppTests.FreshSettings(dir), main As New BRAROZO.SME.Financials.Win.FinApp.FinApp
                 Dim contents As Object = GetType(BRAROZO.SME.Financials.Win.FinApp.FinApp).GetField("_HelpMenuContents", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(main)
                 contents.GetType().GetMethod("PerformClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(contents, Nothing)
                 Dim waited As Integer = 0
@@ -54,7 +61,6 @@ Public Class FinAppStartTests
             End Using
         Finally
             Environment.SetEnvironmentVariable("MONO_HELP_VIEWER", oldViewer)
-            OneWindowsManager.PutBack(subscribed)
         End Try
     End Sub
 

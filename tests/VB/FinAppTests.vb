@@ -104,7 +104,7 @@ Public Class FinAppTests
     ''' Writes the settings a run reads, with the common files (bk.dat, made from the installer's empty
     ''' bktemp.dat) in the given folder; Dispose puts the files and the shared events' subscriptions back as they were.
     ''' </summary>
-    Private Class FreshSettings
+    Friend Class FreshSettings
         Implements IDisposable
 
         Private ReadOnly saved As New Dictionary(Of String, String)
