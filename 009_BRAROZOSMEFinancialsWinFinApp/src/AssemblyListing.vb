@@ -33,8 +33,8 @@ Public Class AssemblyListing
         For Each filename In filenames
             newRow = Assembly_Listing.NewRow()
             fileInfo = System.Diagnostics.FileVersionInfo.GetVersionInfo(filename)
-            ' Keeps the text after the last backslash, so "C:\App\Lib.dll" becomes "Lib.dll".
-            newRow("Filename") = fileInfo.FileName.Substring(fileInfo.FileName.LastIndexOf("\") + 1)
+            ' Keeps the text after the last backslash or slash, so "C:\App\Lib.dll" becomes "Lib.dll".
+            newRow("Filename") = fileInfo.FileName.Substring(fileInfo.FileName.LastIndexOfAny(New Char() {"\"c, "/"c}) + 1)
             newRow("Version") = fileInfo.FileVersion
             Assembly_Listing.Rows.Add(newRow)
         Next

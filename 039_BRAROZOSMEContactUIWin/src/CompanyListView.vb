@@ -113,9 +113,9 @@ Public Class CompanyListView
             End If
             Dim item2 As New ListViewItem.ListViewSubItem()
 
-            ' Shows only the text after the last backslash. Example: "C:\Data\Shop.ACC" shows
-            ' "Shop.ACC". A path with no backslash is shown whole, because LastIndexOf returns -1.
-            item2.Text = oSpInfo.DataPath.Substring(oSpInfo.DataPath.LastIndexOf("\") + 1)
+            ' Shows only the text after the last backslash or slash. Example: "C:\Data\Shop.ACC" shows
+            ' "Shop.ACC". A path with neither is shown whole, because LastIndexOfAny returns -1.
+            item2.Text = oSpInfo.DataPath.Substring(oSpInfo.DataPath.LastIndexOfAny(New Char() {"\"c, "/"c}) + 1)
             lvItem.SubItems.Add(item2)
             item2 = New ListViewItem.ListViewSubItem
 

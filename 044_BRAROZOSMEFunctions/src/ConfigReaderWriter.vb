@@ -251,9 +251,9 @@ Public Class ConfigReaderWriter
     '
     Public Function GetPath(ByVal sFullFilename As String) As String
         Dim sPath As String
-        ' "C:\Data\Financials.xml" gives "C:\Data\" with the trailing backslash. With no backslash
-        ' the length is 0 and "" is returned.
-        sPath = Mid(sFullFilename, 1, InStrRev(sFullFilename, "\"))
+        ' "C:\Data\Financials.xml" gives "C:\Data\" with the trailing backslash (or slash). With
+        ' neither the length is 0 and "" is returned.
+        sPath = Mid(sFullFilename, 1, Math.Max(InStrRev(sFullFilename, "\"), InStrRev(sFullFilename, "/")))
         Return sPath
     End Function
 
