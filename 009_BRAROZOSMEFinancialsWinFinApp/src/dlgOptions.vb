@@ -692,17 +692,17 @@ Public Class dlgOptions : Inherits System.Windows.Forms.Form
         Dim latestVersion As Torlator.AutoUpdate.AutoUpdater.VersionState = Torlator.AutoUpdate.AutoUpdater.VersionState.Null
 
         ConfigReadWriter = New ConfigReaderWriter
-        feedUrl = ConfigReadWriter.ReadXMLData("UserPreferences", "AutoUpdateRSSUrl", ConfigReaderWriter.ConfigFileType.User)
-        installerUrl = ConfigReadWriter.ReadXMLData("UserPreferences", "AutoUpdateInstallerUrl", ConfigReaderWriter.ConfigFileType.User)
+        feedUrl = ConfigReadWriter.ReadXMLData("UserPreferences", "AutoUpdateRSSUrl", ConfigReaderWriter.ConfigFileType.Application)
+        installerUrl = ConfigReadWriter.ReadXMLData("UserPreferences", "AutoUpdateInstallerUrl", ConfigReaderWriter.ConfigFileType.Application)
 
         bSuccess = False
         Try
             latestVersion = AutoUpdater.IsLatestVersion(localVersion, feedUrl)
             bSuccess = True
         Catch ex As Exception
-            ' Only a WebException with exactly this message text is treated as a missing feed.
+            ' Only a WebException whose response is a 404 is treated as a missing feed.
             ' Every other failure gets the connection-fault message.
-            If TypeOf (ex) Is System.Net.WebException And ex.Message = "The remote server returned an error: (404) Not Found." Then
+            If TypeOf (ex) Is System.Net.WebException AndAlso TryCast(CType(ex, System.Net.WebException).Response, System.Net.HttpWebResponse)?.StatusCode = System.Net.HttpStatusCode.NotFound Then
                 MessageBox.Show(AutoUpdater.RSSMISSINGMESSAGE, "BRAROZO Bookkeeping", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Else
                 MessageBox.Show(AutoUpdater.CONNECTIONFAULTMESSAGE, "BRAROZO Bookkeeping", MessageBoxButtons.OK, MessageBoxIcon.Information)

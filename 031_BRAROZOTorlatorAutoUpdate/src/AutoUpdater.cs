@@ -142,8 +142,9 @@ namespace BRAROZO.Torlator.AutoUpdate
 			// External DTDs and entities named in the downloaded file are not fetched.
 			xdoc.XmlResolver = null;
 			
-			// Download or parse failures are not caught here and propagate out of IsLatestVersion.
-			xdoc.Load(DownloadFile(url));
+			// Download or parse failures are not caught here and propagate out of IsLatestVersion. The
+			// response is closed after reading, which gives its connection back for the next check.
+			using (System.IO.Stream feed = DownloadFile(url)) xdoc.Load(feed);
 			System.Version xmlversion = new System.Version();
 
 			XmlNodeList nodes = xdoc.GetElementsByTagName("version");
