@@ -287,9 +287,9 @@ Partial Public Class FinApp : Inherits System.Windows.Forms.Form
                     End If
 
                 Catch ex As Exception
-                    ' This compares the exact English exception text, so a localised message falls
-                    ' through to the general connection fault message.
-                    If TypeOf ex Is WebException And ex.Message = "The remote server returned an error: (404) Not Found." Then
+                    ' A feed the server answers with 404 is missing; any other failure gets the
+                    ' general connection fault message.
+                    If TypeOf ex Is WebException AndAlso TryCast(CType(ex, WebException).Response, HttpWebResponse)?.StatusCode = HttpStatusCode.NotFound Then
                         MessageBox.Show(AutoUpdater.RSSMISSINGMESSAGE, "BRAROZO Bookkeeping", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                     Else
                         MessageBox.Show(AutoUpdater.CONNECTIONFAULTMESSAGE, "BRAROZO Bookkeeping", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
@@ -405,6 +405,7 @@ Partial Public Class FinApp : Inherits System.Windows.Forms.Form
                 End If
             End If
         End If
+        If connectionstring = "" Then appFinancials = Nothing
 
         ' The licence read is retried until it succeeds or the locate dialog returns Abort. Any
         ' other dialog result retries, and each pass with a connection builds a new appEngine.
@@ -637,6 +638,7 @@ Partial Public Class FinApp : Inherits System.Windows.Forms.Form
         Else
             Me.Close()
             success = True
+            Exit Function
         End If
 
         If success = False Then
@@ -646,7 +648,7 @@ Partial Public Class FinApp : Inherits System.Windows.Forms.Form
 
         End If
 
-        ' RefreshMode still runs after the Close paths, but it does nothing without an engine.
+        ' RefreshMode does nothing without an engine.
         RefreshMode()
 
         If Not appFinancials Is Nothing Then

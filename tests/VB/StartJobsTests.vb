@@ -34,35 +34,41 @@ Partial Public Class FinAppTests
         Application.DoEvents()
     End Sub
 
+    ''' <summary>
+    ''' Cancel (Abort) on the locate dialog ends the run: the main window runs in Application.Run on its own thread, as
+    ''' Main runs it. The central upgrade and update ticks are off, as Options writes them, so that the licence read asks.
+    ''' </summary>
     <Fact>
-    Public Sub WithTheLastCompanyAndNoLicenceFileTheStartOffersToLocateIt()
+    Public Sub WithTheLastCompanyAndNoLicenceFileTheStartOffersToLocateItAndCancelEndsTheRun()
         Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) & "/"
         Directory.CreateDirectory(dir)
         Dim file As String = LastCompany(dir, "No Licence Ltd")
         Using New FreshSettings(dir)
             SelectLastCompany(file)
+            Call New ConfigReaderWriter().WriteXMLData("UserPreferences", "UpgradeCentralDB", ConfigReaderWriter.ConfigFileType.User, "N")
+            Call New ConfigReaderWriter().WriteXMLData("UserPreferences", "AutoUpdate", ConfigReaderWriter.ConfigFileType.User, "N")
             IO.File.Delete(dir & "bktemp.dat")
             Dim offered As Boolean = False
-            Dim answer As New Windows.Forms.Timer With {.Interval = 200}
-            AddHandler answer.Tick, Sub()
-                                        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                                            If TypeOf f Is LocateCentralDBDialog AndAlso f.Visible Then
-                                                offered = True
-                                                f.DialogResult = DialogResult.Abort
-                                            ElseIf f.GetType().Name = "MessageBoxForm" AndAlso f.Visible Then
-                                                f.DialogResult = DialogResult.No
-                                            End If
-                                        Next
-                                    End Sub
-            answer.Start()
-            Try
-                Using main As New BRAROZO.SME.Financials.Win.FinApp.FinApp
-                    main.Show()
-                    Application.DoEvents()
-                End Using
-            Finally
-                answer.Stop()
-            End Try
+            Dim run As New System.Threading.Thread(Sub()
+                                                       Dim answer As New Windows.Forms.Timer With {.Interval = 200}
+                                                       AddHandler answer.Tick, Sub()
+                                                                                   For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                                                                       If TypeOf f Is LocateCentralDBDialog AndAlso f.Visible Then
+                                                                                           offered = True
+                                                                                           f.DialogResult = DialogResult.Abort
+                                                                                       ElseIf f.GetType().Name = "MessageBoxForm" AndAlso f.Visible Then
+                                                                                           f.DialogResult = DialogResult.No
+                                                                                       End If
+                                                                                   Next
+                                                                               End Sub
+                                                       answer.Start()
+                                                       Application.Run(New BRAROZO.SME.Financials.Win.FinApp.FinApp)
+                                                       answer.Stop()
+                                                   End Sub)
+            run.SetApartmentState(System.Threading.ApartmentState.STA)
+            run.IsBackground = True
+            run.Start()
+            Assert.True(run.Join(60000), "Application.Run did not return after Cancel on the locate dialog")
             Assert.True(offered)
         End Using
     End Sub
