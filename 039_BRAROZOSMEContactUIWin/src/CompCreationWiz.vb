@@ -1184,6 +1184,9 @@ Public Class CompCreationWiz
                 ' Only a fresh company is announced here. A migrated one is reported through
                 ' MigrationFinished once the follow-up dialogs close.
                 If Not m_MigratingDatabase Then
+                    ' Enabled again before the company loads: loading closes the open overviews, and a
+                    ' form whose MDI parent is disabled ignores Close under Mono.
+                    m_Events.FireDisableApplication(False)
                     m_Events.FireCompanySelection(sNewConnectionString)
                     m_Events.FireNewCompanyCreated()
                 End If
