@@ -8,7 +8,8 @@ Imports BRAROZO.SME.Licensing
 
 ''' <summary>
 ''' 013 Backup screen: on a company made by appEngine.NewCompany and registered in bk.dat (set up
-''' as EngineTests does), the Backup button writes the .FBF file the screen proposes.
+''' as EngineTests does), the Backup button writes the .FBF file the screen proposes; Restore After Disaster's checks
+''' of the path it is given.
 ''' </summary>
 Public Class BackupRestoreUIWinTests
 
@@ -71,6 +72,36 @@ Public Class BackupRestoreUIWinTests
             If saved Is Nothing Then IO.File.Delete(config) Else IO.File.WriteAllText(config, saved)
             If Not hadFolder Then Directory.Delete(Path.GetDirectoryName(config))
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Backup > Restore After Disaster with the / path Browse fills in under Mono: the folder check finds the folder,
+    ''' and the screen goes on to judge the file itself (an empty file is no company file).
+    ''' </summary>
+    <Fact>
+    Public Sub RestoreAfterDisasterFindsTheFolderOfASlashPath()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) & "/"
+        Directory.CreateDirectory(dir)
+        File.WriteAllText(dir & "Books.FBF", "")
+        Dim seen As New List(Of String)
+        Dim answer As New Timer With {.Interval = 200}
+        AddHandler answer.Tick, Sub()
+                                    For Each f As Form In Application.OpenForms
+                                        If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible Then
+                                            seen.Add(f.Text)
+                                            f.DialogResult = DialogResult.OK
+                                            Exit For
+                                        End If
+                                    Next
+                                End Sub
+        Using screen As New BRAROZO.SME.BackupRestore.UI.Win.RestoreAfterDisaster
+            screen.Show()
+            screen.Controls.Find("txtPathFilename", True)(0).Text = dir & "Books.FBF"
+            answer.Start()
+            CType(screen.Controls.Find("btnRestore", True)(0), Button).PerformClick()
+            answer.Stop()
+        End Using
+        Assert.Equal({"Invalid File"}, seen)
     End Sub
 
 End Class

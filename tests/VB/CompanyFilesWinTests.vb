@@ -131,7 +131,8 @@ Public Class CompanyFilesWinTests
                 list.License = engine.Licence
                 form.Controls.Add(list)
                 form.Show()
-                CType(list.Controls.Find("lvCompanyList", True)(0), ListView).Items.Cast(Of ListViewItem)().Single(Function(i) i.SubItems(1).Text.StartsWith(dir)).Selected = True
+                ' The Filename column shows the file's name, for a company stored by a / path too.
+                CType(list.Controls.Find("lvCompanyList", True)(0), ListView).Items.Cast(Of ListViewItem)().Single(Function(i) i.SubItems(1).Text = "Books.ACC").Selected = True
                 answer.Start()
                 ' The company list's right-click menu > Rename Datafile.
                 list.RenameCompany()
