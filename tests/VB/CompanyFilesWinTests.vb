@@ -220,7 +220,7 @@ Public Class CompanyFilesWinTests
     ''' Runs the job in a domain of its own and gives back the values it set under the names. The domain is not
     ''' unloaded: its Windows Forms installed the X error handler, which an unload would free before the next X error.
     ''' </summary>
-    Private Shared Function InOwnDomain(ByVal job As CrossAppDomainDelegate, ByVal ParamArray names() As String) As Object()
+    Friend Shared Function InOwnDomain(ByVal job As CrossAppDomainDelegate, ByVal ParamArray names() As String) As Object()
         Dim domain As AppDomain = AppDomain.CreateDomain("job", Nothing, New AppDomainSetup With {.ApplicationBase = Path.GetDirectoryName(GetType(CompanyFilesWinTests).Assembly.Location)})
         domain.DoCallBack(job)
         Return names.Select(Function(n) domain.GetData(n)).ToArray()

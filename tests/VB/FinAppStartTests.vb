@@ -64,4 +64,58 @@ Public Class FinAppStartTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Options > Check Now reads the feed's address from FinancialsSettings.xml, where the start reads it (as start.sh
+    ''' installs it, on this machine); a server there without the feed answers 404, which gets the missing-feed message.
+    ''' Check Now compares Application.ProductVersion, in the runner's own domain the runner's: a domain of its own, as
+    ''' CompanyFilesWinTests does.
+    ''' </summary>
+    <Fact>
+    Public Sub CheckNowTellsOfAMissingFeedAtTheAddressTheStartReads()
+        Assert.Equal(BRAROZO.Torlator.AutoUpdate.AutoUpdater.RSSMISSINGMESSAGE, CStr(CompanyFilesWinTests.InOwnDomain(AddressOf CheckNowAgainstAServerWithoutTheFeed, "told")(0)))
+    End Sub
+
+    Private Shared Sub CheckNowAgainstAServerWithoutTheFeed()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) & "/"
+        Directory.CreateDirectory(dir)
+        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        probe.Start()
+        Dim address As String = "http://127.0.0.1:" & CType(probe.LocalEndpoint, Net.IPEndPoint).Port & "/"
+        probe.Stop()
+        Using settings As New FinAppTests.FreshSettings(dir), server As New Net.HttpListener
+            Dim config As New ConfigReaderWriter
+            IO.File.WriteAllText(config.GetXMLFilename(ConfigReaderWriter.ConfigFileType.Application).Replace("\"c, "/"c),
+                "<FinancialsSettings><UserPreferences><AutoUpdateRSSUrl>" & address & "rssbk.xml</AutoUpdateRSSUrl></UserPreferences></FinancialsSettings>")
+            server.Prefixes.Add(address)
+            server.Start()
+            Dim serve As New Threading.Thread(Sub()
+                                                  Try
+                                                      Dim request As Net.HttpListenerContext = server.GetContext()
+                                                      request.Response.StatusCode = 404
+                                                      request.Response.Close()
+                                                  Catch ex As Net.HttpListenerException
+                                                      ' Closed with no request: the check did not ask this server.
+                                                  End Try
+                                              End Sub) With {.IsBackground = True}
+            serve.Start()
+            Dim told As String = Nothing
+            Dim answer As New Windows.Forms.Timer With {.Interval = 200}
+            AddHandler answer.Tick, Sub()
+                                        For Each f As Windows.Forms.Form In Windows.Forms.Application.OpenForms
+                                            If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible Then
+                                                told = CStr(f.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(f))
+                                                f.Close()
+                                                Exit For
+                                            End If
+                                        Next
+                                    End Sub
+            answer.Start()
+            Using options As New BRAROZO.SME.Financials.Win.FinApp.dlgOptions
+                options.GetType().GetMethod("btnUpdateNow_Click", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(options, New Object() {Nothing, EventArgs.Empty})
+            End Using
+            answer.Stop()
+            AppDomain.CurrentDomain.SetData("told", told)
+        End Using
+    End Sub
+
 End Class
