@@ -8,8 +8,8 @@ Imports BRAROZO.SME.Functions
 Imports BRAROZO.SME.Licensing.UI.Win
 
 ''' <summary>
-''' 009 FinApp started on the last company: the licence file missing, and Bank > List Bank Accounts closed
-''' and opened again.
+''' 009 FinApp started on the last company: the licence file missing, Bank > List Bank Accounts closed
+''' and opened again, and the company file deleted while open.
 ''' </summary>
 Partial Public Class FinAppTests
 
@@ -92,6 +92,33 @@ Partial Public Class FinAppTests
                     Application.DoEvents()
                     Click(main, "_BankMenuListBankAccounts")
                     Assert.Single(main.MdiChildren.Where(Function(f) f.Text = "List Bank Accounts"))
+                End Using
+            Finally
+                answer.Stop()
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Restore After Disaster closes the open company down before it copies the backup in (Restore.RestoreFile raises
+    ''' RefreshApplication); with the company file deleted, both "cannot be found" questions are answered No, and the
+    ''' main window lets the deleted company go.
+    ''' </summary>
+    <Fact>
+    Public Sub ACompanyFileDeletedWhileOpenIsLetGoWhenARestoreClosesItDown()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) & "/"
+        Directory.CreateDirectory(dir)
+        Dim file As String = LastCompany(dir, "Deleted File Ltd")
+        Using New FreshSettings(dir)
+            SelectLastCompany(file)
+            Dim answer As Windows.Forms.Timer = AnswerNo()
+            Try
+                Using main As New BRAROZO.SME.Financials.Win.FinApp.FinApp
+                    main.Show()
+                    Application.DoEvents()
+                    IO.File.Delete(dir & "Books.mdb")
+                    Call New BRAROZO.SME.Financials.Win.Events.Events().FireRefreshApplication(True)
+                    Assert.Null(main.GetType().GetField("_appFinancials", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(main))
                 End Using
             Finally
                 answer.Stop()
