@@ -2,8 +2,9 @@ Imports System.Reflection
 Imports BRAROZO.SME.Functions
 
 ''' <summary>
-''' 009 FinApp: what a start reads of the user's settings, and the help the Help menu opens, on fresh settings
-''' (FinAppTests.FreshSettings), which puts the settings files and the shared events' subscriptions back after.
+''' 009 FinApp: what a start reads of the user's settings, the help the Help menu opens, Options > Check Now and
+''' Help > About's library list, on fresh settings (FinAppTests.FreshSettings), which puts the settings files and the
+''' shared events' subscriptions back after.
 ''' </summary>
 Public Class FinAppStartTests
 
@@ -115,6 +116,20 @@ Public Class FinAppStartTests
             End Using
             answer.Stop()
             AppDomain.CurrentDomain.SetData("told", told)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Help > About's assembly grid names each library in the program's folder by its file name.
+    ''' </summary>
+    <Fact>
+    Public Sub HelpAboutListsTheLibrariesByFileName()
+        Using form As New Windows.Forms.Form
+            Dim listing As New BRAROZO.SME.Financials.Win.FinApp.AssemblyListing
+            form.Controls.Add(listing)
+            form.Show()
+            Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = CType(listing.Controls.Find("UltraGrid1", True)(0), Infragistics.Win.UltraWinGrid.UltraGrid)
+            Assert.Contains("BRAROZO.SME.Functions.dll", CType(grid.DataSource, Data.DataTable).Rows.Cast(Of Data.DataRow)().Select(Function(r) CStr(r("Filename"))))
         End Using
     End Sub
 
