@@ -11,8 +11,9 @@ namespace FinApp.Tests
 {
     public class AutoUpdateTests
     {
-        // Serves the RSS feed (or a 404 when null) once on a free loopback port and returns its address.
-        static string ServeOnce(string rss)
+        // Serves the RSS feed (or a 404 when null) to the given number of requests on a free loopback port and returns
+        // its address.
+        static string Serve(string rss, int requests = 1)
         {
             var probe = new TcpListener(IPAddress.Loopback, 0);
             probe.Start();
@@ -24,16 +25,19 @@ namespace FinApp.Tests
             listener.Start();
             new Thread(() =>
             {
-                var ctx = listener.GetContext();
-                if (rss == null) ctx.Response.StatusCode = 404;
-                else
+                for (int i = 0; i < requests; i++)
                 {
-                    byte[] body = Encoding.UTF8.GetBytes(rss);
-                    ctx.Response.KeepAlive = false;
-                    ctx.Response.ContentLength64 = body.Length;
-                    ctx.Response.OutputStream.Write(body, 0, body.Length);
+                    var ctx = listener.GetContext();
+                    if (rss == null) ctx.Response.StatusCode = 404;
+                    else
+                    {
+                        byte[] body = Encoding.UTF8.GetBytes(rss);
+                        ctx.Response.KeepAlive = false;
+                        ctx.Response.ContentLength64 = body.Length;
+                        ctx.Response.OutputStream.Write(body, 0, body.Length);
+                    }
+                    ctx.Response.Close();
                 }
-                ctx.Response.Close();
                 listener.Stop();
             }) { IsBackground = true }.Start();
             return url;
@@ -50,7 +54,7 @@ namespace FinApp.Tests
         [InlineData("1.0.0.0", AutoUpdater.VersionState.Latest, "is up to date")]
         public void ComparesTheRunningVersionWithThePublishedOne(string published, AutoUpdater.VersionState expected, string message)
         {
-            var state = AutoUpdater.IsLatestVersion(new Version("1.5.2.0"), ServeOnce(Feed(published)));
+            var state = AutoUpdater.IsLatestVersion(new Version("1.5.2.0"), Serve(Feed(published)));
             Assert.Equal(expected, state);
             Assert.Contains("You are running version 1.5.2", AutoUpdater.UpgradeMessage);
             Assert.Contains(message, AutoUpdater.UpgradeMessage);
@@ -59,7 +63,16 @@ namespace FinApp.Tests
         [Fact]
         public void AMissingFeedFailsTheCheck()
         {
-            Assert.Throws<WebException>(() => AutoUpdater.IsLatestVersion(new Version("1.5.2.0"), ServeOnce(null)));
+            Assert.Throws<WebException>(() => AutoUpdater.IsLatestVersion(new Version("1.5.2.0"), Serve(null)));
+        }
+
+        // Start and Options > Check Now, twice: each check of a run gets its answer from the one feed.
+        [Fact]
+        public void EachCheckOfARunReadsTheFeed()
+        {
+            string url = Serve(Feed("2.0.0.0"), 3);
+            for (int i = 0; i < 3; i++)
+                Assert.Equal(AutoUpdater.VersionState.NotLatest, AutoUpdater.IsLatestVersion(new Version("1.5.2.0"), url));
         }
     }
 }
