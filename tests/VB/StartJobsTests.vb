@@ -9,7 +9,7 @@ Imports BRAROZO.SME.Licensing.UI.Win
 
 ''' <summary>
 ''' 009 FinApp started on the last company: the licence file missing, Bank > List Bank Accounts closed
-''' and opened again, and the company file deleted while open.
+''' and opened again, and the company file deleted while open; and a first start's company made by the wizard.
 ''' </summary>
 Partial Public Class FinAppTests
 
@@ -122,6 +122,51 @@ Partial Public Class FinAppTests
                 End Using
             Finally
                 answer.Stop()
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The first start offers to make a company and the new-company wizard makes it (Next, Next, a file in the test's
+    ''' folder, Finish); as it loads, the Company Details overview the start showed with no company is closed, so that
+    ''' only the loaded company's is left for Options > OK and the explorer bar to bring back. The wizard offers the
+    ''' nominal charts of Charts.mdb, made as start.sh makes it.
+    ''' </summary>
+    <Fact>
+    Public Sub TheNewCompanyWizardAtTheFirstStartLeavesOnlyTheLoadedCompanysDetails()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) & "/"
+        Directory.CreateDirectory(dir)
+        Using New FreshSettings(dir)
+            Dim charts As String = Path.GetDirectoryName(New ConfigReaderWriter().GetXMLFilename(ConfigReaderWriter.ConfigFileType.Application).Replace("\"c, "/"c)) & "/Charts.mdb"
+            Dim hadCharts As Boolean = IO.File.Exists(charts)
+            Dim settings As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../009_BRAROZOSMEFinancialsWinFinApp/src/Settings/")
+            If Not hadCharts Then dataLayer.CreateNewDatabase(charts, "", settings & "Charts.xsd", settings & "Charts.xml", settings & "Charts_qry.xml")
+            Dim answer As New Windows.Forms.Timer With {.Interval = 200}
+            AddHandler answer.Tick, Sub()
+                                        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                            If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible Then
+                                                ' Yes to making a company and to the wizard's summary, No to the rest.
+                                                f.DialogResult = If(f.Text = "No companies found" OrElse f.Text = "Company Creation", DialogResult.Yes, DialogResult.No)
+                                            End If
+                                        Next
+                                    End Sub
+            answer.Start()
+            Try
+                Using main As New BRAROZO.SME.Financials.Win.FinApp.FinApp
+                    main.Show()
+                    Application.DoEvents()
+                    Dim wizard As Form = main.MdiChildren.Single(Function(f) f.Controls.Find("btnNextFinish", True).Length > 0)
+                    Dim nextFinish As Button = CType(wizard.Controls.Find("btnNextFinish", True)(0), Button)
+                    nextFinish.PerformClick()
+                    nextFinish.PerformClick()
+                    wizard.Controls.Find("txtPathFilename", True)(0).Text = dir.TrimEnd("/"c) & "\New.ACC"
+                    nextFinish.PerformClick()
+                    Application.DoEvents()
+                    Assert.Single(main.MdiChildren.OfType(Of BRAROZO.SME.Financials.Win.WinManager.Overview)().Where(Function(o) TypeOf o.UserControlForForm Is BRAROZO.SME.Contact.UI.Win.AllCompanyDetails))
+                End Using
+            Finally
+                answer.Stop()
+                If Not hadCharts Then IO.File.Delete(charts)
             End Try
         End Using
     End Sub
