@@ -62,7 +62,9 @@ Partial Public Class FinAppTests
                                                                                    Next
                                                                                End Sub
                                                        answer.Start()
-                                                       Application.Run(New BRAROZO.SME.Financials.Win.FinApp.FinApp)
+                                                       Using main As New BRAROZO.SME.Financials.Win.FinApp.FinApp
+                                                           Application.Run(main)
+                                                       End Using
                                                        answer.Stop()
                                                    End Sub)
             run.SetApartmentState(System.Threading.ApartmentState.STA)
