@@ -131,7 +131,8 @@ Public Class CompanyFilesWinTests
                 list.License = engine.Licence
                 form.Controls.Add(list)
                 form.Show()
-                CType(list.Controls.Find("lvCompanyList", True)(0), ListView).Items.Cast(Of ListViewItem)().Single(Function(i) i.SubItems(1).Text.StartsWith(dir)).Selected = True
+                ' The Filename column shows the file's name, for a company stored by a / path too.
+                CType(list.Controls.Find("lvCompanyList", True)(0), ListView).Items.Cast(Of ListViewItem)().Single(Function(i) i.SubItems(1).Text = "Books.ACC").Selected = True
                 answer.Start()
                 ' The company list's right-click menu > Rename Datafile.
                 list.RenameCompany()
@@ -219,7 +220,7 @@ Public Class CompanyFilesWinTests
     ''' Runs the job in a domain of its own and gives back the values it set under the names. The domain is not
     ''' unloaded: its Windows Forms installed the X error handler, which an unload would free before the next X error.
     ''' </summary>
-    Private Shared Function InOwnDomain(ByVal job As CrossAppDomainDelegate, ByVal ParamArray names() As String) As Object()
+    Friend Shared Function InOwnDomain(ByVal job As CrossAppDomainDelegate, ByVal ParamArray names() As String) As Object()
         Dim domain As AppDomain = AppDomain.CreateDomain("job", Nothing, New AppDomainSetup With {.ApplicationBase = Path.GetDirectoryName(GetType(CompanyFilesWinTests).Assembly.Location)})
         domain.DoCallBack(job)
         Return names.Select(Function(n) domain.GetData(n)).ToArray()
