@@ -56,15 +56,7 @@ Partial Public Class PeriodUIWinTests
         Dim engine As appEngine = NewEngine("Depreciation Ltd")
         engine.RunDate = #1/31/2026#
         ' Plant and machinery of 1000 bought from the bank; the chart gives its depreciation 20%.
-        Dim purchase As New cJournalList
-        For Each line As KeyValuePair(Of String, Double) In New Dictionary(Of String, Double) From {{"0020", -1000}, {"6400", 1000}}
-            Dim journal As New cJournalItem(engine.ConnectionBroker)
-            journal.NominalAccount = engine.GetNominalAccount(line.Key)
-            journal.TransDate = #1/15/2026#
-            journal.BaseAmount = line.Value
-            purchase.Add(journal)
-        Next
-        Assert.Equal(-1, engine.PostJournalEntries(purchase, False))
+        PostJournals(engine, New Dictionary(Of String, Double) From {{"0020", -1000}, {"6400", 1000}})
         Dim answers As New Queue(Of DialogResult)(New DialogResult() {DialogResult.Yes})
         Using dialog As Form = DepreciationAdjuster.GetDialog(engine)
             dialog.Show()
@@ -86,21 +78,8 @@ Partial Public Class PeriodUIWinTests
     Public Sub FinalYearEndClosesTheExpensesToProfitAndLoss()
         Dim engine As appEngine = NewEngine("Year End Ltd")
         ' Purchases of 500 and rent of 200 paid from the bank, sales of 1000 paid into it.
-        Dim journals As New cJournalList
-        For Each line As KeyValuePair(Of String, Double) In New Dictionary(Of String, Double) From {{"5000", -500}, {"7300", -200}, {"4000", 1000}, {"6400", -300}}
-            Dim journal As New cJournalItem(engine.ConnectionBroker)
-            journal.NominalAccount = engine.GetNominalAccount(line.Key)
-            journal.TransDate = #1/15/2026#
-            journal.BaseAmount = line.Value
-            journals.Add(journal)
-        Next
-        Assert.Equal(-1, engine.PostJournalEntries(journals, False))
-        Using form As New Form
-            Dim screen As New BRAROZO.SME.Period.UI.Win.NominalYearEnd(engine)
-            form.Controls.Add(screen)
-            form.Show()
-            screen.PerformYearEnd(False)
-        End Using
+        PostJournals(engine, New Dictionary(Of String, Double) From {{"5000", -500}, {"7300", -200}, {"4000", 1000}, {"6400", -300}})
+        FinalYearEnd(engine)
         Dim connect As String = engine.ConnectionBroker
         Dim yearEnd As String = "SELECT COUNT(*) FROM tblNominalLedger l JOIN tblNominalList n ON n.NominalID = l.NominalID WHERE date(l.TransDate) = '2026-12-31' AND "
         Assert.Equal(1, Count(connect, yearEnd & "n.AnalysisCode1 = '5000' AND l.BaseAmount = 500"))
@@ -137,21 +116,8 @@ Partial Public Class PeriodUIWinTests
         ' The company's nominal format, as the wizard's settings give it on opening.
         engine.NominalFormat = NominalFormat.Partnership
         ' Sales of 1000 paid into the bank; the chart shares the profit 50/50 on 3003 and 3013.
-        Dim journals As New cJournalList
-        For Each line As KeyValuePair(Of String, Double) In New Dictionary(Of String, Double) From {{"4000", 1000}, {"6400", -1000}}
-            Dim journal As New cJournalItem(engine.ConnectionBroker)
-            journal.NominalAccount = engine.GetNominalAccount(line.Key)
-            journal.TransDate = #1/15/2026#
-            journal.BaseAmount = line.Value
-            journals.Add(journal)
-        Next
-        Assert.Equal(-1, engine.PostJournalEntries(journals, False))
-        Using form As New Form
-            Dim screen As New BRAROZO.SME.Period.UI.Win.NominalYearEnd(engine)
-            form.Controls.Add(screen)
-            form.Show()
-            screen.PerformYearEnd(False)
-        End Using
+        PostJournals(engine, New Dictionary(Of String, Double) From {{"4000", 1000}, {"6400", -1000}})
+        FinalYearEnd(engine)
         Dim connect As String = engine.ConnectionBroker
         Dim balance As String = "SELECT CAST(SUM(l.BaseAmount) AS INTEGER) FROM tblNominalLedger l JOIN tblNominalList n ON n.NominalID = l.NominalID WHERE n.AnalysisCode1 = "
         Assert.Equal(500, Count(connect, balance & "'3002'"))
@@ -165,25 +131,12 @@ Partial Public Class PeriodUIWinTests
         Dim engine As appEngine = NewEngine("Depreciation Years Ltd")
         engine.RunDate = #1/31/2026#
         ' Plant and machinery of 1000 bought from the bank, depreciated at the chart's 20%.
-        Dim purchase As New cJournalList
-        For Each line As KeyValuePair(Of String, Double) In New Dictionary(Of String, Double) From {{"0020", -1000}, {"6400", 1000}}
-            Dim journal As New cJournalItem(engine.ConnectionBroker)
-            journal.NominalAccount = engine.GetNominalAccount(line.Key)
-            journal.TransDate = #1/15/2026#
-            journal.BaseAmount = line.Value
-            purchase.Add(journal)
-        Next
-        Assert.Equal(-1, engine.PostJournalEntries(purchase, False))
+        PostJournals(engine, New Dictionary(Of String, Double) From {{"0020", -1000}, {"6400", 1000}})
         Dim proposed As New List(Of Double)
         For run As Integer = 1 To 3
             If run = 3 Then
                 ' The year ended, and the next year's periods made, as the period end makes them.
-                Using form As New Form
-                    Dim screen As New BRAROZO.SME.Period.UI.Win.NominalYearEnd(engine)
-                    form.Controls.Add(screen)
-                    form.Show()
-                    screen.PerformYearEnd(False)
-                End Using
+                FinalYearEnd(engine)
                 Call New BRAROZO.SME.Period.CalculatePeriodEndDates().Calculate(engine.ConnectionBroker, PeriodEndType.Monthly, #1/31/2027#, True, False)
                 Dim nextYear As New BRAROZO.SME.Period.cPeriod(engine.ConnectionBroker)
                 engine.CurrentNominalPeriodID = nextYear.GetYearEndPeriodID()
@@ -198,6 +151,29 @@ Partial Public Class PeriodUIWinTests
             answer.Stop()
         Next
         Assert.Equal(New Double() {200, 0, 160}, proposed.ToArray())
+    End Sub
+
+    ''' <summary>Journal lines on 15/01/2026, each account's amount, posted as the journal screen posts them.</summary>
+    Private Shared Sub PostJournals(ByVal engine As appEngine, ByVal lines As Dictionary(Of String, Double))
+        Dim journals As New cJournalList
+        For Each line As KeyValuePair(Of String, Double) In lines
+            Dim journal As New cJournalItem(engine.ConnectionBroker)
+            journal.NominalAccount = engine.GetNominalAccount(line.Key)
+            journal.TransDate = #1/15/2026#
+            journal.BaseAmount = line.Value
+            journals.Add(journal)
+        Next
+        Assert.Equal(-1, engine.PostJournalEntries(journals, False))
+    End Sub
+
+    ''' <summary>Period > Year End's final run.</summary>
+    Private Shared Sub FinalYearEnd(ByVal engine As appEngine)
+        Using form As New Form
+            Dim screen As New BRAROZO.SME.Period.UI.Win.NominalYearEnd(engine)
+            form.Controls.Add(screen)
+            form.Show()
+            screen.PerformYearEnd(False)
+        End Using
     End Sub
 
 End Class

@@ -175,30 +175,18 @@ Partial Public Class FinAppTests
 
     <Fact>
     Public Sub ViewDepreciationRatesStoresARateChangedAndSaved()
-        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) & "/"
-        Directory.CreateDirectory(dir)
-        Dim file As String = LastCompany(dir, "Rates Ltd")
-        Using New FreshSettings(dir)
-            SelectLastCompany(file)
-            Dim answer As Windows.Forms.Timer = AnswerNo()
-            Try
-                Using main As New BRAROZO.SME.Financials.Win.FinApp.FinApp
-                    main.Show()
-                    Application.DoEvents()
-                    Click(main, "_NominalMenuViewFixedAsset")
-                    Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = CType(main.MdiChildren.Single(Function(f) f.Text = "Fixed Asset Depreciation Rates").Controls.Find("grdNominalRates", True)(0), Infragistics.Win.UltraWinGrid.UltraGrid)
-                    ' Plant and machinery depreciation (0021), the second row, from the chart's 20 to 30.
-                    grid.Rows(1).Cells("NomRate").Value = 30
-                    ToolbarKeysTests.ToolItem(main, "Save").PerformClick()
-                    Application.DoEvents()
-                End Using
-            Finally
-                answer.Stop()
-            End Try
-        End Using
-        Dim stored As New BRAROZO.SME.Codes.cNominalRateList
-        stored.Populate(GLOBALS.DBProvider & file & ";", "D", "G")
-        Assert.Equal(30.0, CDbl(stored.Cast(Of BRAROZO.SME.Codes.cNominalRate)().Single(Function(r) r.AnalysisCode = "0021").NomRate))
+        OnLastCompany("Rates Ltd",
+            Sub(main, connect)
+                Click(main, "_NominalMenuViewFixedAsset")
+                Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = CType(main.MdiChildren.Single(Function(f) f.Text = "Fixed Asset Depreciation Rates").Controls.Find("grdNominalRates", True)(0), Infragistics.Win.UltraWinGrid.UltraGrid)
+                ' Plant and machinery depreciation (0021), the second row, from the chart's 20 to 30.
+                grid.Rows(1).Cells("NomRate").Value = 30
+                ToolbarKeysTests.ToolItem(main, "Save").PerformClick()
+                Application.DoEvents()
+                Dim stored As New BRAROZO.SME.Codes.cNominalRateList
+                stored.Populate(connect, "D", "G")
+                Assert.Equal(30.0, CDbl(stored.Cast(Of BRAROZO.SME.Codes.cNominalRate)().Single(Function(r) r.AnalysisCode = "0021").NomRate))
+            End Sub)
     End Sub
 
 End Class
