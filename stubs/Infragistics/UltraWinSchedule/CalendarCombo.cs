@@ -1,5 +1,6 @@
 // Stand-in for the calendar combo of Infragistics.Win.UltraWinSchedule (Infragistics WinForms controls) over a
-// DateTimePicker: Value is the date chosen, or null when none is.
+// DateTimePicker: Value is the date chosen, or DBNull when none is; TextChanged is raised whenever the date
+// changes, whether picked or set in code.
 using System;
 using System.Collections;
 using System.ComponentModel;
@@ -35,6 +36,7 @@ namespace Infragistics.Win.UltraWinSchedule
     {
         private object value;
         private bool settingValue;
+        private object shownValue;
 
         public UltraCalendarCombo() { ShowValue(); }
 
@@ -46,7 +48,7 @@ namespace Infragistics.Win.UltraWinSchedule
 
         public new object Value
         {
-            get => value;
+            get => value ?? DBNull.Value;
             set
             {
                 this.value = value == null || value is DBNull || (value is string s && s.Length == 0)
@@ -76,6 +78,14 @@ namespace Infragistics.Win.UltraWinSchedule
                 base.Value = (DateTime)value;
             }
             settingValue = false;
+            OnTextChanged(EventArgs.Empty);
+        }
+
+        protected override void OnTextChanged(EventArgs e)
+        {
+            if (Equals(value, shownValue)) return;
+            shownValue = value;
+            base.OnTextChanged(e);
         }
 
         protected override void OnValueChanged(EventArgs eventargs)
@@ -84,6 +94,7 @@ namespace Infragistics.Win.UltraWinSchedule
             if (settingValue) return;
             value = base.Value;
             Format = DateTimePickerFormat.Short;
+            OnTextChanged(EventArgs.Empty);
         }
 
         protected override void OnDropDown(EventArgs eventargs)
