@@ -38,7 +38,18 @@ namespace Infragistics.Win.UltraWinSchedule
         private bool settingValue;
         private object shownValue;
 
-        public UltraCalendarCombo() { ShowValue(); }
+        private bool droppedDown;
+
+        // Mono raises DropDown without calling OnDropDown, and no CloseUp: its calendar hands the focus back when it closes.
+        public UltraCalendarCombo()
+        {
+            ShowValue();
+            DropDown += (sender, e) =>
+            {
+                droppedDown = true;
+                BeforeDropDown?.Invoke(this, new CancelEventArgs());
+            };
+        }
 
         public DateButtonsCollection DateButtons { get; } = new DateButtonsCollection();
         public int NonAutoSizeHeight { get; set; }
@@ -97,15 +108,11 @@ namespace Infragistics.Win.UltraWinSchedule
             OnTextChanged(EventArgs.Empty);
         }
 
-        protected override void OnDropDown(EventArgs eventargs)
+        protected override void OnGotFocus(EventArgs e)
         {
-            BeforeDropDown?.Invoke(this, new CancelEventArgs());
-            base.OnDropDown(eventargs);
-        }
-
-        protected override void OnCloseUp(EventArgs eventargs)
-        {
-            base.OnCloseUp(eventargs);
+            base.OnGotFocus(e);
+            if (!droppedDown) return;
+            droppedDown = false;
             AfterCloseUp?.Invoke(this, EventArgs.Empty);
         }
     }
