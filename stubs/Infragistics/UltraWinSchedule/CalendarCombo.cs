@@ -1,5 +1,6 @@
 // Stand-in for the calendar combo of Infragistics.Win.UltraWinSchedule (Infragistics WinForms controls) over a
-// DateTimePicker: Value is the date chosen, or null when none is.
+// DateTimePicker: Value is the date chosen, or DBNull when none is; TextChanged is raised whenever the date
+// changes, whether picked or set in code.
 using System;
 using System.Collections;
 using System.ComponentModel;
@@ -35,8 +36,20 @@ namespace Infragistics.Win.UltraWinSchedule
     {
         private object value;
         private bool settingValue;
+        private object shownValue;
 
-        public UltraCalendarCombo() { ShowValue(); }
+        private bool droppedDown;
+
+        // Mono raises DropDown without calling OnDropDown, and no CloseUp: its calendar hands the focus back when it closes.
+        public UltraCalendarCombo()
+        {
+            ShowValue();
+            DropDown += (sender, e) =>
+            {
+                droppedDown = true;
+                BeforeDropDown?.Invoke(this, new CancelEventArgs());
+            };
+        }
 
         public DateButtonsCollection DateButtons { get; } = new DateButtonsCollection();
         public int NonAutoSizeHeight { get; set; }
@@ -46,7 +59,7 @@ namespace Infragistics.Win.UltraWinSchedule
 
         public new object Value
         {
-            get => value;
+            get => value ?? DBNull.Value;
             set
             {
                 this.value = value == null || value is DBNull || (value is string s && s.Length == 0)
@@ -76,6 +89,14 @@ namespace Infragistics.Win.UltraWinSchedule
                 base.Value = (DateTime)value;
             }
             settingValue = false;
+            OnTextChanged(EventArgs.Empty);
+        }
+
+        protected override void OnTextChanged(EventArgs e)
+        {
+            if (Equals(value, shownValue)) return;
+            shownValue = value;
+            base.OnTextChanged(e);
         }
 
         protected override void OnValueChanged(EventArgs eventargs)
@@ -84,17 +105,14 @@ namespace Infragistics.Win.UltraWinSchedule
             if (settingValue) return;
             value = base.Value;
             Format = DateTimePickerFormat.Short;
+            OnTextChanged(EventArgs.Empty);
         }
 
-        protected override void OnDropDown(EventArgs eventargs)
+        protected override void OnGotFocus(EventArgs e)
         {
-            BeforeDropDown?.Invoke(this, new CancelEventArgs());
-            base.OnDropDown(eventargs);
-        }
-
-        protected override void OnCloseUp(EventArgs eventargs)
-        {
-            base.OnCloseUp(eventargs);
+            base.OnGotFocus(e);
+            if (!droppedDown) return;
+            droppedDown = false;
             AfterCloseUp?.Invoke(this, EventArgs.Empty);
         }
     }
