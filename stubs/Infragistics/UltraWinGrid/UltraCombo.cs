@@ -287,13 +287,18 @@ namespace Infragistics.Win.UltraWinGrid
         // application context of the modal dialog behind (Application.RunLoop clears it for the last form it enabled again),
         // after which Mono brings that dialog back over each window activated, as if it were one of the windows the dialog
         // disabled: the window the combo is on could no longer keep the keyboard. The dialogs keep their context.
+        // Once the box is gone Mono activates the topmost modal dialog (XplatUIX11.SetModal) and, the focus having fallen
+        // back on the window the dialog disabled, that dialog again; the window that was active is activated when it is.
         protected override void OnLeave(EventArgs e)
         {
             FieldInfo context = typeof(Form).GetField("context", BindingFlags.NonPublic | BindingFlags.Instance);
             var modal = Application.OpenForms.Cast<Form>().Where(f => f.Modal && context != null).ToDictionary(f => f, f => context.GetValue(f));
+            Form active = Form.ActiveForm;
             base.OnLeave(e);
             foreach (KeyValuePair<Form, object> m in modal)
                 if (context.GetValue(m.Key) == null) context.SetValue(m.Key, m.Value);
+            if (active != null && Form.ActiveForm != active)
+                foreach (Form m in modal.Keys) { EventHandler back = null; back = (o, a) => { m.Activated -= back; active.Activate(); }; m.Activated += back; }
         }
 
         // The active controls followed down from the form end in the combo or its box: the focus does not leave it.
