@@ -18,30 +18,13 @@ Public Class FinAppTests
 
     <Fact>
     Public Sub MainWindowOpensTheLastCompanyWithItsMenus()
-        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) & "/"
-        Directory.CreateDirectory(dir)
-        ' The program keeps company files by Windows-style paths (MONO_IOMAP maps them).
-        Dim file As String = dir.TrimEnd("/"c) & "\Books.mdb"
-        Dim company As New cCompany
-        company.Name = "Main Window Ltd"
-        appEngine.NewCompany(company, file, "", "", True, ChartType.Standard, NominalFormat.Limited, Nothing)
-        appEngine.ImportCharts(GLOBALS.DBProvider & file & ";")
-
-        Using New FreshSettings(dir)
-            Dim c As New ConfigReaderWriter
-            c.WriteXMLData("UserPreferences", "SelectPreviousCompany", ConfigReaderWriter.ConfigFileType.User, "Y")
-            c.WriteXMLData("LastCompanySelected", "LastSelection", ConfigReaderWriter.ConfigFileType.User, file)
-            Dim answer As Windows.Forms.Timer = AnswerNo()
-            Using main As New BRAROZO.SME.Financials.Win.FinApp.FinApp
-                main.Show()
-                Application.DoEvents()
-                answer.Stop()
+        OnLastCompany("Main Window Ltd",
+            Sub(main, connect)
                 Assert.Contains("Main Window Ltd", main.Text)
                 Dim bar As Infragistics.Win.UltraWinToolbars.UltraToolbar = CType(main.GetType().GetField("_MainMenuBar", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(main), Infragistics.Win.UltraWinToolbars.UltraToolbar)
                 Assert.True(bar.Tools.Exists("FileMenuTool"))
                 Assert.True(bar.Tools.Exists("CustomerMenuTool"))
-            End Using
-        End Using
+            End Sub)
     End Sub
 
     ''' <summary>
@@ -93,6 +76,7 @@ Public Class FinAppTests
     Private Shared Sub OnLastCompany(ByVal name As String, ByVal job As Action(Of BRAROZO.SME.Financials.Win.FinApp.FinApp, String))
         Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) & "/"
         Directory.CreateDirectory(dir)
+        ' The program keeps company files by Windows-style paths (MONO_IOMAP maps them).
         Dim file As String = dir.TrimEnd("/"c) & "\Books.mdb"
         Dim company As New cCompany
         company.Name = name

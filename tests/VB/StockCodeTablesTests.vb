@@ -13,23 +13,8 @@ Partial Public Class FinAppTests
 
     <Fact>
     Public Sub StockCodeTablesFromTheStockMenuSaveAndCloseWithTheProgramsWindowsManager()
-        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) & "/"
-        Directory.CreateDirectory(dir)
-        Dim file As String = dir.TrimEnd("/"c) & "\Books.mdb"
-        Dim company As New cCompany
-        company.Name = "Code Tables Ltd"
-        appEngine.NewCompany(company, file, "", "", True, ChartType.Standard, NominalFormat.Limited, Nothing)
-        appEngine.ImportCharts(GLOBALS.DBProvider & file & ";")
-
-        Using New FreshSettings(dir)
-            Dim c As New ConfigReaderWriter
-            c.WriteXMLData("UserPreferences", "SelectPreviousCompany", ConfigReaderWriter.ConfigFileType.User, "Y")
-            c.WriteXMLData("LastCompanySelected", "LastSelection", ConfigReaderWriter.ConfigFileType.User, file)
-            Dim answer As Windows.Forms.Timer = AnswerNo()
-            Using main As New BRAROZO.SME.Financials.Win.FinApp.FinApp
-                main.Show()
-                Application.DoEvents()
-                answer.Stop()
+        OnLastCompany("Code Tables Ltd",
+            Sub(main, connect)
                 Dim menuItem As Object = main.GetType().GetField("_StockMenuStockTables", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(main)
                 menuItem.GetType().GetMethod("PerformClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(menuItem, Nothing)
                 Application.DoEvents()
@@ -41,8 +26,7 @@ Partial Public Class FinAppTests
                 items.Single(Function(i) i.Text = "Save and Close").PerformClick()
                 Application.DoEvents()
                 Assert.DoesNotContain(main.MdiChildren, Function(f) f.Text = "View Stock Codes")
-            End Using
-        End Using
+            End Sub)
     End Sub
 
     <Fact>
