@@ -103,10 +103,10 @@ Partial Public Class PeriodUIWinTests
             host.Open(screen)
             Dim type As Infragistics.Win.UltraWinGrid.UltraCombo = Find(Of Infragistics.Win.UltraWinGrid.UltraCombo)(screen, "cmbType")
             type.SelectedRow = type.Rows(1)
-            Assert.Equal("Income", type.Text)
+            Assert.Equal("Debtors", type.Text)
             Dim subType As Infragistics.Win.UltraWinGrid.UltraCombo = Find(Of Infragistics.Win.UltraWinGrid.UltraCombo)(screen, "cmbSubType")
             subType.SelectedRow = subType.Rows(1)
-            Assert.Equal("Service income", subType.Text)
+            Assert.Equal("Sundry debtors", subType.Text)
         End Using
     End Sub
 

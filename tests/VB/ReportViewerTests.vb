@@ -398,6 +398,17 @@ Public Class ReportViewerTests
     <Fact>
     Public Sub PeriodEndReportsShowTheProfitOfThePostedInvoices()
         Dim engine As appEngine = NewCompany()
+        ' A telephone bill of 10 paid from the bank.
+        Dim journal As New Ledger.cJournalList
+        For Each posting As KeyValuePair(Of String, Double) In {New KeyValuePair(Of String, Double)("7200", -10), New KeyValuePair(Of String, Double)("6400", 10)}
+            Dim item As New Ledger.cJournalItem(engine.ConnectionBroker)
+            item.NominalAccount = engine.GetNominalAccount(posting.Key)
+            item.BaseAmount = posting.Value
+            item.TransDate = New Date(2026, 3, 31)
+            item.VATCode = engine.GetVatCode("9")
+            journal.Add(item)
+        Next
+        Assert.Equal(-1, engine.PostJournalEntries(journal, False))
         ' As Period > Period End > Print Reports builds them for the current year, on a fresh draft ledger.
         TableOperations.DropTable(engine.ConnectionBroker, "tblDraftLedger")
         engine.CreateDraftNominalLedgerTable()
@@ -407,12 +418,13 @@ Public Class ReportViewerTests
             Dim rows As DataTable = Shown(viewer, "ManagementAccs")
             Assert.Equal(100.0, CDbl(rows.Select("SubGroupDesc = 'Sales'").Single()("BalTY")))
             Assert.Equal(40.0, CDbl(rows.Select("SubGroupDesc = 'Purchases'").Single()("BalTY")))
+            Assert.Equal(10.0, CDbl(rows.Select("SubGroupDesc = 'Telephone'").Single()("BalTY")))
         End Using
         Dim sheet As New YearEndReports.BalanceSheetReport(engine.ConnectionBroker, "Report Test Ltd", ReportMode.Draft, engine.RunDate.ToShortDateString(), engine.NominalFormat, -1)
         Using viewer As New ReportViewerControl(sheet.Report)
             viewer.Show()
             Dim rows As DataTable = Shown(viewer, "BalanceSheet")
-            Assert.Equal(60.0, CDbl(rows.Select("SubGroupDesc = 'Profit & Loss'").Single()("BalTY")))
+            Assert.Equal(50.0, CDbl(rows.Select("SubGroupDesc = 'Profit & Loss'").Single()("BalTY")))
             Assert.Equal(48.0, CDbl(rows.Select("SubGroupDesc = 'Supplier Creditors'").Single()("BalTY")))
         End Using
     End Sub
