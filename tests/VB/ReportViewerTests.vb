@@ -398,9 +398,9 @@ Public Class ReportViewerTests
     <Fact>
     Public Sub PeriodEndReportsShowTheProfitOfThePostedInvoices()
         Dim engine As appEngine = NewCompany()
-        ' A telephone bill of 10 paid from the bank.
+        ' A telephone bill of 10 and rent of 5 paid from the bank.
         Dim journal As New Ledger.cJournalList
-        For Each posting As KeyValuePair(Of String, Double) In {New KeyValuePair(Of String, Double)("7200", -10), New KeyValuePair(Of String, Double)("6400", 10)}
+        For Each posting As KeyValuePair(Of String, Double) In {New KeyValuePair(Of String, Double)("7200", -10), New KeyValuePair(Of String, Double)("7300", -5), New KeyValuePair(Of String, Double)("6400", 15)}
             Dim item As New Ledger.cJournalItem(engine.ConnectionBroker)
             item.NominalAccount = engine.GetNominalAccount(posting.Key)
             item.BaseAmount = posting.Value
@@ -419,12 +419,13 @@ Public Class ReportViewerTests
             Assert.Equal(100.0, CDbl(rows.Select("SubGroupDesc = 'Sales'").Single()("BalTY")))
             Assert.Equal(40.0, CDbl(rows.Select("SubGroupDesc = 'Purchases'").Single()("BalTY")))
             Assert.Equal(10.0, CDbl(rows.Select("SubGroupDesc = 'Telephone'").Single()("BalTY")))
+            Assert.Equal(5.0, CDbl(rows.Select("SubGroupDesc = 'Rent and rates'").Single()("BalTY")))
         End Using
         Dim sheet As New YearEndReports.BalanceSheetReport(engine.ConnectionBroker, "Report Test Ltd", ReportMode.Draft, engine.RunDate.ToShortDateString(), engine.NominalFormat, -1)
         Using viewer As New ReportViewerControl(sheet.Report)
             viewer.Show()
             Dim rows As DataTable = Shown(viewer, "BalanceSheet")
-            Assert.Equal(50.0, CDbl(rows.Select("SubGroupDesc = 'Profit & Loss'").Single()("BalTY")))
+            Assert.Equal(45.0, CDbl(rows.Select("SubGroupDesc = 'Profit & Loss'").Single()("BalTY")))
             Assert.Equal(48.0, CDbl(rows.Select("SubGroupDesc = 'Supplier Creditors'").Single()("BalTY")))
         End Using
     End Sub
