@@ -154,7 +154,7 @@ Partial Public Class PeriodUIWinTests
     End Sub
 
     ''' <summary>Journal lines on 15/01/2026, each account's amount, posted as the journal screen posts them.</summary>
-    Private Shared Sub PostJournals(ByVal engine As appEngine, ByVal lines As Dictionary(Of String, Double))
+    Friend Shared Sub PostJournals(ByVal engine As appEngine, ByVal lines As Dictionary(Of String, Double))
         Dim journals As New cJournalList
         For Each line As KeyValuePair(Of String, Double) In lines
             Dim journal As New cJournalItem(engine.ConnectionBroker)

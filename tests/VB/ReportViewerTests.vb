@@ -399,16 +399,7 @@ Public Class ReportViewerTests
     Public Sub PeriodEndReportsShowTheProfitOfThePostedInvoices()
         Dim engine As appEngine = NewCompany()
         ' A telephone bill of 10 and rent of 5 paid from the bank.
-        Dim journal As New Ledger.cJournalList
-        For Each posting As KeyValuePair(Of String, Double) In {New KeyValuePair(Of String, Double)("7200", -10), New KeyValuePair(Of String, Double)("7300", -5), New KeyValuePair(Of String, Double)("6400", 15)}
-            Dim item As New Ledger.cJournalItem(engine.ConnectionBroker)
-            item.NominalAccount = engine.GetNominalAccount(posting.Key)
-            item.BaseAmount = posting.Value
-            item.TransDate = New Date(2026, 3, 31)
-            item.VATCode = engine.GetVatCode("9")
-            journal.Add(item)
-        Next
-        Assert.Equal(-1, engine.PostJournalEntries(journal, False))
+        PeriodUIWinTests.PostJournals(engine, New Dictionary(Of String, Double) From {{"7200", -10}, {"7300", -5}, {"6400", 15}})
         ' As Period > Period End > Print Reports builds them for the current year, on a fresh draft ledger.
         TableOperations.DropTable(engine.ConnectionBroker, "tblDraftLedger")
         engine.CreateDraftNominalLedgerTable()
