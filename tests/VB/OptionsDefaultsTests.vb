@@ -41,6 +41,8 @@ Partial Public Class FinAppTests
                         Dim code As UltraCombo = Named(Of UltraCombo)(Named(Of Control)(defaults, "SuppNomCodeCombo"), "cmbNomCodes")
                         Dim limit As Control = Named(Of Control)(defaults, "txtSuppCreditLimit")
                         ShowTabOf(code)
+                        ' Options keeps the activation as it opens the window beside it: a click on it activates it.
+                        defaults.Activate()
                         Pump(Function() Form.ActiveForm Is defaults)
                         code.Focus()
                         code.Text = "9999"
