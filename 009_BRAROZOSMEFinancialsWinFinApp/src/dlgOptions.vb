@@ -305,8 +305,8 @@ Public Class dlgOptions : Inherits System.Windows.Forms.Form
         cCfg.WriteXMLData("FilterFormsByCategory", "FilterByCategory", ConfigReaderWriter.ConfigFileType.User, m_FilterByCategory)
         cCfg.WriteXMLData("UserPreferences", "LogFileSize", ConfigReaderWriter.ConfigFileType.User, ConvertLogFileSizeToKB.ToString)
         cCfg.WriteXMLData("UserPreferences", "LogFileName", ConfigReaderWriter.ConfigFileType.User, txbLogFileName.Text)
-        cCfg.WriteXMLData("UserPreferences", "LoggingEnabled", ConfigReaderWriter.ConfigFileType.User, ucbLoggingEnabled.Checked)
-        cCfg.WriteXMLData("UserPreferences", "UpgradeCentralDB", ConfigReaderWriter.ConfigFileType.User, ucbUpgradeCentralDat.Checked)
+        cCfg.WriteXMLData("UserPreferences", "LoggingEnabled", ConfigReaderWriter.ConfigFileType.User, cCfg.ConvertFromBoolean(ucbLoggingEnabled.Checked))
+        cCfg.WriteXMLData("UserPreferences", "UpgradeCentralDB", ConfigReaderWriter.ConfigFileType.User, cCfg.ConvertFromBoolean(ucbUpgradeCentralDat.Checked))
         cCfg.WriteXMLData("UserPreferences", "AutoUpdate", ConfigReaderWriter.ConfigFileType.User, cCfg.ConvertFromBoolean(ucbAutoUpdate.Checked))
 
         appFinancials.OpeningBalancesMode = chkSetOpeningBals.Checked

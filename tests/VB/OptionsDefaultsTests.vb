@@ -71,6 +71,37 @@ Partial Public Class FinAppTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub OptionsApplyKeepsTheUpgradeAndLoggingTicksForTheNextStart()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) & "/"
+        Directory.CreateDirectory(dir)
+        Using New FreshSettings(dir)
+            IO.File.Create(dir & "bk.dat").Close()
+            Call New BRAROZO.SME.Licensing.License().UpdateCentralDatabase()
+            Dim engine As appEngine = NewEngine("Options Ltd")
+            engine.Licence = New BRAROZO.SME.Licensing.License
+            engine.Licence.GetLicence(1)
+            For Each tick As Boolean In {True, False}
+                Using options As New dlgOptions
+                    options.Licence = engine.Licence
+                    options.setAppEngine = engine
+                    options.Show()
+                    Dim upgrade As Infragistics.Win.UltraWinEditors.UltraCheckEditor = Named(Of Infragistics.Win.UltraWinEditors.UltraCheckEditor)(options, "ucbUpgradeCentralDat")
+                    Dim logging As Infragistics.Win.UltraWinEditors.UltraCheckEditor = Named(Of Infragistics.Win.UltraWinEditors.UltraCheckEditor)(options, "ucbLoggingEnabled")
+                    ' Opened the second time, the dialog shows the ticks Apply stored the first time.
+                    If Not tick Then Assert.True(upgrade.Checked AndAlso logging.Checked)
+                    upgrade.Checked = True
+                    logging.Checked = True
+                    If tick Then Named(Of Button)(options, "btnApply").PerformClick()
+                    Named(Of Button)(options, "btnCancel").PerformClick()
+                End Using
+            Next
+            ' The start runs the central upgrade.
+            Assert.True(CBool(GetType(BRAROZO.SME.Financials.Win.FinApp.FinApp).GetProperty("UpgradeDatabase", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing)))
+            BRAROZO.Torlator.Diagnostics.Logging.ShutdownLoggingTraceToFile()
+        End Using
+    End Sub
+
     ' The tab of the control is selected, as a click on it does.
     Private Shared Sub ShowTabOf(ByVal control As Control)
         Dim page As Control = control
