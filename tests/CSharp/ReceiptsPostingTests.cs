@@ -72,6 +72,11 @@ namespace FinApp.Tests
             cSalesInvoice raised = engine.RaiseManualInvoice(InvoiceSubType.Regular);
             Fill(engine, raised, contactId, "4000", VatLedger.Vat_Ledger_Sales);
             Assert.Equal(-1, engine.PostManualSalesInvoice(raised, engine.LookupCodes.Counters.SalesCount, false));
+            // A quote, saved unposted as the trading invoice screen saves one, is not offered for payment.
+            cTradingInvoice quote = engine.RaiseTradingInvoice(InvoiceType.SalesTrading, InvoiceSubType.Quote);
+            quote.TransDate = Day;
+            quote.Contact.ContactID = contactId;
+            quote.Save();
 
             cSalesInvoiceList invoices = new cSalesInvoiceList();
             invoices.Populate(connection, contactId, true, engine.CurrentSalesPeriodID);
