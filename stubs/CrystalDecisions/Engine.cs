@@ -1,8 +1,9 @@
 // Stand-in for CrystalDecisions.CrystalReports.Engine (Crystal Reports runtime). No layout is
 // rendered: a report's .rpt is a placeholder text file that names the tables the report reads, one
 // a line ('#' starts a comment, "[name]" starts the tables of the subreport of that name), the
-// links between them ("table.column = table.column") and the layout's own selection ("select:"
-// and its formula). A document keeps what the code gives it: the file or resource it names, the
+// links between them ("table.column = table.column"; in a subreport, a link to a table of the main
+// report keeps the rows that link to a row the main report shows) and the layout's own selection
+// ("select:" and its formula). A document keeps what the code gives it: the file or resource it names, the
 // parameter values, the record selection formula, the data source (as DataTables), the opened
 // subreports, the log-on information and the print options; the rows shown are those the record
 // selection and the layout's own selection keep. A table with no data source that ApplyLogOnInfo points at a
@@ -32,6 +33,7 @@ namespace CrystalDecisions.CrystalReports.Engine
 		private readonly List<KeyValuePair<string, object>> parameterValues = new List<KeyValuePair<string, object>>();
 		private readonly List<ReportDocument> subreports = new List<ReportDocument>();
 		private string subreportName;
+		private ReportDocument mainReport;
 		private readonly Dictionary<string, List<string>> layout = new Dictionary<string, List<string>>(StringComparer.OrdinalIgnoreCase);
 		private readonly List<string[]> links = new List<string[]>();
 		private string layoutSelection = "";
@@ -207,6 +209,7 @@ namespace CrystalDecisions.CrystalReports.Engine
 					return open;
 			ReportDocument subreport = new ReportDocument();
 			subreport.subreportName = subreportName;
+			subreport.mainReport = this;
 			subreport.filePath = filePath;
 			subreport.isLoaded = true;
 			List<string> lines;
@@ -331,14 +334,14 @@ namespace CrystalDecisions.CrystalReports.Engine
 				if (formula.Trim().Length > 0)
 					formulas.Add("(" + formula + ")");
 			if (formulas.Count == 0)
-				return table.Read();
+				return LinkedToMain(table);
 			SelectionFormula selection = new SelectionFormula(string.Join(" AND ", formulas.ToArray()), Parameter);
 			List<Table> tables = new List<Table>();
 			List<DataTable> data = new List<DataTable>();
 			foreach (Table each in database.Tables)
 			{
 				tables.Add(each);
-				data.Add(each.Read());
+				data.Add(LinkedToMain(each));
 			}
 			List<DataRow[]> records = new List<DataRow[]> { new DataRow[tables.Count] };
 			for (int i = 0; i < tables.Count; i++)
@@ -384,6 +387,28 @@ namespace CrystalDecisions.CrystalReports.Engine
 			foreach (DataRow row in data[index].Rows)
 				if (kept.Contains(row))
 					rows.ImportRow(row);
+			return rows;
+		}
+
+		/// <summary>The table's rows; in a subreport, those that link to a row the main report shows on each link to a main report's table.</summary>
+		private DataTable LinkedToMain(Table table)
+		{
+			DataTable rows = table.Read();
+			foreach (string[] link in links)
+				for (int side = 0; side < 4; side += 2)
+				{
+					Table main = mainReport == null || database.Tables.Find(link[2 - side]) != null ? null : mainReport.database.Tables.Find(link[2 - side]);
+					if (main == null || !Same(table.Name, link[side]))
+						continue;
+					HashSet<string> shown = new HashSet<string>();
+					foreach (DataRow row in mainReport.Rows(main).Rows)
+						shown.Add(Key(row[link[3 - side]]));
+					DataTable linked = rows.Clone();
+					foreach (DataRow row in rows.Rows)
+						if (shown.Contains(Key(row[link[side + 1]])))
+							linked.ImportRow(row);
+					rows = linked;
+				}
 			return rows;
 		}
 

@@ -374,8 +374,13 @@ Public Class ReportViewerTests
         arguments.Add(True)
         arguments.Add(False)
         arguments.Add(True)
+        ' The statement's customer details and age analysis are those of its customer, not the supplier's.
         Check(Viewer(engine, ReportViewer.eReportType.Customer_Statements, arguments),
-              Sub(viewer) Assert.Equal("Report Test Ltd", Shown(viewer, "qrySelectActiveAddresses").Select("Address1 = '1 High Street'").Single()("Name")))
+              Sub(viewer)
+                  Assert.Equal("Report Test Ltd", Shown(viewer, "qrySelectActiveAddresses").Select("Address1 = '1 High Street'").Single()("Name"))
+                  Assert.Equal({"Alpha Stores"}, Shown(viewer, "tblContact").Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("Name"))))
+                  Assert.Equal({"Alpha Stores"}, Shown(viewer, "Command").Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("Name"))))
+              End Sub)
     End Sub
 
     <Fact>
