@@ -111,6 +111,24 @@ Partial Public Class PeriodUIWinTests
     End Sub
 
     <Fact>
+    Public Sub NewNominalAccountIsSavedInAnIncomeSubTypeOfTheDefaultType()
+        Dim engine As appEngine = NewEngine("Nominal Income Ltd")
+        Using host As New ToolbarKeysTests.Host
+            Dim screen As New NominalAccountNew
+            screen.WindowsManager = host.Manager
+            screen.setAppEngine = engine
+            screen.setNomAcc = New BRAROZO.SME.Codes.cNominalAccount(engine.ConnectionBroker)
+            host.Open(screen)
+            Find(Of TextBox)(screen, "txtCode").Text = "4950"
+            Find(Of TextBox)(screen, "txtDescription").Text = "Sundry income"
+            Dim subType As Infragistics.Win.UltraWinGrid.UltraCombo = Find(Of Infragistics.Win.UltraWinGrid.UltraCombo)(screen, "cmbSubType")
+            subType.SelectedRow = subType.Rows(subType.Rows.Count - 1)
+            screen.SaveData(False)
+            Assert.Equal(1, Count(engine.ConnectionBroker, "SELECT COUNT(*) FROM tblNominalList WHERE AnalysisCode1 = '4950' AND [Group] = 'B' AND SubGroup = '" & subType.SelectedRow.Cells("SubGroup").Text & "'"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub FinalYearEndSharesThePartnershipProfitBetweenThePartners()
         Dim engine As appEngine = NewEngine("Year End Partners", NominalFormat.Partnership)
         ' The company's nominal format, as the wizard's settings give it on opening.

@@ -346,12 +346,14 @@ Public Class ReportViewerTests
             Dim shown As Func(Of Date, Date, Integer) =
                 Function(fromDate, toDate)
                     CType(audit.Controls.Find("rbDateRange", True)(0), RadioButton).Checked = True
-                    CType(audit.Controls.Find("dateFrom", True)(0), Infragistics.Win.UltraWinSchedule.UltraCalendarCombo).Value = fromDate
-                    CType(audit.Controls.Find("dateTo", True)(0), Infragistics.Win.UltraWinSchedule.UltraCalendarCombo).Value = toDate
+                    ' Picked on the calendar, which keeps the time of day.
+                    CType(audit.Controls.Find("dateFrom", True)(0), DateTimePicker).Value = fromDate.Add(Date.Now.TimeOfDay)
+                    CType(audit.Controls.Find("dateTo", True)(0), DateTimePicker).Value = toDate.Add(Date.Now.TimeOfDay)
                     CType(audit.Controls.Find("cmdUpdate", True)(0), Button).PerformClick()
                     Return GridCompany.Grid(audit, "grdAuditTrail").Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow)().Count(Function(r) Not r.IsFilteredOut)
                 End Function
             Assert.Equal(2, shown(#3/1/2026#, #3/31/2026#))
+            Assert.Equal(2, shown(#3/31/2026#, #3/31/2026#))
             Assert.Equal(0, shown(#4/1/2026#, #3/1/2026#))
         End Using
     End Sub

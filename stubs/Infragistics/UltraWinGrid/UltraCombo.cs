@@ -161,7 +161,7 @@ namespace Infragistics.Win.UltraWinGrid
         private readonly Button button = new Button { Dock = DockStyle.Right, Width = 18, Text = "▾", TabStop = false, FlatStyle = FlatStyle.Flat };
         private readonly ToolStripDropDown popup = new ToolStripDropDown { Padding = Padding.Empty, AutoSize = false };
         private UltraComboStyle dropDownStyle;
-        private bool settingText;
+        private bool settingText, textFromCode;
 
         public event EventHandler AfterCloseUp;
         public event EventHandler AfterDropDown;
@@ -175,12 +175,16 @@ namespace Infragistics.Win.UltraWinGrid
             Controls.Add(button);
             Height = edit.PreferredHeight;
             button.Click += (s, e) => ToggleDropdown();
+            // As the control does, the row the text names is selected before TextChanged (raised once, for the text a match completes).
             edit.TextChanged += (s, e) =>
             {
-                OnTextChanged(e);
-                if (settingText) return;
-                focusedSinceValidation = true;
-                MatchTypedText();
+                string text = edit.Text;
+                if (!settingText)
+                {
+                    if (!textFromCode) focusedSinceValidation = true;
+                    MatchTypedText();
+                }
+                if (edit.Text == text) OnTextChanged(e);
             };
             edit.KeyDown += (s, e) =>
             {
@@ -335,7 +339,9 @@ namespace Infragistics.Win.UltraWinGrid
             get => edit.Text;
             set
             {
-                SetText(value);
+                textFromCode = true;
+                try { edit.Text = value ?? string.Empty; }
+                finally { textFromCode = false; }
                 MatchTypedText();
             }
         }

@@ -103,7 +103,7 @@ namespace Infragistics.Win.UltraWinSchedule
         {
             base.OnValueChanged(eventargs);
             if (settingValue) return;
-            value = base.Value;
+            value = base.Value.Date;
             Format = DateTimePickerFormat.Short;
             OnTextChanged(EventArgs.Empty);
         }
