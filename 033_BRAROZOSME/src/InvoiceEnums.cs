@@ -430,7 +430,7 @@ namespace BRAROZO.SME
         eSCR = 69,
         eSIN = 70,
         eSJnl = 71,
-        ttCS = 72
+        ttCS = SalesInvoice
     }
     public enum VATType
     {

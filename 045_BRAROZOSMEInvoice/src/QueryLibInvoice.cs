@@ -2946,13 +2946,14 @@ namespace BRAROZO.SME.Invoice
         }
 
         /// <summary>
-        /// invoice sub types, numbered as InvoiceSubType
+        /// invoice sub types, numbered as InvoiceSubType: on-going (1), recurring (Sale_Credit, 2) and
+        /// quote (3), the unposted invoices whose saves replace their stored lines
         /// </summary>
         public enum SubType : int
         {
             SalesInvoice = 1,
-            SalesCreditNote = 4,
-            SalesQuote = 5,
+            SalesCreditNote = 2,
+            SalesQuote = 3,
         }
     }
 }

@@ -14,12 +14,12 @@ namespace FinApp.Tests
 {
     /// <summary>
     /// Day books (045 DaybookInvoiceReports) and the audit trail (041 cAuditTrailList) after a
-    /// manual sales invoice and a purchase invoice posted through appEngine as the invoice screens
-    /// post them, for contacts saved with no address.
+    /// manual sales invoice, a service invoice and a purchase invoice posted through appEngine as
+    /// the invoice screens post them, for contacts saved with no address.
     /// </summary>
     public class DaybookTests
     {
-        private static void Post(appEngine engine, cTransaction invoice, cContact contact, VatLedger ledger, string nominal)
+        private static void Post(appEngine engine, cTransaction invoice, cContact contact, VatLedger ledger, string nominal, cTransactionLine line = null)
         {
             invoice.TransDate = new DateTime(2026, 3, 31);
             invoice.CurrCode = engine.GetCurrencyCode("GBP");
@@ -27,13 +27,13 @@ namespace FinApp.Tests
             invoice.Contact.ContactID = contact.ContactID;
             invoice.Contact.Code = contact.Code;
             invoice.Reference = contact.Code + "1";
-            cTransactionLine line = new cTransactionLine(engine.ConnectionBroker, ledger);
+            if (line == null)
+                invoice.Lines.Add(line = new cTransactionLine(engine.ConnectionBroker, ledger));
             line.NominalAccount = engine.GetNominalAccount(nominal);
             line.VATCode = engine.GetVatCode(1);
             line.BaseNet = 100;
             line.BaseVat = line.DefaultVatAmount;
             line.BaseGross = line.BaseNet + line.BaseVat;
-            invoice.Lines.Add(line);
             invoice.TotalInvoice();
         }
 
@@ -62,12 +62,20 @@ namespace FinApp.Tests
             cSalesInvoice sale = engine.RaiseManualInvoice(InvoiceSubType.Regular);
             Post(engine, sale, customer, VatLedger.Vat_Ledger_Sales, "4000");
             Assert.Equal(-1, engine.PostManualSalesInvoice(sale, 1, false));
+            // A service invoice, as its screen posts it: a line for an item described but not stocked.
+            cServiceInvoice service = engine.RaiseServiceInvoice(InvoiceType.SalesService, InvoiceSubType.Regular);
+            cServiceLine item = new cServiceLine(engine.ConnectionBroker, VatLedger.Vat_Ledger_Sales);
+            item.Invoice = service;
+            item.Stock.Description = "Consulting";
+            service.Lines.Add(item);
+            Post(engine, service, customer, VatLedger.Vat_Ledger_Sales, "4000", item);
+            Assert.Equal(-1, engine.PostServiceInvoice(service, 2));
             cPurchaseInvoice purchase = engine.RaisePurchaseInvoice(InvoiceSubType.Regular);
             Post(engine, purchase, supplier, VatLedger.Vat_Ledger_Purchases, "5000");
             Assert.Equal(-1, engine.PostPurchaseInvoice(purchase, 1, false));
 
-            DataRow sold = new DaybookInvoiceReports(connection, DaybookInvoiceReports.DaybookLedger.DaybookLedger_Sales).DataTable.Rows.Cast<DataRow>().Single();
-            Assert.Equal(sale.InvoiceID, Convert.ToInt32(sold["InvoiceID"]));
+            DataTable sold = new DaybookInvoiceReports(connection, DaybookInvoiceReports.DaybookLedger.DaybookLedger_Sales).DataTable;
+            Assert.Equal(new[] { sale.InvoiceID, service.InvoiceID }, sold.Rows.Cast<DataRow>().Select(r => Convert.ToInt32(r["InvoiceID"])));
             DataRow bought = new DaybookInvoiceReports(connection, DaybookInvoiceReports.DaybookLedger.DaybookLedger_Purchase).DataTable.Rows.Cast<DataRow>().Single();
             Assert.Equal(purchase.InvoiceID, Convert.ToInt32(bought["InvoiceID"]));
 
@@ -75,6 +83,7 @@ namespace FinApp.Tests
             audit.Populate(connection);
             auditTrail[] lines = audit.Cast<auditTrail>().ToArray();
             Assert.Contains(lines, a => a.RecordCode == "ALPHA" && a.RecordType == (int)TransactionType.SalesManual);
+            Assert.Contains(lines, a => a.RecordCode == "ALPHA" && a.RecordType == (int)TransactionType.SalesInvoice);
             Assert.Contains(lines, a => a.RecordCode == "DELTA" && a.RecordType == (int)TransactionType.PurchaseInvoice);
         }
     }

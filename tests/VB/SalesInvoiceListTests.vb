@@ -73,6 +73,31 @@ Public Class SalesInvoiceListTests
     End Sub
 
     <Fact>
+    Public Sub QuoteMadeAnInvoiceKeepsItsLines()
+        Dim connect As String = TradingInvoiceTests.NewCompany("Quote Ltd")
+        TradingInvoiceTests.EnterAndPost(connect, eInvoiceFormat.invoiceService,
+            Sub(grid)
+                TradingInvoiceTests.Pick(grid, 0, "*")
+                grid.Rows(0).Cells("BASENET").Value = 100
+                TypeCombo(grid.FindForm()).SelectedRow = TypeCombo(grid.FindForm()).Rows(4)
+            End Sub)
+        Using host As New ToolbarKeysTests.Host
+            FromList(host, connect, Sub(ev) ev.FireModifyOnInvoiceList())
+            Dim screen As TradingInvoice = Opened(Of TradingInvoice)()
+            TypeCombo(screen).SelectedRow = TypeCombo(screen).Rows(0)
+            screen.ChangesMade = True
+            Assert.NotEqual(SaveReturnEnum.SAVE_ERR, screen.SaveData(False))
+        End Using
+        Assert.Equal(1.0, TradingInvoiceTests.Scalar(connect, "SELECT COUNT(*) FROM tblInvoiceLine INNER JOIN tblInvoice ON tblInvoiceLine.InvoiceID = tblInvoice.InvoiceID WHERE SubType = 3"), 2)
+        Assert.Equal(100.0, TradingInvoiceTests.Scalar(connect, "SELECT BaseTotalNet FROM tblInvoice WHERE SubType = 0"), 2)
+    End Sub
+
+    ' The screen's invoice type list (Standard, Credit Note, On-Going, Recurring, Quote).
+    Private Shared Function TypeCombo(ByVal screen As Control) As UltraCombo
+        Return CType(screen.Controls.Find("InvoiceTypeCombo", True)(0), InvoiceTypeCombo).cmbInvType
+    End Function
+
+    <Fact>
     Public Sub PrintedServiceInvoiceOpensInTheReportViewer()
         Dim connect As String = PostedInvoice("Print Ltd")
         Using host As New ToolbarKeysTests.Host
