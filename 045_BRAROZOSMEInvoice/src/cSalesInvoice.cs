@@ -124,8 +124,8 @@ namespace BRAROZO.SME.Invoice
 
         public void DeleteInvoiceLines()
         {
-            // Only on-going, recurring and quote invoices (subtypes 1, 2 and 3) have their stored
-            // lines and sales detail lines deleted; any other subtype leaves the database unchanged.
+            // Only sales invoices, credit notes and quotes have their stored lines and sales
+            // detail lines deleted; any other subtype leaves the database unchanged.
             if (this.SubType == (int) QueryLibInvoice.SubType.SalesInvoice ||
                 this.SubType == (int) QueryLibInvoice.SubType.SalesCreditNote ||
                 this.SubType == (int) QueryLibInvoice.SubType.SalesQuote)
