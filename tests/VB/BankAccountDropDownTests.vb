@@ -44,4 +44,20 @@ Public Class BankAccountDropDownTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub EmptyBankListOpensWithItsColumns()
+        Dim engine As appEngine = ToolbarKeysTests.NewEngine()
+        Using form As New Form
+            Dim list As New BankAccountDropDown
+            list.ConnectionString = engine.ConnectionBroker
+            form.Controls.Add(list)
+            form.Show()
+            Dim combo As UltraCombo = list.Controls.OfType(Of UltraCombo)().Single()
+            ' As the user opens the list before any bank account is saved.
+            combo.ToggleDropdown()
+            Assert.Equal(0, combo.Rows.Count)
+            Assert.True(combo.DisplayLayout.Bands(0).Columns.Exists("NAME"))
+        End Using
+    End Sub
+
 End Class

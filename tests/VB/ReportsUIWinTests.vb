@@ -3,7 +3,9 @@ Imports BRAROZO.Core.DataAccess
 Imports BRAROZO.SME
 Imports BRAROZO.SME.Contact
 Imports BRAROZO.SME.Financials.BusinessLogic
+Imports BRAROZO.SME.Invoice
 Imports BRAROZO.SME.Reports.UI.Win
+Imports Infragistics.Win.UltraWinGrid
 
 ''' <summary>
 ''' 051 ReportViewer: the nominal ledger report (a compiled report class) opened on a company file
@@ -70,6 +72,54 @@ Public Class ReportsUIWinTests
                 codes.Add(CStr(row.Cells("AnalysisCode1").Value))
             Next
             Assert.Contains("6400", codes)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CustomerHistoryOfTheTickedCustomerShowsThatCustomerOnly()
+        Dim engine As appEngine = ToolbarKeysTests.NewEngine()
+        ' Two customers, each with a posted sales invoice of 100 net.
+        For Each code As String In {"ALPHA", "BETA"}
+            Dim customer As New cCustomer(engine.ConnectionBroker)
+            customer.Code = code
+            customer.Name = code & " Stores"
+            customer.Addresses.Add(New cAddress(engine.ConnectionBroker))
+            customer.Save()
+            Dim invoice As cTransaction = engine.RaiseManualInvoice(InvoiceSubType.Regular)
+            invoice.TransDate = Date.Today
+            invoice.CurrCode = engine.GetCurrencyCode("GBP")
+            invoice.ConvRate = 1
+            invoice.Contact.ContactID = customer.ContactID
+            invoice.Contact.Code = code
+            invoice.Reference = code & "1"
+            Dim line As New cTransactionLine(engine.ConnectionBroker, VatLedger.Vat_Ledger_Sales)
+            line.NominalAccount = engine.GetNominalAccount("4000")
+            line.VATCode = engine.GetVatCode(1)
+            line.BaseNet = 100
+            line.BaseVat = line.DefaultVatAmount
+            line.BaseGross = line.BaseNet + line.BaseVat
+            invoice.Lines.Add(line)
+            invoice.TotalInvoice()
+            Assert.Equal(-1, engine.PostManualSalesInvoice(CType(invoice, cSalesInvoice), 1, False))
+        Next
+        engine = New appEngine(engine.ConnectionBroker, True)
+
+        Using host As New ToolbarKeysTests.Host
+            Dim options As New Contact.UI.Win.ReportSelectOptions
+            options.WindowsManager = host.Manager
+            options.setAppEngine = engine
+            options.setFormType = Contact.UI.Win.ReportType.Cust_History
+            options.Show()
+            ' All dates; ALPHA ticked in the contact grid, Print Selected, OK.
+            CType(options.Controls.Find("rbAll", True)(0), RadioButton).Checked = True
+            Dim grid As UltraGrid = CType(options.Controls.Find("grdContactList", True)(0), UltraGrid)
+            grid.Rows.Cast(Of UltraGridRow)().Single(Function(r) CType(r.ListObject, cCustomer).Code = "ALPHA").Cells("Selected").Value = True
+            CType(options.Controls.Find("rbPrintSelected", True)(0), RadioButton).Checked = True
+            options.cmdOk.PerformClick()
+
+            Dim page As TabPage = Find(Of TabControl)(Find(Of ReportViewer)(host.Main)).TabPages.Cast(Of TabPage)().Single(Function(p) p.Text.EndsWith(": tblContact"))
+            Dim shown As System.Data.DataTable = CType(CType(page.Controls(0), DataGridView).DataSource, System.Data.DataView).ToTable()
+            Assert.Equal({"ALPHA"}, shown.Rows.Cast(Of System.Data.DataRow)().Select(Function(r) CStr(r("Code"))))
         End Using
     End Sub
 

@@ -261,8 +261,7 @@ namespace Infragistics.Win.UltraWinGrid
             for (int i = 0; i < order.Count; i++) order[i].Header.TakePosition(i);
         }
 
-        // The bound columns for a new data source: columns with the same key keep their settings; unbound columns go (the
-        // code adds them again when it lays the grid out).
+        // The bound columns for a new data source: columns with the same key keep their settings; unbound columns stay.
         internal void Rebind(PropertyDescriptorCollection props, ICollection<string> skip)
         {
             var kept = new List<UltraGridColumn>();
@@ -278,6 +277,7 @@ namespace Infragistics.Win.UltraWinGrid
                 c.Property = p;
                 kept.Add(c);
             }
+            kept.AddRange(list.Where(c => c.Property == null));
             list.Clear();
             list.AddRange(kept);
             List<UltraGridColumn> order = list.OrderBy(c => c.Header.VisiblePosition).ThenBy(c => list.IndexOf(c)).ToList();

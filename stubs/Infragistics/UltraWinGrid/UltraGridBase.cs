@@ -200,9 +200,9 @@ namespace Infragistics.Win.UltraWinGrid
             rows = new RowsCollection(this, band0, null, list ?? new ArrayList());
             notifying = list as IBindingList;
             if (notifying != null) notifying.ListChanged += OnListChanged;
-            // As the control does, InitializeLayout comes only when there is a data source with columns to lay out.
+            // As the control does, InitializeLayout comes whenever there is a data source, an empty one too.
             inLayoutEvent = true;
-            try { if (band0.Columns.Count > 0) Fire(GridEventIds.InitializeLayout, () => InitializeLayout?.Invoke(this, new InitializeLayoutEventArgs(DisplayLayout))); }
+            try { if (dataSource != null) Fire(GridEventIds.InitializeLayout, () => InitializeLayout?.Invoke(this, new InitializeLayoutEventArgs(DisplayLayout))); }
             finally { inLayoutEvent = false; }
             LoadRows(rows);
             ApplyLayout(true);
