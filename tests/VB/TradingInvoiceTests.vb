@@ -145,6 +145,34 @@ Public Class TradingInvoiceTests
     End Sub
 
     <Fact>
+    Public Sub ItemCodeTypedInTheOpenListAndEnterFillsTheLine()
+        Dim connect As String = NewCompany("Keyed Ltd")
+        Dim item As New cStock(connect)
+        item.Code = "WID01"
+        item.Description = "Blue widget"
+        item.SalePrice = 12.5
+        item.Save()
+        Dim level As New cStockLevel(connect)
+        level.Bin = New cBin(connect)
+        level.Bin.BinID = 1
+        level.Bin.Refresh()
+        level.StockID = item.StockID
+        level.Save()
+        EnterAndPost(connect, eInvoiceFormat.invoiceTrading,
+            Sub(grid)
+                grid.ActiveCell = grid.Rows(0).Cells("STOCKCODE")
+                grid.PerformAction(UltraGridAction.EnterEditMode)
+                Dim box As ComboBox = CType(CType(grid.Controls(0), DataGridView).EditingControl, ComboBox)
+                box.DroppedDown = True
+                box.Text = "WID01"
+                Press(grid, Keys.Enter)
+                Assert.Equal("Blue widget", grid.Rows(0).Cells("STOCKDESC").Text)
+            End Sub)
+
+        Assert.Equal(12.5, Scalar(connect, "SELECT BaseTotalNet FROM tblInvoice"), 2)
+    End Sub
+
+    <Fact>
     Public Sub ServiceInvoiceOfTwoLinesPosts()
         Dim connect As String = NewCompany("Service Ltd")
 

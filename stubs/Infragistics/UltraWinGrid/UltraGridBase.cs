@@ -905,6 +905,8 @@ namespace Infragistics.Win.UltraWinGrid
             if (!View.IsCurrentCellInEditMode) return true;
             try
             {
+                // An open list closes up first (Mono raises no DropDownClosed for a list whose editor the edit's end hides).
+                if (View.EditingControl is ComboBox cb && cb.DroppedDown) cb.DroppedDown = false;
                 if (cancel) View.CancelEdit();
                 return View.EndEdit();
             }
@@ -986,10 +988,12 @@ namespace Infragistics.Win.UltraWinGrid
                 if (View.IsCurrentCellInEditMode && View.CurrentCell is DataGridViewCheckBoxCell && activeCell != null)
                     Fire(GridEventIds.CellChange, () => CellChange?.Invoke(this, new CellEventArgs(activeCell)));
             };
+            // The clicked cell's editor takes the keys (Mono's BeginEdit does not move the focus: the first click into the
+            // trading invoice's lines, whose GotFocus handler edits and moves on, left the typing in no control).
             View.CellClick += (s, e) =>
             {
-                if (!ListOnly && DisplayLayout.Override.CellClickAction != CellClickAction.RowSelect && CellAt(e.RowIndex, e.ColumnIndex) != null)
-                    View.BeginEdit(true);
+                if (!ListOnly && DisplayLayout.Override.CellClickAction != CellClickAction.RowSelect && CellAt(e.RowIndex, e.ColumnIndex) != null
+                    && View.BeginEdit(true)) View.EditingControl?.Focus();
             };
             View.ColumnHeaderMouseClick += OnColumnHeaderMouseClick;
             // A click on a row selector makes its row active (Mono's view raises no RowHeaderMouseClick).
