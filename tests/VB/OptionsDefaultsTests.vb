@@ -92,13 +92,15 @@ Partial Public Class FinAppTests
                     If Not tick Then Assert.True(upgrade.Checked AndAlso logging.Checked)
                     upgrade.Checked = True
                     logging.Checked = True
+                    ' A log of its own: the shared logger may hold the default one.
+                    Named(Of TextBox)(options, "txbLogFileName").Text = Path.GetFileName(dir.TrimEnd("/"c)) & ".log"
                     If tick Then Named(Of Button)(options, "btnApply").PerformClick()
                     Named(Of Button)(options, "btnCancel").PerformClick()
                 End Using
             Next
             ' The start runs the central upgrade.
             Assert.True(CBool(GetType(BRAROZO.SME.Financials.Win.FinApp.FinApp).GetProperty("UpgradeDatabase", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing)))
-            BRAROZO.Torlator.Diagnostics.Logging.ShutdownLoggingTraceToFile()
+            If BRAROZO.Torlator.Diagnostics.Logging.LoggingTraceToFileStarted Then BRAROZO.Torlator.Diagnostics.Logging.ShutdownLoggingTraceToFile()
         End Using
     End Sub
 
