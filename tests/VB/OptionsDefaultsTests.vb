@@ -15,11 +15,7 @@ Partial Public Class FinAppTests
         Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) & "/"
         Directory.CreateDirectory(dir)
         Using New FreshSettings(dir)
-            IO.File.Create(dir & "bk.dat").Close()
-            Call New BRAROZO.SME.Licensing.License().UpdateCentralDatabase()
-            Dim engine As appEngine = NewEngine("Defaults Ltd")
-            engine.Licence = New BRAROZO.SME.Licensing.License
-            engine.Licence.GetLicence(1)
+            Dim engine As appEngine = LicensedEngine(dir, "Defaults Ltd")
             Dim seen As New List(Of String)
             Dim answer As Timer = AnswerOK(seen)
             Dim keptActive As Boolean = False
@@ -76,11 +72,7 @@ Partial Public Class FinAppTests
         Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) & "/"
         Directory.CreateDirectory(dir)
         Using New FreshSettings(dir)
-            IO.File.Create(dir & "bk.dat").Close()
-            Call New BRAROZO.SME.Licensing.License().UpdateCentralDatabase()
-            Dim engine As appEngine = NewEngine("Options Ltd")
-            engine.Licence = New BRAROZO.SME.Licensing.License
-            engine.Licence.GetLicence(1)
+            Dim engine As appEngine = LicensedEngine(dir, "Options Ltd")
             For Each tick As Boolean In {True, False}
                 Using options As New dlgOptions
                     options.Licence = engine.Licence
@@ -103,6 +95,16 @@ Partial Public Class FinAppTests
             If BRAROZO.Torlator.Diagnostics.Logging.LoggingTraceToFileStarted Then BRAROZO.Torlator.Diagnostics.Logging.ShutdownLoggingTraceToFile()
         End Using
     End Sub
+
+    ' A company on fresh settings, with the licence the program makes in its central file.
+    Private Shared Function LicensedEngine(ByVal dir As String, ByVal name As String) As appEngine
+        IO.File.Create(dir & "bk.dat").Close()
+        Call New BRAROZO.SME.Licensing.License().UpdateCentralDatabase()
+        Dim engine As appEngine = NewEngine(name)
+        engine.Licence = New BRAROZO.SME.Licensing.License
+        engine.Licence.GetLicence(1)
+        Return engine
+    End Function
 
     ' The tab of the control is selected, as a click on it does.
     Private Shared Sub ShowTabOf(ByVal control As Control)
