@@ -49,6 +49,14 @@ namespace Infragistics.Win.UltraWinSchedule
                 droppedDown = true;
                 BeforeDropDown?.Invoke(this, new CancelEventArgs());
             };
+            // An empty box's picker holds today, so Mono raises no ValueChanged when today is picked: its calendar's pick is the date.
+            if (typeof(DateTimePicker).GetField("month_calendar", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)?.GetValue(this) is MonthCalendar calendar)
+                calendar.DateSelected += (sender, e) =>
+                {
+                    if (value != null) return;
+                    value = e.Start.Date;
+                    ShowValue();
+                };
         }
 
         public DateButtonsCollection DateButtons { get; } = new DateButtonsCollection();
