@@ -1163,7 +1163,6 @@ Public Class ListContacts
         Dim mBank As New cBank(m_ConnectionString)
         Dim mCompany As New cCompany(m_ConnectionString)
 
-        oContactDetails = New pContactDetails()
         oGroupObths = New ExplorerGroups
 
         '-- Create a form
@@ -1189,13 +1188,13 @@ Public Class ListContacts
                     Financials.Win.WinManager.GenericForm.genTabs.Introduction, Financials.Win.WinManager.GenericForm.genTabs.Advanced, mObject.ContactID, DuplicateFormTypes.ftContact_Details)
                 Else
 
-                    oContactDetails.WindowsManager = m_oForms
-                    oContactDetails.AppEngine = m_AppEngine
-
-                    oContactDetails.BusinessObject = mObject
-
                     If mObject IsNot Nothing Then
                         If m_oForms.OpenForm(CStr(mObject.ContactID), "", DuplicateFormTypes.ftContact_Details) = False Then
+                            oContactDetails = New pContactDetails()
+                            oContactDetails.WindowsManager = m_oForms
+                            oContactDetails.AppEngine = m_AppEngine
+
+                            oContactDetails.BusinessObject = mObject
 
                             If mObject.GetType Is mCustomer.GetType Then
                                 '-- Fire the event to update the explorer bar
