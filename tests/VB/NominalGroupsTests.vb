@@ -111,7 +111,7 @@ Partial Public Class PeriodUIWinTests
     End Sub
 
     <Fact>
-    Public Sub NewNominalAccountIsSavedInAnIncomeSubTypeOfTheDefaultType()
+    Public Sub SaveAndNewStoresEachNewNominalAccountInAnIncomeSubTypeOfTheDefaultType()
         Dim engine As appEngine = NewEngine("Nominal Income Ltd")
         Using host As New ToolbarKeysTests.Host
             Dim screen As New NominalAccountNew
@@ -119,12 +119,16 @@ Partial Public Class PeriodUIWinTests
             screen.setAppEngine = engine
             screen.setNomAcc = New BRAROZO.SME.Codes.cNominalAccount(engine.ConnectionBroker)
             host.Open(screen)
-            Find(Of TextBox)(screen, "txtCode").Text = "4950"
-            Find(Of TextBox)(screen, "txtDescription").Text = "Sundry income"
             Dim subType As Infragistics.Win.UltraWinGrid.UltraCombo = Find(Of Infragistics.Win.UltraWinGrid.UltraCombo)(screen, "cmbSubType")
-            subType.SelectedRow = subType.Rows(subType.Rows.Count - 1)
-            screen.SaveData(False)
-            Assert.Equal(1, Count(engine.ConnectionBroker, "SELECT COUNT(*) FROM tblNominalList WHERE AnalysisCode1 = '4950' AND [Group] = 'B' AND SubGroup = '" & subType.SelectedRow.Cells("SubGroup").Text & "'"))
+            ' Save and New twice: the second account is made on the form the first one cleared.
+            For Each code As String In {"4950", "4960"}
+                Find(Of TextBox)(screen, "txtCode").Text = code
+                Find(Of TextBox)(screen, "txtDescription").Text = "Sundry income " & code
+                subType.SelectedRow = subType.Rows(subType.Rows.Count - 1)
+                Dim subGroup As String = subType.SelectedRow.Cells("SubGroup").Text
+                Call New BRAROZO.SME.Financials.Win.Events.Events().FireNominalSaveAndNewAccount()
+                Assert.Equal(1, Count(engine.ConnectionBroker, "SELECT COUNT(*) FROM tblNominalList WHERE AnalysisCode1 = '" & code & "' AND [Group] = 'B' AND SubGroup = '" & subGroup & "'"))
+            Next
         End Using
     End Sub
 

@@ -448,10 +448,11 @@ namespace Infragistics.Win.UltraWinGrid
             if (SelectedRow != null) SetText(RowText(SelectedRow));
         }
 
+        // The rebound list's rows are new rows: the row the text names is selected anew, with RowSelected, as on the control.
         internal override void AfterBind()
         {
             base.AfterBind();
-            if (edit.Text.Length > 0) SelectRowCore(FindByText(edit.Text), false);
+            if (edit.Text.Length > 0) SelectRowCore(FindByText(edit.Text), true);
         }
     }
 }
