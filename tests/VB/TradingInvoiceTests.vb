@@ -173,6 +173,30 @@ Public Class TradingInvoiceTests
     End Sub
 
     <Fact>
+    Public Sub StarTypedInTheOpenListAndEnterGivesTheNonStockLine()
+        Dim connect As String = NewCompany("Star Ltd")
+        EnterAndPost(connect, eInvoiceFormat.invoiceService,
+            Sub(grid)
+                grid.ActiveCell = grid.Rows(0).Cells("STOCKCODE")
+                grid.PerformAction(UltraGridAction.EnterEditMode)
+                Dim box As ComboBox = CType(CType(grid.Controls(0), DataGridView).EditingControl, ComboBox)
+                box.DroppedDown = True
+                ' "*" typed in the open list, which the screen's KeyPress handler takes for the non-stock item.
+                GetType(Control).GetMethod("OnKeyPress", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(box, New Object() {New KeyPressEventArgs("*"c)})
+                Press(grid, Keys.Enter)
+                ' The line is the mouse pick's: its code kept and its amount open to entry.
+                Assert.Equal("*", grid.Rows(0).Cells("STOCKCODE").Text)
+                Assert.Equal(Activation.AllowEdit, grid.Rows(0).Cells("BASENET").Activation)
+                grid.Rows(0).Cells("STOCKDESC").Value = "Design work"
+                grid.Rows(0).Cells("NOMCODE").Value = "4000"
+                grid.Rows(0).Cells("BASENET").Value = 400
+            End Sub)
+
+        Assert.Equal(80.0, Scalar(connect, "SELECT BaseTotalVAT FROM tblInvoice"), 2)
+        Assert.Equal(480.0, Scalar(connect, "SELECT BaseTotalGross FROM tblInvoice"), 2)
+    End Sub
+
+    <Fact>
     Public Sub ServiceInvoiceOfTwoLinesPosts()
         Dim connect As String = NewCompany("Service Ltd")
 

@@ -307,11 +307,12 @@ namespace Infragistics.Win.UltraWinGrid
         public UltraGridColumn Column { get; }
         public object ValueList { get => Column.ValueList; set { if (Column.ValueList != value) Column.ValueList = value; } }
 
-        // Writing goes through BeforeCellUpdate to the bound item, then AfterCellUpdate.
+        // Writing goes through BeforeCellUpdate to the bound item, then AfterCellUpdate; a cell being edited shows the
+        // value written in its editor, as the control does, so the edit's end keeps it.
         public object Value
         {
             get => Row.GetValue(Column);
-            set => Row.Grid.UpdateCell(this, value, false);
+            set { if (Row.Grid.UpdateCell(this, value, false)) Row.Grid.CancelEdit(this); }
         }
 
         // The text shown: the editor's text while editing, else the value as the column formats or lists it.

@@ -867,9 +867,15 @@ namespace Infragistics.Win.UltraWinGrid
             if (View.EditingControl is ComboBox cb && cb.DroppedDown != value) cb.DroppedDown = value;
         }
 
+        // The editor shows the cell's value (again) as code sets it, not as typing: no row selected in the list, no CellChange.
+        private bool showingValue;
+
         internal void CancelEdit(UltraGridCell cell)
         {
-            if (IsEditing(cell)) View.EditingControl.Text = FormatValue(cell);
+            if (!IsEditing(cell)) return;
+            showingValue = true;
+            try { View.EditingControl.Text = FormatValue(cell); }
+            finally { showingValue = false; }
         }
 
         internal bool FireBeforeRowExpanded(UltraGridRow row)
@@ -1161,7 +1167,7 @@ namespace Infragistics.Win.UltraWinGrid
             {
                 e.Control.TextChanged += (s, a) =>
                 {
-                    if (!View.IsCurrentCellInEditMode || activeCell == null || View.EditingControl != s) return;
+                    if (showingValue || !View.IsCurrentCellInEditMode || activeCell == null || View.EditingControl != s) return;
                     // Text typed in a cell with a drop-down selects the drop-down's row it names, as the list follows the typing.
                     SelectInList(((Control)s).Text);
                     Fire(GridEventIds.CellChange, () => CellChange?.Invoke(this, new CellEventArgs(activeCell)));
@@ -1173,7 +1179,7 @@ namespace Infragistics.Win.UltraWinGrid
                     combo.DropDown += (s, a) => (activeCell?.Column.ValueList as UltraDropDown)?.OpenedFor(activeCell);
                     combo.SelectedIndexChanged += (s, a) =>
                     {
-                        if (View.EditingControl == combo && activeCell != null) SelectInList(combo.Text);
+                        if (!showingValue && View.EditingControl == combo && activeCell != null) SelectInList(combo.Text);
                     };
                     combo.DropDownClosed += (s, a) =>
                     {
