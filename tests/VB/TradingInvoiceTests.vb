@@ -65,13 +65,13 @@ Public Class TradingInvoiceTests
     End Function
 
     ' The invoice screen opened as FinApp opens it, its account chosen; the grid is handed to enter.
-    Friend Shared Sub EnterAndPost(ByVal connect As String, ByVal format As eInvoiceFormat, ByVal enter As Action(Of UltraGrid))
+    Friend Shared Sub EnterAndPost(ByVal connect As String, ByVal format As eInvoiceFormat, ByVal enter As Action(Of UltraGrid), Optional ByVal numbered As Boolean = True)
         Dim engine As New appEngine(connect, True)
         engine.RunDate = Date.Today
         engine.DecrementStockLevels = True
-        ' Earlier invoices were numbered, so the screen asks for no starting number; invoices are
-        ' printed in batches, not one by one as they post.
-        engine.LookupCodes.Counters.InvoiceNo = 1
+        ' Earlier invoices were numbered (unless the test is of the first one), so the screen asks
+        ' for no starting number; invoices are printed in batches, not one by one as they post.
+        If numbered Then engine.LookupCodes.Counters.InvoiceNo = 1
         engine.PrintInvoicesBatch = True
         Using main As New Form
             main.IsMdiContainer = True
@@ -170,6 +170,39 @@ Public Class TradingInvoiceTests
             End Sub)
 
         Assert.Equal(12.5, Scalar(connect, "SELECT BaseTotalNet FROM tblInvoice"), 2)
+    End Sub
+
+    ''' <summary>
+    ''' The first invoice of a new company: the starting number box comes once, as the screen
+    ''' opens; a click from a header field into the lines, Tab between cells and Save bring it
+    ''' back no more (each time it starts at 1, and OK takes that).
+    ''' </summary>
+    <Fact>
+    Public Sub StartingNumberIsAskedOnceAndNumbersTheFirstInvoice()
+        Dim connect As String = NewCompany("First Ltd")
+        Dim asked As Integer = 0
+        Using answer As New Timer With {.Interval = 100}
+            AddHandler answer.Tick, Sub()
+                                        Dim box As Form = Application.OpenForms.OfType(Of StartingInvoiceNumber)().FirstOrDefault(Function(f) f.Visible)
+                                        If box Is Nothing Then Return
+                                        asked += 1
+                                        If asked = 1 Then Find(Of TextBox)(box, "StartInvoiceNumber").Text = "1001"
+                                        Find(Of Button)(box, "btnOK").PerformClick()
+                                    End Sub
+            answer.Start()
+            EnterAndPost(connect, eInvoiceFormat.invoiceTrading,
+                Sub(grid)
+                    Find(Of TextBox)(grid.FindForm(), "txtRef").Focus()
+                    grid.Controls(0).Focus()
+                    Pick(grid, 0, "*")
+                    Press(grid, Keys.Tab)
+                    grid.Rows(0).Cells("STOCKDESC").Value = "Consulting"
+                    grid.Rows(0).Cells("BASENET").Value = 200
+                End Sub, False)
+        End Using
+        Assert.Equal(1, asked)
+        Assert.Equal(1001.0, Scalar(connect, "SELECT Reference FROM tblInvoice"))
+        Assert.Equal(3.0, Scalar(connect, "SELECT COUNT(*) FROM tblNominalLedger WHERE UserRef = '1001'"))
     End Sub
 
     <Fact>

@@ -1016,7 +1016,7 @@ namespace Infragistics.Win.UltraWinGrid
             View.MouseMove += (s, e) => OnMouseMove(Translate(e));
             View.Click += (s, e) => OnClick(e);
             View.DoubleClick += (s, e) => OnDoubleClick(e);
-            View.GotFocus += (s, e) => OnGotFocus(e);
+            View.GotFocus += (s, e) => { if (!View.TakingFocusBack) OnGotFocus(e); };
         }
 
         private MouseEventArgs Translate(MouseEventArgs e)
@@ -1374,6 +1374,24 @@ namespace Infragistics.Win.UltraWinGrid
             // stale: the grid moves on from the active cell itself, as the control does after its KeyDown.
             if (owner.Loads != loads && owner.MoveOn(keyData)) return true;
             return base.ProcessCmdKey(ref msg, keyData);
+        }
+
+        // Set while the view takes the focus back from its editor: the focus stays in the grid, it does not come into it.
+        internal bool TakingFocusBack { get; private set; }
+
+        // An edit ends with the view holding the focus its editor held, as the control's does (Mono's EndEdit takes the
+        // focused editor out first, and the screen around the grid, its active control gone, selected its first control and
+        // raised its own Enter again: the trading invoice asked for its starting number on each edit's end). Select, as
+        // Focus does nothing while the focus is still coming into the view (a GotFocus handler that edits and moves on).
+        protected override void OnCellValidating(DataGridViewCellValidatingEventArgs e)
+        {
+            if (EditingControl != null && EditingControl.ContainsFocus && (GetContainerControl() as ContainerControl)?.ActiveControl == EditingControl)
+            {
+                TakingFocusBack = true;
+                try { Select(); }
+                finally { TakingFocusBack = false; }
+            }
+            base.OnCellValidating(e);
         }
     }
 
