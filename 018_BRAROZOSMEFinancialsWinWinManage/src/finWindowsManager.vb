@@ -645,6 +645,7 @@ Public Class finWindowsManager
         End If
 
         If Not myForm Is Nothing Then
+            myForm.Activate()
             myForm.Focus()
             Return True
         End If

@@ -144,6 +144,15 @@ Public Class TradingInvoiceTests
         Assert.Equal(195.0, Scalar(connect, "SELECT SUM(CurrentLevel) FROM tblBinStock"), 2)
     End Sub
 
+    ' The first line's Item Code cell in edit, its list open.
+    Private Shared Function OpenItemCodeList(ByVal grid As UltraGrid) As ComboBox
+        grid.ActiveCell = grid.Rows(0).Cells("STOCKCODE")
+        grid.PerformAction(UltraGridAction.EnterEditMode)
+        Dim box As ComboBox = CType(CType(grid.Controls(0), DataGridView).EditingControl, ComboBox)
+        box.DroppedDown = True
+        Return box
+    End Function
+
     <Fact>
     Public Sub ItemCodeTypedInTheOpenListAndEnterFillsTheLine()
         Dim connect As String = NewCompany("Keyed Ltd")
@@ -160,10 +169,7 @@ Public Class TradingInvoiceTests
         level.Save()
         EnterAndPost(connect, eInvoiceFormat.invoiceTrading,
             Sub(grid)
-                grid.ActiveCell = grid.Rows(0).Cells("STOCKCODE")
-                grid.PerformAction(UltraGridAction.EnterEditMode)
-                Dim box As ComboBox = CType(CType(grid.Controls(0), DataGridView).EditingControl, ComboBox)
-                box.DroppedDown = True
+                Dim box As ComboBox = OpenItemCodeList(grid)
                 box.Text = "WID01"
                 Press(grid, Keys.Enter)
                 Assert.Equal("Blue widget", grid.Rows(0).Cells("STOCKDESC").Text)
@@ -210,10 +216,7 @@ Public Class TradingInvoiceTests
         Dim connect As String = NewCompany("Star Ltd")
         EnterAndPost(connect, eInvoiceFormat.invoiceService,
             Sub(grid)
-                grid.ActiveCell = grid.Rows(0).Cells("STOCKCODE")
-                grid.PerformAction(UltraGridAction.EnterEditMode)
-                Dim box As ComboBox = CType(CType(grid.Controls(0), DataGridView).EditingControl, ComboBox)
-                box.DroppedDown = True
+                Dim box As ComboBox = OpenItemCodeList(grid)
                 ' "*" typed in the open list, which the screen's KeyPress handler takes for the non-stock item.
                 GetType(Control).GetMethod("OnKeyPress", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(box, New Object() {New KeyPressEventArgs("*"c)})
                 Press(grid, Keys.Enter)

@@ -3,6 +3,7 @@
 using System;
 using System.Collections;
 using System.ComponentModel;
+using System.Reflection;
 using System.Windows.Forms;
 
 namespace Infragistics.Win.UltraWinTabbedMdi
@@ -185,7 +186,19 @@ namespace Infragistics.Win.UltraWinTabbedMdi
             return found;
         }
 
-        private void OnMdiChildActivate(object sender, EventArgs e) => Sync();
+        // Mono raises a child's Activated only when the main form's ActiveControl was not that child yet, which the keyboard
+        // it first hands to the child's control makes it (a window chosen from the Windows menu, a form brought forward
+        // again): a known child activated without its Activated gets it here, as on Windows (a new child's came before its tab).
+        private void OnMdiChildActivate(object sender, EventArgs e)
+        {
+            Form child = mdiParent.ActiveMdiChild;
+            bool known = false;
+            foreach (MdiTab tab in tabs) known |= tab.Form == child;
+            Sync();
+            if (child == null || child == activated) return;
+            if (!known) activated = child;
+            else typeof(Form).GetMethod("OnActivated", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(child, new object[] { EventArgs.Empty });
+        }
 
         // As on Windows, closing a child activates the one behind it (Mono's first shown child). Mono raises its Activated
         // only when the keyboard was not on it yet: if none was raised since the closing began, the keyboard is taken back

@@ -311,9 +311,7 @@ namespace Infragistics.Win.UltraWinToolbars
         public IEnumerator GetEnumerator() => List.GetEnumerator();
     }
 
-    // Lists the MDI children of the form the manager docks in; a click activates the window. Mono brings it forward but
-    // raises its Activated only when the main form's ActiveControl is not that window yet, and the keyboard it hands first
-    // to the window's control in a user control makes it so: Activated is raised here when it did not come.
+    // Lists the MDI children of the form the manager docks in; a click activates the window.
     public class MdiWindowListTool : ToolBase
     {
         private ListToolItemsCollection listToolItems;
@@ -349,12 +347,7 @@ namespace Infragistics.Win.UltraWinToolbars
                 var item = new ToolStripMenuItem(listItem.Text) { Checked = form == active, Enabled = SharedProps.Enabled };
                 item.Click += (s, e) =>
                 {
-                    bool activated = form == form.MdiParent.ActiveMdiChild;
-                    EventHandler raised = (f, a) => activated = true;
-                    form.Activated += raised;
                     form.Activate();
-                    form.Activated -= raised;
-                    if (!activated) typeof(Form).GetMethod("OnActivated", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(form, new object[] { EventArgs.Empty });
                     PerformClick();
                 };
                 items.Add(item);
