@@ -91,16 +91,21 @@ Partial Public Class PeriodUIWinTests
         Assert.Equal(0, Count(connect, "SELECT COUNT(*) FROM (SELECT SUM(BaseAmount) AS total FROM tblNominalLedger) WHERE round(total, 2) <> 0"))
     End Sub
 
+    ' The new nominal account screen, as Nominal > Create New Nominal Account opens it.
+    Private Shared Function OpenNewNominalAccount(ByVal engine As appEngine, ByVal host As ToolbarKeysTests.Host) As NominalAccountNew
+        Dim screen As New NominalAccountNew
+        screen.WindowsManager = host.Manager
+        screen.setAppEngine = engine
+        screen.setNomAcc = New BRAROZO.SME.Codes.cNominalAccount(engine.ConnectionBroker)
+        host.Open(screen)
+        Return screen
+    End Function
+
     <Fact>
     Public Sub NewNominalAccountShowsTheTypeAndSubTypePickedByTheirDescriptions()
         Dim engine As appEngine = NewEngine("Nominal Types Ltd")
         Using host As New ToolbarKeysTests.Host
-            ' As Nominal > Create New Nominal Account opens it.
-            Dim screen As New NominalAccountNew
-            screen.WindowsManager = host.Manager
-            screen.setAppEngine = engine
-            screen.setNomAcc = New BRAROZO.SME.Codes.cNominalAccount(engine.ConnectionBroker)
-            host.Open(screen)
+            Dim screen As NominalAccountNew = OpenNewNominalAccount(engine, host)
             Dim type As Infragistics.Win.UltraWinGrid.UltraCombo = Find(Of Infragistics.Win.UltraWinGrid.UltraCombo)(screen, "cmbType")
             type.SelectedRow = type.Rows(1)
             Assert.Equal("Debtors", type.Text)
@@ -114,11 +119,7 @@ Partial Public Class PeriodUIWinTests
     Public Sub SaveAndNewStoresEachNewNominalAccountInAnIncomeSubTypeOfTheDefaultType()
         Dim engine As appEngine = NewEngine("Nominal Income Ltd")
         Using host As New ToolbarKeysTests.Host
-            Dim screen As New NominalAccountNew
-            screen.WindowsManager = host.Manager
-            screen.setAppEngine = engine
-            screen.setNomAcc = New BRAROZO.SME.Codes.cNominalAccount(engine.ConnectionBroker)
-            host.Open(screen)
+            Dim screen As NominalAccountNew = OpenNewNominalAccount(engine, host)
             Dim subType As Infragistics.Win.UltraWinGrid.UltraCombo = Find(Of Infragistics.Win.UltraWinGrid.UltraCombo)(screen, "cmbSubType")
             ' Save and New twice: the second account is made on the form the first one cleared.
             For Each code As String In {"4950", "4960"}

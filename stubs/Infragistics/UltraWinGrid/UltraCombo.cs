@@ -48,7 +48,7 @@ namespace Infragistics.Win.UltraWinGrid
         public UltraGridRow SelectedRow
         {
             get => selectedRow;
-            set => SelectRowCore(value, true);
+            set => SelectRowCore(value);
         }
 
         internal override bool ListOnly => true;
@@ -57,13 +57,13 @@ namespace Infragistics.Win.UltraWinGrid
 
         internal virtual void OnSelectedRowChanged() { }
 
-        internal void SelectRowCore(UltraGridRow row, bool fire)
+        internal void SelectRowCore(UltraGridRow row)
         {
             if (row == selectedRow) return;
             selectedRow = row;
             if (row != null) ActiveRow = row;
             OnSelectedRowChanged();
-            if (fire) RowSelected?.Invoke(this, new RowSelectedEventArgs(row));
+            RowSelected?.Invoke(this, new RowSelectedEventArgs(row));
         }
 
         internal override void AfterBind() => selectedRow = null;
@@ -127,7 +127,7 @@ namespace Infragistics.Win.UltraWinGrid
         internal void SelectByText(string text)
         {
             UltraGridRow r = FindByText(text) ?? FindByValue(text);
-            if (r != null) SelectRowCore(r, true);
+            if (r != null) SelectRowCore(r);
         }
     }
 
@@ -144,7 +144,7 @@ namespace Infragistics.Win.UltraWinGrid
         {
             FireBeforeDropDown();
             UltraGridRow r = FindByValue(cell.Value);
-            if (r != null) SelectRowCore(r, true);
+            if (r != null) SelectRowCore(r);
         }
 
         internal void ClosedFor(UltraGridCell cell) => AfterCloseUp?.Invoke(this, new DropDownEventArgs());
@@ -210,12 +210,12 @@ namespace Infragistics.Win.UltraWinGrid
             View.CellMouseClick += (s, e) =>
             {
                 if (e.RowIndex < 0) return;
-                SelectRowCore(ShownRow(e.RowIndex), true);
+                SelectRowCore(ShownRow(e.RowIndex));
                 popup.Close();
             };
             View.KeyDown += (s, e) =>
             {
-                if (e.KeyCode == Keys.Enter && ActiveRow != null) SelectRowCore(ActiveRow, true);
+                if (e.KeyCode == Keys.Enter && ActiveRow != null) SelectRowCore(ActiveRow);
                 if (e.KeyCode == Keys.Enter || e.KeyCode == Keys.Escape)
                 {
                     e.Handled = true;
@@ -359,10 +359,10 @@ namespace Infragistics.Win.UltraWinGrid
             set
             {
                 UltraGridRow r = FindByValue(value);
-                if (r != null) SelectRowCore(r, true);
+                if (r != null) SelectRowCore(r);
                 else
                 {
-                    SelectRowCore(null, true);
+                    SelectRowCore(null);
                     SetText(dropDownStyle == UltraComboStyle.DropDown && value != null && value != DBNull.Value ? value.ToString() : string.Empty);
                 }
             }
@@ -392,7 +392,7 @@ namespace Infragistics.Win.UltraWinGrid
         private void SelectByKey(char key)
         {
             UltraGridRow r = Rows.Cast<UltraGridRow>().FirstOrDefault(x => x.IsShown && RowText(x).StartsWith(key.ToString(), StringComparison.CurrentCultureIgnoreCase));
-            if (r != null) SelectRowCore(r, true);
+            if (r != null) SelectRowCore(r);
         }
 
         private void HandleEditKey(KeyEventArgs e)
@@ -407,7 +407,7 @@ namespace Infragistics.Win.UltraWinGrid
                 List<UltraGridRow> shownRows = Rows.Cast<UltraGridRow>().Where(r => r.IsShown).ToList();
                 int i = SelectedRow == null ? -1 : shownRows.IndexOf(SelectedRow);
                 i = Math.Max(0, Math.Min(shownRows.Count - 1, i + (e.KeyCode == Keys.Down ? 1 : -1)));
-                if (shownRows.Count > 0) SelectRowCore(shownRows[i], true);
+                if (shownRows.Count > 0) SelectRowCore(shownRows[i]);
                 e.Handled = true;
             }
         }
@@ -429,12 +429,12 @@ namespace Infragistics.Win.UltraWinGrid
                 UltraGridRow start = Rows.Cast<UltraGridRow>().FirstOrDefault(x => x.IsShown && RowText(x).StartsWith(text, StringComparison.CurrentCultureIgnoreCase));
                 if (start != null && edit.SelectionStart == text.Length)
                 {
-                    SelectRowCore(start, true);
+                    SelectRowCore(start);
                     edit.Select(text.Length, edit.Text.Length - text.Length);
                     return;
                 }
             }
-            if (r != SelectedRow) SelectRowCore(r, true);
+            if (r != SelectedRow) SelectRowCore(r);
         }
 
         internal override void OnSelectedRowChanged()
@@ -452,7 +452,7 @@ namespace Infragistics.Win.UltraWinGrid
         internal override void AfterBind()
         {
             base.AfterBind();
-            if (edit.Text.Length > 0) SelectRowCore(FindByText(edit.Text), true);
+            if (edit.Text.Length > 0) SelectRowCore(FindByText(edit.Text));
         }
     }
 }

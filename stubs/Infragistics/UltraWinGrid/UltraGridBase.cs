@@ -1113,7 +1113,7 @@ namespace Infragistics.Win.UltraWinGrid
             }
             // A drop-down takes the edited cell's row as its selected one, with RowSelected, as the control does (the screens
             // skip that one selection where the cell holds a value); not the row last chosen in another cell.
-            if (cell.Column.ValueList is UltraDropDown list) list.SelectRowCore(list.FindByValue(cell.Value), true);
+            if (cell.Column.ValueList is UltraDropDown list) list.SelectRowCore(list.FindByValue(cell.Value));
         }
 
         private bool DisabledByFilter(UltraGridCell cell) => cell.Row.IsFilteredOut && DisplayLayout.Override.RowFilterAction == RowFilterAction.DisableFilteredOutRows;
