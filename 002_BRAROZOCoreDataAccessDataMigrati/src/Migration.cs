@@ -264,6 +264,7 @@ namespace BRAROZO.Core.DataAccess.DataMigration
 			catch (Exception ex)
 				{
 				Console.WriteLine(ex.Message);
+				throw;
 				}
 			}
 		#endregion
