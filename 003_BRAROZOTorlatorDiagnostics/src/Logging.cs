@@ -308,10 +308,12 @@ namespace BRAROZO.Torlator.Diagnostics
         {
             WriteLine("", "", Configuration.Trace);
 
+            bool wasStarted = LoggingTraceToFileStarted;
             _TraceLogFilePath = path;
             DestroyTraceLogWriter();
             _LoggingTraceToFileStarted = false;
             InitializeTraceLogWriter();
+            _LoggingTraceToFileStarted = wasStarted;
         }
 
         /// <summary>
