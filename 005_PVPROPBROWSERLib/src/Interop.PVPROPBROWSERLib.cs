@@ -99,7 +99,7 @@ namespace PVPROPBROWSERLib
 			{
 				// The count is taken before RemoveAt. The break right after the removal keeps the
 				// loop from indexing past the shortened list.
-				int tmp_count = m_aEventSinkHelpers.Count;
+				int tmp_count = m_aEventSinkHelpers == null ? 0 : m_aEventSinkHelpers.Count;
 				for (int tmp_index = 0; tmp_index < tmp_count; tmp_index++)
 				{
 					_IPVPropertyBrowserEvents_SinkHelper tmp_sinkHelper = (_IPVPropertyBrowserEvents_SinkHelper) m_aEventSinkHelpers[tmp_index];
@@ -163,7 +163,7 @@ namespace PVPROPBROWSERLib
 			Monitor.Enter(this);
 			try
 			{
-				int tmp_count = m_aEventSinkHelpers.Count;
+				int tmp_count = m_aEventSinkHelpers == null ? 0 : m_aEventSinkHelpers.Count;
 				for (int tmp_index = 0; tmp_index < tmp_count; tmp_index++)
 				{
 					_IPVPropertyBrowserEvents_SinkHelper tmp_sinkHelper = (_IPVPropertyBrowserEvents_SinkHelper) m_aEventSinkHelpers[tmp_index];
@@ -222,7 +222,7 @@ namespace PVPROPBROWSERLib
 			Monitor.Enter(this);
 			try
 			{
-				int tmp_count = m_aEventSinkHelpers.Count;
+				int tmp_count = m_aEventSinkHelpers == null ? 0 : m_aEventSinkHelpers.Count;
 				for (int tmp_index = 0; tmp_index < tmp_count; tmp_index++)
 				{
 					_IPVPropertyBrowserEvents_SinkHelper tmp_sinkHelper = (_IPVPropertyBrowserEvents_SinkHelper) m_aEventSinkHelpers[tmp_index];
@@ -281,7 +281,7 @@ namespace PVPROPBROWSERLib
 			Monitor.Enter(this);
 			try
 			{
-				int tmp_count = m_aEventSinkHelpers.Count;
+				int tmp_count = m_aEventSinkHelpers == null ? 0 : m_aEventSinkHelpers.Count;
 				for (int tmp_index = 0; tmp_index < tmp_count; tmp_index++)
 				{
 					_IPVPropertyBrowserEvents_SinkHelper tmp_sinkHelper = (_IPVPropertyBrowserEvents_SinkHelper) m_aEventSinkHelpers[tmp_index];
@@ -340,7 +340,7 @@ namespace PVPROPBROWSERLib
 			Monitor.Enter(this);
 			try
 			{
-				int tmp_count = m_aEventSinkHelpers.Count;
+				int tmp_count = m_aEventSinkHelpers == null ? 0 : m_aEventSinkHelpers.Count;
 				for (int tmp_index = 0; tmp_index < tmp_count; tmp_index++)
 				{
 					_IPVPropertyBrowserEvents_SinkHelper tmp_sinkHelper = (_IPVPropertyBrowserEvents_SinkHelper) m_aEventSinkHelpers[tmp_index];
@@ -399,7 +399,7 @@ namespace PVPROPBROWSERLib
 			Monitor.Enter(this);
 			try
 			{
-				int tmp_count = m_aEventSinkHelpers.Count;
+				int tmp_count = m_aEventSinkHelpers == null ? 0 : m_aEventSinkHelpers.Count;
 				for (int tmp_index = 0; tmp_index < tmp_count; tmp_index++)
 				{
 					_IPVPropertyBrowserEvents_SinkHelper tmp_sinkHelper = (_IPVPropertyBrowserEvents_SinkHelper) m_aEventSinkHelpers[tmp_index];
@@ -459,7 +459,7 @@ namespace PVPROPBROWSERLib
 			Monitor.Enter(this);
 			try
 			{
-				int tmp_count = m_aEventSinkHelpers.Count;
+				int tmp_count = m_aEventSinkHelpers == null ? 0 : m_aEventSinkHelpers.Count;
 				for (int tmp_index = 0; tmp_index < tmp_count; tmp_index++)
 				{
 					_IPVPropertyBrowserEvents_SinkHelper tmp_sinkHelper = (_IPVPropertyBrowserEvents_SinkHelper) m_aEventSinkHelpers[tmp_index];
@@ -518,7 +518,7 @@ namespace PVPROPBROWSERLib
 			Monitor.Enter(this);
 			try
 			{
-				int tmp_count = m_aEventSinkHelpers.Count;
+				int tmp_count = m_aEventSinkHelpers == null ? 0 : m_aEventSinkHelpers.Count;
 				for (int tmp_index = 0; tmp_index < tmp_count; tmp_index++)
 				{
 					_IPVPropertyBrowserEvents_SinkHelper tmp_sinkHelper = (_IPVPropertyBrowserEvents_SinkHelper) m_aEventSinkHelpers[tmp_index];
@@ -578,7 +578,7 @@ namespace PVPROPBROWSERLib
 			Monitor.Enter(this);
 			try
 			{
-				int tmp_count = m_aEventSinkHelpers.Count;
+				int tmp_count = m_aEventSinkHelpers == null ? 0 : m_aEventSinkHelpers.Count;
 				for (int tmp_index = 0; tmp_index < tmp_count; tmp_index++)
 				{
 					_IPVPropertyBrowserEvents_SinkHelper tmp_sinkHelper = (_IPVPropertyBrowserEvents_SinkHelper) m_aEventSinkHelpers[tmp_index];
@@ -638,7 +638,7 @@ namespace PVPROPBROWSERLib
 			Monitor.Enter(this);
 			try
 			{
-				int tmp_count = m_aEventSinkHelpers.Count;
+				int tmp_count = m_aEventSinkHelpers == null ? 0 : m_aEventSinkHelpers.Count;
 				for (int tmp_index = 0; tmp_index < tmp_count; tmp_index++)
 				{
 					_IPVPropertyBrowserEvents_SinkHelper tmp_sinkHelper = (_IPVPropertyBrowserEvents_SinkHelper) m_aEventSinkHelpers[tmp_index];
