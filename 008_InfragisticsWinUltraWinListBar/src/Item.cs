@@ -628,11 +628,13 @@ namespace Infragistics.Win.UltraWinListBar
 
 		#region Item Constructor
 		/// <summary>
-		/// This constructor calls no InitMemberVariables. An index missing from the stream
-		/// therefore stays at 0 rather than -1, although the writer skips any negative index.
+		/// This constructor calls InitMemberVariables first. An index missing from the stream
+		/// therefore stays at -1, since the writer skips any negative index.
 		/// </summary>
 		protected Item(SerializationInfo info, StreamingContext context)
 		{
+			this.InitMemberVariables();
+
 			foreach ( SerializationEntry entry in info ) 
 			{
 				switch (entry.Name)
