@@ -2557,7 +2557,7 @@ namespace Infragistics.Win.UltraWinMaskedEdit
 
             // The event is only raised once the control has an element and at least one section.
             // Before that, IsFullyInput has nothing meaningful to report.
-            if (this.IsInitialized && !this.IsFullyInput)
+            if (this.IsInitialized && !valueIsValid)
             {
                 MaskValidationErrorEventArgs ce = new MaskValidationErrorEventArgs(errorString);
                 this.OnMaskValidationError(ce);
