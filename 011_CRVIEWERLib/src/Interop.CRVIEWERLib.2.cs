@@ -1511,10 +1511,9 @@ namespace CRVIEWERLib
             try
             {
                 // The count is read once, before RemoveAt, and kept. That is what makes count == 1
-                // below mean "the list has just become empty". Precondition: at least one sink is
-                // registered. Before the first add_ call, and again after the last sink is
-                // removed, the list is null.
-                int count = this.m_aEventSinkHelpers.Count;
+                // below mean "the list has just become empty". Before the first add_ call, and
+                // again after the last sink is removed, the list is null and count is 0.
+                int count = (this.m_aEventSinkHelpers != null) ? this.m_aEventSinkHelpers.Count : 0;
                 for (int i = 0; i < count; i++)
                 {
                     _ICRViewerEvents_SinkHelper helper = (_ICRViewerEvents_SinkHelper) this.m_aEventSinkHelpers[i];
@@ -1572,7 +1571,7 @@ namespace CRVIEWERLib
             Monitor.Enter(this);
             try
             {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers != null) ? this.m_aEventSinkHelpers.Count : 0;
                 for (int i = 0; i < count; i++)
                 {
                     _ICRViewerEvents_SinkHelper helper = (_ICRViewerEvents_SinkHelper) this.m_aEventSinkHelpers[i];
@@ -1605,7 +1604,7 @@ namespace CRVIEWERLib
             Monitor.Enter(this);
             try
             {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers != null) ? this.m_aEventSinkHelpers.Count : 0;
                 for (int i = 0; i < count; i++)
                 {
                     _ICRViewerEvents_SinkHelper helper = (_ICRViewerEvents_SinkHelper) this.m_aEventSinkHelpers[i];
@@ -1638,7 +1637,7 @@ namespace CRVIEWERLib
             Monitor.Enter(this);
             try
             {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers != null) ? this.m_aEventSinkHelpers.Count : 0;
                 for (int i = 0; i < count; i++)
                 {
                     _ICRViewerEvents_SinkHelper helper = (_ICRViewerEvents_SinkHelper) this.m_aEventSinkHelpers[i];
@@ -1671,7 +1670,7 @@ namespace CRVIEWERLib
             Monitor.Enter(this);
             try
             {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers != null) ? this.m_aEventSinkHelpers.Count : 0;
                 for (int i = 0; i < count; i++)
                 {
                     _ICRViewerEvents_SinkHelper helper = (_ICRViewerEvents_SinkHelper) this.m_aEventSinkHelpers[i];
@@ -1703,7 +1702,7 @@ namespace CRVIEWERLib
             Monitor.Enter(this);
             try
             {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers != null) ? this.m_aEventSinkHelpers.Count : 0;
                 for (int i = 0; i < count; i++)
                 {
                     _ICRViewerEvents_SinkHelper helper = (_ICRViewerEvents_SinkHelper) this.m_aEventSinkHelpers[i];
@@ -1735,7 +1734,7 @@ namespace CRVIEWERLib
             Monitor.Enter(this);
             try
             {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers != null) ? this.m_aEventSinkHelpers.Count : 0;
                 for (int i = 0; i < count; i++)
                 {
                     _ICRViewerEvents_SinkHelper helper = (_ICRViewerEvents_SinkHelper) this.m_aEventSinkHelpers[i];
@@ -1767,7 +1766,7 @@ namespace CRVIEWERLib
             Monitor.Enter(this);
             try
             {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers != null) ? this.m_aEventSinkHelpers.Count : 0;
                 for (int i = 0; i < count; i++)
                 {
                     _ICRViewerEvents_SinkHelper helper = (_ICRViewerEvents_SinkHelper) this.m_aEventSinkHelpers[i];
@@ -1799,7 +1798,7 @@ namespace CRVIEWERLib
             Monitor.Enter(this);
             try
             {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers != null) ? this.m_aEventSinkHelpers.Count : 0;
                 for (int i = 0; i < count; i++)
                 {
                     _ICRViewerEvents_SinkHelper helper = (_ICRViewerEvents_SinkHelper) this.m_aEventSinkHelpers[i];
@@ -1831,7 +1830,7 @@ namespace CRVIEWERLib
             Monitor.Enter(this);
             try
             {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers != null) ? this.m_aEventSinkHelpers.Count : 0;
                 for (int i = 0; i < count; i++)
                 {
                     _ICRViewerEvents_SinkHelper helper = (_ICRViewerEvents_SinkHelper) this.m_aEventSinkHelpers[i];
@@ -1863,7 +1862,7 @@ namespace CRVIEWERLib
             Monitor.Enter(this);
             try
             {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers != null) ? this.m_aEventSinkHelpers.Count : 0;
                 for (int i = 0; i < count; i++)
                 {
                     _ICRViewerEvents_SinkHelper helper = (_ICRViewerEvents_SinkHelper) this.m_aEventSinkHelpers[i];
@@ -1895,7 +1894,7 @@ namespace CRVIEWERLib
             Monitor.Enter(this);
             try
             {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers != null) ? this.m_aEventSinkHelpers.Count : 0;
                 for (int i = 0; i < count; i++)
                 {
                     _ICRViewerEvents_SinkHelper helper = (_ICRViewerEvents_SinkHelper) this.m_aEventSinkHelpers[i];
@@ -1927,7 +1926,7 @@ namespace CRVIEWERLib
             Monitor.Enter(this);
             try
             {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers != null) ? this.m_aEventSinkHelpers.Count : 0;
                 for (int i = 0; i < count; i++)
                 {
                     _ICRViewerEvents_SinkHelper helper = (_ICRViewerEvents_SinkHelper) this.m_aEventSinkHelpers[i];
@@ -1959,7 +1958,7 @@ namespace CRVIEWERLib
             Monitor.Enter(this);
             try
             {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers != null) ? this.m_aEventSinkHelpers.Count : 0;
                 for (int i = 0; i < count; i++)
                 {
                     _ICRViewerEvents_SinkHelper helper = (_ICRViewerEvents_SinkHelper) this.m_aEventSinkHelpers[i];
@@ -1991,7 +1990,7 @@ namespace CRVIEWERLib
             Monitor.Enter(this);
             try
             {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers != null) ? this.m_aEventSinkHelpers.Count : 0;
                 for (int i = 0; i < count; i++)
                 {
                     _ICRViewerEvents_SinkHelper helper = (_ICRViewerEvents_SinkHelper) this.m_aEventSinkHelpers[i];
@@ -2023,7 +2022,7 @@ namespace CRVIEWERLib
             Monitor.Enter(this);
             try
             {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers != null) ? this.m_aEventSinkHelpers.Count : 0;
                 for (int i = 0; i < count; i++)
                 {
                     _ICRViewerEvents_SinkHelper helper = (_ICRViewerEvents_SinkHelper) this.m_aEventSinkHelpers[i];
@@ -2055,7 +2054,7 @@ namespace CRVIEWERLib
             Monitor.Enter(this);
             try
             {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers != null) ? this.m_aEventSinkHelpers.Count : 0;
                 for (int i = 0; i < count; i++)
                 {
                     _ICRViewerEvents_SinkHelper helper = (_ICRViewerEvents_SinkHelper) this.m_aEventSinkHelpers[i];
@@ -2088,7 +2087,7 @@ namespace CRVIEWERLib
             Monitor.Enter(this);
             try
             {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers != null) ? this.m_aEventSinkHelpers.Count : 0;
                 for (int i = 0; i < count; i++)
                 {
                     _ICRViewerEvents_SinkHelper helper = (_ICRViewerEvents_SinkHelper) this.m_aEventSinkHelpers[i];
@@ -2120,7 +2119,7 @@ namespace CRVIEWERLib
             Monitor.Enter(this);
             try
             {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers != null) ? this.m_aEventSinkHelpers.Count : 0;
                 for (int i = 0; i < count; i++)
                 {
                     _ICRViewerEvents_SinkHelper helper = (_ICRViewerEvents_SinkHelper) this.m_aEventSinkHelpers[i];
@@ -2152,7 +2151,7 @@ namespace CRVIEWERLib
             Monitor.Enter(this);
             try
             {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers != null) ? this.m_aEventSinkHelpers.Count : 0;
                 for (int i = 0; i < count; i++)
                 {
                     _ICRViewerEvents_SinkHelper helper = (_ICRViewerEvents_SinkHelper) this.m_aEventSinkHelpers[i];
@@ -2184,7 +2183,7 @@ namespace CRVIEWERLib
             Monitor.Enter(this);
             try
             {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers != null) ? this.m_aEventSinkHelpers.Count : 0;
                 for (int i = 0; i < count; i++)
                 {
                     _ICRViewerEvents_SinkHelper helper = (_ICRViewerEvents_SinkHelper) this.m_aEventSinkHelpers[i];
@@ -2216,7 +2215,7 @@ namespace CRVIEWERLib
             Monitor.Enter(this);
             try
             {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers != null) ? this.m_aEventSinkHelpers.Count : 0;
                 for (int i = 0; i < count; i++)
                 {
                     _ICRViewerEvents_SinkHelper helper = (_ICRViewerEvents_SinkHelper) this.m_aEventSinkHelpers[i];
@@ -2248,7 +2247,7 @@ namespace CRVIEWERLib
             Monitor.Enter(this);
             try
             {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers != null) ? this.m_aEventSinkHelpers.Count : 0;
                 for (int i = 0; i < count; i++)
                 {
                     _ICRViewerEvents_SinkHelper helper = (_ICRViewerEvents_SinkHelper) this.m_aEventSinkHelpers[i];
@@ -2280,7 +2279,7 @@ namespace CRVIEWERLib
             Monitor.Enter(this);
             try
             {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers != null) ? this.m_aEventSinkHelpers.Count : 0;
                 for (int i = 0; i < count; i++)
                 {
                     _ICRViewerEvents_SinkHelper helper = (_ICRViewerEvents_SinkHelper) this.m_aEventSinkHelpers[i];
@@ -2312,7 +2311,7 @@ namespace CRVIEWERLib
             Monitor.Enter(this);
             try
             {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers != null) ? this.m_aEventSinkHelpers.Count : 0;
                 for (int i = 0; i < count; i++)
                 {
                     _ICRViewerEvents_SinkHelper helper = (_ICRViewerEvents_SinkHelper) this.m_aEventSinkHelpers[i];
@@ -2344,7 +2343,7 @@ namespace CRVIEWERLib
             Monitor.Enter(this);
             try
             {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers != null) ? this.m_aEventSinkHelpers.Count : 0;
                 for (int i = 0; i < count; i++)
                 {
                     _ICRViewerEvents_SinkHelper helper = (_ICRViewerEvents_SinkHelper) this.m_aEventSinkHelpers[i];
@@ -2376,7 +2375,7 @@ namespace CRVIEWERLib
             Monitor.Enter(this);
             try
             {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers != null) ? this.m_aEventSinkHelpers.Count : 0;
                 for (int i = 0; i < count; i++)
                 {
                     _ICRViewerEvents_SinkHelper helper = (_ICRViewerEvents_SinkHelper) this.m_aEventSinkHelpers[i];
@@ -2408,7 +2407,7 @@ namespace CRVIEWERLib
             Monitor.Enter(this);
             try
             {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers != null) ? this.m_aEventSinkHelpers.Count : 0;
                 for (int i = 0; i < count; i++)
                 {
                     _ICRViewerEvents_SinkHelper helper = (_ICRViewerEvents_SinkHelper) this.m_aEventSinkHelpers[i];
@@ -2440,7 +2439,7 @@ namespace CRVIEWERLib
             Monitor.Enter(this);
             try
             {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers != null) ? this.m_aEventSinkHelpers.Count : 0;
                 for (int i = 0; i < count; i++)
                 {
                     _ICRViewerEvents_SinkHelper helper = (_ICRViewerEvents_SinkHelper) this.m_aEventSinkHelpers[i];
@@ -2472,7 +2471,7 @@ namespace CRVIEWERLib
             Monitor.Enter(this);
             try
             {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers != null) ? this.m_aEventSinkHelpers.Count : 0;
                 for (int i = 0; i < count; i++)
                 {
                     _ICRViewerEvents_SinkHelper helper = (_ICRViewerEvents_SinkHelper) this.m_aEventSinkHelpers[i];
@@ -2504,7 +2503,7 @@ namespace CRVIEWERLib
             Monitor.Enter(this);
             try
             {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers != null) ? this.m_aEventSinkHelpers.Count : 0;
                 for (int i = 0; i < count; i++)
                 {
                     _ICRViewerEvents_SinkHelper helper = (_ICRViewerEvents_SinkHelper) this.m_aEventSinkHelpers[i];
@@ -2536,7 +2535,7 @@ namespace CRVIEWERLib
             Monitor.Enter(this);
             try
             {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers != null) ? this.m_aEventSinkHelpers.Count : 0;
                 for (int i = 0; i < count; i++)
                 {
                     _ICRViewerEvents_SinkHelper helper = (_ICRViewerEvents_SinkHelper) this.m_aEventSinkHelpers[i];
