@@ -71,7 +71,7 @@ namespace Infragistics.Win.UltraWinChart
 				delaytime = P1.Y;
 			else if (milisecondsElapsed < P2.X)
 				delaytime = (int)(P1.Y - ((P1.Y - P2.Y) * (milisecondsElapsed - P1.X)) / (P2.X - P1.X));
-			else if(milisecondsElapsed > P2.X)
+			else if(milisecondsElapsed >= P2.X)
 				delaytime = P2.Y;
 
 			return delaytime;
