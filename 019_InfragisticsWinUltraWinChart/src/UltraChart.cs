@@ -529,8 +529,8 @@ namespace Infragistics.Win.UltraWinChart
 		{
 			// The chart is laid out at the printable margin size, so the printout is drawn at full
 			// resolution instead of being a stretched copy of the screen image. The on-screen size
-			// is put back afterwards. The chart is not marked dirty, so the next screen paint may
-			// reuse the scene built for the page.
+			// is put back afterwards and the chart is marked dirty, so the next screen paint
+			// rebuilds it at screen size.
 			System.Drawing.Graphics g = ev.Graphics;
 			Size tempSize = this.Size;
 
@@ -549,6 +549,7 @@ namespace Infragistics.Win.UltraWinChart
 			g.DrawImage(b,ev.MarginBounds,0,0,mgW,mgH,GraphicsUnit.Pixel);
 
 			chartCore.SetSize(tempSize.Width, tempSize.Height);
+			((IChartComponent) this).Invalidate(CacheLevel.Recreate);
 			// Always a single page.
 			ev.HasMorePages = false;
 		}
@@ -2885,6 +2886,7 @@ namespace Infragistics.Win.UltraWinChart
 					if(this.chartCore.Is3D)
 					{
 						float delta = DefaultConstants.D_View3DScaleDelta;
+						this.scale = this.view3dAppearance.Scale;
 
 						if(e.Delta < 0)
 						{
@@ -2912,7 +2914,7 @@ namespace Infragistics.Win.UltraWinChart
 					break;
 
 				// Alt+press records the anchor point and the current rotation and scale. The
-				// rotate and zoom cases above start from these values, not from stale ones.
+				// rotate case above starts from these values, not from stale ones.
 				case StateControl | StateDown:
 					prevx = e.X;
 					prevy = e.Y;
