@@ -635,6 +635,9 @@ namespace Infragistics.Win.UltraWinDock
             // pane is flown out at a time.
             this.HideFlyoutPane(false);
 
+            if (pane == null)
+                return;
+
             // Fire a BeforeShowFlyout event just before the flyout begins
             // its sizing calculations.
             //
