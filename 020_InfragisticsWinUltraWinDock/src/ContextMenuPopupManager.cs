@@ -169,6 +169,8 @@ namespace Infragistics.Win.UltraWinDock
 						case WM_WINDOWPOSCHANGING:
 						case WM_NCCALCSIZE:
 						case WM_PRINT:
+						case WM_NCDESTROY:
+						case WM_NCPAINT:
 							break;
 
 						default:
