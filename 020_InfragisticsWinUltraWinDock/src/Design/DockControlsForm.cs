@@ -248,19 +248,19 @@ namespace Infragistics.Win.UltraWinDock.Design
 
 		#region SortCombo
 		/// <summary>
-		/// Sorts the combo and ensures the current index stays the same
+		/// Sorts the combo and ensures the current selection stays the same
 		/// </summary>
 		/// <param name="combo">The combo to sort</param>
 		private void SortCombo( ComboBox combo )
 		{
-			// Get the current selected index
-			int index = combo.SelectedIndex;
+			// Get the current selected item
+			object selected = combo.SelectedItem;
 
 			// Sort the combo
 			combo.Sorted = true;
 
-			// Now, restore the index.
-			combo.SelectedIndex = index;
+			// Now, restore the selection.
+			combo.SelectedItem = selected;
 		}
 		#endregion SortCombo
 
