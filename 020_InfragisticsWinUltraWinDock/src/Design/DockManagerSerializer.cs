@@ -40,10 +40,19 @@ namespace Infragistics.Win.UltraWinDock.Design
 
 			// The manager is initialized only after the whole form has been deserialized, so other
 			// components it refers to exist by then.
-			manager.SerializationComplete += new EventHandler(OnSerializerDeserializationComplete);
+			// Each call keeps its own manager and attaches its own handler, which detaches itself.
+			UltraDockManager deserializedManager = returnedObject as UltraDockManager;
+			EventHandler completeHandler = null;
+			completeHandler = delegate(object sender, EventArgs e)
+			{
+				dockManager = deserializedManager;
+				OnSerializerDeserializationComplete(sender, e);
+				manager.SerializationComplete -= completeHandler;
+			};
+			manager.SerializationComplete += completeHandler;
 
-			// The manager is kept in a field for the completion handler; if another manager is
-			// deserialized before completion, only the last one is kept.
+			// The manager is also kept in a field; the completion handler sets it again for each
+			// manager before initializing it.
 			dockManager = returnedObject as UltraDockManager;
 
 			return returnedObject;
@@ -60,7 +69,7 @@ namespace Infragistics.Win.UltraWinDock.Design
 				dockManager.InitializeComponent();
 			}
 
-			// Detaching here means the handler runs once for each Deserialize call.
+			// Each Deserialize call attaches its own handler that detaches itself, so this runs once per call.
 			mgr.SerializationComplete -= new EventHandler(OnSerializerDeserializationComplete);
 		}
 
