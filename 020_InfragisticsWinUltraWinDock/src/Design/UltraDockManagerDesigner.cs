@@ -1292,14 +1292,14 @@ namespace Infragistics.Win.UltraWinDock.Design
 				Control ctrlContainer			= (Control)e.Component;
 
 				// Walk the controls
-				foreach ( Control ctrl in ctrlContainer.Controls )
+				foreach ( Control ctrl in new ArrayList( ctrlContainer.Controls ) )
 				{
                     if (ctrl != null)
                     {
                         if (ctrl is DockableWindow)
                         {
                             // Walk the owned controls
-                            foreach (Control ctrlChild in ctrl.Controls)
+                            foreach (Control ctrlChild in new ArrayList(ctrl.Controls))
                             {
                                 // Children of a nested dockable window are moved to the host
                                 // first, so they survive when the window that is being removed is
