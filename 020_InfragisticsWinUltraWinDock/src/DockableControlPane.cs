@@ -467,6 +467,11 @@ namespace Infragistics.Win.UltraWinDock
 			if ( manager == this.Manager )
 				return;
 
+			// The control is handed back while the previous manager is still set, because the
+			// unhook needs it.
+			if ( manager == null )
+				this.UnhookContainedControl();
+
 			base.InitControl (manager);
 
             // A pane docked in a dock area is forced pinned and not an MDI child. isMdiChild is
