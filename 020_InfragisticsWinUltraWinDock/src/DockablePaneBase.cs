@@ -1585,9 +1585,10 @@ namespace Infragistics.Win.UltraWinDock
 				if ( ! ( relativePane is DockableGroupPane ) )
 					throw new NotSupportedException( SR.GetString("LE_V2_Exception_62") );
 				
-				// With PanePosition.Parent the pane is moved into the group here, and the code
-				// then goes on to the sibling logic below against relativePane's own parent.
+				// With PanePosition.Parent the pane is moved into the group here, and nothing
+				// further is done.
 				this.RepositionToGroup( (DockableGroupPane) relativePane );
+				return;
 			}
 			else
 			{
@@ -1961,9 +1962,9 @@ namespace Infragistics.Win.UltraWinDock
 				if ( this.IsVisibleInMdiChild )
 					return false;
 
-				// An unpinned pane appears in the unpinned tab area only while Closed is set; its
+				// An unpinned pane appears in the unpinned tab area only while Closed is not set; its
 				// slide-out display is managed separately from Closed.
-				return this.Closed;
+				return ! this.Closed;
 			}
 		}
 		#endregion IsVisibleInUnpinnedTabArea
@@ -2690,18 +2691,18 @@ namespace Infragistics.Win.UltraWinDock
 			Size minSize			= this.MinimumSize;
 			Size maxSize			= this.MaximumSize;
 
-			if ( minSize.Width >= 0 && result.Width < minSize.Width )
+			if ( width && minSize.Width >= 0 && result.Width < minSize.Width )
 				result.Width		= minSize.Width;
 
 			// A maximum applies only when it is larger than the minimum. Example: min width 50 and
 			// max width 40 means the max is ignored, so a request of 100 stays 100.
-			if ( maxSize.Width >= 0 && maxSize.Width > minSize.Width && result.Width > maxSize.Width )
+			if ( width && maxSize.Width >= 0 && maxSize.Width > minSize.Width && result.Width > maxSize.Width )
 				result.Width		= maxSize.Width;
 			
-			if ( minSize.Height >= 0 && result.Height < minSize.Height )
+			if ( height && minSize.Height >= 0 && result.Height < minSize.Height )
 				result.Height		= minSize.Height;
 
-			if ( maxSize.Height >= 0 && maxSize.Height > minSize.Height && result.Height > maxSize.Height )
+			if ( height && maxSize.Height >= 0 && maxSize.Height > minSize.Height && result.Height > maxSize.Height )
 				result.Height		= maxSize.Height;
 
 			return result;
