@@ -440,6 +440,9 @@ namespace Infragistics.Win.UltraWinDock
             //
 			this.dragPane = this.GetDragPane( pane, element );
 
+			if ( this.dragPane == null )
+				return false;
+
 			this.initialMousePosition = element.Control.PointToScreen( new Point( e.X, e.Y ) );
 
 			this.dragPaneControl = controlPane;
@@ -544,7 +547,7 @@ namespace Infragistics.Win.UltraWinDock
 			// When dragging from a docked state, compare visible pane counts
 			// to see if we should drag the parent instead of the pane.
 			//
-			if ( dragPane.DockedState == DockedState.Docked && !(dragPane is DockAreaPane) )
+			if ( dragPane != null && dragPane.DockedState == DockedState.Docked && !(dragPane is DockAreaPane) )
 			{
                 int visibleCount = dragPane is DockableGroupPane 
                     ? ((DockableGroupPane)dragPane).GetVisibleControlPaneCount() 
