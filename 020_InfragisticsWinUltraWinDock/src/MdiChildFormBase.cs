@@ -664,7 +664,7 @@ namespace Infragistics.Win.UltraWinDock
 
 				// LParam carries screen coordinates: the low 16 bits hold x and the high bits hold
 				// y. For example, 0x00C80064 gives x = 100 and y = 200.
-				int x = lParamInt & 0x0000ffff;
+				int x = unchecked( (short)( lParamInt & 0x0000ffff ) );
 				int y = lParamInt >> 0x10;
 
 				Point point = this.PointToClient( new Point( x, y ) );
