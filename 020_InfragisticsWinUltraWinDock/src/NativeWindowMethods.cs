@@ -359,7 +359,7 @@ namespace Infragistics.Win.UltraWinDock
 			Region winRgn = new Region( outerRect );
 
 			// If fewer than expected number of rects were returned
-			if (rects.Length < 5)
+			if (rects.Length < 6)
 			{
 				return winRgn;
 			}
