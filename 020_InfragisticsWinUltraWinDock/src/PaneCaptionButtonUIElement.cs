@@ -901,10 +901,10 @@ namespace Infragistics.Win.UltraWinDock
 				// own PaneStyle.
 				ChildPaneStyle paneStyle = null != parentPane ? parentPane.ChildPaneStyle : pane.PaneStyle;
 
-				// '&&' binds tighter than '||', so the SlidingGroup test is reached even when
-				// parentPane is null. The body then reads parentPane.SettingsResolved.
-				if ( null != parentPane && ChildPaneStyle.TabGroup == paneStyle
-					|| ChildPaneStyle.SlidingGroup == paneStyle )
+				// The parentPane null test covers both style tests, since the body reads
+				// parentPane.SettingsResolved.
+				if ( null != parentPane && ( ChildPaneStyle.TabGroup == paneStyle
+					|| ChildPaneStyle.SlidingGroup == paneStyle ) )
 				{
 					if ( PaneDoubleClickAction.ToggleDockedState == parentPane.SettingsResolved.DoubleClickAction )
 						parentPane.ToggleDockState();
