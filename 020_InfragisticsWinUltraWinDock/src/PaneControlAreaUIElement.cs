@@ -378,12 +378,18 @@ namespace Infragistics.Win.UltraWinDock
 				else
 					continue;
 
-				// Only the origin advances, not the size; panes past the edge are clipped by the
+				// The origin advances and the size shrinks; panes past the edge are clipped by the
 				// width and height caps and, once the space is used up, hidden.
 				if ( isVertical )
-					workRect.X += paneRect.Width;
+				{
+					workRect.X     += paneRect.Width;
+					workRect.Width -= paneRect.Width;
+				}
 				else
-					workRect.Y += paneRect.Height;
+				{
+					workRect.Y      += paneRect.Height;
+					workRect.Height -= paneRect.Height;
+				}
 			}
 		}
 		
@@ -392,13 +398,6 @@ namespace Infragistics.Win.UltraWinDock
 										 bool					verticalSplit, 
 										 UIElementsCollection	oldElements )
 		{
-			// When this element's control hosts no child controls, split layout is skipped
-			// altogether.
-			if ( this.Control.Controls.Count == 0 )
-			{
-				return;
-			}
-
 			// The count of visible panes is lowered as each pane is placed, so that the last pane
 			// can take all the space that is left.
 			int remainingPanes = group.Panes.GetVisibleCount();
