@@ -396,9 +396,7 @@ namespace Infragistics.Win.UltraWinDock
 				if ( null == this.appearanceHolder )
 				{
 					this.appearanceHolder = new AppearanceHolder();
-
-					if ( null != manager )
-						this.appearanceHolder.SubObjectPropChanged +=new PropChangeEventHandler(this.SubObjectPropChangeHandler);
+					this.appearanceHolder.SubObjectPropChanged +=new PropChangeEventHandler(this.SubObjectPropChangeHandler);
 				}
 
 				if ( null != this.manager )
