@@ -422,10 +422,10 @@ namespace Infragistics.Win.UltraWinDock
 				{
 					DockablePaneBase childPane = enumerator.Current;
 					
-					if ( pane.DockedState == DockedState.Floating )
-						pane.SetParentFloating( null );
+					if ( childPane.DockedState == DockedState.Floating )
+						childPane.SetParentFloating( null );
 					else
-						pane.SetParentDocked( null );
+						childPane.SetParentDocked( null );
 
 					this.InternalPaneRemoved( childPane );
 				}
@@ -1056,13 +1056,16 @@ namespace Infragistics.Win.UltraWinDock
 				if ( ( floatPane && groupPane.HasControlPaneWithDockedParent ) || 
 					( !floatPane && groupPane.HasControlPaneWithFloatingParent ) )
 				{
+					int next = 0;
 					for ( int i = groupPane.Panes.Count - 1; i >= 0; i-- )
 					{
-						// Always reads index 0 because each toggled control pane is moved out of
-						// this group, so the next child shifts to the front; the loop runs once
-						// per original child count.
-						DockablePaneBase tempPane = groupPane.Panes[0];
+						// Reads the current front position because each toggled control pane is
+						// moved out of this group, so the next child shifts into it; a child that
+						// stays is skipped. The loop runs once per original child count.
+						DockablePaneBase tempPane = groupPane.Panes[next];
 						this.TogglePanes( tempPane, floatPane );
+						if ( next < groupPane.Panes.Count && groupPane.Panes[next] == tempPane )
+							next++;
 					}
 				}
 			}
@@ -1202,11 +1205,10 @@ namespace Infragistics.Win.UltraWinDock
 				//
 				newDockArea.AutomaticallyGenerated = true;
 				
-				this.MovePanes(pane, newDockArea, index, false);
+				this.MovePanes(pane, newDockArea, 0, false);
 			}
 			newDockArea.Size = size;
-			// The new dock area is inserted at the given index, which also serves as the pane
-			// position within it for a single pane.
+			// The new dock area is inserted at the given index.
 			this.DockAreas.Insert(newDockArea, index);
 
 			this.RemoveUnreferencedDockAreas();
