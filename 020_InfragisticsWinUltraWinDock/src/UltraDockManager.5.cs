@@ -623,14 +623,14 @@ namespace Infragistics.Win.UltraWinDock
 				control is AutoHideControl)
 			{
 				// Move all the children out of the control
-				foreach (Control containerControl in control.Controls)
+				foreach (Control containerControl in new ArrayList(control.Controls))
 				{
 					if (containerControl != null)
 					{
 						// If this is a dockable window, also move all its children out of it.
 						if ( containerControl is DockableWindow )
 						{
-							foreach ( Control grandChild in containerControl.Controls )
+							foreach ( Control grandChild in new ArrayList( containerControl.Controls ) )
 							{
 								if ( grandChild != null
 									&& !grandChild.Disposing
@@ -1232,7 +1232,7 @@ namespace Infragistics.Win.UltraWinDock
 				dockArea = this.GetControl( this.UnusedWindowDockingAreas, inherited ) as WindowDockingArea;
 				if ( null == dockArea || dockArea.IsDisposed || dockArea.Disposing )
 				{
-					dockArea = this.CreateDockingArea(inherited, true);
+					return this.CreateDockingArea(inherited, true);
 				}
 			}
 			else
