@@ -742,10 +742,9 @@ namespace Infragistics.Win.UltraWinDock {
 			if ( this.lastCheckedPanesCollectionVersion == this.panesCollectionVersion )
 				return;
 
-			// The version just bumped by IncrementPanesCollectionVersion is written back here from
-			// the last checked value, so the early return above only skips a rebuild when the two
-			// fields already match.
-			this.panesCollectionVersion = this.lastCheckedPanesCollectionVersion;
+			// The current version is recorded as the last checked value, so the early return above
+			// skips a rebuild until IncrementPanesCollectionVersion bumps the version again.
+			this.lastCheckedPanesCollectionVersion = this.panesCollectionVersion;
 
 			// Recreate the hybrid dictionary here rather than in the ctor
 			// since we don't need it unless the collection is used
