@@ -75,7 +75,7 @@ namespace Infragistics.Win.UltraWinDock
 
          #region Private Members
 
-        internal static readonly Size DefaultImageSizeCaption = DefaultImageSize;
+        internal static Size DefaultImageSizeCaption { get { return DefaultImageSize; } }
 
         private bool isSerializing;
         private ArrayList inheritedPaneIds;
