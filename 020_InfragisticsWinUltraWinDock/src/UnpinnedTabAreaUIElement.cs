@@ -177,8 +177,8 @@ namespace Infragistics.Win.UltraWinDock
 
 				// set the tab group's available size, and retrieve it's required size
 				//
+				info.AvailableSize = rRect.Size;
 				System.Drawing.Size elementSize = info.GetRequiredSize();
-				info.AvailableSize = elementSize;
 				element.Rect = new System.Drawing.Rectangle(rRect.Location, elementSize);
 
 				this.ChildElements.Add(element);
