@@ -437,9 +437,8 @@ namespace Infragistics.Win.UltraWinDock
 
 		internal static void PositionDialogButtons( String buttonSizeResource, Button[] buttons )
 		{
-			// The buttonSizeResource argument is not used here; the size always comes from this
-			// one resource key.
-			Size buttonSize = (Size)SR.GetObject( "DockControlsFormButtonSize" );
+			// The size comes from the resource named by the buttonSizeResource argument.
+			Size buttonSize = (Size)SR.GetObject( buttonSizeResource );
 			Utilities.PositionDialogButtons( buttonSize, buttons );
 		}
 
