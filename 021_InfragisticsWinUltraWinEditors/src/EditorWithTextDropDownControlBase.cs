@@ -668,7 +668,7 @@ namespace Infragistics.Win.UltraWinEditors
 		[ EditorBrowsable(EditorBrowsableState.Advanced) ]		
 		public void ResetDropDownButtonDisplayStyle()
 		{
-			this.dropdownButtonDisplayStyle = Infragistics.Win.ButtonDisplayStyle.Always;
+			this.DropDownButtonDisplayStyle = Infragistics.Win.ButtonDisplayStyle.Always;
 
 			this.ControlUIElement.DirtyChildElements(true);
 		}
