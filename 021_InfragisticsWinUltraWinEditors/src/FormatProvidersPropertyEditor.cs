@@ -328,6 +328,13 @@ namespace Infragistics.Win.UltraWinEditors
 		        throw new ArgumentNullException( SR.GetString( "LE_V2_Exception_0" ));
 
 	        if ( destinationType == typeof( InstanceDescriptor ) &&
+		        value is CultureInfo )
+	        {
+		        ConstructorInfo cultureCtor = typeof( CultureInfo ).GetConstructor( new Type[]{ typeof( string ) } );
+		        return new InstanceDescriptor( cultureCtor, new Object[]{ ((CultureInfo)value).Name } );
+	        }
+
+	        if ( destinationType == typeof( InstanceDescriptor ) &&
 		        value is IFormatProvider )
 	        {
 		        Type t = typeof( IFormatProvider );
