@@ -448,15 +448,15 @@ namespace Infragistics.Win.UltraWinEditors
 
 			if (destinationType == typeof(InstanceDescriptor) && value is System.Windows.Forms.Keys)
 			{
-				Type type = typeof(object[]);
+				Type type = typeof(System.Enum);
 
-				Type[] paramTypes = new Type[] { };
-				ConstructorInfo ci = type.GetConstructor(paramTypes);
+				Type[] paramTypes = new Type[] { typeof(Type), typeof(int) };
+				MethodInfo ci = type.GetMethod("ToObject", paramTypes);
 					
 				if (ci != null)
 				{
-					object[] parameters = new object[] { };
-					return new InstanceDescriptor(ci, parameters, false);
+					object[] parameters = new object[] { typeof(System.Windows.Forms.Keys), (int)(System.Windows.Forms.Keys)value };
+					return new InstanceDescriptor(ci, parameters, true);
 				}
 			}
 			
