@@ -523,6 +523,9 @@ namespace Infragistics.Win.UltraWinEditors
 							if (index != text.Length)
 								index++;
 
+							if (index == text.Length)
+								return null; // error
+
 							// A digit or another symbol after ':' yields an empty array rather
 							// than null. ParseString then pushes nothing and does not call
 							// HandleParseError.
