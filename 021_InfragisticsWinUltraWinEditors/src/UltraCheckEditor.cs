@@ -999,7 +999,7 @@ namespace Infragistics.Win.UltraWinEditors
 		#region DoCheck
 		/// <summary>
 		/// Advances the state in a fixed cycle: Unchecked goes to Checked, Indeterminate goes to
-		/// Checked, and Checked goes to Indeterminate when ThreeState is on, otherwise to
+		/// Unchecked, and Checked goes to Indeterminate when ThreeState is on, otherwise to
 		/// Unchecked.
 		/// </summary>
 		internal void DoCheck( )
@@ -1009,7 +1009,7 @@ namespace Infragistics.Win.UltraWinEditors
 			if ( CheckState.Unchecked == this.CheckState )
 				newCheckState = CheckState.Checked;
 			else if ( CheckState.Indeterminate == this.CheckState )
-				newCheckState = CheckState.Checked;
+				newCheckState = CheckState.Unchecked;
 			else
 			{
 				if ( this.ThreeState )
