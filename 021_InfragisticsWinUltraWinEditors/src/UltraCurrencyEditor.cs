@@ -89,15 +89,15 @@ namespace Infragistics.Win.UltraWinEditors
 			}
 			set
 			{
-                // Any assignment through this setter clears the empty state first, so the Value
-                // getter then reads editorValue instead of reporting 0.
-                this.valueIsNull = false;
-
 				// While the embedded editor is in edit mode the value is pushed straight through,
 				// with no range check and no ValueChanged event; the editor enforces its own
 				// limits through GetMinValue and GetMaxValue.
 				if (Editor.IsInEditMode) 
                 {
+                    // An accepted assignment clears the empty state, so the Value getter then
+                    // reads editorValue instead of reporting 0.
+                    this.valueIsNull = false;
+
                     // When this setter runs in response to the editor's own change, writing back
                     // to Editor.Value would start the same change again, so only the local copy is
                     // updated.
@@ -122,6 +122,7 @@ namespace Infragistics.Win.UltraWinEditors
 						if ( !this.IsValueWithinMinMaxRange( dValue ) )	
 							throw new Exception( SR.GetString("LE_V2_Exception_4") );
 
+						this.valueIsNull = false;
 						this.editorValue = value;
 						
 						// This branch sits inside the not-in-edit-mode path, so IsInEditMode is
