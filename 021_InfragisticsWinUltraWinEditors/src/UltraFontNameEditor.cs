@@ -175,9 +175,9 @@ namespace Infragistics.Win.UltraWinEditors
         [EditorBrowsable(EditorBrowsableState.Never)]
         public void ResetShowFontTypeIndicator()
         {
-             // The reset sets only the field, without pushing the value to the editors or raising
-             // NotifyPropChange as the setter does.
-             this.showFontTypeIndicator = UltraFontNameEditor.defaultShowFontTypeIndicator;
+             // The reset goes through the setter, which pushes the value to the editors and raises
+             // NotifyPropChange.
+             this.ShowFontTypeIndicator = UltraFontNameEditor.defaultShowFontTypeIndicator;
         }
 
         /// <summary>
@@ -293,8 +293,8 @@ namespace Infragistics.Win.UltraWinEditors
         [EditorBrowsable(EditorBrowsableState.Never)]
         public void ResetShowFontNamesInFont()
         {
-            // Like the other reset, this sets only the field and does not update the editors.
-            this.showFontNamesInFont = UltraFontNameEditor.defaultShowFontNamesInFont;
+            // Like the other reset, this goes through the setter so the editors are updated.
+            this.ShowFontNamesInFont = UltraFontNameEditor.defaultShowFontNamesInFont;
         }
         #endregion //ResetShowFontNamesInFont		
     
