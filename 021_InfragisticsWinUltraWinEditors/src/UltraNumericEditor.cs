@@ -514,11 +514,11 @@ namespace Infragistics.Win.UltraWinEditors
 			if ( this.editorValue == null || this.editorValue == System.DBNull.Value )
 				return true;
 
-			int currentValue;
+			double currentValue;
 
-			// The value is converted to int before it is compared with the default. The
+			// The value is converted to double before it is compared with the default. The
 			// FormatProvider is used when the value is a string.
-			currentValue = Convert.ToInt32( this.editorValue, this.FormatProvider ); 
+			currentValue = Convert.ToDouble( this.editorValue, this.FormatProvider ); 
 		
 			if ( this.NumericType == NumericType.Integer )
 			{
@@ -526,9 +526,9 @@ namespace Infragistics.Win.UltraWinEditors
 			}
 			else if ( this.NumericType == NumericType.Double )
 			{
-				int convertedDefaultValue;
+				double convertedDefaultValue;
 
-				convertedDefaultValue = Convert.ToInt32( defaultValue, this.FormatProvider ); 
+				convertedDefaultValue = Convert.ToDouble( defaultValue, this.FormatProvider ); 
 
 				return ( currentValue != convertedDefaultValue );
 			}
@@ -541,9 +541,9 @@ namespace Infragistics.Win.UltraWinEditors
 		/// </summary>
 		protected bool ShouldSerializeMinValue()
 		{
-			int currentValue;
+			double currentValue;
 
-			currentValue = Convert.ToInt32( this.controlMinValue, this.FormatProvider ); 
+			currentValue = Convert.ToDouble( this.controlMinValue, this.FormatProvider ); 
 
 			if ( this.NumericType == NumericType.Integer )
 			{
@@ -566,9 +566,9 @@ namespace Infragistics.Win.UltraWinEditors
 		/// </summary>
 		protected bool ShouldSerializeMaxValue()
 		{
-			int currentValue;
+			double currentValue;
 
-			currentValue = Convert.ToInt32( this.controlMaxValue, this.FormatProvider ); 
+			currentValue = Convert.ToDouble( this.controlMaxValue, this.FormatProvider ); 
 
 			if ( this.NumericType == NumericType.Integer )
 			{
