@@ -657,6 +657,14 @@ namespace Infragistics.Win.UltraWinEditors
 			}
 			set
 			{
+				// While initializing, store the index so EndInit can apply it.
+				//
+				if ( this.inInit )
+				{
+					this.storedCheckedIndex = value;
+					return;
+				}
+
 				this.VerifyEditorIsInEditMode( );
 
 				// Any index of -1 or past the last item maps to a null value, which unchecks every
