@@ -137,9 +137,9 @@ namespace Infragistics.Win.UltraWinEditors
 		/// cell.  In this case, the owner context will be unused, since this control only has one logical editor.</param>
 		public override object GetValue(object ownerContext)
 		{
-			// The value comes from the option set editor, so the owner and editor always report
-			// the same selection.
-			return this.UltraOptionSet.OptionSetEditor.Value;
+			// The value comes from the option set control, so the editor is given the control's
+			// current selection.
+			return this.UltraOptionSet.Value;
 		}
 
 		/// <summary>
