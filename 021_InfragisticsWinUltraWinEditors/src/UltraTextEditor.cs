@@ -263,10 +263,6 @@ namespace Infragistics.Win.UltraWinEditors
 				parentForm.Activated += new EventHandler( this.OnFormActivate );
 				parentForm.Deactivate += new EventHandler( this.OnFormDeactivate );
 			}
-
-			// The base method is called a second time here, after the parent form events are
-			// hooked.
-			base.OnCreateControl();
 		}
 
         #endregion OnCreateControl
