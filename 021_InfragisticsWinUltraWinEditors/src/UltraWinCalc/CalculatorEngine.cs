@@ -508,7 +508,7 @@ namespace Infragistics.Win.UltraWinEditors.UltraWinCalc
 
 					dblMemoryValue += dblOldValue;
 
-					this.MemoryValue.Key = dblMemoryValue.ToString();
+					this.MemoryValue.Key = dblMemoryValue.ToString(this.FormatProvider);
 				}
 			}
 			catch
@@ -535,13 +535,13 @@ namespace Infragistics.Win.UltraWinEditors.UltraWinCalc
 			{
 				Decimal memoryValue = new Decimal(0);
 	
-				// An empty memory counts as zero; the sum is stored as text in the current culture
+				// An empty memory counts as zero; the sum is stored as text in the invariant culture
 				// by ToString().
 				if (this.MemoryValue.Key != "")
 					memoryValue = Decimal.Parse(this.MemoryValue.Key, this.FormatProvider);
 
 				memoryValue += number;
-				this.MemoryValue.Key = memoryValue.ToString();
+				this.MemoryValue.Key = memoryValue.ToString(this.FormatProvider);
 			}
 			catch
 			{
@@ -594,7 +594,7 @@ namespace Infragistics.Win.UltraWinEditors.UltraWinCalc
 		/// <param name="number">The decimal value to store into memory.</param>
 		public void MemoryStore(Decimal number)
 		{
-			this.memoryValue.Key = number.ToString();
+			this.memoryValue.Key = number.ToString(this.FormatProvider);
 		}
 
 		/// <summary>
@@ -689,7 +689,11 @@ namespace Infragistics.Win.UltraWinEditors.UltraWinCalc
 						{
 							// After "=" or a memory button, the next digit starts a new number
 							// instead of appending to the result.
-							if ( this.ShouldClearExistingText )
+							if ( this.ShouldClearExistingText && this.ListHasOperator && this.HasCurrentValue )
+							{
+								this.ButtonArrayList.RemoveAt(0);
+							}
+							else if ( this.ShouldClearExistingText )
 							{
 								// Reset the pending operators so that after a completed calculation the
 								// resulting value is not erroneously taken as the previous value.
@@ -1401,7 +1405,7 @@ namespace Infragistics.Win.UltraWinEditors.UltraWinCalc
 								// the previous value of the next operation.
 								this.ButtonArrayList.Clear();
 
-								CalculatorButton calcButtonValue = new CalculatorButton(calculationResult.ToString(), CalculatorButtonType.Numeric);
+								CalculatorButton calcButtonValue = new CalculatorButton(Convert.ToString(calculationResult, this.FormatProvider), CalculatorButtonType.Numeric);
 								this.ButtonArrayList.Insert(0, calcButtonValue);
 
 								// Let the calculator know a digit was inserted so it can update the
