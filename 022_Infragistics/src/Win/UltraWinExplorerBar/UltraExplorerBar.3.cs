@@ -322,10 +322,9 @@ namespace Infragistics.Win.UltraWinExplorerBar
 								this.ItemDragDropInfo.DropGroup.Items.Add( clone );
 							}
 
-							// The action reported to ItemDropped comes from the item's
-							// DragOperationType, not from the DragAction a DragOver handler may
-							// have changed.
-							ItemDragAction dragAction = ( this.ItemDragDropInfo.DragItem.DragOperationType == ItemDragOperation.Move ) ? ItemDragAction.Move : ItemDragAction.Copy;
+							// The action reported to ItemDropped is the DragAction actually
+							// performed, which a DragOver handler may have changed.
+							ItemDragAction dragAction = this.ItemDragDropInfo.DragAction;
 							ItemDroppedEventArgs itemDropEvent = new ItemDroppedEventArgs( this.ItemDragDropInfo.DragItem, dragAction, oldGroup );
 
                             FireEvent(UltraExplorerBarEventIds.ItemDropped, itemDropEvent);
