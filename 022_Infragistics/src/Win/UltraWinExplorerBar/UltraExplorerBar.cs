@@ -134,9 +134,8 @@ namespace Infragistics.Win.UltraWinExplorerBar
                                     continue;
                             }
 
-                            // The item branch never returns true, so a matching item still falls
-                            // through to the base processing once the scan ends. Only Button and
-                            // StateButton styles get an action here.
+                            // A matching item ends the scan and is reported as handled. Only Button
+                            // and StateButton styles get an action here.
                             switch ( item.SettingsResolved.Style )
                             {
                                 case ItemStyle.Button:
@@ -154,6 +153,8 @@ namespace Infragistics.Win.UltraWinExplorerBar
                                         break;
                                     }
                             }
+
+                            return true;
                         }
                     }
                 }
