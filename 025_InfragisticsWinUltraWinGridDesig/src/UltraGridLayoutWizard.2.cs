@@ -254,6 +254,8 @@ namespace Infragistics.Win.UltraWinGrid.Design
             // Copying the display layout onto itself is not offered, so the display-layout
             // destination is disabled while it is the source.
             this.radioButtonDestDisplayLayout.Enabled = !this.radioButtonSourceDisplayLayout.Checked;
+            if (this.radioButtonSourceDisplayLayout.Checked && this.radioButtonDestDisplayLayout.Checked)
+                this.radioButtonDestFile.Checked = true;
 
             this.UpdateEnabledStates();
         }
@@ -736,15 +738,22 @@ namespace Infragistics.Win.UltraWinGrid.Design
                         }
                         if (resetDest && destLayout != null)
                             destLayout.Reset();
-                        // Rewinds after loading so the save overwrites the file from its start.
+                        // Rewinds and truncates after loading so the save rewrites the file from its start.
                         destFs.Position = 0;
+                        destFs.SetLength(0);
                     }
                     else
                         destFs = File.Open(this.textBoxDestFileName.Text, FileMode.Create, FileAccess.Write, FileShare.None);
 
-                    // Only the selected categories are written, so a merge into an existing file
-                    // keeps nothing beyond what is saved here.
-                    sourceLayout.Save(destFs, categories);
+                    // An existing valid layout takes the selected categories and is saved whole;
+                    // otherwise only the selected categories are written.
+                    if (destLayout != null)
+                    {
+                        destLayout.CopyFrom(sourceLayout, categories);
+                        destLayout.Save(destFs);
+                    }
+                    else
+                        sourceLayout.Save(destFs, categories);
                     destFs.Close();
                     destFs = null;
                 }
