@@ -510,6 +510,8 @@ namespace Infragistics.Win.Ink
 				this.sectionsCollection = null;
 			}
 			this.DisplayChars = null;
+			this.promptChar = '\0';
+			this.padChar = '\0';
 
 			if (this.PenInputPanel.UIElement != null)
 			{
