@@ -81,10 +81,10 @@ namespace Infragistics.Win.Ink
 
 		internal int LastVisibleCharacterPosition
 		{
-			// The first operand is the index one window past the scroll position and the second
-			// counts from the end; with 20 characters, position 5 and 8 cells this gives min(13,
-			// 14) = 13.
-			get {return Math.Min(this.ScrollPosition + this.MaxVisibleCharacterCells, DisplayedTextLength-(this.ScrollPosition+1));}
+			// The first operand is the last index of the window at the scroll position and the
+			// second is the last index of the text; with 20 characters, position 5 and 8 cells
+			// this gives min(12, 19) = 12.
+			get {return Math.Min(this.ScrollPosition + this.MaxVisibleCharacterCells - 1, DisplayedTextLength - 1);}
 		}
 
 		internal int MaxVisibleCharacterCells
@@ -554,9 +554,9 @@ namespace Infragistics.Win.Ink
 
 			if (characterIndex >= this.SelStart + this.SelLength)
 			{
-				// This grows the selection so it ends at the index itself, without taking it in:
-				// start 2 length 2 plus index 6 gives length 4, covering 2 to 5.
-				int moveAmount = characterIndex - (this.SelStart + this.SelLength);
+				// This grows the selection so it ends at the index itself, taking it in:
+				// start 2 length 2 plus index 6 gives length 5, covering 2 to 6.
+				int moveAmount = characterIndex - (this.SelStart + this.SelLength) + 1;
 				this.SelLength = this.SelLength + moveAmount;
 				return true;
 			}
