@@ -108,15 +108,16 @@ namespace Infragistics.Win.Ink
 				scrollBar = new ScrollBarUIElement(
 					this, this.TextEditor.ScrollBar);
 
-				newRect = rectWithinBorders;
-				// The scroll bar sits along the bottom edge inside the borders, with the system
-				// height for a horizontal scroll bar.
-				newRect.Y = newRect.Bottom - SystemInformation.HorizontalScrollBarHeight;
-				newRect.Height = SystemInformation.HorizontalScrollBarHeight;
-
-				scrollBar.Rect = newRect;
 				this.ChildElements.Add(scrollBar);
 			}
+
+			newRect = rectWithinBorders;
+			// The scroll bar sits along the bottom edge inside the borders, with the system
+			// height for a horizontal scroll bar.
+			newRect.Y = newRect.Bottom - SystemInformation.HorizontalScrollBarHeight;
+			newRect.Height = SystemInformation.HorizontalScrollBarHeight;
+
+			scrollBar.Rect = newRect;
 
 			TextCharacterAreaUIElement charArea = (TextCharacterAreaUIElement)UIElement.ExtractExistingElement(
 				this.ChildElements, typeof(TextCharacterAreaUIElement),
@@ -172,7 +173,7 @@ namespace Infragistics.Win.Ink
 				// the first visible cell.
 				if (segment.StartPos > this.TextEditor.ScrollPosition)
 				{
-					offset = (segment.StartPos - this.TextEditor.ScrollPosition) * this.TextEditor.CharacterSize.Width;
+					offset = (segment.StartPos - this.TextEditor.ScrollPosition) * this.TextEditor.CharacterCellSize.Width;
 					newRect.X += offset;
 					newRect.Width -= offset;
 				}
@@ -180,7 +181,7 @@ namespace Infragistics.Win.Ink
 				// The right edge is pulled in by the visible cells that follow the segment end.
 				if ((segment.StartPos + segment.Length) < (this.TextEditor.ScrollPosition + this.TextEditor.MaxVisibleCharacterCells))
 				{
-					newRect.Width -= ((this.TextEditor.ScrollPosition + this.TextEditor.MaxVisibleCharacterCells - (segment.StartPos + segment.Length)) * this.TextEditor.CharacterSize.Width);
+					newRect.Width -= ((this.TextEditor.ScrollPosition + this.TextEditor.MaxVisibleCharacterCells - (segment.StartPos + segment.Length)) * this.TextEditor.CharacterCellSize.Width);
 				}
 
 				
