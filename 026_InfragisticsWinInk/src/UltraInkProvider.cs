@@ -286,6 +286,8 @@ namespace Infragistics.Win.Ink
 					this.penInputPanel = null;
 				}
 			}
+
+			base.Dispose(disposing);
 		}
 
 		#endregion //Dispose
