@@ -2783,7 +2783,7 @@ namespace Infragistics.Win.Ink
 
             if (this.deferNumberPadPopupUntilSymbolPadClose && this.deferredNumberPadPopupExclusionRect != System.Drawing.Rectangle.Empty && this.deferredNumberPadPopupLocation != System.Drawing.Point.Empty)
             {
-                this.PopupSymbolPad(this.deferredNumberPadPopupExclusionRect, this.deferredNumberPadPopupLocation);
+                this.PopupNumberPad(this.deferredNumberPadPopupExclusionRect, this.deferredNumberPadPopupLocation);
             }
             this.deferNumberPadPopupUntilSymbolPadClose = false;
             this.deferredNumberPadPopupExclusionRect = System.Drawing.Rectangle.Empty;
