@@ -342,8 +342,8 @@ namespace Infragistics.Win.UltraWinSchedule
 
 					if (action != null)
 					{
-						if (value != null && action.CalendarInfo != null && action.CalendarInfo != this.CalendarInfo
-							|| action.Appointment != null && action.Appointment != this)
+						if (value != null && (value.CalendarInfo != null && value.CalendarInfo != this.CalendarInfo
+							|| value.Appointment != null && value.Appointment != this))
 						{
 							this.action = value.Clone();
 						}
