@@ -450,9 +450,9 @@ namespace Infragistics.Win.UltraWinSchedule.DayView
 				rect = remainingRect;
 				rect.Width = clockHeight;
 				rect.Y += ( rect.Height - clockHeight ) / 2;
-				// The height grows by clockHeight rather than being set to it, so the image bounds
-				// run below the row.
-				rect.Height += clockHeight;
+				// The height is set to clockHeight, so the image bounds stay square and within
+				// the row.
+				rect.Height = clockHeight;
 				reminderImage.Rect = rect;
 
 				this.ChildElements.Add( reminderImage );
