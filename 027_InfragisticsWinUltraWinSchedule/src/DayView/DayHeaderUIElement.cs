@@ -260,7 +260,13 @@ namespace Infragistics.Win.UltraWinSchedule.DayView
 			}
 			else
 			{
-				strTextContent = visibleDay.Date.ToString(format);
+				string dayFormat = format;
+				if (this.DayView.DayTextFormat == null || this.DayView.DayTextFormat.Length == 0)
+				{
+					this.DayView.ApplyDayOfWeekDescriptionToFormatString(visibleDay.Day.Date, ref dayFormat);
+					this.DayView.ApplyMonthOfYearDescriptionToFormatString(visibleDay.Day.Date, ref dayFormat);
+				}
+				strTextContent = visibleDay.Date.ToString(dayFormat);
 			}
 
 			// Determine the amount of space needed to display this header
@@ -488,10 +494,6 @@ namespace Infragistics.Win.UltraWinSchedule.DayView
 							break;
 						}
 
-						// If the text requirement fit under the available space bounds, references to day of week and month of year
-						// need to be removed so that the next set of text to be applied to this loop doesn't contain this text
-						this.DayView.ApplyDayOfWeekDescriptionToFormatString(this.DayView.VisibleDays[i].Day.Date, ref formatString);
-						this.DayView.ApplyMonthOfYearDescriptionToFormatString(this.DayView.VisibleDays[i].Day.Date, ref formatString);
 					}
 
 					if ( false == maxDimensionExceeded )
