@@ -301,10 +301,13 @@ namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 				sizeText.Height + monthView.DayNumberHeightPadding + dayNumberBorderPadding );
 
 
-			// Clearing the area here makes GetNextSingleDayActivityArea return empty rectangles,
-			// which sends every activity to the overflow path, when no multi-day activity exists.
+			// When no multi-day activity exists, the whole space below the day number is given
+			// to single-day activities.
 			if( !this.HasMultiDayActivity() )
-				this.multiDayActivityArea = Rectangle.Empty;
+				this.multiDayActivityArea = new Rectangle( this.RectInsideBorders.Left,
+					this.DayNumberElement.Rect.Bottom,
+					this.RectInsideBorders.Width,
+					Math.Max( 0, this.RectInsideBorders.Bottom - this.DayNumberElement.Rect.Bottom ) );
 
 
 			// Passing false means a day that was never created gives null, and then no activities
@@ -881,7 +884,7 @@ namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 		private Rectangle GetNextSingleDayActivityArea( int height )
 		{
 
-			// The area stays empty when there is no multi-day activity, so this returns an empty
+			// When the area is shorter than the requested height, this returns an empty
 			// rectangle and the caller treats it as overflow.
 			if( this.MultiDayActivityArea.Height < height )
 				return new Rectangle(0,0,0,0);
