@@ -242,11 +242,11 @@ namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
         /// <returns>An instance of an ActionStateMappingsCollection.</returns>
         protected override ActionStateMappingsCollection CreateActionStateMappingsCollection()
         {
-            // Each action's states here must agree with its key mapping; the arrow actions leave
-            // out the MinMaxRange flags, so they are allowed whatever key triggers them.
+            // Each action's states here must agree with its key mapping; the arrow actions include
+            // the MinMaxRange flags, so they are allowed only within range whatever key triggers them.
             ActionStateMapping[] mappings = new ActionStateMapping[] {
-                new ActionStateMapping( UltraMonthViewSingleAction.NextDay, (long)UltraMonthViewSingleState.ActivityInEditMode, (long)(UltraMonthViewSingleState.Day)),
-                new ActionStateMapping( UltraMonthViewSingleAction.PreviousDay, (long)UltraMonthViewSingleState.ActivityInEditMode, (long)(UltraMonthViewSingleState.Day)),
+                new ActionStateMapping( UltraMonthViewSingleAction.NextDay, (long)UltraMonthViewSingleState.ActivityInEditMode, (long)(UltraMonthViewSingleState.Day | UltraMonthViewSingleState.NextDayIsInMinMaxRange)),
+                new ActionStateMapping( UltraMonthViewSingleAction.PreviousDay, (long)UltraMonthViewSingleState.ActivityInEditMode, (long)(UltraMonthViewSingleState.Day | UltraMonthViewSingleState.PreviousDayIsInMinMaxRange)),
                 new ActionStateMapping( UltraMonthViewSingleAction.SameDayOfWeekInPreviousWeek, (long)UltraMonthViewSingleState.ActivityInEditMode, (long)(UltraMonthViewSingleState.Day)),
                 new ActionStateMapping( UltraMonthViewSingleAction.SameDayOfWeekInNextWeek, (long)UltraMonthViewSingleState.ActivityInEditMode, (long)(UltraMonthViewSingleState.Day)),
                 new ActionStateMapping( UltraMonthViewSingleAction.FirstDayInWeek, (long)(UltraMonthViewSingleState.ActivityInEditMode | UltraMonthViewSingleState.DayFirstInWeek), (long)(UltraMonthViewSingleState.Day)),
