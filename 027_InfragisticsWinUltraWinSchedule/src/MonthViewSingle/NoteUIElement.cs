@@ -241,7 +241,6 @@ namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 				int width2 = System.Math.Max( rect.Width, Note.EDIT_MODE_RECT_WIDTH );
 				int height2 = System.Math.Max( rect.Height, Note.EDIT_MODE_RECT_HEIGHT );
 				descriptionElement.Rect = new Rectangle( rect.Left, rect.Top, width2, height2 );
-				descriptionElement.Rect = rect;
 
 				// Set the AcceptsReturn property to true on the editor
 				EditorWithText text = descriptionElement.Editor as EditorWithText;
