@@ -219,12 +219,12 @@ namespace Infragistics.Win.UltraWinSchedule
 				double G = 0 < backColor.G ? 255 / backColor.G * 30 : 30;
 				double B = 0 < backColor.B ? 255 / backColor.B * 30 : 30;
 
-				// Nothing clamps these sums before FromArgb, which throws ArgumentException for a
+				// Each sum is clamped to 255 before FromArgb, which throws ArgumentException for a
 				// value over 255. Example: G of 0xb0 plus an offset of 90, from a G of 60, gives
-				// 266.
-				return Color.FromArgb( (int)( result.R + R ), 
-					(int)( result.G + G ), 
-					(int)( result.B + B ) );
+				// 266, which becomes 255.
+				return Color.FromArgb( (int)Math.Min( result.R + R, 255 ), 
+					(int)Math.Min( result.G + G, 255 ), 
+					(int)Math.Min( result.B + B, 255 ) );
 			}
 
 			return SystemColors.Control;
