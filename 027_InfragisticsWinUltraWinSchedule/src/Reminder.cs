@@ -62,6 +62,7 @@ namespace Infragistics.Win.UltraWinSchedule
 		/// </summary>
 		public Reminder()
 		{
+			this.Reset();
 		}
 
 		/// <summary>
