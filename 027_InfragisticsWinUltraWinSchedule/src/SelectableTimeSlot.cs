@@ -80,9 +80,8 @@ namespace Infragistics.Win.UltraWinSchedule
 		/// <returns></returns>
 		public override int GetHashCode() 
 		{
-			// The hash code is the reference hash, while equality is by value. Two equal slots can
-			// therefore hash differently, so hashed lookups will not treat them as the same key.
-			return base.GetHashCode ();
+			// The hash code is built from the start and end times, the same values that equality uses.
+			return this.startDateTime.GetHashCode( ) ^ this.endDateTime.GetHashCode( );
 		}
 		
 		/// <summary>
