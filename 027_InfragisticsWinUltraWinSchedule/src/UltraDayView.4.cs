@@ -898,8 +898,10 @@ namespace Infragistics.Win.UltraWinSchedule
 			if (currentTimeIndicatorTimer != null)
 			{
 				currentTimeIndicatorTimer.Tick -= new EventHandler(OnCurrentTimeIndicatorTimerTick);
-				// The timer is only unhooked and dropped here, and the tick handler checks for
-				// null to ignore any stray tick.
+				// The timer is unhooked, stopped, disposed and dropped here, and the tick handler
+				// checks for null to ignore any stray tick.
+				currentTimeIndicatorTimer.Enabled = false;
+				currentTimeIndicatorTimer.Dispose();
 				currentTimeIndicatorTimer = null;
 			}
 		}
