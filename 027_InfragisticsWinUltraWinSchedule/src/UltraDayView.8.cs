@@ -650,12 +650,12 @@ namespace Infragistics.Win.UltraWinSchedule
 					// Create the temporary range.
 					SelectedTimeSlotRange tempSelectedTimeSlotRange = null;
 
-					// The pivot start is always the first argument, whichever way the drag runs.
-					// Example: pivot 10:00–10:30 and target 9:00–9:30 give (10:00, 9:00); target
+					// The pivot slot is always included, whichever way the drag runs.
+					// Example: pivot 10:00–10:30 and target 9:00–9:30 give (10:30, 9:00); target
 					// 11:00–11:30 gives (10:00, 11:30). timeSlotPivot must already be set by
 					// SetPivotItem before a range select reaches here.
 					if ( timeSlotPivot.StartDateTime > selTimeSlot.EndDateTime )
-						tempSelectedTimeSlotRange = new SelectedTimeSlotRange( this, timeSlotPivot.StartDateTime, selTimeSlot.StartDateTime );
+						tempSelectedTimeSlotRange = new SelectedTimeSlotRange( this, timeSlotPivot.EndDateTime, selTimeSlot.StartDateTime );
 					else
 						tempSelectedTimeSlotRange = new SelectedTimeSlotRange( this, timeSlotPivot.StartDateTime, selTimeSlot.EndDateTime );
 
