@@ -70,7 +70,7 @@ namespace Infragistics.Win.UltraWinSchedule
 		/// <summary>
 		/// Gets or sets the State of the UltraDayView Control that must not be true for the action to be performed.
 		/// </summary>
-		[ Editor( "Infragistics.Win.BitwiseEnumUITypeEditor, " + Infragistics.Shared.AssemblyRef.WIN )]
+		[ Editor( "Infragistics.Win.BitwiseEnumUITypeEditor, " + Infragistics.Shared.AssemblyRef.WIN, typeof( UITypeEditor ) )]
 		public new UltraDayViewState StateDisallowed
 		{
 			// The base class stores states as long flags, so these casts must match the (long)
@@ -85,7 +85,7 @@ namespace Infragistics.Win.UltraWinSchedule
 		/// <summary>
 		/// Gets or sets the state of the UltraDayView Control that must be true for the action to be performed.
 		/// </summary>
-		[ Editor( "Infragistics.Win.BitwiseEnumUITypeEditor, " + Infragistics.Shared.AssemblyRef.WIN )]
+		[ Editor( "Infragistics.Win.BitwiseEnumUITypeEditor, " + Infragistics.Shared.AssemblyRef.WIN, typeof( UITypeEditor ) )]
 		public new UltraDayViewState StateRequired
 		{
 			get { return (UltraDayViewState)base.StateRequired; }
