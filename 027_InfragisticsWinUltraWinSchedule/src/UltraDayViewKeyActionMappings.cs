@@ -166,12 +166,12 @@ namespace Infragistics.Win.UltraWinSchedule
 		protected override ActionStateMappingsCollection CreateActionStateMappingsCollection() 
 		{
 			// These state rules must stay in step with the default key mappings above. The
-			// day-to-day moves here require only TimeSlotSelected, without the next/previous-day
+			// day-to-day moves here require TimeSlotSelected together with the next/previous-day
 			// range flags.
 			ActionStateMapping[] mappings = new ActionStateMapping[]
 			{
-				new ActionStateMapping( UltraDayViewAction.SameTimeSlotNextDay			, (long)UltraDayViewState.AppointmentInEdit|(long)UltraDayViewState.VisibleDaySelected, (long)UltraDayViewState.TimeSlotSelected ),
-				new ActionStateMapping( UltraDayViewAction.SameTimeSlotPreviousDay		, (long)UltraDayViewState.AppointmentInEdit|(long)UltraDayViewState.VisibleDaySelected, (long)UltraDayViewState.TimeSlotSelected ),
+				new ActionStateMapping( UltraDayViewAction.SameTimeSlotNextDay			, (long)UltraDayViewState.AppointmentInEdit|(long)UltraDayViewState.VisibleDaySelected, (long)UltraDayViewState.TimeSlotSelected|(long)UltraDayViewState.NextDayIsInMinMaxRange ),
+				new ActionStateMapping( UltraDayViewAction.SameTimeSlotPreviousDay		, (long)UltraDayViewState.AppointmentInEdit|(long)UltraDayViewState.VisibleDaySelected, (long)UltraDayViewState.TimeSlotSelected|(long)UltraDayViewState.PreviousDayIsInMinMaxRange ),
 				new ActionStateMapping( UltraDayViewAction.PreviousTimeSlot				, (long)UltraDayViewState.AppointmentInEdit, (long)UltraDayViewState.TimeSlotSelected ),
 				new ActionStateMapping( UltraDayViewAction.NextTimeSlot					, (long)UltraDayViewState.AppointmentInEdit, (long)UltraDayViewState.TimeSlotSelected ),
 
