@@ -2356,7 +2356,8 @@ namespace Infragistics.Win.UltraWinSchedule
 			// Make sure the first visible day is up to date
 			this.GetFirstVisibleDayAsDateTime();
 
-			// A day pivot searches from the top of that day. An activity pivot searches from the
+			// A day pivot searches from the top of that day, or from its bottom when searching
+			// backward. An activity pivot searches from the
 			// pixel just past its element, in the direction of travel.
 			if (this.pivotItem is Day)
 			{
@@ -2421,7 +2422,7 @@ namespace Infragistics.Win.UltraWinSchedule
 		}
 
 		/// <summary>
-		/// Returns the next (or previous) visible activity starting at the top of the given day
+		/// Returns the next (or previous) visible activity starting at the top (or, for previous, the bottom) of the given day
 		/// </summary>
 		internal ISelectableItem GetNextVisibleActivity(DateTime startDate, bool previous)
 		{
@@ -2432,7 +2433,7 @@ namespace Infragistics.Win.UltraWinSchedule
 				return null;
 
 			if (previous)
-				return this.GetPreviousVisibleActivity(startDate, new Point(dayElement.Rect.Left, dayElement.Rect.Top));
+				return this.GetPreviousVisibleActivity(startDate, new Point(dayElement.Rect.Left, dayElement.Rect.Bottom));
 
 			return this.GetNextVisibleActivity(startDate, new Point(dayElement.Rect.Left, dayElement.Rect.Top));
 		}
