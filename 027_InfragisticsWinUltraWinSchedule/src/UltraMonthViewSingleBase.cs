@@ -4917,8 +4917,6 @@ namespace Infragistics.Win.UltraWinSchedule
 		{
 			isDraggingActivity = false;
 
-			activityDragInfo.Reset( );
-
 			draggingLockedActivities = false;
 			Cursor.Current = Cursors.Default;
 			// Makes the next OnMouseUp skip the in-place edit.
@@ -4932,8 +4930,11 @@ namespace Infragistics.Win.UltraWinSchedule
 				int dayDelta = ts.Days;
 				this.ModifyStartAndEndDatesForSelectionDrag( dayDelta );
 				this.ControlUIElement.DirtyChildElements( true );
+				activityDragInfo.Reset( );
 				return;
 			}
+
+			activityDragInfo.Reset( );
 		}
 
 		System.Windows.Forms.Control ISelectionManager.GetControl()
