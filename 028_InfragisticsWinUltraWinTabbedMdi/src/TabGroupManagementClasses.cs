@@ -810,7 +810,7 @@ namespace Infragistics.Win.UltraWinTabbedMdi
             // If there's a splitter but the group is minimized or maximized 
             // we should only return the splitter.
 
-            if (formRect.IsEmpty)
+            if (formRect.Width <= 0 || formRect.Height <= 0)
                 return this.GetSplitterControlRectangle(tabGroup);
 
             // If the splitter is before the tab group, return the tab group because
