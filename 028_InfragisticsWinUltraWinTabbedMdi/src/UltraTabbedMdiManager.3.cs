@@ -1084,12 +1084,12 @@ namespace Infragistics.Win.UltraWinTabbedMdi
 				recentlyAddedGroupExtent -= delta;
 
 				// If the neighbour would drop to or below its minimum, it is pinned at the minimum
-				// and this group's new extent is adjusted by the neighbour's remaining value; e.g.
-				// minimum 4, neighbour 100, delta 110 gives neighbour -10, so newExtent drops by
-				// 10 and neighbour becomes 4.
+				// and this group's new extent is adjusted by how far the neighbour falls short of
+				// its minimum; e.g. minimum 4, neighbour 100, delta 110 gives neighbour -10, so
+				// newExtent drops by 14 and neighbour becomes 4.
 				if ( recentlyAddedGroupExtent <= minimumRecentlyAddedGroupExtent )
 				{
-					newExtent += recentlyAddedGroupExtent;
+					newExtent += recentlyAddedGroupExtent - minimumRecentlyAddedGroupExtent;
 					recentlyAddedGroupExtent = minimumRecentlyAddedGroupExtent;
 				}
 
