@@ -37,8 +37,7 @@ namespace Infragistics.Win.UltraWinTabbedMdi
         private MdiTab GetTabFromForm(Form form, bool verifyFormIsInitialized, bool verifyTabGroup, bool createIfNull)
         {
             // The lookup runs before any verification. A tab created further down by
-            // CreateTabsForForms is not the one returned. The caller still gets null from this
-            // call.
+            // CreateTabsForForms is looked up again and returned.
             MdiTab tab = this.GetTabFromForm(form);
 
             if (tab != null)
@@ -83,6 +82,7 @@ namespace Infragistics.Win.UltraWinTabbedMdi
                 // Otherwise restored layouts would get duplicate tabs, and tabs would be made for
                 // foreign forms.
                 this.CreateTabsForForms(forms);
+                tab = this.GetTabFromForm(form);
             }
 
             return tab;
