@@ -167,6 +167,9 @@ namespace Infragistics.Win.UltraWinTabControl
 				// events reach a disposed control.
 				this.UnWireDataSource();
 
+				if ( this.dataSource is IComponent )
+					((IComponent)this.dataSource).Disposed -= new EventHandler(OnDataSourceDisposed);
+
 				if ( null != this.license )
 				{
 					this.license.Dispose();
