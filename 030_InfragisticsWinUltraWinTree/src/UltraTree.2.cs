@@ -940,10 +940,9 @@ namespace Infragistics.Win.UltraWinTree
 			if ( 0 != ( AppearancePropFlags.BorderColor2 & requestedProps ) &&
 				! appData.HasPropertyBeenSet( AppearancePropFlags.BorderColor2 ) )
 			{
-				// This branch is gated on BorderColor2, but it writes BorderColor and clears the
-				// BorderColor bit, not BorderColor2.
-				appData.BorderColor = System.Drawing.SystemColors.WindowText;
-				requestedProps      &= ~AppearancePropFlags.BorderColor;
+				// Defaults the second border colour and clears its bit.
+				appData.BorderColor2 = System.Drawing.SystemColors.WindowText;
+				requestedProps      &= ~AppearancePropFlags.BorderColor2;
 			}
 
 			//	BF 12/18/02	NAS 2.2 EmbeddableUIElement
@@ -1170,8 +1169,9 @@ namespace Infragistics.Win.UltraWinTree
 			set
 			{
 				// SetActiveNode returns true only when BeforeActivate was cancelled, so the change
-				// notification is raised only in that case. A successful activation returns false.
-				if ( this.SetActiveNode( value ) )
+				// notification is raised only when it returns false and the active node changed.
+				UltraTreeNode prevActiveNode = this.activeNode;
+				if ( !this.SetActiveNode( value ) && prevActiveNode != this.activeNode )
 				{
 					this.NotifyPropChange( PropertyIds.ActiveNode );
 				}
