@@ -680,14 +680,14 @@ namespace Infragistics.Win.UltraWinTree
 			// handlers on the tree still see them.
 			base.OnKeyDown(e);
 
-			// A mask test, so Escape with modifier keys held also cancels. Enter is tested the
-			// same way, and it commits.
-			if ( (int)Keys.Escape == ((int)Keys.Escape & (int)(e.KeyData)) )
+			// The key code is compared, so Escape with modifier keys held also cancels. Enter is
+			// tested the same way, and it commits.
+			if ( Keys.Escape == e.KeyCode )
 			{
 				this.ActiveNode.EndEdit( true );	
 			}
 			else if ( Keys.Return == (e.KeyData) ||
-					(int)Keys.Enter == ((int)Keys.Enter & (int)(e.KeyData)) )
+					Keys.Enter == e.KeyCode )
 				{
 					this.ActiveNode.EndEdit( false );
 				}
