@@ -534,7 +534,7 @@ namespace Infragistics.Win.UltraWinTree
 		public void SaveAsXml( String filename )
 		{
 			FileStream stream = new FileStream(filename, 
-				System.IO.FileMode.OpenOrCreate, System.IO.FileAccess.Write );
+				System.IO.FileMode.Create, System.IO.FileAccess.Write );
 
 			try
 			{
