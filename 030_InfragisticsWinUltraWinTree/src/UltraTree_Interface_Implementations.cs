@@ -958,9 +958,9 @@ namespace Infragistics.Win.UltraWinTree
 				{
 					this.TopNode = null;
 				}
-				else if ( lastTopNodeVisibleIndex < this.VisibleNodesArray.Count )
+				else if ( lastTopNodeVisibleIndex >= 0 && lastTopNodeVisibleIndex < this.VisibleNodesArray.Count )
 				{
-					if ( this.TopNode.VisibleIndex != lastTopNodeVisibleIndex )
+					if ( null == this.TopNode || this.TopNode.VisibleIndex != lastTopNodeVisibleIndex )
 						this.TopNode = this.VisibleNodesArray[lastTopNodeVisibleIndex] as UltraTreeNode;
 				}
 				else
