@@ -77,8 +77,8 @@ namespace BRAROZO.Core.DataAccess
 						case 10: dbType = ADOX.DataTypeEnum.adSingle; break;
 						case 11: dbType = ADOX.DataTypeEnum.adVarWChar; break;
 						case 12: dbType = ADOX.DataTypeEnum.adDBTime; break;
-						case 13: dbType = ADOX.DataTypeEnum.adUnsignedInt; break;
-						case 14: dbType = ADOX.DataTypeEnum.adUnsignedSmallInt; break;
+						case 13: dbType = ADOX.DataTypeEnum.adUnsignedSmallInt; break;
+						case 14: dbType = ADOX.DataTypeEnum.adUnsignedInt; break;
 						case 15: dbType = ADOX.DataTypeEnum.adUnsignedBigInt; break;
 					}
 			return dbType;
@@ -210,11 +210,11 @@ namespace BRAROZO.Core.DataAccess
 					}
 				//Scan through the dataset passed for columns and add any not existing
 				foreach(DataColumn col in dtTable.Columns)
-					if(! ColumnExists(cat.Tables[tableName], col.ColumnName))
+					if(! ColumnExists(cat.Tables[tableName], col.ColumnName.Replace(".", "__")))
 						{
 						ADOX.Column column = new ADOX.Column();
-						// Dots are replaced with "__" in the new column name, but the existence
-						// check above uses the name with its dots.
+						// Dots are replaced with "__" in the new column name, as in the existence
+						// check above.
 						column.Name = col.ColumnName.Replace(".", "__");
 						column.Type = GetDBType(col.DataType);
 						if(col.MaxLength != -1)
@@ -289,13 +289,13 @@ namespace BRAROZO.Core.DataAccess
 					//for), only the first column is important
 				foreach(DataColumn parentColumn in rel.ParentColumns)
 					foreach(DataColumn childColumn in rel.ChildColumns)
-					if(! ForeignKeyExists(cat.Tables[dtTable.TableName], rel.ParentTable.TableName + rel.ChildTable.TableName))
+					if(! ForeignKeyExists(cat.Tables[dtTable.TableName.Replace("[", "").Replace("]", "")], rel.ParentTable.TableName + rel.ChildTable.TableName))
 						try
 							{
 							// A foreign key is added only when none exists with the
 							// parent-plus-child name; failures are ignored, so an upgrade carries
 							// on when a relation cannot be created.
-							CreateForeignKey(cat.Tables[dtTable.TableName], rel.ParentTable.TableName, parentColumn.ColumnName, rel.ChildTable.TableName, childColumn.ColumnName, GetDBType(parentColumn.DataType));
+							CreateForeignKey(cat.Tables[dtTable.TableName.Replace("[", "").Replace("]", "")], rel.ParentTable.TableName, parentColumn.ColumnName, rel.ChildTable.TableName, childColumn.ColumnName, GetDBType(parentColumn.DataType));
 							}
 						catch{}
 			}
@@ -348,8 +348,8 @@ namespace BRAROZO.Core.DataAccess
 				throw new FileNotFoundException("Catalogue file not found");
 				}
 			ADODB.Connection conn = new ADODB.Connection();
-			// Opens without the database password in the connection string.
-			conn.Open(connStr + ";", "", "", -1);
+			// Opens with the database password in the connection string.
+			conn.Open(connStr + ";" + GLOBALS.DBPasswordString, "", "", -1);
 			cat.ActiveConnection = conn;
 			//Create the tables
 			CreateTables(ref dsNew, ref cat);
@@ -378,7 +378,8 @@ namespace BRAROZO.Core.DataAccess
 				throw new FileNotFoundException("Catalogue file not found");
 			}
 			ADODB.Connection conn = new ADODB.ConnectionClass();
-			conn.Open(connStr + ";", "", "", -1);
+			connStr = connStr + ";" + GLOBALS.DBPasswordString;
+			conn.Open(connStr, "", "", -1);
 			cat.ActiveConnection = conn;
 			//Update all queries from the definition given
 			SchemaManager.ImportQueryDefs(connStr, queryDefs);
