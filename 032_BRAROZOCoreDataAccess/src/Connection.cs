@@ -172,14 +172,14 @@ namespace BRAROZO.Core.DataAccess
 		/// </summary>
 		public string ConnectionString
 		{
-			// Changing the string closes an open connection before reopening, but a non-empty
-			// string already on the connection object is kept because Initialise copies only into
-			// an empty one.
+			// Changing the string closes an open connection before reopening, and the new string
+			// is applied to any existing connection object.
 			set 
 			{
 				_dataConnection = value;
-				// Requires an existing connection object; with none, reading State throws.
-				if(_oleDbConn.State == ConnectionState.Open) CloseConnection();
+				// With no connection object yet, Initialise creates one from the new string.
+				if(_oleDbConn != null && _oleDbConn.State == ConnectionState.Open) CloseConnection();
+				if(_oleDbConn != null) _oleDbConn.ConnectionString = value;
 				Initialise();
 			}
 			get { return _dataConnection; }
