@@ -174,7 +174,7 @@ namespace BRAROZO.Core.DataAccess
 						if(tbl != null)
 						{
 							// Rows are fetched in primary-key order, so the exported data keeps
-							// that order. A key on (A, B) adds " ORDER BY A ASC , B ASC ".
+							// that order. A key on (A, B) adds " ORDER BY [A] ASC , [B] ASC ".
 							foreach(ADOX.Key k in tbl.Keys)
 							{
 								if(k.Type == ADOX.KeyTypeEnum.adKeyPrimary && k.Columns.Count > 0)
@@ -184,7 +184,7 @@ namespace BRAROZO.Core.DataAccess
 									foreach(ADOX.Column c in k.Columns)
 									{
 										sb.Append(pad);
-										sb.Append(c.Name);
+										sb.Append("[" + c.Name + "]");
 										sb.Append(" ASC ");
 										pad = ", ";
 									}
@@ -269,9 +269,9 @@ namespace BRAROZO.Core.DataAccess
 				cn.Open(_connectBroker,"","",0);
 				cat.ActiveConnection = cn;
 
-				// The return still runs the finally block, so a database with no views yields a
-				// file with an empty Query table.
-				if(cat.Views.Count == 0)
+				// The return still runs the finally block, so a database with no views or
+				// procedures yields a file with an empty Query table.
+				if(cat.Views.Count == 0 && cat.Procedures.Count == 0)
 					return "";
 
 				for(int i = 0; i < cat.Views.Count; i++)
@@ -349,6 +349,7 @@ namespace BRAROZO.Core.DataAccess
 				try
 				{
 					XmlTextReader reader = new XmlTextReader(_queryDefFile);
+					reader.WhitespaceHandling = WhitespaceHandling.None;
 					// DTD processing is prohibited, so a DTD in the query file causes a read
 					// failure and nothing is parsed from it.
 					reader.DtdProcessing = DtdProcessing.Prohibit;
@@ -492,7 +493,7 @@ namespace BRAROZO.Core.DataAccess
 				catch(Exception x)
 				{
 					Console.WriteLine(x.Message);
-					returnCode = 0;
+					return 0;
 				}
 				finally
 				{
@@ -505,7 +506,8 @@ namespace BRAROZO.Core.DataAccess
 				}
 				returnCode = -1;
 			}	
-			returnCode = 0;
+			else
+				returnCode = 0;
 			return returnCode;
 		}
 		#endregion		
@@ -602,6 +604,7 @@ namespace BRAROZO.Core.DataAccess
 			{
 				try
 				{
+					redo = false;
 					if(oleDbCmd != null)
 						currentQueryName = oleDbCmd.CommandText.ToString();
 					aConnection = FindOpenConnection(connectionString, ref indexCount);
@@ -791,9 +794,9 @@ namespace BRAROZO.Core.DataAccess
 
 		public static void ExportDatabase(string sourceFile, string destDir, string destinationFile, bool overwrite)
 		{
-			if(File.Exists(destinationFile))
+			if(File.Exists(destDir + destinationFile))
 				if(overwrite)
-					File.Delete(destinationFile);
+					File.Delete(destDir + destinationFile);
 				else
 					throw new Exception("Cannot overwrite an existing file");
 		
