@@ -284,11 +284,11 @@ namespace BRAROZO.Core.DataAccess
 			catch (Exception ex)
 			{
 				Console.WriteLine(ex.Message);
-				// Errors while stamping the version are written to the console and swallowed. The
-				// upgrade is then still reported as successful, and the file stays below the
-				// application version.
+				// Errors while stamping the version are written to the console and then passed on,
+				// so the upgrade is not reported as successful.
 				if(oleReader!=null && !oleReader.IsClosed)
 					oleReader.Close();
+				throw;
 			}
 		}
 
@@ -353,9 +353,9 @@ namespace BRAROZO.Core.DataAccess
         private void SetDefaultIndicatorCode()
         {
             Version VersionOneFiveThreeTen = new Version("1.5.3.10");
-            // Version requires two to four numeric parts. A null or malformed stored version
+            // Version requires two to four numeric parts. A malformed stored version
             // throws here, late in the upgrade, after the schema has already been rebuilt.
-            Version DatabaseVersion = new Version(m_databaseVersion);
+            Version DatabaseVersion = new Version(m_databaseVersion == null ? "0.0" : m_databaseVersion);
             if (DatabaseVersion < VersionOneFiveThreeTen)
             {
                 // Order matters here. Every line is reset to indicator 0 first, then the
@@ -528,7 +528,7 @@ namespace BRAROZO.Core.DataAccess
 
         void UpdateNominalList()
         {
-            string[] sub = m_databaseVersion.Split(new char[] { '.' }, 4);
+            string[] sub = m_databaseVersion == null ? new string[0] : m_databaseVersion.Split(new char[] { '.' }, 4);
             string[] subThreshold = "1.0.3.0".Split(new char[] { '.' }, 4);
 
             bool lowVersion = true;
@@ -536,11 +536,13 @@ namespace BRAROZO.Core.DataAccess
             int count = 0;
             foreach (string s in sub)
             {
-                // m_databaseVersion must not be null here. A file with no version takes the
-                // upgrade path, but Split on null throws, and that failure becomes an
-                // UpgradeException.
-                if (Convert.ToInt32(s) > Convert.ToInt32(subThreshold[count]))
-                    lowVersion = false;
+                // m_databaseVersion may be null here. A file with no version takes the
+                // upgrade path and is treated as a low version.
+                if (Convert.ToInt32(s) != Convert.ToInt32(subThreshold[count]))
+                {
+                    lowVersion = Convert.ToInt32(s) < Convert.ToInt32(subThreshold[count]);
+                    break;
+                }
 
                 count++;
             }

@@ -179,8 +179,9 @@ Partial Public Class FinAppTests
             Sub(main, connect)
                 Click(main, "_NominalMenuViewFixedAsset")
                 Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = CType(main.MdiChildren.Single(Function(f) f.Text = "Fixed Asset Depreciation Rates").Controls.Find("grdNominalRates", True)(0), Infragistics.Win.UltraWinGrid.UltraGrid)
-                ' Plant and machinery depreciation (0021), the second row, from the chart's 20 to 30.
-                grid.Rows(1).Cells("NomRate").Value = 30
+                ' Plant and machinery depreciation (0021), from the chart's 20 to 30 (found by its code: opening a file
+                ' with no stored version upgrades it, which adds rate rows for the chart's headings).
+                grid.Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow)().Single(Function(r) CStr(r.Cells("AnalysisCode").Value) = "0021").Cells("NomRate").Value = 30
                 ToolbarKeysTests.ToolItem(main, "Save").PerformClick()
                 Application.DoEvents()
                 Dim stored As New BRAROZO.SME.Codes.cNominalRateList
