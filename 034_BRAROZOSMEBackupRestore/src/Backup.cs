@@ -28,6 +28,7 @@ namespace BRAROZO.SME.BackupRestore
             if (File.Exists(sourceFile))
             {
                 System.IO.File.Copy(sourceFile, sdestination, true);
+                System.IO.File.SetCreationTimeUtc(sdestination, DateTime.UtcNow);
                 // The creation time is read back from the copied file and stored as UTC.
                 oBackupDetails.CreationDate = System.IO.File.GetCreationTime(sdestination).ToUniversalTime();
                 oBackupDetails.Save(connectionString);
