@@ -216,6 +216,7 @@ namespace BRAROZO.SME.ClientSynch
 
 						fileName = _expWizard.ExportFolder + "\\" + fileName;
 						System.IO.Directory.CreateDirectory(fileName);
+						_expWizard.ExportFolder = fileName;
 							
 						// Now try to copy the file to this new location
 						try
@@ -264,8 +265,8 @@ namespace BRAROZO.SME.ClientSynch
 				if (onExportFailed != null)
 				{
 					onExportFailed(this, new EventArgs());
-					return;
 				}
+				return;
 			}
 
 			// At this point we can reset the wizard's cursor
