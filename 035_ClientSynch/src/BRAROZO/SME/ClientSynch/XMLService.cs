@@ -35,7 +35,7 @@ namespace BRAROZO.SME.ClientSynch
 				if(!IOFunctions.ValidateFileDirectory(exportFile))
 					throw new System.IO.DirectoryNotFoundException("Directory for file " + exportFile + " not found");
 
-				// This Generator has no GUID. ExportAdjustments always replaces it with one built
+				// This Generator has no GUID. ExportAdjustments carries its objects into one built
 				// from _exportPath and _guid.
 				xmlGen = new Generator(exportFile);
 			}
@@ -116,10 +116,14 @@ namespace BRAROZO.SME.ClientSynch
 
 		public void ExportAdjustments(DateTime reviewStart)
 		{
-            // A fresh Generator is created on every call, so each export starts from an empty
-            // document and any objects queued earlier through AddIObjectToExport are dropped. The
-            // order of the Add calls below sets the order of records in the file.
+            // Objects queued earlier through AddIObjectToExport are carried into a fresh Generator
+            // for the current path and GUID, so they are saved with this export. The order of the
+            // Add calls below sets the order of records in the file.
+            Generator queued = xmlGen;
             xmlGen = new Generator(_exportPath, _guid);
+            if(queued != null)
+                foreach(System.Xml.XmlNode n in queued.Document.DocumentElement.SelectNodes("*[name()!='CompanyID']"))
+                    xmlGen.Document.DocumentElement.AppendChild(xmlGen.Document.ImportNode(n, true));
 
 			// Suppliers
             cSupplierList supplierList = GetSuppliers(reviewStart);
@@ -214,6 +218,7 @@ namespace BRAROZO.SME.ClientSynch
             // Save runs only after every list has been added, so an exception in any Get method
             // means no file is written.
             xmlGen.Save();
+            xmlGen = new Generator(_exportPath, _guid);
 		}
 
 		private cSupplierList GetSuppliers(DateTime reviewStart)
