@@ -697,6 +697,7 @@ namespace BRAROZO.SME.ClientSynch
 		/// The main entry point for the application.
 		/// </summary>
 
+		[STAThread]
 		static void Main() 
 		{
 			Application.Run(new fmClientSynch());
