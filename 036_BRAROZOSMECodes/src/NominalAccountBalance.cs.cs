@@ -424,7 +424,7 @@ namespace BRAROZO.SME.Codes
 
 		public override void BeginEdit()
 		{
-			oldCode			= this;
+			oldCode			= (cNominalAccountBalance)this.MemberwiseClone();
 			IsEditing		= true;
 			HasChanged		= true;
 		}
