@@ -147,7 +147,7 @@ namespace BRAROZO.SME.Codes
 
 		public override void BeginEdit()
 		{
-			oldCode			= this;
+			oldCode			= (cNominalRate)this.MemberwiseClone();
 			IsEditing		= true;
 			HasChanged		= true;
 		}
@@ -159,6 +159,7 @@ namespace BRAROZO.SME.Codes
 				// newCode is true for objects built by the constructor and false for those loaded
 				// by Refresh or by the list's Populate.
 				QueryLibCodes.SaveNominalRates(connectString, newCode, AccountID, nomRate, rateDescription);
+				newCode		= false;
 			}
 
 			catch(Exception ex)
