@@ -658,9 +658,12 @@ namespace BRAROZO.SME.Codes
                 objCommand.Parameters.Add("pnMappingID", mappingID.ToString());
                 objCommand.CommandText = "qryUpdateNominalMappingByMappingID";
             }
-            // The reader returned here is never closed, and the method returns bkNominalID
+            // The reader returned here is closed at once, and the method returns bkNominalID
             // whatever the result.
-            dataLayer.ExecuteOLEReader(connectBroker, objCommand);
+            OleDbDataReader objResult = dataLayer.ExecuteOLEReader(connectBroker, objCommand);
+            if (objResult != null)
+                if (!objResult.IsClosed)
+                    objResult.Close();
 
 
             return bkNominalID;
@@ -1722,12 +1725,14 @@ namespace BRAROZO.SME.Codes
             OleDbCommand objCommand = new OleDbCommand();
 
             objCommand.CommandType = CommandType.StoredProcedure;
-            // This overload calls the by-period procedure while passing a value named as a period
-            // year ID.
-            objCommand.CommandText = NominalSubGroup.SelectNominalSubGroupBalanceByPeriodID;
+            // This overload calls the by-period-year procedure with the period year ID, including
+            // brought-forward balances and year-end journals like the five-argument overload.
+            objCommand.CommandText = NominalSubGroup.SelectNominalSubGroupBalanceByPeriodYearID;
             objCommand.Parameters.Add(NominalSubGroup.paramNominalGroup, sGroup);
             objCommand.Parameters.Add(NominalSubGroup.paramNominalGroup, sSubGroup);
+            objCommand.Parameters.Add(NominalSubGroup.paramIncBalFwd, true);
             objCommand.Parameters.Add(NominalSubGroup.paramPeriodYearID, pnPeriodYearID);
+            objCommand.Parameters.Add(NominalSubGroup.paramIncYearEndJnls, true);
             aReader = dataLayer.ExecuteOLEReader(connectBroker, objCommand);
             if (aReader != null)
                 if (aReader.FieldCount > 0)
