@@ -86,9 +86,10 @@ namespace BRAROZO.SME.Codes
 			{
 				error.Source = DateTime.Now.ToShortDateString() + " " + DateTime.Now.ToShortTimeString() + " : BRAROZO.SME.Codes.cCategoryCode.Save()";
 				AddMessage(error);
+				return -1;
 			}
-			// AfterSave is raised and IsNew and HasChanged are cleared whether or not the save
-			// call threw.
+			// AfterSave is raised and IsNew and HasChanged are cleared only when the save
+			// call did not throw.
 			if (afterSaveEvent != null)
 					afterSaveEvent(this);							
 			IsNew = false;
@@ -133,10 +134,11 @@ namespace BRAROZO.SME.Codes
 
 		public override void CancelEdit()
 		{
-			// BeginEdit must run first, because oldCode is null until then. Only Code and
-			// Description are restored.
+			// BeginEdit must run first, because oldCode is null until then. Code, Description
+			// and Category are restored.
 			Code = oldCode.Code;
 			Description  = oldCode.Description;
+			Category = oldCode.Category;
 			IsEditing = false;
 		}
 
