@@ -274,8 +274,7 @@ namespace BRAROZO.SME.Codes
 		///</summary>
 		public override void CancelEdit()
 		{
-			// BeginEdit must have run first, or oldCode is null. VATCode, ControlAccount, Assigned
-			// and Created are not restored.
+			// BeginEdit must have run first, or oldCode is null. Created is not restored.
 			this.AccountID = oldCode.AccountID;
 			this.Description = oldCode.Description;
 			this.AnalysisCode = oldCode.AnalysisCode;
@@ -283,6 +282,10 @@ namespace BRAROZO.SME.Codes
 			this.InternalNo = oldCode.InternalNo;
 			this.NominalSet = oldCode.NominalSet;
 			this.SubGroup = oldCode.SubGroup;
+			this.VATCode = oldCode.VATCode;
+			this.ControlAccount = oldCode.ControlAccount;
+			this.Assigned = oldCode.Assigned;
+			HasChanged = oldCode.HasChanged;
 			IsEditing = false;
 		}
 		
@@ -299,9 +302,12 @@ namespace BRAROZO.SME.Codes
 			oldCode.InternalNo  = this.InternalNo ;
 			oldCode.NominalSet = this.NominalSet;
 			oldCode.SubGroup = this.SubGroup;
+			oldCode.VATCode = this.VATCode;
+			oldCode.ControlAccount = this.ControlAccount;
+			oldCode.Assigned = this.Assigned;
+			oldCode.HasChanged = this.HasChanged;
 			IsEditing = true;
-			// HasChanged is set at the start of editing, so a cancelled edit is still saved by
-			// Update.
+			// HasChanged is set at the start of editing; CancelEdit restores its earlier value.
 			HasChanged= true;
 		}
 
@@ -331,9 +337,10 @@ namespace BRAROZO.SME.Codes
 			{
 				ex.Source = DateTime.Now.ToShortDateString()  + " " + DateTime.Now.ToShortTimeString()  + " : BRAROZO.SME.Invoice.cNominalAccount.Save()"; 
 				this.AddMessage(ex);
+				return nAccountID;
 			}
-			// These flags are cleared and AfterSave fires even after a failed save. The return is
-			// then the ID from before the call.
+			// These flags are cleared and AfterSave fires only after a save that did not throw. A
+			// failed save returns the ID from before the call.
 			IsNew = false;
 			HasChanged = false;
 			if(AfterSave !=null)
