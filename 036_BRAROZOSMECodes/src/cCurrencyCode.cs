@@ -106,10 +106,12 @@ namespace BRAROZO.SME.Codes
 
 		public override void CancelEdit()
 		{
-			// BeginEdit must run first. Only CurrencyCode and Description are restored; Country
-			// keeps the edited value.
+			// BeginEdit must run first. CurrencyCode, Description, Country and HasChanged are
+			// restored.
 			CurrencyCode  = oldCode.CurrencyCode;
 			Description = oldCode.Description;
+			Country = oldCode.Country;
+			HasChanged = oldCode.HasChanged;
 			IsEditing = false;
 		}
 
