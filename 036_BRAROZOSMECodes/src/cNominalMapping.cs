@@ -194,6 +194,7 @@ namespace BRAROZO.SME.Codes
 				if (bkNominalID == 0)
 					newCode = true;
 				QueryLibCodes.SaveNominalMapping(connectString, newCode, mappingID, tafCode, bkNominalCode, bkNominalID,bkNominalCodeDesc);
+				newCode = false;
 			}
 			catch( Exception exc )
 			{
