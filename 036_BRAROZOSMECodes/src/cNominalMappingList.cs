@@ -16,6 +16,7 @@ namespace BRAROZO.SME.Codes {
 
 		public void Populate(string connectBroker)
 		{
+			connectString = connectBroker;
 			System.Data.OleDb.OleDbDataReader dR = QueryLibCodes.SelectNominalMapping(connectBroker);
 				
 			if(dR != null)
@@ -74,7 +75,7 @@ namespace BRAROZO.SME.Codes {
 			for(int i = 0; i< this.Count; i++)
 			{
 				if(((cNominalMapping)this[i]).ConnectionBroker=="")
-					((cNominalMapping)this[i]).ConnectionBroker =  connectString;
+					((cNominalMapping)this[i]).ConnectionBroker =  connectBroker;
 
 				((cNominalMapping)this[i]).Save();
 				
