@@ -198,8 +198,9 @@ namespace BRAROZO.SME.Codes
 				// where it came from.
 				ex.Source = DateTime.Now.ToShortDateString()  + " " + DateTime.Now.ToShortTimeString()  + " : BRAROZO.SME.Codes.cVatCode.Save()"; 
 				this.AddMessage(ex);
+				return -1;
 			}
-			// These flags are cleared and AfterSave fires even when the save threw. Save always
+			// These flags are cleared and AfterSave fires only when the save succeeded. Save always
 			// returns -1, so a failure shows only in the message queue.
 			IsNew = false;
 			HasChanged = false;
