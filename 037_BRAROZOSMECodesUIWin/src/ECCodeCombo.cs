@@ -142,8 +142,9 @@ namespace BRAROZO.SME.Codes.UI.Win
 				SetDisplayMember(KEY_ECLIST_CODE);
 				cECCode eurocode = null;
 				// The lookup is trimmed and upper-cased, so "de " and "DE" are treated alike.
-				// Value is dereferenced without a null check.
-				eurocode = appBookkeeping.GetEuroCode(cmbECCodes.Value.ToString().Trim().ToUpper());
+				// A missing Value or engine leaves eurocode null, so the warning is shown.
+				if (appBookkeeping != null && cmbECCodes.Value != null)
+					eurocode = appBookkeeping.GetEuroCode(cmbECCodes.Value.ToString().Trim().ToUpper());
 				if (eurocode == null)
 				{
 					MessageBox.Show("This is not a valid EC Code","Invalid EC Code",MessageBoxButtons.OK,MessageBoxIcon.Warning);
