@@ -203,14 +203,21 @@ namespace BRAROZO.SME.Codes.UI.Win
 			
 			InitializeComponent();
 			// Subscribes to this instance's Events; if setMEvents later replaces it, this handler
-			// stays on the old object.
+			// moves to the new object.
 			m_Events.OnUpdateVATCodesEvent += new UpdateVATCodes(UpdateList) ; 
 
 		}
 		public Events setMEvents
 		{
 			get { return m_Events; }
-			set { m_Events = value; }
+			set
+			{
+				if ( m_Events != null )
+					m_Events.OnUpdateVATCodesEvent -= new UpdateVATCodes(UpdateList) ;
+				m_Events = value;
+				if ( m_Events != null )
+					m_Events.OnUpdateVATCodesEvent += new UpdateVATCodes(UpdateList) ;
+			}
 		}
 		protected override void Dispose( bool disposing )
 		{
