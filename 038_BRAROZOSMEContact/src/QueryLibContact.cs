@@ -76,10 +76,12 @@ namespace BRAROZO.SME.Contact
 			// select the maxium contact ID
 			if(nContactID == 0)
 			{
-				// The ID lookup gets its own command with no connection or transaction set, and it
+				// The ID lookup gets its own command on the same connection and transaction, and it
 				// is keyed on the truncated code. The code therefore needs to identify the new
 				// row.
 				oleCommand = new OleDbCommand(Resource.SelectMaxContact);
+				oleCommand.Connection = oleConnection;
+				oleCommand.Transaction = oleTransaction;
 				oleCommand.CommandType = CommandType.StoredProcedure;
 				oleCommand.Parameters.Add(Resource.paramCode, sCode);
 			
@@ -205,6 +207,9 @@ namespace BRAROZO.SME.Contact
 			}
 
 			OleDbDataReader oleRdr = dataLayer.ExecuteOLEReader(oleCommand);
+			if(oleRdr != null && oleRdr.IsClosed == false)
+				oleRdr.Close();
+
 			if(oleRdr == null)
 			{
 				if(oleRdr != null && oleRdr.IsClosed == false)
@@ -470,6 +475,9 @@ namespace BRAROZO.SME.Contact
             }
 
             OleDbDataReader oleRdr = dataLayer.ExecuteOLEReader(sdbConnect, oleCommand);
+            if (oleRdr != null && oleRdr.IsClosed == false)
+                oleRdr.Close();
+
             if (oleRdr == null)
             {
                 if (oleRdr != null && oleRdr.IsClosed == false)
