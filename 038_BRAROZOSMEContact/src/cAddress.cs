@@ -103,7 +103,8 @@ namespace BRAROZO.SME.Contact
 		}
 		public void BeginEdit()
 		{
-			oldAddress=this;
+			if(!IsEditing)
+				oldAddress=(cAddress)this.MemberwiseClone();
 			IsEditing=true;
 			hasChanged = true;
 		}
@@ -384,7 +385,7 @@ namespace BRAROZO.SME.Contact
 				checkAddress.AddressID = AddressID;
 				checkAddress.ConnectionBroker = ConnectionBroker;
 				checkAddress.Refresh();
-				if(checkAddress.LastChange.CompareTo(DateTime.Now)>0)
+				if(checkAddress.LastChange.CompareTo(LastChange)>0)
 					throw new Exception("A newer version of this address exists in database");
 			}
 		}
