@@ -93,10 +93,10 @@ namespace BRAROZO.SME.Contact {
 			for (int i = 0; i < this.Count; i++)
 				if (((cAddress)this[i]).HasChanged)
 				{
-					// Falls back to the string kept by the last non-empty Populate. If Populate
-					// never got one, this stays "".
+					// Uses the connection string passed in, or failing that the one kept by the
+					// last non-empty Populate.
 					if (((cAddress)this[i]).ConnectionBroker == "")
-						((cAddress)this[i]).ConnectionBroker = connectString;
+						((cAddress)this[i]).ConnectionBroker = (connectBroker != null && connectBroker != "") ? connectBroker : connectString;
 					((cAddress)this[i]).Save();
 				}
 		}
