@@ -565,9 +565,12 @@ namespace BRAROZO.SME.Contact
 						  dPurchCreditLimit = double.Parse(oleReader[Resource.PurchCreditLimit].ToString());
 						  dSalesCreditLimit = double.Parse(oleReader[Resource.SalesCreditLimit].ToString());
 						  objPSDisc.Code = oleReader[Resource.PSDiscount].ToString();
-						  // An empty LastInvoiceDate makes this parse throw, which ends the
-						  // refresh through the catch below with the fields read so far kept.
-						  dtLastInv = System.DateTime.Parse(oleReader[Resource.LastInvoiceDate].ToString());
+						  // An empty LastInvoiceDate becomes a fixed early date.
+						  sStringRead = oleReader[Resource.LastInvoiceDate].ToString();
+						  if (sStringRead != "")
+							  dtLastInv = System.DateTime.Parse(sStringRead);
+						  else
+							  dtLastInv = System.DateTime.Parse("01 January 1801");
 						  reportingCurrCode.CurrencyCode = oleReader[Resource.ReportingCurrCode].ToString();
 
 						  bCustomer = bool.Parse(oleReader[Resource.Customer].ToString());
