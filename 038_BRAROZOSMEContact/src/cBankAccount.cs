@@ -103,7 +103,7 @@ namespace BRAROZO.SME.Contact
 		OleDbConnection oleConnection = null;
 		OleDbTransaction oleTransaction = null;
 		/// <summary>
-		/// Fixed placeholder until a list load sets LastChange or a save stamps it.
+		/// Fixed placeholder until a list load or Refresh sets LastChange or a save stamps it.
 		/// </summary>
 		DateTime dtLastChange = DateTime.Parse("01 January 1900");
 		ExceptionQueue exQueue = new ExceptionQueue();
@@ -443,10 +443,13 @@ namespace BRAROZO.SME.Contact
 					oldnominalAccount.AnalysisCode = objReader[Resource.NominalCode].ToString();
 					sSortCode = objReader[Resource.SortCode].ToString();
 					sAccNo = objReader[Resource.AccountNumber].ToString();
+					nAccountType = int.Parse(objReader[Resource.AccountType].ToString());
 					dCurBal = double.Parse(objReader[Resource.CurrentBalance].ToString());
 					dRecBal = double.Parse(objReader[Resource.ReconciledBalance].ToString());
 					sRollNo = objReader[Resource.RollNo].ToString();
 					transactionsPosted = bool.Parse(objReader[Resource.TransactionsPosted].ToString());
+					if(objReader[Resource.LastChange].ToString()!="")
+						dtLastChange = DateTime.Parse(objReader[Resource.LastChange].ToString());
 
 					IsNew = false;
 				}
@@ -505,7 +508,7 @@ namespace BRAROZO.SME.Contact
 		}
 		/// <summary>
 		/// Only stored records with Pessimistic set are checked. Throws when the copy read back has
-		/// a LastChange later than the current time.
+		/// a LastChange later than this object's LastChange.
 		/// </summary>
 		public virtual void CheckForNewer()
 		{
@@ -517,7 +520,7 @@ namespace BRAROZO.SME.Contact
 				checkAcc.NominalAccount.AccountID = nominalAccount.AccountID;
 				checkAcc.Refresh();
 
-				if(checkAcc.LastChange.CompareTo(DateTime.Now)>0)
+				if(checkAcc.LastChange.CompareTo(LastChange)>0)
 					throw new Exception("A newer version of this bank account already exists in database");
 			}
 		}
@@ -529,11 +532,12 @@ namespace BRAROZO.SME.Contact
 		}
 
 		/// <summary>
-		/// Requires a prior BeginEdit; otherwise oldAccount is null and this throws
-		/// NullReferenceException.
+		/// Does nothing unless an edit is in progress.
 		/// </summary>
 		public void CancelEdit()
 		{
+			if(!IsEditing)
+				return;
 			ContactID=oldAccount.ContactID;
 			NominalAccount=oldAccount.nominalAccount;
 			SortCode=oldAccount.sSortCode;
@@ -550,7 +554,8 @@ namespace BRAROZO.SME.Contact
 		/// </summary>
 		public void BeginEdit()
 		{
-			oldAccount = this;
+			if(!IsEditing)
+				oldAccount = (cBankAccount)this.MemberwiseClone();
 			IsEditing=true;
 			hasChanged = true;
 		}
