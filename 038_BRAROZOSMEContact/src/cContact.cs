@@ -215,10 +215,15 @@ namespace BRAROZO.SME.Contact
 		// Cancel changes made after object was put into edit mode.
 		public virtual void CancelEdit()
 		{
-			// Only the seven text fields are restored. Company, the type flags, addresses and
+			// The text fields, company, type flags and contact type are restored. Addresses and
 			// narratives keep their edited values, and HasChanged stays true.
 			if (this.IsEditing)
 			{
+				this.bCompany = this.oldContact.bCompany;
+				this.bCustomer = this.oldContact.bCustomer;
+				this.bSupplier = this.oldContact.bSupplier;
+				this.bBank = this.oldContact.bBank;
+				this.sContactType = this.oldContact.sContactType;
 				this.Code = this.oldContact.Code;
 				this.Name = this.oldContact.Name;
 				this.PrimaryContact = this.oldContact.PrimaryContact;
@@ -528,9 +533,13 @@ namespace BRAROZO.SME.Contact
 			// Loop through list of narratives and save those that are new.
 			for (int i = 0; i < this.thisNarrative.Count; i++)
 			{
-				// Only notes flagged IsNew are written, and the flag is left as it is.
+				// Only notes flagged IsNew are written, and the flag is cleared once written.
 				if (((cNote)this.thisNarrative[i]).IsNew)
+				{
 					nID = QueryLibContact.SaveNote(this.ConnectionBroker, this.nContactID, ((cNote)this.thisNarrative[i]).Title, ((cNote)this.thisNarrative[i]).Narrative);
+					if (nID != 0)
+						((cNote)this.thisNarrative[i]).IsNew = false;
+				}
 			}
 		}
 
