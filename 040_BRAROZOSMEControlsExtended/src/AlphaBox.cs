@@ -105,6 +105,7 @@ namespace BRAROZO.SME.Controls.Extended
 		{
 			// Selects all text on entry so the first key typed replaces it.
 			base.SelectAll();
+			base.OnEnter(e);
 		}
 		
 		protected override void OnLeave(System.EventArgs e)
