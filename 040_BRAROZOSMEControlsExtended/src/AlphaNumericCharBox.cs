@@ -106,6 +106,7 @@ namespace BRAROZO.SME.Controls.Extended
 		protected override void OnEnter(System.EventArgs e)
 		{
 			base.SelectAll();
+			base.OnEnter(e);
 		}
 		
 		protected override void OnLeave(System.EventArgs e)
