@@ -230,6 +230,7 @@ namespace BRAROZO.SME.Controls.Extended
 							if (this.Text[this.Text.Length-1] != '\\')
 								this.Text += '\\';
 						}											
+						base.OnLeave(e);
 					}	
 					// otherwise tell them
 					else
