@@ -63,8 +63,8 @@ namespace BRAROZO.SME.Controls.Extended
 			{
 				return base.Text;
 			}
-			// Empty values are skipped. m_fileExists holds the IsValidFilePath result of the
-			// latest non-empty value.
+			// Empty values clear the box and reset m_fileExists. Otherwise m_fileExists holds the
+			// IsValidFilePath result of the latest value.
 			set
 			{							
 				// don't worry if empty
@@ -87,6 +87,11 @@ namespace BRAROZO.SME.Controls.Extended
 						// focus request mark the problem.
 						base.Focus();
 					}
+				}
+				else
+				{
+					m_fileExists = false;
+					base.Text = value;
 				}
 			}
 		}
