@@ -258,6 +258,7 @@ namespace BRAROZO.SME.Controls.Extended
 				{
 					// blank - set to zero
 					this.Text = "0.00";
+					base.OnLeave (e);
 				}
 				else
 				{
