@@ -159,6 +159,10 @@ namespace BRAROZO.SME.Controls.Extended
 					base.OnLeave (e);
 				}
 			}
+			else
+			{
+				base.OnLeave (e);
+			}
 		}
 	}
 }
