@@ -69,8 +69,12 @@ namespace BRAROZO.SME.Controls.Extended
 			}
 
 			set {
-				// Null or empty is ignored and leaves the current text in place, without clearing
-				// it or any error shown.
+				// Null or empty clears the current text and any error shown.
+				if (value == "" || value == null)
+				{
+					base.Text = "";
+					ErrorMessage.SetError(this, "");
+				}
 				if (value != "" && value != null)
 				{
 					StringValidation SV = new StringValidation(this);
@@ -209,17 +213,19 @@ namespace BRAROZO.SME.Controls.Extended
 		}
 
 		/// <summary>
-		/// Selects all on entry so typing replaces the old code; base.OnEnter is not called, so
-		/// Enter handlers are not raised.
+		/// Selects all on entry so typing replaces the old code; Enter handlers are raised.
 		/// </summary>
 		protected override void OnEnter(System.EventArgs e)
 		{
 			this.SelectAll (); 
+			base.OnEnter (e);
 		}
 
 		protected override void OnLeave(System.EventArgs e)
 		{
-			// An empty box is accepted silently, but base.OnLeave is not called for it either.
+			// An empty box is accepted silently and base.OnLeave is called for it.
+			if (this.Text == "")
+				base.OnLeave (e);
 			if (this.Text != "")
 			{
 				StringValidation SV = new StringValidation(this);
