@@ -426,10 +426,10 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 					dblInvMaxAmt = dblInvNetValue + dblInvVATValue;
 					dblNetPaid = dblInvNetValue * dblPaidPercent;
 					// The line's VAT is taken as a rate on its net, so VAT paid equals net paid
-					// times InvVAT over InvNet. This keeps each line's VAT-to-net ratio the same
-					// as on the invoice.
-					dblInvVATPercent = dblInvVATValue / dblInvNetValue * 100;
-					dblVATPaid = dblNetPaid * (dblInvVATPercent / 100);
+					// times InvVAT over InvNet, or InvVAT times the paid fraction when the net is
+					// zero. This keeps each line's VAT-to-net ratio the same as on the invoice.
+					dblInvVATPercent = dblInvNetValue != 0 ? dblInvVATValue / dblInvNetValue * 100 : 0;
+					dblVATPaid = dblInvNetValue != 0 ? dblNetPaid * (dblInvVATPercent / 100) : dblInvVATValue * dblPaidPercent;
 
 					// The differences are summed only when they are at least 0.01 after rounding.
 					// The total is checked after the loop.
