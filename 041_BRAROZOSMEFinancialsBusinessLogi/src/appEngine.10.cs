@@ -231,6 +231,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 				period.NominalPeriodEnd = true;
 				period.Save();
 				CurrentNominalPeriodID += 1;
+				periodEnd = true;
 			}
 
 			return periodEnd;
@@ -351,6 +352,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 					debitJournal = new cJournalItem(this.ConnectionBroker);
 
 					debitJournal.PeriodID = period.PeriodId;
+					xJournal.PeriodID = period.PeriodId;
 					debitJournal.BatchRef = "J" + nBatchNo;
 
 					// The depreciation control account takes the negative leg and the asset
