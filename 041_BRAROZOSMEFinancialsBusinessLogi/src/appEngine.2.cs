@@ -265,7 +265,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 
 				// Here the VAT is taken from the stored base value and the conversion rate. A null
 				// VATCode throws at this point and causes a full rollback.
-				dblVAT = Math.Round(Receipt.BaseValue  - (Receipt.BaseValue * Receipt.ConvRate / ((VATCode.Rate / 100) + 1)),2);
+				dblVAT = Math.Round(Receipt.BaseValue * Receipt.ConvRate - (Receipt.BaseValue * Receipt.ConvRate / ((VATCode.Rate / 100) + 1)),2);
 
 				if(Receipt.BaseValue != 0 || dblVAT != 0)
 				{
@@ -543,7 +543,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 			strTransType = TransactionType.Payment.ToString();
 			nTransType = (int)AuditType.PaymentUnallocatedCash; //Unallocated Cash payment
 
-			dblVAT = Math.Round(Payment.BaseValue  - (Payment.BaseValue * Payment.ConvRate / ((VATCode.Rate / 100) + 1)),2);
+			dblVAT = Math.Round(Payment.BaseValue * Payment.ConvRate - (Payment.BaseValue * Payment.ConvRate / (((VATCode == null ? 0 : VATCode.Rate) / 100) + 1)),2);
 			if(Payment.BaseValue != 0 || dblVAT != 0)
 			{
 				cNote C = new cNote();
@@ -560,7 +560,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 				auditTrail objAudit = new auditTrail(
 					connectBroker, "B" + nBatchNo.ToString(), nTransType, objContact.Code, Payment.TransDate, 
 					Payment.BankAccount.NominalAccount.AnalysisCode, C.Narrative, 
-					Payment.Reference, VATCode.Code.ToString(), 
+					Payment.Reference, VATCode == null ? "" : VATCode.Code.ToString(), 
 					Math.Round(Payment.BaseValue * Payment.ConvRate - dblVAT, 2), 0, 0, dblVatAmt);
 			}
 
@@ -793,7 +793,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 				strTransType = TransactionType.Payment.ToString();
 				nTransType = (int)AuditType.PaymentUnallocatedCashUK; //Unallocated Cash payment
 
-				dblVAT = Math.Round(Payment.BaseValue  - (Payment.BaseValue * Payment.ConvRate / ((VATCode.Rate / 100) + 1)),2);
+				dblVAT = Math.Round(Payment.BaseValue * Payment.ConvRate - (Payment.BaseValue * Payment.ConvRate / ((VATCode.Rate / 100) + 1)),2);
 				if(Payment.BaseValue != 0 || dblVAT != 0)
 				{
 					cNote C = new cNote();
