@@ -108,10 +108,10 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                     ttype = TransactionType.Bank.ToString();
                     transtype = (int)TransactionType.Bank;
                     // The audit amount is negated and converted to the transaction currency, so a
-                    // base of 50.00 at rate 1.2 is recorded as -60.0. The VATCode.Code read here
-                    // requires VATCode to be set.
+                    // base of 50.00 at rate 1.2 is recorded as -60.0. A missing VATCode is
+                    // recorded as an empty code.
                     auditTrail pAudit = new auditTrail(m_objConnection.ConnectionObject, m_objTransaction, t_banktransref, transtype, ledgerItem.NominalAccount.AnalysisCode, ledgerItem.TransDate, ledgerItem.NominalAccount.AnalysisCode,
-                        tNote.Narrative, ledgerItem.UserReference, ledgerItem.VATCode.Code, Convert.ToDouble(-ledgerItem.BaseAmount * ledgerItem.ConversionRate), 0, 0, 0);
+                        tNote.Narrative, ledgerItem.UserReference, (ledgerItem.VATCode != null ? ledgerItem.VATCode.Code : ""), Convert.ToDouble(-ledgerItem.BaseAmount * ledgerItem.ConversionRate), 0, 0, 0);
                     // Saving inside the loop keeps each item's LedgerTransNo persisted in the same
                     // transaction as its ledger entry.
                     this.objLookupCodes.Counters.Save(m_objConnection.ConnectionObject, m_objTransaction);
@@ -164,8 +164,9 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
 
             foreach (cJournalItem journal in JournalList)
             {
-                // tVATCode is not reset for each item, so an item with a null or empty code reuses
-                // the previous item's code.
+                // tVATCode is reset for each item, so an item with a null or empty code gets
+                // code 0.
+                tVATCode = 0;
                 if (journal.VATCode != null)
                 {
                     if (journal.VATCode.Code != "")
@@ -296,12 +297,12 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                         if(journal.Narrative != null && journal.Narrative.Count > 0)
                             nmaccnote = (cNote)journal.Narrative[0];
                         // The audit record negates both net and VAT after conversion. It requires
-                        // NominalAccount and VATCode to be non-null, whatever the earlier checks
-                        // allow for.
+                        // NominalAccount to be non-null; a missing VATCode is recorded as an empty
+                        // code.
                         auditTrail pAudit = new auditTrail(connectBroker, journal.BatchRef, ttAType, journal.BatchRef, journal.TransDate, 
                                 journal.NominalAccount.AnalysisCode,
                                                             nmaccnote.Narrative, journal.UserReference,
-                                                            journal.VATCode.Code, -1 * (journal.BaseAmount * journal.ConversionRate),
+                                                            (journal.VATCode != null ? journal.VATCode.Code : ""), -1 * (journal.BaseAmount * journal.ConversionRate),
                                                             -1 * (journal.BaseVATAmount * journal.ConversionRate), 0, 0);
 
                         // Any nominal linked to a bank contact (ContactID > 0) has its balance
@@ -358,6 +359,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
             try {
                 int tVATCode = 0;
                 foreach (cJournalItem journal in JournalList) {
+                    tVATCode = 0;
                     if (journal.VATCode != null) {
                         if (journal.VATCode.Code != "")
                             tVATCode = System.Int32.Parse(journal.VATCode.Code);
@@ -476,7 +478,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                             auditTrail pAudit = new auditTrail(this.m_objConnection.ConnectionObject, this.m_objTransaction, journal.BatchRef, ttAType, journal.BatchRef,
                                                                 journal.TransDate, journal.NominalAccount.AnalysisCode,
                                                                 nmaccnote.Narrative, journal.UserReference,
-                                                                journal.VATCode.Code, -1 * (journal.BaseAmount * journal.ConversionRate),
+                                                                (journal.VATCode != null ? journal.VATCode.Code : ""), -1 * (journal.BaseAmount * journal.ConversionRate),
                                                                 -1 * (journal.BaseVATAmount * journal.ConversionRate), 0, 0);
 
                             BankAcct.NominalAccount.AccountID = journal.NominalAccount.AccountID;
@@ -495,8 +497,12 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                                 objBank.Save(this.m_objConnection.ConnectionObject, m_objTransaction);
                                 #endregion NC011
                             }
-                        } else
+                        } else {
+                            this.m_objTransaction.Rollback();
+                            this.m_objTransaction = null;
+                            this.m_objConnection = null;
                             return 0;
+                        }
                     }
                 }
                 // The counters are saved once, after all items, and inside the transaction so that
@@ -616,7 +622,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                         // Unlike the journal posts, the audit amounts here are not negated.
                         auditTrail pAudit = new auditTrail(connectBroker, journal.BatchRef, ttAType, journal.BatchRef, journal.TransDate,
                                                             journal.NominalAccount.AnalysisCode,
-                                                            nmaccnote.Narrative, journal.UserReference, journal.VATCode.Code, journal.BaseAmount * journal.ConversionRate,
+                                                            nmaccnote.Narrative, journal.UserReference, (journal.VATCode != null ? journal.VATCode.Code : ""), journal.BaseAmount * journal.ConversionRate,
                                                             journal.BaseVATAmount * journal.ConversionRate, 0, 0);
                     }
                 }
