@@ -254,6 +254,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 			catch (Exception err)
 			{
 				Console.WriteLine(err.Message);
+				throw;
 			}
 
 			return newCompany;
@@ -373,8 +374,8 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 
 						int vatReg1 = 0;
 						// The indexer returns DBNull rather than null for an empty field, so this
-						// check does not stop int.Parse from failing on an empty value.
-						if (dr["Cash VAT"] != null)
+						// check tests for DBNull before int.Parse is called.
+						if (!dr.IsDBNull(dr.GetOrdinal("Cash VAT")))
 							vatReg1 = int.Parse(dr["Cash VAT"].ToString());
 
 						switch (vatReg1)
@@ -456,6 +457,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 				ledgerItem.Save();
 
 				// analyze with destination account
+				string sourceAnalysisCode = ledgerItem.NominalAccount.AnalysisCode;
 				cLedgerItem ledgerItemDestination = ledgerItem;
 				ledgerItemDestination.LedgerID = 0;
 				ledgerItemDestination.NominalAccount.AccountID = destinationAccountID;
@@ -469,8 +471,8 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 				auditLinkType = (int)TransactionType.Nominal;
 
 				auditTrail audit2 = new auditTrail(connectBroker, ledgerRef, auditLinkType, currentCompany.Code, ledgerItem.TransDate,
-					ledgerItem.NominalAccount.AnalysisCode, ledgerItem.UserReference, ledgerItem.UserReference,
-					"", ledgerItem.BaseAmount * -1, ledgerItemDestination.BaseAmount, 0, 0);
+					sourceAnalysisCode, ledgerItem.UserReference, ledgerItem.UserReference,
+					"", sourceAmount, ledgerItemDestination.BaseAmount, 0, 0);
 			}
 			catch (Exception err)
 			{
@@ -495,7 +497,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 				}
 
 				// make sure the total of the destination accounts equal the source account before commit
-				if (Math.Abs(totalPosted_SrcCCy) == Math.Abs(sourceAmount))
+				if (Math.Round(totalPosted_SrcCCy, 2) == Math.Round(sourceAmount, 2))
 				{
 					cLedgerItem ledgerItem = new cLedgerItem(connectBroker, new ExceptionEnqueued(ObjectErrorEnqueued));
 					ledgerItem.NominalAccount.AccountID = sourceAccountID;
@@ -503,13 +505,15 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 					ledgerItem.ConversionRate = convRate;
 					ledgerItem.CurrencyCode = currCode;
 					ledgerItem.LedgerRef = ledgerRef;
-					// Unlike the single-destination overload, this one does not increment
-					// LedgerTransNo, so it reuses the current counter value.
+					// As in the single-destination overload, LedgerTransNo is incremented
+					// before it is used.
+					objLookupCodes.Counters.LedgerTransNo += 1;
 					ledgerItem.TransactionNumber = int.Parse(objLookupCodes.Counters.LedgerTransNo.ToString());
 					ledgerItem.TransactionType = transType;
 					ledgerItem.TransDate = transDate;
 					ledgerItem.UserReference = userRef;
 					ledgerItem.Save();
+					string sourceAnalysisCode = ledgerItem.NominalAccount.AnalysisCode;
 
 					// analyze with destination account
 					for (int accIdx = 0; accIdx < destAccounts.Count; accIdx++)
@@ -531,8 +535,8 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 					auditLinkType = (int)TransactionType.Nominal;
 
 					auditTrail audit2 = new auditTrail(connectBroker, ledgerRef, auditLinkType, currentCompany.Code, ledgerItem.TransDate,
-						ledgerItem.NominalAccount.AnalysisCode, ledgerItem.UserReference, ledgerItem.LedgerRef,
-						"", ledgerItem.BaseAmount * -1, ledgerItem.BaseAmount, 0, 0);
+						sourceAnalysisCode, ledgerItem.UserReference, ledgerItem.LedgerRef,
+						"", sourceAmount, -1 * sourceAmount, 0, 0);
 				}
 				else
 					throw new Exception("The total destination value does not match the source value");
@@ -548,11 +552,12 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 		public Int32 MakeInvoicePaymentToSupplier(cRemittance paymentRemittance, bool TAFImport)
 		{
 			double zero = 0;
+			double netAccounted = 0, newNetAlloc = 0, newVATAlloc = 0;
 			int batchNo = objLookupCodes.Counters.BankCount;
 
-			// Both VAT/net figures and both allocation figures are passed by reference to the same
-			// local, so any value written to one of them is seen through all four during the call.
-			return MakeInvoicePaymentToSupplier(paymentRemittance, batchNo, ref zero, ref zero, ref zero, ref zero, 0.0, TAFImport);
+			// Both VAT/net figures and both allocation figures are passed by reference, each to its
+			// own local, so a value written to one of them does not change the others.
+			return MakeInvoicePaymentToSupplier(paymentRemittance, batchNo, ref zero, ref netAccounted, ref newNetAlloc, ref newVATAlloc, 0.0, TAFImport);
 		}
 
 		/// <summary>
