@@ -285,9 +285,9 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                 ledgerItem.TransDate = purchInvoice.TransDate;
                 ledgerItem.LedgerRef = "PDB";
                 ledgerItem.BatchRef = "P" + nBatchNo.ToString();
-                // Unlike the expense and VAT entries, the creditor amount is multiplied by
-                // ConvRate. For example, net 100, VAT 20 and rate 1.1 give 132.
-                ledgerItem.BaseAmount = (purchInvoice.BaseInvoiceNet + purchInvoice.BaseVatTotal) * purchInvoice.ConvRate;
+                // Like the expense and VAT entries, the creditor amount is the base amount. For
+                // example, net 100 and VAT 20 give 120.
+                ledgerItem.BaseAmount = (purchInvoice.BaseInvoiceNet + purchInvoice.BaseVatTotal);
                 ledgerItem.TransactionNumber = int.Parse(objLookupCodes.Counters.LedgerTransNo.ToString());
                 ledgerItem.TransactionType = (int)TransactionType.Purchase;
                 ledgerItem.UserReference = purchInvoice.UserRef;
@@ -391,7 +391,8 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                 // Exceptions are queued and not rethrown. Callers see only the 0 return value.
                 ex.Source = DateTime.Now.ToShortDateString() + " " + DateTime.Now.ToShortTimeString() + " : BRAROZO.SME.Financials.BusinessLogice.appEngine.PostPurchaseInvoice()";
                 exQueue.Add(ex);
-                m_objTransaction.Rollback();
+                if (m_objTransaction != null && m_objTransaction.Connection != null)
+                    m_objTransaction.Rollback();
                 return 0;
             }
             finally
