@@ -35,6 +35,8 @@ namespace BRAROZO.SME.Financials.BusinessLogic
             cPeriod Period = null;
             cNote oNote = new cNote();
             string sNotes = "";
+            ArrayList alFlipped = new ArrayList();
+            bool bPosted = false;
 
             // Copied onto the invoice before anything is saved so the stored invoice carries the
             // engine's current cash accounting setting.
@@ -44,8 +46,8 @@ namespace BRAROZO.SME.Financials.BusinessLogic
             if (salesInvoice.SubType == 4)
             {
                 // The header totals are negated here, outside the try block, so a credit note's
-                // sign change happens even if posting fails later. The caller's object is changed
-                // in place, and calling this again with the same credit note would flip it back.
+                // sign change happens before posting starts. The caller's object is changed
+                // in place, and the signs are restored if the posting does not commit.
                 salesInvoice.BaseVatTotal = -1 * salesInvoice.BaseVatTotal;
                 salesInvoice.BaseInvoiceNet = -1 * salesInvoice.BaseInvoiceNet;
                 salesInvoice.BaseInvoiceTotal = -1 * salesInvoice.BaseInvoiceTotal;
@@ -110,6 +112,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                             oLine.BaseNet = -1 * oLine.BaseNet;
                             oLine.BaseVat = -1 * oLine.BaseVat;
                             oLine.BaseGross = -1 * oLine.BaseGross;
+                            alFlipped.Add( oLine );
                         }
 
                         // An AccountID of 0 means only the analysis code is known. The account is
@@ -341,6 +344,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                 objLookupCodes.Counters.Save( m_objConnection.ConnectionObject, m_objTransaction );
 
                 m_objTransaction.Commit();
+                bPosted = true;
                 return -1;
             }
             catch ( System.Exception ex )
@@ -362,6 +366,18 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                 // and looks up the connection again.
                 m_objTransaction = null;
                 m_objConnection = null;
+                if ( !bPosted && salesInvoice.SubType == 4 )
+                {
+                    salesInvoice.BaseVatTotal = -1 * salesInvoice.BaseVatTotal;
+                    salesInvoice.BaseInvoiceNet = -1 * salesInvoice.BaseInvoiceNet;
+                    salesInvoice.BaseInvoiceTotal = -1 * salesInvoice.BaseInvoiceTotal;
+                    foreach ( cTransactionLine oFlipped in alFlipped )
+                    {
+                        oFlipped.BaseNet = -1 * oFlipped.BaseNet;
+                        oFlipped.BaseVat = -1 * oFlipped.BaseVat;
+                        oFlipped.BaseGross = -1 * oFlipped.BaseGross;
+                    }
+                }
             }
         }
 
@@ -383,6 +399,8 @@ namespace BRAROZO.SME.Financials.BusinessLogic
             cLedgerItem oLedgerItem;
             cNote oNote = new cNote();
             string sNotes = "";
+            ArrayList alFlipped = new ArrayList();
+            bool bPosted = false;
 
             // As with manual invoices, credit note totals are negated in place before the try
             // block.
@@ -444,6 +462,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                             oLine.BaseNet = -1 * oLine.BaseNet;
                             oLine.BaseVat = -1 * oLine.BaseVat;
                             oLine.BaseGross = -1 * oLine.BaseGross;
+                            alFlipped.Add( oLine );
                         }
 
                         // The AccountID is used as it is, with no lookup by analysis code, so
@@ -660,6 +679,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                 objLookupCodes.Counters.Save( m_objConnection.ConnectionObject, m_objTransaction );
 
                 m_objTransaction.Commit();
+                bPosted = true;
                 return -1;
             }
             catch ( System.Exception ex )
@@ -680,6 +700,18 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                 // Don't close the connection as it may still be needed
                 m_objTransaction = null;
                 m_objConnection = null;
+                if ( !bPosted && salesInvoice.SubType == 4 )
+                {
+                    salesInvoice.BaseVatTotal = -1 * salesInvoice.BaseVatTotal;
+                    salesInvoice.BaseInvoiceNet = -1 * salesInvoice.BaseInvoiceNet;
+                    salesInvoice.BaseInvoiceTotal = -1 * salesInvoice.BaseInvoiceTotal;
+                    foreach ( cGoodsLine oFlipped in alFlipped )
+                    {
+                        oFlipped.BaseNet = -1 * oFlipped.BaseNet;
+                        oFlipped.BaseVat = -1 * oFlipped.BaseVat;
+                        oFlipped.BaseGross = -1 * oFlipped.BaseGross;
+                    }
+                }
             }
         }
     }
