@@ -98,7 +98,8 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                 // back and 1 is returned. Nothing has been written at this point.
                 if (!SetPeriodID(m_objConnection.ConnectionObject, m_objTransaction, salesInvoice.TransDate, period, PeriodEndLedger.pnLedger, false))
                 {
-                    m_objTransaction.Rollback();
+                    if (m_objTransaction != null)
+                        m_objTransaction.Rollback();
                     return 1;
                 }
 
@@ -181,6 +182,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                         if (ledger.Save(m_objConnection.ConnectionObject, m_objTransaction) == 0)
                         {
                             m_objTransaction.Rollback();
+                            m_objTransaction = null;
                             throw (new Exception("The ledger entry failed to save"));
                         }
                 }
@@ -205,6 +207,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                     if (ledger.Save(m_objConnection.ConnectionObject, m_objTransaction) == 0)
                     {
                         m_objTransaction.Rollback();
+                        m_objTransaction = null;
                         throw (new Exception("The ledger entry failed to save"));
                     }
 
@@ -229,6 +232,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                     if (ledger.Save(m_objConnection.ConnectionObject, m_objTransaction) == 0)
                     {
                         m_objTransaction.Rollback();
+                        m_objTransaction = null;
                         throw (new Exception("The ledger entry failed to save"));
                     }
 
@@ -377,7 +381,8 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                 objException.Source = DateTime.Now.ToShortDateString() + " " + DateTime.Now.ToShortTimeString() + " : BRAROZO.SME.Financials.BusinessLogice.appEngine.PostServiceInvoice()";
                 exQueue.Add(objException);
                 // Any exception is queued and the whole posting is rolled back, and 0 is returned.
-                m_objTransaction.Rollback();
+                if (m_objTransaction != null)
+                    m_objTransaction.Rollback();
                 return 0;
             }
             finally
