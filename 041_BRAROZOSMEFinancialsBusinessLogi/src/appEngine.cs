@@ -516,11 +516,10 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 			Type = TransactionType.DRC.ToString();
 			nType = 4;
 
-            // This VAT figure backs VAT out of BaseValue scaled by ConvRate, but subtracts it from
-            // the unscaled BaseValue. With BaseValue 120, ConvRate 1 and a 20% rate it gives 120 -
-            // 100 = 20. VATCode is dereferenced here unconditionally, so a null VATCode throws at
-            // this point even though the earlier null checks allowed it.
-            double vat = Math.Round(Receipt.BaseValue - (Receipt.BaseValue * Receipt.ConvRate / ((VATCode.Rate / 100) + 1)), 2);
+            // This VAT figure backs VAT out of BaseValue scaled by ConvRate, and subtracts it from
+            // the same scaled BaseValue. With BaseValue 120, ConvRate 1 and a 20% rate it gives 120 -
+            // 100 = 20. With no VATCode the figure is 0.
+            double vat = VATCode == null ? 0 : Math.Round(Receipt.BaseValue * Receipt.ConvRate - (Receipt.BaseValue * Receipt.ConvRate / ((VATCode.Rate / 100) + 1)), 2);
 
 			if (Receipt.BaseValue != 0 || vat != 0) 
 			{
@@ -542,7 +541,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                     Receipt.BankAccount.NominalAccount.AnalysisCode,
 				    objNote.Narrative,
 				    Receipt.Reference,
-                    VATCode.Code.ToString(),
+                    VATCode != null ? VATCode.Code.ToString() : "",
 				    Math.Round(Receipt.BaseValue * Receipt.ConvRate - vat, 2),
 				    0,
 				    0,
