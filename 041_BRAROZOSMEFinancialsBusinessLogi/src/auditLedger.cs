@@ -292,9 +292,9 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 			objCommand.Parameters.Add("psCode",recordCode);			
 			objCommand.Parameters.Add("psNomCode",nomCode);
 			objCommand.Parameters.Add("psDescription",description);
-			// The date is sent as the current culture's long date text, not as a DateTime. Any
-			// time of day is dropped, and the procedure receives culture-dependent text.
-			objCommand.Parameters.Add("pdtTransDate",transDate.ToLongDateString());
+			// The date is sent as a DateTime, not as text, so the procedure receives no
+			// culture-dependent text. As before, only the date part is stored.
+			objCommand.Parameters.Add("pdtTransDate",transDate.Date);
 			objCommand.Parameters.Add("psReference",reference);
 			objCommand.Parameters.Add("psTaxCode",taxCode);
 			objCommand.Parameters.Add("pdNet",Convert.ToDouble(netAmount));
@@ -327,7 +327,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 			objCommand.Parameters.Add("psCode",recordCode);			
 			objCommand.Parameters.Add("psNomCode",nomCode);
 			objCommand.Parameters.Add("psDescription",description);
-			objCommand.Parameters.Add("pdtTransDate",transDate.ToLongDateString());
+			objCommand.Parameters.Add("pdtTransDate",transDate.Date);
 			objCommand.Parameters.Add("psReference",reference);
 			objCommand.Parameters.Add("psTaxCode",taxCode);
 			objCommand.Parameters.Add("pdNet",Convert.ToDouble(netAmount));
@@ -415,9 +415,8 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 				catch (Exception ex)
 				{
 					Console.Write(ex.Message);
-					// The first bad row ends the load. Rows before it stay in the list, and the
-					// bad row and all later rows are left out.
-					return;
+					// A bad row is left out. Rows before and after it are still loaded.
+					continue;
 				}
 				if (o != null)
 					this.Add(o);
