@@ -220,12 +220,14 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 			} 
 			catch (Exception ex) 
 			{
-				// The exception is not queued with AddMessage, so Save carries on as if the write
-				// succeeded.
+				// The exception is queued with AddMessage and Save returns without marking the
+				// object as saved.
 				ex.Source = System.DateTime.Now.ToShortDateString() + " " + System.DateTime.Now.ToShortTimeString() + " : BRAROZO.SME.Stock.cStock.Save()";
+				AddMessage(ex);
+				return -1;
 			}
 
-			// This runs whether or not the procedure succeeded. AfterSave fires, and the object is
+			// This runs only when the procedure succeeded. AfterSave fires, and the object is
 			// then marked as saved and no longer new.
 			if (b != null) {b(this);}
 
