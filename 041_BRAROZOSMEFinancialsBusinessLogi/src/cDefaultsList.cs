@@ -114,6 +114,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
           d.Type = System.Int32.Parse(objDefaults["Type"].ToString());
           d.SubType = System.Int32.Parse(objDefaults["SubType"].ToString());
           d.DefaultValue = objDefaults["Value"].ToString();
+          d.IsNew = false;
           
           this.Add(d);
           
