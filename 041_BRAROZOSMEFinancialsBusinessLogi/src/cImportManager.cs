@@ -146,8 +146,9 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                     ((stockTrans)_mvmtList[n]).Save();
                     
                     found = false;
-                    // uniqueKey is not reset for each movement, so the search through TransList
-                    // resumes where the previous movement's search stopped. TransList was
+                    uniqueKey = 0;
+                    // uniqueKey is reset for each movement, so the search through TransList
+                    // starts from the beginning every time. TransList was
                     // populated before this loop saved anything. A TransID match marks the
                     // movement as already known, and no goods are received or shipped for it.
                     while ((uniqueKey < TransList.Count) && (found == false)) { if (((stockTrans)TransList[uniqueKey]).TransID == ((stockTrans)_mvmtList[n]).TransID) { found = true; } uniqueKey += 1; }
@@ -263,7 +264,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                                 // 5 to 8. The VAT amount is negated before it is stored.
                                 if (_parent.CashAccounting) { n += 2; }
                                 n += 1;
-                                if (IsVatNominalAccount(_ledger[n].NominalAccount)) { newJTransaction.BaseVATAmount = -_ledger[n].BaseAmount; }
+                                if (n < _ledger.Count && IsVatNominalAccount(_ledger[n].NominalAccount)) { newJTransaction.BaseVATAmount = -_ledger[n].BaseAmount; }
                             }
                             jList.Add(newJTransaction);
                         }
@@ -530,6 +531,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 				bankTransfer = AddItemToJournals(_ledger[n4]);
 				if(bankTransfer.TransactionType == 10)
 				{
+					if(bankTransfer.BatchRef != id) { bankTransferList = new cJournalList(); }
 					bankTransferList.Add(bankTransfer);
 					if(bankTransfer.BatchRef == id)
 					{
@@ -584,7 +586,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
         /// <summary>
         /// Both legs are matched to current nominal accounts and their VAT code Code is parsed as
         /// the VAT code id before posting. int.Parse throws on a non-numeric code, and any
-        /// exception ends the transfer silently through the empty catch. A PostBankTransfer result
+        /// exception ends the transfer and is recorded in the application and import errors. A PostBankTransfer result
         /// of 1 returns without refreshing the views.
         /// </summary>
         public void DoBankTransfer(cJournalItem transferItem1, cJournalItem transferItem2)
@@ -618,7 +620,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                     }
                 
             }
-            catch (Exception) { }
+            catch (Exception x) { _parent.ApplicationErrors.Add(x); importExceptions.Add("Bank transfer not posted: " + x.Message); }
         }
 		
 		/// <summary>
