@@ -440,6 +440,7 @@ namespace BRAROZO.SME.Invoice
 					                                     this.InvoiceReference , this.SubType , 
 					                                     discCode          , this.DiscountDays , this.BaseDiscountValue, 
 					                                     "S", addressID , this.LedgerTransactionNumber);
+        IsNew = false;
  				// Each line is given the quote ID and the sales ledger before it is saved. If one
  				// line throws, the remaining lines are skipped, but the quote and header are
  				// already written.
@@ -471,10 +472,11 @@ namespace BRAROZO.SME.Invoice
     /// <returns>the quote ID</returns>
     public int Refresh()
     {
+      OleDbDataReader dataReader = null;
       try
       {
         // A null reader or no matching row leaves every field as it was.
-        OleDbDataReader dataReader = QueryLibInvoice.SelectQuote(connectString , QuoteID);
+        dataReader = QueryLibInvoice.SelectQuote(connectString , QuoteID);
         if (dataReader!=null)
         {
           if(dataReader.Read())
@@ -493,10 +495,9 @@ namespace BRAROZO.SME.Invoice
 						TransDate = DateTime.Parse(dataReader[Resource.TransDate].ToString());
 						Status = int.Parse(dataReader[Resource.Status].ToString());
 						CurrCode.CurrencyCode = dataReader[Resource.CurrCode].ToString();
-						// Contact is cast to cCustomer to reload it. A contact of another type
-						// throws here and the exception is queued.
+						// Contact is reloaded through its own Refresh, whatever its type.
 						Contact.ContactID = int.Parse(dataReader[Resource.ContactID].ToString());
-						((cCustomer)Contact).Refresh();
+						Contact.Refresh();
 						Reference = dataReader[Resource.Reference].ToString();
 						Type = dataReader[Resource.Type].ToString();
 						SubType = int.Parse(dataReader[Resource.SubType].ToString());
@@ -528,12 +529,18 @@ namespace BRAROZO.SME.Invoice
       catch(Exception ex)
       {
         ex.Source = System.DateTime.Now.ToShortDateString()+" "+System.DateTime.Now.ToShortTimeString()+" : BRAROZO.SME.Invoice.cServiceInvoice.Refresh()";
+        if (dataReader != null && dataReader.IsClosed == false)
+          dataReader.Close();
 				AddMessage(ex);
       }
       return QuoteID;
     }
 		public virtual int Delete()
 		{
+			if (fBeforeDelete != null)
+				fBeforeDelete(this);
+			if (CancelDelete)
+				return 0;
 			return QueryLibInvoice.DeleteQuote(connectString, QuoteID);
 		}
     /// <summary>
@@ -633,7 +640,7 @@ namespace BRAROZO.SME.Invoice
       // A second BeginEdit while already editing does nothing, so the first snapshot is kept.
       if(!IsEditing) 
       {
-        oldItem = this;
+        oldItem = (cQuote)this.MemberwiseClone();
         IsEditing=true;  
         hasChanged=true;
       }
