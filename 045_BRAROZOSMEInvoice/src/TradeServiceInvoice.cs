@@ -656,8 +656,8 @@ namespace BRAROZO.SME.Invoice
 		{
 			if (!IsEditing)
 			{
-				// The snapshot is this object itself, not a copy.
-				oldItem = this;
+				// The snapshot is a shallow copy of this object.
+				oldItem = (cTradingInvoice)this.MemberwiseClone();
 				this.IsEditing = true;
 				this.HasChanged = true;
 			}
@@ -673,7 +673,7 @@ namespace BRAROZO.SME.Invoice
 		private string connectString = "";
 		cTradingInvoice currentInstance = null;
 		
-		public cTradingInvoiceList() : base(typeof(cServiceInvoice))
+		public cTradingInvoiceList() : base(typeof(cTradingInvoice))
 		{
 		}
 
@@ -693,20 +693,20 @@ namespace BRAROZO.SME.Invoice
 		}
 	
 		/// <summary>
-		/// Rows become cServiceInvoice objects; they are kept in a second list so their notes can
+		/// Rows become cTradingInvoice objects; they are kept in a second list so their notes can
 		/// be loaded after the main reader is closed.
 		/// </summary>
 		private void PopulateDetails(string connectBroker, OleDbDataReader objReader)
 		{
 			ArrayList end = new ArrayList();
 		
-			cServiceInvoice objInvoice;
+			cTradingInvoice objInvoice;
 			
 			if (objReader != null)
 			{
 				while (objReader.Read()) 
 				{
-					objInvoice = new cServiceInvoice(connectBroker);
+					objInvoice = new cTradingInvoice(connectBroker);
 					objInvoice.Ongoing = System.Boolean.Parse(objReader[Resource.Ongoing].ToString());
 					objInvoice.Recurring = Boolean.Parse(objReader[Resource.Recurring].ToString());
 					objInvoice.InvoiceID = Int32.Parse(objReader[Resource.InvoiceID].ToString());
@@ -728,7 +728,7 @@ namespace BRAROZO.SME.Invoice
 					objInvoice.InvoiceNumber = Int32.Parse(objReader[Resource.InvoiceNumber].ToString());
 					objInvoice.InvoiceReference = objReader[Resource.InvoiceReference].ToString();
 					objInvoice.LedgerTransactionNumber = Int32.Parse(objReader[Resource.LedgerTransNum].ToString());
-					objInvoice.BaseDiscountValue = Double.Parse(objReader[Resource.UserRef].ToString());
+					objInvoice.BaseDiscountValue = Double.Parse(objReader[Resource.DiscountAmount].ToString());
 					objInvoice.DiscountCode.Code = objReader[Resource.DiscountCode].ToString();
 
 					objInvoice.DeliveryAddress.AddressContact = objReader[Resource.DelAddressName].ToString();
@@ -750,9 +750,8 @@ namespace BRAROZO.SME.Invoice
 			
 			foreach(cTradingInvoice invoice in this)
 			{
-				// Lines are loaded with the list's own ConnectionBroker, not the connectBroker
-				// argument.
-				invoice.Lines.Populate(ConnectionBroker, invoice.InvoiceID);
+				// Lines are loaded with the connectBroker argument.
+				invoice.Lines.Populate(connectBroker, invoice.InvoiceID);
 			}
 			OleDbDataReader objReader1;
 			cNote objNote;
