@@ -197,13 +197,14 @@ namespace BRAROZO.SME.Invoice
 
 		/// <summary>
 		/// A zero LedgerID throws. Any other failure is queued in MessageQueue instead of thrown,
-		/// so callers must check Message. AfterSave fires and the flags clear whether or not the
-		/// write succeeded.
+		/// so callers must check Message. AfterSave fires whether or not the write succeeded;
+		/// HasChanged stays set when it fails.
 		/// </summary>
 		public virtual int Save()
 		{
 			if( nLedgerID !=0 )
 			{
+				bool bSaved = false;
 				try
 				{
 					// When the pessimistic check throws, the write below is skipped and the error
@@ -218,6 +219,7 @@ namespace BRAROZO.SME.Invoice
 						nLedgerID,
 						bReconciled
 						);
+					bSaved = true;
 				}
 				catch(Exception ex)
 				{
@@ -234,7 +236,7 @@ namespace BRAROZO.SME.Invoice
 					AfterSaveEvent(this);
 
 				IsNew = false;
-				hasChanged=false;
+				hasChanged=!bSaved;
 				return nLedgerID;
 			}
 			else
