@@ -273,7 +273,7 @@ namespace BRAROZO.SME.Invoice
 				iError = QueryLibInvoice.SaveSalesDetail(this.ConnectionBroker,this.IsNew ,this.InvoiceID 
 					,this.InvoiceLine ,stockCode,stCode
 					,stDesc ,this.dPrice ,this.nQty 
-					,this.units.Unit ,this.dTotalDisc,this.nDPPrices
+					,this.Units.Unit ,this.dTotalDisc,this.nDPPrices
 					,this.nDPQuant ,this.Bin.BinID);
 
 				// A VAT transaction is written only for a new line on an invoice whose SubType is
@@ -289,13 +289,14 @@ namespace BRAROZO.SME.Invoice
 			{
 				e.Source = DateTime.Now.ToShortDateString()+ " " + DateTime.Now.ToShortTimeString() + " : BRAROZO.SME.Invoice.cGoodsLine.Save()";
 				base.AddMessage(e);
+				return this.InvoiceLine;
 			}
 
 			//Fire AfterSave event
 			if(AfterSave!=null)
 				AfterSave(this);
-			// These flags are cleared and AfterSave fires even when a step above failed, because
-			// the catch only records the message and does not return.
+			// These flags are cleared and AfterSave fires only when the steps above did not
+			// fail, because the catch records the message and returns.
 			this.HasChanged = false;
 			this.IsNew=false;
 			return this.InvoiceLine;
@@ -331,7 +332,7 @@ namespace BRAROZO.SME.Invoice
 				iError = QueryLibInvoice.SaveSalesDetail(oleConnection, oleTransaction,this.IsNew ,this.InvoiceID 
 					,this.InvoiceLine ,stockCode,stCode
 					,stDesc ,this.dPrice ,this.nQty 
-					,this.units.Unit ,this.dTotalDisc,this.nDPPrices
+					,this.Units.Unit ,this.dTotalDisc,this.nDPPrices
 					,this.nDPQuant ,this.Bin.BinID);
 
 				if(this.parentInvoice.SubType != 1  
@@ -411,6 +412,7 @@ namespace BRAROZO.SME.Invoice
 			{
 				e.Source = DateTime.Now.ToShortDateString()+ " " + DateTime.Now.ToShortTimeString() + " : BRAROZO.SME.Invoice.cGoodsLine.SaveVatTransaction()";
 				base.AddMessage(e);
+				throw;
 			}
 		}
 
@@ -420,12 +422,13 @@ namespace BRAROZO.SME.Invoice
 		/// <returns>The id of the goods line refreshed</returns>
 		public override int Refresh()
 		{	
+			OleDbDataReader reader = null;
 			//Try to refresh
 			try
 			{
 				// Only the first row is read. If no row matches, the fields keep their current
 				// values, yet the line is still marked not new and unchanged below.
-				OleDbDataReader reader = QueryLibInvoice.SelectSalesInvoiceLine(this.ConnectionBroker,this.InvoiceID,this.InvoiceLine);
+				reader = QueryLibInvoice.SelectSalesInvoiceLine(this.ConnectionBroker,this.InvoiceID,this.InvoiceLine);
 				if(reader!=null && reader.Read())
 				{
 					this.InvoiceID = int.Parse(reader[Resource.InvoiceID].ToString());
@@ -442,18 +445,18 @@ namespace BRAROZO.SME.Invoice
 					// below.
 					this.IndicatorCode=(IndicatorCodeEnum)reader[Resource.IndCode];
 					this.dPrice = double.Parse(reader[Resource.Price].ToString());
-					this.stockItem.StockID=int.Parse(reader[Resource.StockID].ToString());
-					this.stockItem.Refresh();
+					this.Stock.StockID=int.Parse(reader[Resource.StockID].ToString());
+					this.Stock.Refresh();
 					this.sDesc = reader[Resource.Description].ToString();
 					this.nQty = double.Parse(reader[Resource.Quantity].ToString());
-					this.units.Unit = reader[Resource.Units].ToString();
+					this.Units.Unit = reader[Resource.Units].ToString();
 					this.dTotalDisc = double.Parse(reader[Resource.TotalDiscount].ToString());
 					this.nDPPrices = int.Parse(reader[Resource.DPPrices].ToString());
 					this.nDPQuant = int.Parse(reader[Resource.DPQuant].ToString());
 				}
 
-				// The reader is closed only on the success path. An exception while parsing skips
-				// this close.
+				// The reader is closed here on the success path. If an exception while parsing
+				// skips this close, the finally block below closes it.
 				if(reader!=null && !reader.IsClosed)
 					reader.Close();
 			}
@@ -462,9 +465,15 @@ namespace BRAROZO.SME.Invoice
 			{
 				e.Source = DateTime.Now.ToShortDateString()+ " " + DateTime.Now.ToShortTimeString() + " : BRAROZO.SME.Invoice.cGoodsLine.Refresh()";
 				base.AddMessage(e);
+				return this.InvoiceLine;
+			}
+			finally
+			{
+				if(reader!=null && !reader.IsClosed)
+					reader.Close();
 			}
 		
-			// These flags are cleared even when the read failed or found no row.
+			// These flags are cleared even when the read found no row.
 			this.IsNew=false;
 			this.HasChanged = false;
 			return this.InvoiceLine;
@@ -518,7 +527,7 @@ namespace BRAROZO.SME.Invoice
             // once so Update will save this line.
             if (!IsEditing)
             {
-                oldItem = this;
+                oldItem = (cGoodsLine)this.MemberwiseClone();
                 IsEditing = true;
 				HasChanged = true;
             }
