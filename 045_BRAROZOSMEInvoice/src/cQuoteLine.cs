@@ -360,6 +360,7 @@ namespace BRAROZO.SME.Invoice
 				// show when and where they arose.
 				ex.Source = DateTime.Now.ToShortDateString() + " " + DateTime.Now.ToShortTimeString() + " : BRAROZO.SME.Invoice.cQuoteLine.Save()";
 				AddMessage( ex );
+				return 0;
 			}
 
 			// Check to see if event has been attached
@@ -367,8 +368,8 @@ namespace BRAROZO.SME.Invoice
 				// Notify the event of state change
 				AfterSave( this );
 
-			// These flags are cleared and AfterSave fires whether or not the queries succeeded; a
-			// failure shows only in MessageQueue.
+			// These flags are cleared and AfterSave fires only when the queries succeeded; a
+			// failure is queued in MessageQueue and leaves them set.
 			this.HasChanged = false;
 			IsNew = false;
 
@@ -515,6 +516,14 @@ namespace BRAROZO.SME.Invoice
 				this.TransactionDate = oldItem.TransactionDate;
 				this.PostingLedger = oldItem.PostingLedger;
 				this.IndicatorCode = oldItem.IndicatorCode;
+				this.stockItem = oldItem.stockItem;
+				this.Description = oldItem.Description;
+				this.Price = oldItem.Price;
+				this.Quantity = oldItem.Quantity;
+				this.units = oldItem.units;
+				this.dTotalDisc = oldItem.dTotalDisc;
+				this.nDPPrices = oldItem.nDPPrices;
+				this.nDPQuant = oldItem.nDPQuant;
 				// End the edit.
 				IsEditing = false;
 				oldItem = null;
