@@ -84,6 +84,8 @@ namespace BRAROZO.SME.Invoice
 		public cReceipt(OleDbConnection oleConnection, OleDbTransaction oleTransaction)
 		{
 			ConnectionBroker = oleConnection.ConnectionString;
+			this.oleConnection = oleConnection;
+			this.oleTransaction = oleTransaction;
 			MessageQueue.NewException += new ExceptionEnqueued(this.MessageEnqueued);
 			this.IsNew = true;
 		}
@@ -344,7 +346,7 @@ namespace BRAROZO.SME.Invoice
 			try
 			{
 				// This runs before LastChange is stamped. With Pessimistic on and a saved ID, it
-				// throws when the stored LastChange is later than now. The catch then queues that
+				// throws when the stored LastChange is later than this copy's. The catch then queues that
 				// error, and nothing is written.
 				this.CheckForNewer();
 				this.LastChange = DateTime.Now;
@@ -580,7 +582,7 @@ namespace BRAROZO.SME.Invoice
 				item.ConnectionBroker = this.ConnectionBroker;
 				item.Refresh();
 
-				if (item.LastChange.CompareTo(DateTime.Now) > 0)
+				if (item.LastChange.CompareTo(this.LastChange) > 0)
 					throw new Exception("A newer version of this receipt exists in database");
 			}
 		}
@@ -642,7 +644,7 @@ namespace BRAROZO.SME.Invoice
 		public virtual void BeginEdit() 
 		{
 			if(!IsEditing){
-				oldItem = this;
+				oldItem = (cReceipt)this.MemberwiseClone();
 				IsEditing = true;
 				this.hasChanged = true;
 			}
