@@ -789,9 +789,9 @@ namespace BRAROZO.SME.Invoice
 		{
 			if (!this.IsEditing)
 			{
-				// This stores a reference to the same object, not a copy, so CancelEdit reads back
-				// the current values.
-				this.oldItem = this;
+				// This stores a shallow copy of the object, so CancelEdit reads back the values
+				// held when editing began.
+				this.oldItem = (cServiceInvoice)this.MemberwiseClone();
 				this.IsEditing = true;
 				base.HasChanged = true;
 			}
