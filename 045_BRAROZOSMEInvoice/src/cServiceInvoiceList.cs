@@ -132,9 +132,7 @@ namespace BRAROZO.SME.Invoice
 					objInstance.InvoiceNumber = Int32.Parse ( objReader [ Resource.InvoiceNumber ].ToString () ) ;
 					objInstance.InvoiceReference = objReader [ Resource.InvoiceReference ].ToString () ;
 					objInstance.LedgerTransactionNumber = Int32.Parse ( objReader [ Resource.LedgerTransNum ].ToString () ) ;
-					// The discount value is parsed from the user reference column, so a
-					// non-numeric user reference throws and stops the load.
-					objInstance.BaseDiscountValue = Double.Parse ( objReader [ Resource.UserRef ].ToString () ) ;
+					objInstance.BaseDiscountValue = Double.Parse ( objReader [ Resource.DiscountAmount ].ToString () ) ;
 					objInstance.DiscountCode.Code = objReader [ Resource.DiscountCode ].ToString () ;
 					objInstance.DeliveryAddress.AddressContact = objReader [ Resource.DelAddressName ].ToString () ;
 					objInstance.DeliveryAddress.Address1 = objReader [ Resource.DelAddress1 ].ToString () ;
@@ -160,9 +158,8 @@ namespace BRAROZO.SME.Invoice
 			// Add the lines.
 			foreach ( cServiceInvoice instance in objArray )
 			{
-				// Lines are loaded with the list's own connection string, not the one passed to
-				// Populate, so ConnectionBroker must be set beforehand.
-				instance.Lines.Populate ( this.ConnectionBroker , instance.InvoiceID ) ;
+				// Lines are loaded with the connection string passed to Populate.
+				instance.Lines.Populate ( connectBroker , instance.InvoiceID ) ;
 			}
 
 			// Load narratives.
@@ -172,7 +169,7 @@ namespace BRAROZO.SME.Invoice
 			// it before this call.
 			foreach ( cServiceInvoice instance in this )
 			{
-				objNarrs = QueryLibInvoice.SelectNarratives ( this.ConnectionBroker , instance.InvoiceID ) ;
+				objNarrs = QueryLibInvoice.SelectNarratives ( connectBroker , instance.InvoiceID ) ;
 				if ( objNarrs != null )
 				{
 					while ( objNarrs.Read () )
