@@ -267,6 +267,7 @@ namespace BRAROZO.SME.Invoice
 			{
 				e.Source = DateTime.Now.ToShortDateString()+ " " + DateTime.Now.ToShortTimeString() + " : BRAROZO.SME.Invoice.cServiceLine.Save()";
 				base.AddMessage(e);
+				return this.InvoiceLine;
 			}
 			
 
