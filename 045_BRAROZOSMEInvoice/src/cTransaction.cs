@@ -412,18 +412,18 @@ namespace BRAROZO.SME.Invoice
 
 		/// <summary>
 		/// Skipped for an unsaved header (InvoiceID 0) or when Pessimistic is false. Otherwise a
-		/// fresh instance is refreshed, and it throws when that instance's LastChange is later than
-		/// the current clock.
+		/// fresh instance of the same type is refreshed, and it throws when that instance's
+		/// LastChange is later than this object's LastChange.
 		/// </summary>
 		protected void CheckForNewer()
 		{
 			if (InvoiceID != 0 && Pessimistic) 
 			{
-				cTransaction dirty = new cTransaction(ConnectionBroker);
+				cTransaction dirty = (cTransaction)Activator.CreateInstance(GetType());
 				dirty.InvoiceID = this.InvoiceID;
 				dirty.ConnectionBroker = ConnectionBroker;
 				dirty.Refresh();
-				if (dirty.LastChange.CompareTo(DateTime.Now)>0)
+				if (dirty.LastChange.CompareTo(this.LastChange)>0)
 					throw new Exception("A newer version of this invoice exists in database");
 			}
 		}
@@ -528,7 +528,7 @@ namespace BRAROZO.SME.Invoice
 		{
 			if (!IsEditing)
 			{
-				oldItem = this;
+				oldItem = (cTransaction)this.MemberwiseClone();
 				IsEditing = true;
 				hasChanged = true;
 			}
