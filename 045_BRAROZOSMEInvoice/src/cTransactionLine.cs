@@ -504,7 +504,7 @@ namespace BRAROZO.SME.Invoice
 					if (BaseNet != 0)
 						return Math.Round(BaseNet * ConvRate * (VATCode.Rate / 100), 2);
 					else
-						return Math.Round(BaseGross - Math.Round((BaseGross / (ConvRate * ((VATCode.Rate / 100) + 1))),2),2);
+						return Math.Round(BaseGross * ConvRate - Math.Round(((BaseGross * ConvRate) / ((VATCode.Rate / 100) + 1)),2),2);
 				else
 					return 0;
 			}
@@ -648,7 +648,7 @@ namespace BRAROZO.SME.Invoice
 		{
 			if (!IsEditing)
 			{
-				oldItem = this;
+				oldItem = (cTransactionLine)this.MemberwiseClone();
 				IsEditing = true;
 				hasChanged = true;
 			}
