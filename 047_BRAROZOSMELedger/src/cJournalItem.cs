@@ -80,7 +80,7 @@ namespace BRAROZO.SME.Ledger
 		public virtual double DefaultVatAmount{
 			get{
 				if(VATCode!=null)
-					return Math.Round(BaseAmount - (BaseAmount*ConversionRate)/((VATCode.Rate/100d)+1), 2);
+					return Math.Round((BaseAmount*ConversionRate) - (BaseAmount*ConversionRate)/((VATCode.Rate/100d)+1), 2);
 				return 0;
 			}
 		}
