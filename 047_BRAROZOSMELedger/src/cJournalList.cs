@@ -19,18 +19,24 @@ namespace BRAROZO.SME.Ledger
 			System.Data.OleDb.OleDbDataReader objReader = QueryLibLedger.SelectLedger(connectBroker, queryType);
 
 			// If there is no reader, the list is left unchanged.
-			if(objReader != null)
-				PopulateDetails(connectBroker, objReader);
-			if(objReader != null && !objReader.IsClosed)objReader.Close();
+			try{
+				if(objReader != null)
+					PopulateDetails(connectBroker, objReader);
+			}finally{
+				if(objReader != null && !objReader.IsClosed)objReader.Close();
+			}
 		}
 		/// <summary>
 		/// This method populates the collection
 		/// </summary>
 		public void Populate(String connectBroker, int nNominalID, bool bGroup){
 			System.Data.OleDb.OleDbDataReader objReader = QueryLibLedger.SelectLedger(connectBroker, nNominalID, bGroup);
-			if(objReader != null)
+			try{
+				if(objReader != null)
 					PopulateDetails(connectBroker, objReader);
-			if(objReader != null && !objReader.IsClosed)objReader.Close();
+			}finally{
+				if(objReader != null && !objReader.IsClosed)objReader.Close();
+			}
 		}
 		/// <summary>
 		/// This method populates the collection
@@ -38,9 +44,12 @@ namespace BRAROZO.SME.Ledger
 		public void Populate(String connectBroker, int nNominalID, int nPeriodStart, int nPeriodEnd, bool bGroup){
 			System.Data.OleDb.OleDbDataReader objReader = QueryLibLedger.SelectLedger(connectBroker, nNominalID, nPeriodStart, nPeriodEnd, bGroup);
 
-			if(objReader != null)
-				PopulateDetails(connectBroker, objReader);
-			if(objReader != null && !objReader.IsClosed)objReader.Close();
+			try{
+				if(objReader != null)
+					PopulateDetails(connectBroker, objReader);
+			}finally{
+				if(objReader != null && !objReader.IsClosed)objReader.Close();
+			}
 		}
 		/// <summary>
 		/// This method populates the collection
@@ -48,9 +57,12 @@ namespace BRAROZO.SME.Ledger
 		public void Populate(String connectBroker, int nNominalID, DateTime StartDate, DateTime EndDate, bool bGroup){
 			System.Data.OleDb.OleDbDataReader objReader = QueryLibLedger.SelectLedger(connectBroker, nNominalID, StartDate, EndDate, bGroup);
 
-			if(objReader != null)
-				PopulateDetails(connectBroker, objReader);
-			if(objReader != null && !objReader.IsClosed)objReader.Close();
+			try{
+				if(objReader != null)
+					PopulateDetails(connectBroker, objReader);
+			}finally{
+				if(objReader != null && !objReader.IsClosed)objReader.Close();
+			}
 		}
 		/// <summary>
 		///	This method populates the collction reader details
