@@ -322,6 +322,7 @@ namespace BRAROZO.SME.Ledger
 			{
 				ex.Source = DateTime.Now.ToShortDateString() + " " + DateTime.Now.ToShortTimeString() + " : BRAROZO.SME.Invoice.cLedgerItem.Save()";
 				AddMessage(ex);
+				return 0;
 			}
 
 			if(AfterSave!=null){AfterSave(this);}
@@ -501,8 +502,8 @@ namespace BRAROZO.SME.Ledger
 
 		public virtual void CancelEdit()
 		{
-			// Only the fields listed here are restored. The amount, conversion rate, period id,
-			// VAT fields and narrative keep their edited values.
+			// Only the fields listed here are restored. The VAT fields and narrative keep their
+			// edited values.
 			if(IsEditing)
 			{
 				this.BaseAmount = oldItem.BaseAmount;
@@ -516,6 +517,10 @@ namespace BRAROZO.SME.Ledger
 				this.TransactionType = oldItem.TransactionType;
 				this.TransDate = oldItem.TransDate;
 				this.UserReference = oldItem.UserReference;
+				this.dAmount = oldItem.dAmount;
+				this.ConversionRate = oldItem.ConversionRate;
+				this.PeriodID = oldItem.PeriodID;
+				this.hasChanged = oldItem.hasChanged;
 				IsEditing = false;
 				oldItem = null;
 			}
@@ -529,8 +534,8 @@ namespace BRAROZO.SME.Ledger
 				// with the snapshot, so changes made inside them are not undone.
 				oldItem = (cLedgerItem)this.MemberwiseClone();
 				IsEditing = true;
-				// The entry is flagged as changed as soon as editing starts, and CancelEdit does
-				// not clear the flag.
+				// The entry is flagged as changed as soon as editing starts, and CancelEdit restores
+				// the earlier flag.
 				this.hasChanged = true;
 			}
 		}
