@@ -24,9 +24,9 @@ namespace BRAROZO.SME.Licensing
 		/// <summary>
 		/// Gets or sets the element at the specified index.
 		/// </summary>
-		public BackupDetailsList this[int index]
+		public BackupDetails this[int index]
 		{
-			get { return ((BackupDetailsList)(List[index])); }
+			get { return ((BackupDetails)(List[index])); }
 			set { List[index] = value; }
 		}
 	
