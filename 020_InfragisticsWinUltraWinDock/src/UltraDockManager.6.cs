@@ -116,7 +116,7 @@ namespace Infragistics.Win.UltraWinDock
 				{
 					// Passing true forces creation, so this recursion cannot come back into the
 					// pool branch.
-					dockableWindow = this.CreateDockableWindow( inherited, true );
+					return this.CreateDockableWindow( inherited, true );
 				}
 			}
 			else
