@@ -125,11 +125,12 @@ namespace BRAROZO.SME.Controls.Extended
 	}
 
 		/// <summary>
-		/// Selects all on entry; base.OnEnter is not called.
+		/// Selects all on entry; Enter handlers are raised.
 		/// </summary>
 		protected override void OnEnter(System.EventArgs e)
 		{
 			this.SelectAll ();
+			base.OnEnter (e);
 		}
 
 		protected override void OnLeave(System.EventArgs e)
