@@ -201,11 +201,9 @@ namespace BRAROZO.SME.Controls.Extended
 				errorEvent(this, errOccurred);
 			}
 		}
-		/// <summary>
-		/// base.OnEnter is never called, so Enter event handlers never run for this control.
-		/// </summary>
 		protected override void OnEnter(System.EventArgs e)
 		{
+			base.OnEnter(e);
 		}
 	}
 }
