@@ -138,12 +138,12 @@ namespace BRAROZO.SME.Controls.Extended
 		}
 
 		/// <summary>
-		/// base.OnEnter is not called, so Enter event handlers never run. Entering the box selects
-		/// all text, so typing replaces it.
+		/// Entering the box selects all text, so typing replaces it.
 		/// </summary>
 		protected override void OnEnter(System.EventArgs e)
 		{			
 			base.SelectAll();
+			base.OnEnter(e);
 		}
 
 		protected override void OnLeave(System.EventArgs e)
