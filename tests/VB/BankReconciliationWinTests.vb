@@ -34,6 +34,7 @@ Public Class BankReconciliationWinTests
         Dim account As New cBankAccount(connect)
         account.ContactID = bank.Save()
         account.NominalAccount = engine.GetNominalAccount("6400")
+        account.AccountType = 1 ' Savings
         account.Save()
         For Each amount As Double In New Double() {100, 47.5}
             Dim payments As New cJournalList
@@ -86,6 +87,10 @@ Public Class BankReconciliationWinTests
         stored.NominalAccount.AccountID = account.NominalAccount.AccountID
         stored.Refresh()
         Assert.Equal(-147.5, stored.ReconciledBalance, 2)
+        ' Still a savings account after the save.
+        Dim accounts As New cBankAccountList
+        accounts.Populate(connect, account.NominalAccount.AccountID, True)
+        Assert.Equal(1, accounts.Items(account.NominalAccount.AccountID).AccountType)
     End Sub
 
 End Class
