@@ -85,5 +85,19 @@ namespace FinApp.Tests
             Assert.False(contact.IsCustomer);
             Assert.True(contact.IsSupplier);
         }
+
+        [Fact]
+        public void CancelledAddressEditPutsTheOldValuesBack()
+        {
+            cAddress address = Address("", "Leeds");
+            // A grid begins the edit again for each cell it edits.
+            address.BeginEdit();
+            address.Town = "York";
+            address.BeginEdit();
+            address.Address1 = "2 Low Lane";
+            address.CancelEdit();
+            Assert.Equal("Leeds", address.Town);
+            Assert.Equal("1 High Street", address.Address1);
+        }
     }
 }
