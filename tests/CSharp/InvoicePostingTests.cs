@@ -80,5 +80,53 @@ namespace FinApp.Tests
             posted.Refresh();
             Assert.Equal(120.0, posted.BalNow, 2);
         }
+
+        /// <summary>
+        /// A sales credit note first posted to a date with no open period (the screen says "Please
+        /// change the Transaction Date") and then posted again on an open date lowers the customer's
+        /// balance by its gross, as if posted once.
+        /// </summary>
+        [Fact]
+        public void CreditNoteRepostedAfterAClosedPeriodLowersTheCustomerBalance()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
+            Directory.CreateDirectory(dir);
+            string file = Path.Combine(dir, "Books.mdb");
+            cCompany company = new cCompany();
+            company.Name = "Credit Test Ltd";
+            appEngine.NewCompany(company, file, "", "", true, ChartType.Standard, NominalFormat.Limited, null);
+            string connection = GLOBALS.DBProvider + file + ";";
+            appEngine.ImportCharts(connection);
+            new CalculatePeriodEndDates().Calculate(connection, PeriodEndType.Monthly, new DateTime(2026, 1, 31), true, false);
+            cCustomer customer = new cCustomer(connection);
+            customer.Code = "ACME";
+            customer.Name = "Acme Ltd";
+            int contactId = customer.Save();
+
+            appEngine engine = new appEngine(connection, true);
+            cSalesInvoice invoice = engine.RaiseManualInvoice(InvoiceSubType.CreditNote);
+            invoice.TransDate = new DateTime(2000, 1, 1);
+            invoice.CurrCode = engine.GetCurrencyCode("GBP");
+            invoice.ConvRate = 1;
+            invoice.Contact.ContactID = contactId;
+            invoice.Reference = "1";
+            cTransactionLine line = new cTransactionLine(engine.ConnectionBroker, VatLedger.Vat_Ledger_Sales);
+            line.NominalAccount = engine.GetNominalAccount("4000");
+            line.VATCode = engine.GetVatCode(1);
+            line.BaseNet = 100;
+            line.BaseVat = line.DefaultVatAmount;
+            line.BaseGross = line.BaseNet + line.BaseVat;
+            invoice.Lines.Add(line);
+            invoice.TotalInvoice();
+
+            Assert.Equal(1, engine.PostManualSalesInvoice(invoice, engine.LookupCodes.Counters.SalesCount, false));
+            invoice.TransDate = new DateTime(2026, 3, 31);
+            Assert.Equal(-1, engine.PostManualSalesInvoice(invoice, engine.LookupCodes.Counters.SalesCount, false));
+
+            cCustomer posted = new cCustomer(connection);
+            posted.ContactID = contactId;
+            posted.Refresh();
+            Assert.Equal(-120.0, posted.BalNow, 2);
+        }
     }
 }
