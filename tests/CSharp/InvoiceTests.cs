@@ -70,5 +70,29 @@ namespace FinApp.Tests
             Assert.Equal(60.30, second.BaseGross, 2);
             Assert.Equal("1", second.VATCode.Code);
         }
+
+        [Fact]
+        public void LineEditCancelledBeforeSavingKeepsItsAmount()
+        {
+            string company = CompanyFile.New();
+            cSalesInvoice invoice = new cSalesInvoice(company);
+            invoice.TransDate = new DateTime(2026, 3, 31);
+            invoice.Type = (int)InvoiceType.TradingInvoice;
+            invoice.ConvRate = 1;
+            invoice.CurrCode.CurrencyCode = "GBP";
+            cTransactionLine line = Line(company, 4000, 100, 20);
+            invoice.Lines.Add(line);
+            line.BeginEdit();
+            line.BaseNet = 999;
+            line.CancelEdit();
+            invoice.TotalInvoice();
+            int id = invoice.Save();
+
+            cSalesInvoice read = new cSalesInvoice(company);
+            read.InvoiceID = id;
+            read.Refresh();
+            Assert.Equal(100, ((cTransactionLine)read.Lines[0]).BaseNet, 2);
+            Assert.Equal(100, read.BaseInvoiceNet, 2);
+        }
     }
 }
