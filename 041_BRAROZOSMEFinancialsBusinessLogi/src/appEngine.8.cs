@@ -367,17 +367,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                 m_objTransaction = null;
                 m_objConnection = null;
                 if ( !bPosted && salesInvoice.SubType == 4 )
-                {
-                    salesInvoice.BaseVatTotal = -1 * salesInvoice.BaseVatTotal;
-                    salesInvoice.BaseInvoiceNet = -1 * salesInvoice.BaseInvoiceNet;
-                    salesInvoice.BaseInvoiceTotal = -1 * salesInvoice.BaseInvoiceTotal;
-                    foreach ( cTransactionLine oFlipped in alFlipped )
-                    {
-                        oFlipped.BaseNet = -1 * oFlipped.BaseNet;
-                        oFlipped.BaseVat = -1 * oFlipped.BaseVat;
-                        oFlipped.BaseGross = -1 * oFlipped.BaseGross;
-                    }
-                }
+                    RestoreCreditNoteSigns( salesInvoice, alFlipped );
             }
         }
 
@@ -701,17 +691,24 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                 m_objTransaction = null;
                 m_objConnection = null;
                 if ( !bPosted && salesInvoice.SubType == 4 )
-                {
-                    salesInvoice.BaseVatTotal = -1 * salesInvoice.BaseVatTotal;
-                    salesInvoice.BaseInvoiceNet = -1 * salesInvoice.BaseInvoiceNet;
-                    salesInvoice.BaseInvoiceTotal = -1 * salesInvoice.BaseInvoiceTotal;
-                    foreach ( cGoodsLine oFlipped in alFlipped )
-                    {
-                        oFlipped.BaseNet = -1 * oFlipped.BaseNet;
-                        oFlipped.BaseVat = -1 * oFlipped.BaseVat;
-                        oFlipped.BaseGross = -1 * oFlipped.BaseGross;
-                    }
-                }
+                    RestoreCreditNoteSigns( salesInvoice, alFlipped );
+            }
+        }
+
+        /// <summary>
+        /// Puts back the signs that posting a credit note negated on its header totals and on the
+        /// lines in alFlipped, for a posting that did not commit.
+        /// </summary>
+        private static void RestoreCreditNoteSigns( cSalesInvoice salesInvoice, ArrayList alFlipped )
+        {
+            salesInvoice.BaseVatTotal = -1 * salesInvoice.BaseVatTotal;
+            salesInvoice.BaseInvoiceNet = -1 * salesInvoice.BaseInvoiceNet;
+            salesInvoice.BaseInvoiceTotal = -1 * salesInvoice.BaseInvoiceTotal;
+            foreach ( cTransactionLine oFlipped in alFlipped )
+            {
+                oFlipped.BaseNet = -1 * oFlipped.BaseNet;
+                oFlipped.BaseVat = -1 * oFlipped.BaseVat;
+                oFlipped.BaseGross = -1 * oFlipped.BaseGross;
             }
         }
     }
