@@ -22,15 +22,7 @@ namespace FinApp.Tests
 
         static appEngine Company(out string connection)
         {
-            string dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
-            Directory.CreateDirectory(dir);
-            string file = Path.Combine(dir, "Books.mdb");
-            cCompany company = new cCompany();
-            company.Name = "Reconcile Ltd";
-            appEngine.NewCompany(company, file, "", "", true, ChartType.Standard, NominalFormat.Limited, null);
-            connection = GLOBALS.DBProvider + file + ";";
-            appEngine.ImportCharts(connection);
-            new CalculatePeriodEndDates().Calculate(connection, PeriodEndType.Monthly, new DateTime(2026, 1, 31), true, false);
+            connection = CompanyFile.NewCompany("Reconcile Ltd");
             return new appEngine(connection, true);
         }
 

@@ -17,40 +17,10 @@ namespace FinApp.Tests
     /// </summary>
     public class ContactsWithoutAddressTests
     {
-        static string Company()
-        {
-            string dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
-            Directory.CreateDirectory(dir);
-            string file = Path.Combine(dir, "Books.mdb");
-            cCompany company = new cCompany();
-            company.Name = "No Address Ltd";
-            appEngine.NewCompany(company, file, "", "", true, ChartType.Standard, NominalFormat.Limited, null);
-            string connection = GLOBALS.DBProvider + file + ";";
-            appEngine.ImportCharts(connection);
-            new CalculatePeriodEndDates().Calculate(connection, PeriodEndType.Monthly, new DateTime(2026, 1, 31), true, false);
-            return connection;
-        }
-
-        static void AddLine(appEngine engine, cTransaction invoice, string nominal, VatLedger ledger)
-        {
-            invoice.TransDate = new DateTime(2026, 3, 31);
-            invoice.CurrCode = engine.GetCurrencyCode("GBP");
-            invoice.ConvRate = 1;
-            invoice.Reference = "1";
-            cTransactionLine line = new cTransactionLine(engine.ConnectionBroker, ledger);
-            line.NominalAccount = engine.GetNominalAccount(nominal);
-            line.VATCode = engine.GetVatCode(1);
-            line.BaseNet = 100;
-            line.BaseVat = line.DefaultVatAmount;
-            line.BaseGross = line.BaseNet + line.BaseVat;
-            invoice.Lines.Add(line);
-            invoice.TotalInvoice();
-        }
-
         [Fact]
         public void SalesInvoiceLeavesTheCustomerAndRaisesItsBalance()
         {
-            string connection = Company();
+            string connection = CompanyFile.NewCompany("No Address Ltd");
             cCustomer customer = new cCustomer(connection);
             customer.Code = "ACME";
             customer.Name = "Acme Ltd";
@@ -60,7 +30,7 @@ namespace FinApp.Tests
 
             cSalesInvoice invoice = engine.RaiseManualInvoice(InvoiceSubType.Regular);
             invoice.Contact.ContactID = id;
-            AddLine(engine, invoice, "4000", VatLedger.Vat_Ledger_Sales);
+            CompanyFile.AddLine(engine, invoice, "4000", VatLedger.Vat_Ledger_Sales);
             Assert.Equal(-1, engine.PostManualSalesInvoice(invoice, engine.LookupCodes.Counters.SalesCount, false));
 
             cCustomer posted = new cCustomer(connection);
@@ -75,7 +45,7 @@ namespace FinApp.Tests
         [Fact]
         public void PurchaseInvoiceLeavesTheSupplierAndRaisesItsBalance()
         {
-            string connection = Company();
+            string connection = CompanyFile.NewCompany("No Address Ltd");
             cSupplier supplier = new cSupplier(connection);
             supplier.Code = "PAPER";
             supplier.Name = "Paper Co";
@@ -85,7 +55,7 @@ namespace FinApp.Tests
 
             cPurchaseInvoice invoice = engine.RaisePurchaseInvoice(InvoiceSubType.Regular);
             invoice.Contact.ContactID = id;
-            AddLine(engine, invoice, "5000", VatLedger.Vat_Ledger_Purchases);
+            CompanyFile.AddLine(engine, invoice, "5000", VatLedger.Vat_Ledger_Purchases);
             Assert.Equal(-1, engine.PostPurchaseInvoice(invoice, engine.LookupCodes.Counters.PurchCount, false));
 
             cSupplier posted = new cSupplier(connection);
@@ -99,7 +69,7 @@ namespace FinApp.Tests
         [Fact]
         public void BankPaymentLeavesTheBanksName()
         {
-            string connection = Company();
+            string connection = CompanyFile.NewCompany("No Address Ltd");
             cBank bank = new cBank(connection);
             bank.Code = "HSBC";
             bank.Name = "High Street Bank";

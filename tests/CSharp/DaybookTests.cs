@@ -40,15 +40,7 @@ namespace FinApp.Tests
         [Fact]
         public void DayBooksAndAuditTrailShowThePostedInvoices()
         {
-            string dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
-            Directory.CreateDirectory(dir);
-            string file = Path.Combine(dir, "Books.mdb");
-            cCompany company = new cCompany();
-            company.Name = "Daybook Test Ltd";
-            appEngine.NewCompany(company, file, "", "", true, ChartType.Standard, NominalFormat.Limited, null);
-            string connection = GLOBALS.DBProvider + file + ";";
-            appEngine.ImportCharts(connection);
-            new CalculatePeriodEndDates().Calculate(connection, PeriodEndType.Monthly, new DateTime(2026, 1, 31), true, false);
+            string connection = CompanyFile.NewCompany("Daybook Test Ltd");
             cCustomer customer = new cCustomer(connection);
             customer.Code = "ALPHA";
             customer.Name = "Alpha Stores";

@@ -21,15 +21,7 @@ namespace FinApp.Tests
         [Fact]
         public void PostedSalesInvoiceBalancesTheLedgerAndRaisesTheCustomerBalance()
         {
-            string dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
-            Directory.CreateDirectory(dir);
-            string file = Path.Combine(dir, "Books.mdb");
-            cCompany company = new cCompany();
-            company.Name = "Posting Test Ltd";
-            company = appEngine.NewCompany(company, file, "", "", true, ChartType.Standard, NominalFormat.Limited, null);
-            string connection = GLOBALS.DBProvider + file + ";";
-            appEngine.ImportCharts(connection);
-            new CalculatePeriodEndDates().Calculate(connection, PeriodEndType.Monthly, new DateTime(2026, 1, 31), true, false);
+            string connection = CompanyFile.NewCompany("Posting Test Ltd");
             cCustomer customer = new cCustomer(connection);
             customer.Code = "ACME";
             customer.Name = "Acme Ltd";
@@ -40,19 +32,8 @@ namespace FinApp.Tests
 
             appEngine engine = new appEngine(connection, true);
             cSalesInvoice invoice = engine.RaiseManualInvoice(InvoiceSubType.Regular);
-            invoice.TransDate = new DateTime(2026, 3, 31);
-            invoice.CurrCode = engine.GetCurrencyCode("GBP");
-            invoice.ConvRate = 1;
             invoice.Contact.ContactID = contactId;
-            invoice.Reference = "1";
-            cTransactionLine line = new cTransactionLine(engine.ConnectionBroker, VatLedger.Vat_Ledger_Sales);
-            line.NominalAccount = engine.GetNominalAccount("4000");
-            line.VATCode = engine.GetVatCode(1);
-            line.BaseNet = 100;
-            line.BaseVat = line.DefaultVatAmount;
-            line.BaseGross = line.BaseNet + line.BaseVat;
-            invoice.Lines.Add(line);
-            invoice.TotalInvoice();
+            CompanyFile.AddLine(engine, invoice, "4000", VatLedger.Vat_Ledger_Sales);
 
             // -1 is a committed posting; 1 would be a date outside the ledger's open periods.
             Assert.Equal(-1, engine.PostManualSalesInvoice(invoice, engine.LookupCodes.Counters.SalesCount, false));
@@ -89,15 +70,7 @@ namespace FinApp.Tests
         [Fact]
         public void CreditNoteRepostedAfterAClosedPeriodLowersTheCustomerBalance()
         {
-            string dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
-            Directory.CreateDirectory(dir);
-            string file = Path.Combine(dir, "Books.mdb");
-            cCompany company = new cCompany();
-            company.Name = "Credit Test Ltd";
-            appEngine.NewCompany(company, file, "", "", true, ChartType.Standard, NominalFormat.Limited, null);
-            string connection = GLOBALS.DBProvider + file + ";";
-            appEngine.ImportCharts(connection);
-            new CalculatePeriodEndDates().Calculate(connection, PeriodEndType.Monthly, new DateTime(2026, 1, 31), true, false);
+            string connection = CompanyFile.NewCompany("Credit Test Ltd");
             cCustomer customer = new cCustomer(connection);
             customer.Code = "ACME";
             customer.Name = "Acme Ltd";
@@ -105,19 +78,9 @@ namespace FinApp.Tests
 
             appEngine engine = new appEngine(connection, true);
             cSalesInvoice invoice = engine.RaiseManualInvoice(InvoiceSubType.CreditNote);
-            invoice.TransDate = new DateTime(2000, 1, 1);
-            invoice.CurrCode = engine.GetCurrencyCode("GBP");
-            invoice.ConvRate = 1;
             invoice.Contact.ContactID = contactId;
-            invoice.Reference = "1";
-            cTransactionLine line = new cTransactionLine(engine.ConnectionBroker, VatLedger.Vat_Ledger_Sales);
-            line.NominalAccount = engine.GetNominalAccount("4000");
-            line.VATCode = engine.GetVatCode(1);
-            line.BaseNet = 100;
-            line.BaseVat = line.DefaultVatAmount;
-            line.BaseGross = line.BaseNet + line.BaseVat;
-            invoice.Lines.Add(line);
-            invoice.TotalInvoice();
+            CompanyFile.AddLine(engine, invoice, "4000", VatLedger.Vat_Ledger_Sales);
+            invoice.TransDate = new DateTime(2000, 1, 1);
 
             Assert.Equal(1, engine.PostManualSalesInvoice(invoice, engine.LookupCodes.Counters.SalesCount, false));
             invoice.TransDate = new DateTime(2026, 3, 31);

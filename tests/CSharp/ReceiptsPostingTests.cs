@@ -20,20 +20,6 @@ namespace FinApp.Tests
     {
         static readonly DateTime Day = new DateTime(2026, 1, 31);
 
-        static string NewCompany()
-        {
-            string dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
-            Directory.CreateDirectory(dir);
-            string file = Path.Combine(dir, "Books.mdb");
-            cCompany company = new cCompany();
-            company.Name = "Receipts Test Ltd";
-            appEngine.NewCompany(company, file, "", "", true, ChartType.Standard, NominalFormat.Limited, null);
-            string connection = GLOBALS.DBProvider + file + ";";
-            appEngine.ImportCharts(connection);
-            new CalculatePeriodEndDates().Calculate(connection, PeriodEndType.Monthly, new DateTime(2026, 1, 31), true, false);
-            return connection;
-        }
-
         static int Count(string connection, string sql)
         {
             using (OleDbConnection conn = new OleDbConnection(connection))
@@ -63,7 +49,7 @@ namespace FinApp.Tests
         [Fact]
         public void SalesReceiptAllocatedToAnInvoiceIsPosted()
         {
-            string connection = NewCompany();
+            string connection = CompanyFile.NewCompany("Receipts Test Ltd");
             cCustomer customer = new cCustomer(connection);
             customer.Code = "ACME";
             customer.Name = "Acme Ltd";
@@ -108,7 +94,7 @@ namespace FinApp.Tests
         [Fact]
         public void PurchasePaymentAllocatedToAnInvoiceIsPosted()
         {
-            string connection = NewCompany();
+            string connection = CompanyFile.NewCompany("Receipts Test Ltd");
             cSupplier supplier = new cSupplier(connection);
             supplier.Code = "SUPP";
             supplier.Name = "Supplies Ltd";
