@@ -34,9 +34,9 @@ namespace BRAROZO.SME.Period
 			int requiredNumberOfPeriodsToCalculate = defaultPeriodCount - changedPeriod.PeriodNo;
 			DateTime yearEnd = allPeriods[allPeriods.Count-1].PeriodEndDate;
 			TimeSpan remainingDays = yearEnd - changedPeriod.PeriodEndDate;
-			// When the changed period is the last default period this divides by zero; e.g. 210
-			// days over 7 periods gives 30.
-			int averageDays = remainingDays.Days / requiredNumberOfPeriodsToCalculate;
+			// When the changed period is the last default period there is nothing to spread and the
+			// average is 0; e.g. 210 days over 7 periods gives 30.
+			int averageDays = requiredNumberOfPeriodsToCalculate != 0 ? remainingDays.Days / requiredNumberOfPeriodsToCalculate : 0;
 
 			cPeriodList recalculatedPeriods = m_PeriodCalculator.CalculatePeriodsAdHoc(changedPeriod.PeriodEndDate,yearEnd,
 				averageDays,requiredNumberOfPeriodsToCalculate,changedPeriod.PeriodNo,changedPeriod.Schedule);
