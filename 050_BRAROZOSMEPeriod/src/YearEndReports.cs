@@ -659,7 +659,7 @@ namespace BRAROZO.SME.Period
 				}
 				else
 				{
-					m_crBalSheet.SetParameterValue("pfReportTitle", "Balance Sheet for Period Ending : " + FinalPeriod.PeriodEndDate.ToShortDateString());
+					m_crBalSheet.SetParameterValue("pfReportTitle", "Balance Sheet for Period Ending : " + RunDate.ToShortDateString());
 				}
 				m_crBalSheet.SetParameterValue("pfDateTY",RunDate);
 				m_crBalSheet.SetParameterValue("pfDateLY",PrevRunDate);
@@ -912,8 +912,10 @@ namespace BRAROZO.SME.Period
 					dblBalanceLY = -YearEndReports.SharedFunctions.GetNominalGroupBalance(ConnectionString, sNomGrp, nPeriodYearID - 1, nPeriodID - 1, DraftFormat);
 				}
 
-				// Stock is added only when this year or last year is non-zero. It takes the
-				// section text left by the assets loop and the fixed sub group letter "Z".
+				// Stock is added only when this year or last year is non-zero. It is placed under
+				// current assets with the fixed sub group letter "Z".
+				sSection = "CURRENT ASSETS";
+				nReportSubSection = 2;
 				if (!(dblBalanceTY == 0) || !(dblBalanceLY == 0))
 					AddMiscellaneousRowToBalsheetRecordset(tblBalanceSheet, sNomGrp, "Z", sSection, "Stock", nReportSection, nReportSubSection, dblBalanceTY, dblBalanceLY);
 
@@ -958,6 +960,10 @@ namespace BRAROZO.SME.Period
 					// initialise variables
 					bAsset = false;
 					bLiability = false;
+					dblAssetValue = 0;
+					dblTempTotalAssets = 0;
+					dblLiabilityValue = 0;
+					dblTempTotalLiabs = 0;
 
 					// get balances
 					dblBalanceTY = oNomSubGroup.GetBalance(sGroup, oItem.SubGroup, nPeriodYearID, nPeriodID, DraftFormat);
