@@ -25,7 +25,7 @@ namespace BRAROZO.SME.Period
 		/// 1 January 1801 marks an end date that has not been set; cVATPeriodList builds its
 		/// periods from the database instead.
 		/// </summary>
-		private DateTime dtPeriodEndDate = DateTime.Parse("01 January 1801");
+		private DateTime dtPeriodEndDate = new DateTime(1801, 1, 1);
 		private bool bPessimistic = false;
 		private DateTime dtLastChange = DateTime.Now;
 		/// <summary>
