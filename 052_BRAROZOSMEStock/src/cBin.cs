@@ -148,7 +148,7 @@ namespace BRAROZO.SME.Stock
 		///<exception cref="">None</exception>
 		public void BeginEdit()
 		{
-			oldBin = this;
+			oldBin = (cBin)this.MemberwiseClone();
 			IsEditing = true;
 			// The bin is marked changed as soon as editing starts. cBinList.Update therefore saves
 			// any bin opened for editing, even if nothing was altered.
