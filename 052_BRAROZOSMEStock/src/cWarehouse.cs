@@ -256,7 +256,9 @@ namespace BRAROZO.SME.Stock
 		///<exception cref="">None</exception>
 		public void BeginEdit()
 		{
-			oldWarehouse = this;
+			oldWarehouse = new cWarehouse();
+			oldWarehouse.WarehouseID = nWarehouseID;
+			oldWarehouse.Description = sDesc;
 			// EndEdit leaves this flag set, so any warehouse opened for editing is saved by the
 			// next cWarehouseList.Update.
 			HasChanged = true;
