@@ -20,11 +20,10 @@ namespace BRAROZO.SME.Period
         private int nPeriodId = 0;
         private int nPeriodYearID = 0;
         /// <summary>
-        /// The date is parsed from text using the current culture. Until a real date is loaded,
-        /// this fixed default marks an unset date.
+        /// Until a real date is loaded, this fixed default marks an unset date.
         /// </summary>
-        private System.DateTime dtPeriodStartDate = System.DateTime.Parse("01 January 1801");
-        private System.DateTime dtPeriodEndDate = System.DateTime.Parse("01 January 1801");
+        private System.DateTime dtPeriodStartDate = new System.DateTime(1801, 1, 1);
+        private System.DateTime dtPeriodEndDate = new System.DateTime(1801, 1, 1);
         private bool bSalesPeriodEnd = false;
         private bool bPurchasePeriodEnd = false;
         private bool bNominalPeriodEnd = false;
