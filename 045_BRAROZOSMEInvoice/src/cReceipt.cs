@@ -20,7 +20,7 @@ namespace BRAROZO.SME.Invoice
 		private int nReceiptID = 0;
 		private cCustomer customer = null;
 		private cTransaction invoice = null;
-		private DateTime dtTransDate = DateTime.Parse("01 January 1801");
+		private DateTime dtTransDate = new DateTime(1801, 1, 1);
 		private string sReference = "";
 		private string sAllocationRef = "";
 		private string sPinSlipNo = "";
@@ -37,7 +37,7 @@ namespace BRAROZO.SME.Invoice
 		private OleDbConnection oleConnection = null;
 		private OleDbTransaction oleTransaction = null;
 		private cNarrative narrative = null;
-		private DateTime dtLastChange = DateTime.Parse("01 January 1801");
+		private DateTime dtLastChange = new DateTime(1801, 1, 1);
 		private bool bReverseUC = false;
 		// For creating customer collections and correctly acquiring VAT values in re-created invoices
 		private int nVatCodeID = 0;
