@@ -24,7 +24,7 @@ namespace BRAROZO.SME.Codes
 		/// <summary>
 		/// Every period has this fixed start. It is sent on save but never read back by Refresh.
 		/// </summary>
-		DateTime startDate = DateTime.Parse("01 Jan 1901");
+		DateTime startDate = new DateTime(1901, 1, 1);
 		/// <summary>
 		/// Until it is set, a new period ends at the moment it was constructed.
 		/// </summary>
