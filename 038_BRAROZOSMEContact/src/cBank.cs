@@ -719,7 +719,7 @@ namespace BRAROZO.SME.Contact
 	  private BRAROZO.SME.Codes.cCurrencyCode currCode = null;
 	  private double dPurchCreditLimit = 0.0;
 	  private double dSalesCreditLimit = 0.0;
-	  private DateTime dtLastInv = System.DateTime.Parse("01 January 1801");
+	  private DateTime dtLastInv = new System.DateTime(1801, 1, 1);
 	  private BRAROZO.SME.Codes.cNominalAccount nominalAccount = null;
 	  private double dBalTM = 0.0;
 	  private double dBalM1 = 0.0;
