@@ -105,7 +105,7 @@ namespace BRAROZO.SME.Contact
 		/// <summary>
 		/// Fixed placeholder until a list load or Refresh sets LastChange or a save stamps it.
 		/// </summary>
-		DateTime dtLastChange = DateTime.Parse("01 January 1900");
+		DateTime dtLastChange = new DateTime(1900, 1, 1);
 		ExceptionQueue exQueue = new ExceptionQueue();
 		cNarrative thisNarrative = new cNarrative();
 		cBankAccount oldAccount = null;
