@@ -31,19 +31,9 @@ namespace FinApp.Tests
 
         static void Fill(appEngine engine, cTransaction invoice, int contactId, string nominal, VatLedger ledger)
         {
+            CompanyFile.AddLine(engine, invoice, nominal, ledger);
             invoice.TransDate = Day;
-            invoice.CurrCode = engine.GetCurrencyCode("GBP");
-            invoice.ConvRate = 1;
             invoice.Contact.ContactID = contactId;
-            invoice.Reference = "1";
-            cTransactionLine line = new cTransactionLine(engine.ConnectionBroker, ledger);
-            line.NominalAccount = engine.GetNominalAccount(nominal);
-            line.VATCode = engine.GetVatCode(1);
-            line.BaseNet = 100;
-            line.BaseVat = line.DefaultVatAmount;
-            line.BaseGross = line.BaseNet + line.BaseVat;
-            invoice.Lines.Add(line);
-            invoice.TotalInvoice();
         }
 
         [Fact]
