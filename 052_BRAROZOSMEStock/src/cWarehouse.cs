@@ -256,9 +256,7 @@ namespace BRAROZO.SME.Stock
 		///<exception cref="">None</exception>
 		public void BeginEdit()
 		{
-			oldWarehouse = new cWarehouse();
-			oldWarehouse.WarehouseID = nWarehouseID;
-			oldWarehouse.Description = sDesc;
+			oldWarehouse = (cWarehouse)this.MemberwiseClone();
 			// EndEdit leaves this flag set, so any warehouse opened for editing is saved by the
 			// next cWarehouseList.Update.
 			HasChanged = true;
