@@ -1,13 +1,13 @@
 #!/bin/bash
-# Starts the program (009) under Mono: builds it if it is not built, writes the settings files the
+# Starts the program (BRAROZO.SME.Financials.Win.FinApp) under Mono: builds it if it is not built, writes the settings files the
 # program reads and does not create to /usr/share/BRAROZO (Mono's CommonApplicationData; needs write
 # access there), as an installer would, and runs it, under Xvfb when there is no display.
 set -e
 cd "$(dirname "$0")"
-B=009_BRAROZOSMEFinancialsWinFinApp/src/bin/Debug
-S=009_BRAROZOSMEFinancialsWinFinApp/src/Settings
+B=src/BRAROZO.SME.Financials.Win.FinApp/bin/Debug
+S=src/BRAROZO.SME.Financials.Win.FinApp/Settings
 D=/usr/share/BRAROZO
-[ -f $B/BRAROZO.SME.Financials.Win.FinApp.exe ] || dotnet build 009_BRAROZOSMEFinancialsWinFinApp/src/BRAROZO.SME.Financials.Win.FinApp.vbproj
+[ -f $B/BRAROZO.SME.Financials.Win.FinApp.exe ] || dotnet build src/BRAROZO.SME.Financials.Win.FinApp/BRAROZO.SME.Financials.Win.FinApp.vbproj
 mkdir -p $D
 cp -n $S/Common.XML $S/Defaults.XML $S/FinancialsSettings.xml $S/bktemp.dat $D/
 export LANG=en_GB.UTF-8 MONO_IOMAP=all MONO_HELP_VIEWER=xchm

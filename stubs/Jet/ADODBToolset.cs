@@ -1,4 +1,4 @@
-// Stand-in for the ADODBToolset COM helper (DBToolSetClass) that the data migration (002) calls to make a Jet
+// Stand-in for the ADODBToolset COM helper (DBToolSetClass) that the data migration (BRAROZO.Core.DataAccess.DataMigration) calls to make a Jet
 // file and save queries in it; it does that work through the ADOX stand-in beside it.
 namespace ADODBToolset
 {

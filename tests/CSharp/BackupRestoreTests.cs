@@ -13,7 +13,7 @@ using Xunit;
 namespace FinApp.Tests
 {
     /// <summary>
-    /// 034: a registered company file backed up by Backup.PerformBackup, then changed, then put back by
+    /// BRAROZO.SME.BackupRestore: a registered company file backed up by Backup.PerformBackup, then changed, then put back by
     /// Restore.RestoreFile (the company is found by its GUID in bk.dat and overwritten in place).
     /// bk.dat is found through Common.XML, set up as EngineTests does. The restore checks the file's
     /// version against Application.ProductVersion, which in the runner's own domain is the runner's

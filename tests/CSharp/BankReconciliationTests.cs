@@ -12,7 +12,7 @@ using Xunit;
 namespace FinApp.Tests
 {
     /// <summary>
-    /// Bank reconciliation (039 BankReconciliation over 045 cBankRecList): the lists the screen
+    /// Bank reconciliation (BRAROZO.SME.Contact.UI.Win BankReconciliation over BRAROZO.SME.Invoice cBankRecList): the lists the screen
     /// loads from its start date of 31/12/1899 hold a posted bank payment, and a tick saved on it
     /// is read back; receipts paid in on one payslip are one row, their bank postings under it.
     /// </summary>

@@ -7,7 +7,7 @@ using Xunit;
 namespace FinApp.Tests
 {
     /// <summary>
-    /// The business logic part's own classes (041) on a company file made by dataLayer.CreateNewDatabase,
+    /// The business logic part's own classes (BRAROZO.SME.Financials.BusinessLogic) on a company file made by dataLayer.CreateNewDatabase,
     /// running its saved queries.
     /// </summary>
     public class BusinessLogicQueriesTests

@@ -7,7 +7,7 @@ using Xunit;
 namespace FinApp.Tests
 {
     /// <summary>
-    /// Codes (036): a nominal account and a VAT code saved and read back through their own
+    /// Codes (BRAROZO.SME.Codes): a nominal account and a VAT code saved and read back through their own
     /// classes, on a company file made by dataLayer.CreateNewDatabase.
     /// </summary>
     public class CodesTests

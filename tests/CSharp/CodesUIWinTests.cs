@@ -14,7 +14,7 @@ using Xunit;
 namespace FinApp.Tests
 {
     /// <summary>
-    /// Codes screens (037): the nominal code picker on a company made by appEngine.NewCompany with
+    /// Codes screens (BRAROZO.SME.Codes.UI.Win): the nominal code picker on a company made by appEngine.NewCompany with
     /// the Standard chart of a limited company.
     /// </summary>
     public class CodesUIWinTests

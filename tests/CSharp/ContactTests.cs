@@ -7,7 +7,7 @@ using Xunit;
 namespace FinApp.Tests
 {
     /// <summary>
-    /// Contact (038): a customer and a supplier saved and read back through their own classes,
+    /// Contact (BRAROZO.SME.Contact): a customer and a supplier saved and read back through their own classes,
     /// on a company file made by dataLayer.CreateNewDatabase.
     /// </summary>
     public class ContactTests

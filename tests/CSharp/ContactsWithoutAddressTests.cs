@@ -12,7 +12,7 @@ using Xunit;
 namespace FinApp.Tests
 {
     /// <summary>
-    /// Contacts saved with no address (041 posting, 038 look-ups by contact): a sales invoice, a
+    /// Contacts saved with no address (BRAROZO.SME.Financials.BusinessLogic posting, BRAROZO.SME.Contact look-ups by contact): a sales invoice, a
     /// purchase invoice and a bank payment leave the contact as it was, with the balance moved.
     /// </summary>
     public class ContactsWithoutAddressTests

@@ -14,7 +14,7 @@ namespace FinApp.Tests
     public class DataFilesTests
     {
         // The company files ship beside BRAROZO.Core.DataAccess; the chart and central files beside
-        // their own parts (041, 049), read here from those parts' folders.
+        // their own parts (BRAROZO.SME.Financials.BusinessLogic, BRAROZO.SME.Licensing), read here from those parts' folders.
         static readonly string Bin = Path.GetDirectoryName(typeof(DataFilesTests).Assembly.Location);
         static readonly string Root = Path.GetFullPath(Path.Combine(Bin, "..", "..", "..", ".."));
 
@@ -42,7 +42,7 @@ namespace FinApp.Tests
                 Path.Combine(Bin, "financials_data.xml"), Path.Combine(Bin, "financials_query.xml"));
 
             // As appEngine.NewCompany loads the Standard chart of a limited company.
-            string charts = Path.Combine(Root, "041_BRAROZOSMEFinancialsBusinessLogi", "src");
+            string charts = Path.Combine(Root, "src", "BRAROZO.SME.Financials.BusinessLogic");
             DataSet dsCharts = new DataSet("charts");
             Catalogue.LoadXmlSchema(ref dsCharts, Path.Combine(charts, "StandardLtd.xsd"));
             Catalogue.LoadXml(ref dsCharts, Path.Combine(charts, "StandardLtd.xml"));
@@ -59,7 +59,7 @@ namespace FinApp.Tests
         [Fact]
         public void CentralFileIsBuiltWithNoLicence()
         {
-            string src = Path.Combine(Root, "049_BRAROZOSMELicensing", "src");
+            string src = Path.Combine(Root, "src", "BRAROZO.SME.Licensing");
             string file = NewFile("bk.dat");
             dataLayer.CreateNewDatabase(file, "", Path.Combine(src, "central_schema.xsd"),
                 Path.Combine(src, "central_data.xml"), Path.Combine(src, "central_query.xml"));

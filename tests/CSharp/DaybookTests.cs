@@ -13,7 +13,7 @@ using Xunit;
 namespace FinApp.Tests
 {
     /// <summary>
-    /// Day books (045 DaybookInvoiceReports) and the audit trail (041 cAuditTrailList) after a
+    /// Day books (BRAROZO.SME.Invoice DaybookInvoiceReports) and the audit trail (BRAROZO.SME.Financials.BusinessLogic cAuditTrailList) after a
     /// manual sales invoice, a service invoice and a purchase invoice posted through appEngine as
     /// the invoice screens post them, for contacts saved with no address.
     /// </summary>

@@ -9,7 +9,7 @@ using Xunit;
 namespace FinApp.Tests
 {
     /// <summary>
-    /// The business logic (041): a company made by appEngine.NewCompany and registered in bk.dat, then
+    /// The business logic (BRAROZO.SME.Financials.BusinessLogic): a company made by appEngine.NewCompany and registered in bk.dat, then
     /// opened through the engine's constructor. bk.dat is found through Common.XML, written where
     /// License looks as LicensingTests does, and what was there before is put back.
     /// </summary>

@@ -12,8 +12,8 @@ using Xunit;
 namespace FinApp.Tests
 {
     /// <summary>
-    /// Posting (041): a manual sales invoice raised and posted through appEngine as the manual
-    /// invoice screen (046) does, on a company made by appEngine.NewCompany; the nominal ledger
+    /// Posting (BRAROZO.SME.Financials.BusinessLogic): a manual sales invoice raised and posted through appEngine as the manual
+    /// invoice screen (BRAROZO.SME.Invoice.UI.Win) does, on a company made by appEngine.NewCompany; the nominal ledger
     /// rows of the posting balance and the customer's balance rises by the invoice gross.
     /// </summary>
     public class InvoicePostingTests

@@ -9,7 +9,7 @@ using Xunit;
 namespace FinApp.Tests
 {
     /// <summary>
-    /// The saved queries of invoices (045) and stock (052), run through the parts' own classes on a
+    /// The saved queries of invoices (BRAROZO.SME.Invoice) and stock (BRAROZO.SME.Stock), run through the parts' own classes on a
     /// company file made by the program's new-company path, dataLayer.CreateNewDatabase.
     /// </summary>
     public class InvoiceStockQueriesTests

@@ -9,7 +9,7 @@ using Xunit;
 namespace FinApp.Tests
 {
     /// <summary>
-    /// Invoice (045): a sales invoice with two lines saved and reloaded with its totals through
+    /// Invoice (BRAROZO.SME.Invoice): a sales invoice with two lines saved and reloaded with its totals through
     /// its own classes, on a company file made by dataLayer.CreateNewDatabase.
     /// </summary>
     public class InvoiceTests

@@ -7,7 +7,7 @@ using Xunit;
 namespace FinApp.Tests
 {
     /// <summary>
-    /// The ledger part's own classes (047) on a company file made by dataLayer.CreateNewDatabase, running
+    /// The ledger part's own classes (BRAROZO.SME.Ledger) on a company file made by dataLayer.CreateNewDatabase, running
     /// the saved queries of the ledger and VAT postings.
     /// </summary>
     public class LedgerQueriesTests

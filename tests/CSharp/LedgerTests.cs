@@ -8,7 +8,7 @@ using Xunit;
 namespace FinApp.Tests
 {
     /// <summary>
-    /// Ledger (047): a nominal ledger posting saved and read back through its own classes, on a
+    /// Ledger (BRAROZO.SME.Ledger): a nominal ledger posting saved and read back through its own classes, on a
     /// company file made by dataLayer.CreateNewDatabase.
     /// </summary>
     public class LedgerTests

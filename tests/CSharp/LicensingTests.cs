@@ -8,7 +8,7 @@ using Xunit;
 namespace FinApp.Tests
 {
     /// <summary>
-    /// The licence read of 049 on a bk.dat built by License.UpdateCentralDatabase from the shipped central files.
+    /// The licence read of BRAROZO.SME.Licensing on a bk.dat built by License.UpdateCentralDatabase from the shipped central files.
     /// License reads Common.XML from &lt;CommonAppData&gt;/&lt;Application.CompanyName&gt;/, which Mono fixes at
     /// /usr/share and no setting moves: the test writes it there and puts back what was there before.
     /// </summary>

@@ -11,7 +11,7 @@ using Xunit;
 namespace FinApp.Tests
 {
     /// <summary>
-    /// Period (050): a year of periods made and saved, and the nominal, sales, stock and VAT period
+    /// Period (BRAROZO.SME.Period): a year of periods made and saved, and the nominal, sales, stock and VAT period
     /// ends run and read back through its own classes, on a company file made by
     /// dataLayer.CreateNewDatabase.
     /// </summary>

@@ -12,7 +12,7 @@ using Xunit;
 namespace FinApp.Tests
 {
     /// <summary>
-    /// Bank > Sales Receipts and Bank > Purchase Payments (039 ReceiptsAndPayments) as the screen posts
+    /// Bank > Sales Receipts and Bank > Purchase Payments (BRAROZO.SME.Contact.UI.Win ReceiptsAndPayments) as the screen posts
     /// them through appEngine: the contact's open invoices listed, a payment allocated to one, the
     /// list posted and the shared transaction committed, on a company made by appEngine.NewCompany.
     /// </summary>

@@ -7,7 +7,7 @@ Imports BRAROZO.SME.Functions
 Imports BRAROZO.SME.Licensing
 
 ''' <summary>
-''' 013 Backup screen: on a company made by appEngine.NewCompany and registered in bk.dat (set up
+''' BRAROZO.SME.BackupRestore.UI.Win Backup screen: on a company made by appEngine.NewCompany and registered in bk.dat (set up
 ''' as EngineTests does), the Backup button writes the .FBF file the screen proposes; Restore After Disaster's checks
 ''' of the path it is given.
 ''' </summary>

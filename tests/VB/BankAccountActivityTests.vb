@@ -9,7 +9,7 @@ Imports BRAROZO.SME.Period
 Imports Infragistics.Win.UltraWinGrid
 
 ''' <summary>
-''' 016 NominalActivity, as Bank > View Bank Account Activity opens it for the bank's nominal
+''' BRAROZO.SME.Ledger.UI.Win NominalActivity, as Bank > View Bank Account Activity opens it for the bank's nominal
 ''' account: a bank payment of the current period shows, under its period.
 ''' </summary>
 Public Class BankAccountActivityTests

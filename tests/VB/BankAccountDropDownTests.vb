@@ -7,7 +7,7 @@ Imports BRAROZO.SME.Financials.BusinessLogic
 Imports Infragistics.Win.UltraWinGrid
 
 ''' <summary>
-''' 039 BankAccountDropDown, the Bank list of Bank > Sales Receipts and the bank screens: a saved
+''' BRAROZO.SME.Contact.UI.Win BankAccountDropDown, the Bank list of Bank > Sales Receipts and the bank screens: a saved
 ''' bank's account is listed under its nominal code, and its typed code picks it.
 ''' </summary>
 Public Class BankAccountDropDownTests

@@ -9,7 +9,7 @@ Imports BRAROZO.SME.Contact.UI.Win
 Imports BRAROZO.SME.Financials.BusinessLogic
 
 ''' <summary>
-''' 039 BankRecAdjustment takes a picked code only while it is the active window (Form.ActiveForm), which
+''' BRAROZO.SME.Contact.UI.Win BankRecAdjustment takes a picked code only while it is the active window (Form.ActiveForm), which
 ''' Mono sets when a window manager runs in the display, as .ci/run and start.sh start one.
 ''' </summary>
 Public Class BankRecAdjustmentWinTests

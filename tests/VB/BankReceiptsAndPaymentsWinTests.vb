@@ -3,7 +3,7 @@ Imports BRAROZO.SME.Financials.BusinessLogic
 Imports Infragistics.Win.UltraWinGrid
 
 ''' <summary>
-''' 039 BankReceiptsAndPayments, Bank > Bank Payment, opened through the windows manager as FinApp
+''' BRAROZO.SME.Contact.UI.Win BankReceiptsAndPayments, Bank > Bank Payment, opened through the windows manager as FinApp
 ''' opens it: the bank picked from its list, a batch saved with Save and New, a second one with Save
 ''' and Close.
 ''' </summary>

@@ -10,7 +10,7 @@ Imports Infragistics.Win.UltraWinGrid
 Imports Infragistics.Win.UltraWinToolbars
 
 ''' <summary>
-''' 039 BankReconciliation, as Bank > Reconcile opens it: two bank payments ticked one by one give the
+''' BRAROZO.SME.Contact.UI.Win BankReconciliation, as Bank > Reconcile opens it: two bank payments ticked one by one give the
 ''' reconciled total, and saved they are stored as reconciled with that balance.
 ''' </summary>
 Public Class BankReconciliationWinTests

@@ -7,7 +7,7 @@ Imports BRAROZO.SME.Financials.Win.FinApp
 Imports Infragistics.Win.UltraWinGrid
 
 ''' <summary>
-''' Tools > Options > Company Codes (009) on a new company: PS Disc Codes lists the seeded codes to
+''' Tools > Options > Company Codes (BRAROZO.SME.Financials.Win.FinApp) on a new company: PS Disc Codes lists the seeded codes to
 ''' edit, and Categories lists the seeded categories with an entry row after them.
 ''' </summary>
 Public Class CompanyCodesTests

@@ -4,7 +4,7 @@ Imports BRAROZO.SME.Contact
 Imports Infragistics.Win.UltraWinGrid
 
 ''' <summary>
-''' 009 FinApp on the last company, with Customer > List Customers and Supplier > List Suppliers both open: the
+''' BRAROZO.SME.Financials.Win.FinApp FinApp on the last company, with Customer > List Customers and Supplier > List Suppliers both open: the
 ''' supplier opened from its list with Open Supplier is saved with the telephone typed.
 ''' </summary>
 Partial Public Class FinAppTests

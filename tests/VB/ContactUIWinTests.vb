@@ -7,7 +7,7 @@ Imports BRAROZO.SME.Financials.BusinessLogic
 Imports BRAROZO.SME.Financials.Win.WinManager
 
 ''' <summary>
-''' 039 ContactsListView: the customer list on a company file made by appEngine.NewCompany with the
+''' BRAROZO.SME.Contact.UI.Win ContactsListView: the customer list on a company file made by appEngine.NewCompany with the
 ''' standard chart, after a customer is saved; LoadedCompanyDetails on a company made with the wizard's numbers;
 ''' the new-customer screen saving a customer with the EC code a fresh company's defaults give;
 ''' the bank screen saving a bank with one account on a chart bank nominal, and the Banks list.

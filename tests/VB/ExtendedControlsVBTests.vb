@@ -4,7 +4,7 @@ Imports BRAROZO.SME.UI.Win.ExtendedControlsVB
 Imports BRAROZO.SME.UI.Win.ExtendedControlsVB.VisualStyles
 
 ''' <summary>
-''' 017 OverviewHeader: the title bar of the overview screens, drawn on the current style's
+''' BRAROZO.SME.UI.Win.ExtendedControlsVB OverviewHeader: the title bar of the overview screens, drawn on the current style's
 ''' overview gradient with its title in white.
 ''' </summary>
 Public Class ExtendedControlsVBTests

@@ -2,7 +2,7 @@ Imports System.Reflection
 Imports BRAROZO.SME.Functions
 
 ''' <summary>
-''' 009 FinApp: what a start reads of the user's settings, the help the Help menu opens, Options > Check Now and
+''' BRAROZO.SME.Financials.Win.FinApp FinApp: what a start reads of the user's settings, the help the Help menu opens, Options > Check Now and
 ''' Help > About's library list, on fresh settings (FinAppTests.FreshSettings), which puts the settings files and the
 ''' shared events' subscriptions back after.
 ''' </summary>

@@ -9,7 +9,7 @@ Imports BRAROZO.SME.Functions
 Imports BRAROZO.SME.Licensing
 
 ''' <summary>
-''' 009 FinApp started on fresh settings (Common.XML and FinancialsSettings.xml under
+''' BRAROZO.SME.Financials.Win.FinApp FinApp started on fresh settings (Common.XML and FinancialsSettings.xml under
 ''' &lt;CommonAppData&gt;/&lt;Application.CompanyName&gt;/, as the start command writes them, an installer's empty
 ''' licence file and a new user Financials.xml). Load asks its questions in message boxes (the evaluation
 ''' licence, no registered company): each is answered No, as a user who goes on with the evaluation would.

@@ -2,7 +2,7 @@ Imports BRAROZO.SME
 Imports BRAROZO.SME.Functions
 
 ''' <summary>
-''' 044 Functions: the settings files the program keeps (ConfigReaderWriter) and the field rules
+''' BRAROZO.SME.Functions Functions: the settings files the program keeps (ConfigReaderWriter) and the field rules
 ''' the contact and bank screens call.
 ''' </summary>
 Public Class FunctionsTests

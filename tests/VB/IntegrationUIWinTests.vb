@@ -9,7 +9,7 @@ Imports Infragistics.Win.UltraWinGrid
 Imports Infragistics.Win.UltraWinTabControl
 
 ''' <summary>
-''' 014 TAFImport: on a company file made by appEngine.NewCompany with a bank account, a people
+''' BRAROZO.SME.Integration.UI.Win TAFImport: on a company file made by appEngine.NewCompany with a bank account, a people
 ''' file and a transactions file picked in the screen's file dialog, a nominal mapping saved, the
 ''' bank chosen, then Import.
 ''' </summary>

@@ -10,7 +10,7 @@ Imports Infragistics.Win.UltraWinGrid
 Imports Infragistics.Win.UltraWinToolbars
 
 ''' <summary>
-''' 046 ManualInvoice: an invoice of two lines whose amounts are typed in the grid and left with
+''' BRAROZO.SME.Invoice.UI.Win ManualInvoice: an invoice of two lines whose amounts are typed in the grid and left with
 ''' Tab, as a user types them.
 ''' </summary>
 Public Class InvoiceGridTests

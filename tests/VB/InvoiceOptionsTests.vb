@@ -6,7 +6,7 @@ Imports BRAROZO.SME.Financials.BusinessLogic
 Imports BRAROZO.SME.Financials.Win.FinApp
 
 ''' <summary>
-''' 009 InvoiceOptions (Tools > Options > Company Preferences > Invoices) with 046 InvOptions in
+''' BRAROZO.SME.Financials.Win.FinApp InvoiceOptions (Tools > Options > Company Preferences > Invoices) with BRAROZO.SME.Invoice.UI.Win InvOptions in
 ''' it: the options ticked and saved are read by the engine of the next start.
 ''' </summary>
 Public Class InvoiceOptionsTests

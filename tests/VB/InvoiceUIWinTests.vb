@@ -10,7 +10,7 @@ Imports Infragistics.Win.UltraWinGrid
 Imports Infragistics.Win.UltraWinToolbars
 
 ''' <summary>
-''' 046 ManualInvoice and InvoiceList: a manual sales invoice posted through its screen on a
+''' BRAROZO.SME.Invoice.UI.Win ManualInvoice and InvoiceList: a manual sales invoice posted through its screen on a
 ''' company file made by appEngine.NewCompany, then shown by the sales invoice list.
 ''' </summary>
 Public Class InvoiceUIWinTests

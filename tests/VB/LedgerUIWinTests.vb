@@ -6,7 +6,7 @@ Imports BRAROZO.SME.Financials.BusinessLogic
 Imports BRAROZO.SME.Ledger.UI.Win
 
 ''' <summary>
-''' 016 NominalListView: the nominal list opened on a company file made by appEngine.NewCompany
+''' BRAROZO.SME.Ledger.UI.Win NominalListView: the nominal list opened on a company file made by appEngine.NewCompany
 ''' with the standard chart.
 ''' </summary>
 Public Class LedgerUIWinTests

@@ -4,7 +4,7 @@ Imports BRAROZO.SME.Licensing
 Imports BRAROZO.SME.Licensing.UI.Win
 
 ''' <summary>
-''' 048 LicenceEntry: the licence entry screen on the evaluation licence that 049 writes into a new bk.dat
+''' BRAROZO.SME.Licensing.UI.Win LicenceEntry: the licence entry screen on the evaluation licence that BRAROZO.SME.Licensing writes into a new bk.dat
 ''' (License.UpdateCentralDatabase, then GetLicence). License reads Common.XML from
 ''' &lt;CommonAppData&gt;/&lt;Application.CompanyName&gt;/, which Mono fixes at /usr/share: the test writes it there
 ''' and puts back what was there before.

@@ -2,7 +2,7 @@ Imports System.Reflection
 Imports System.Windows.Forms
 
 ''' <summary>
-''' 009 FinApp on the last company: Alt+C opens the Customer menu, and again after a screen opened from the Stock menu
+''' BRAROZO.SME.Financials.Win.FinApp FinApp on the last company: Alt+C opens the Customer menu, and again after a screen opened from the Stock menu
 ''' changed the toolbar while the menu bar held the keyboard.
 ''' </summary>
 Partial Public Class FinAppTests

@@ -10,8 +10,8 @@ Imports BRAROZO.SME.Reports.UI.Win
 Imports Infragistics.Win.UltraWinGrid
 
 ''' <summary>
-''' Nominal ledger report after a bank payment: its options' account selector (016) lists each
-''' account once with its balance, and the report (051) carries each account's balance.
+''' Nominal ledger report after a bank payment: its options' account selector (BRAROZO.SME.Ledger.UI.Win) lists each
+''' account once with its balance, and the report (BRAROZO.SME.Reports.UI.Win) carries each account's balance.
 ''' </summary>
 Public Class NominalLedgerReportTests
 
@@ -62,7 +62,7 @@ Public Class NominalLedgerReportTests
             Assert.Equal("(180.00)", Assert.Single(balances))
         End Using
 
-        ' As 016's report options pass them for all accounts over all transactions.
+        ' As BRAROZO.SME.Ledger.UI.Win's report options pass them for all accounts over all transactions.
         Dim arguments As New Collection
         arguments.Add(New Collection)
         arguments.Add(False)

@@ -9,7 +9,7 @@ Imports Infragistics.Win.UltraWinTabControl
 Imports Infragistics.Win.UltraWinToolbars
 
 ''' <summary>
-''' 046 OpeningBals, opened as Tools > Enter Opening Balances opens it in opening-balance mode:
+''' BRAROZO.SME.Invoice.UI.Win OpeningBals, opened as Tools > Enter Opening Balances opens it in opening-balance mode:
 ''' a supplier's opening balance is entered on the Suppliers tab and saved with Save and Close.
 ''' </summary>
 Public Class OpeningBalsTests

@@ -8,7 +8,7 @@ Imports BRAROZO.SME.Period.UI.Win
 Imports Infragistics.Win.UltraWinGrid
 
 ''' <summary>
-''' 012 PeriodEnd and NominalYearEnd: the period and year end screens opened on a company file made
+''' BRAROZO.SME.Period.UI.Win PeriodEnd and NominalYearEnd: the period and year end screens opened on a company file made
 ''' by appEngine.NewCompany with the standard chart.
 ''' </summary>
 Public Class PeriodUIWinTests

@@ -2,7 +2,7 @@ Imports BRAROZO.SME.Contact
 Imports BRAROZO.SME.Financials.Win.Events
 
 ''' <summary>
-''' 046 ManualInvoice: a saved purchase invoice hands the open supplier screen the supplier as
+''' BRAROZO.SME.Invoice.UI.Win ManualInvoice: a saved purchase invoice hands the open supplier screen the supplier as
 ''' stored, so that saving the supplier afterwards keeps its EC code and nominal.
 ''' </summary>
 Partial Public Class PurchaseInvoiceTests

@@ -8,7 +8,7 @@ Imports Infragistics.Win.UltraWinGrid
 Imports Infragistics.Win.UltraWinToolbars
 
 ''' <summary>
-''' 046 ManualInvoice on the purchase ledger, opened as Supplier > Raise Purchase Invoice opens it,
+''' BRAROZO.SME.Invoice.UI.Win ManualInvoice on the purchase ledger, opened as Supplier > Raise Purchase Invoice opens it,
 ''' for a supplier saved with no address: an invoice and a credit note are posted.
 ''' </summary>
 Public Class PurchaseInvoiceTests

@@ -8,7 +8,7 @@ Imports BRAROZO.SME.Invoice
 Imports Infragistics.Win.UltraWinGrid
 
 ''' <summary>
-''' 039 ReceiptsAndPayments, Bank > Sales Receipts and Bank > Purchase Payments, opened through the
+''' BRAROZO.SME.Contact.UI.Win ReceiptsAndPayments, Bank > Sales Receipts and Bank > Purchase Payments, opened through the
 ''' windows manager as FinApp opens them: the bank and the contact picked from their lists, the
 ''' amount typed and allocated to the contact's invoice in the grid, then Save and Close.
 ''' </summary>

@@ -11,7 +11,7 @@ Imports BRAROZO.SME.Reports.UI.Win
 Imports BRAROZO.SME.Stock
 
 ''' <summary>
-''' 051 ReportViewer, one report of each family opened as the program opens it, on a company made by
+''' BRAROZO.SME.Reports.UI.Win ReportViewer, one report of each family opened as the program opens it, on a company made by
 ''' appEngine.NewCompany with a customer's sales invoice (100 net) and a supplier's purchase invoice
 ''' (40 net) posted through appEngine, and 12 of a stock item costing 7.50 received into the default
 ''' bin: the viewer shows the rows of the tables the report's layout names.
@@ -181,7 +181,7 @@ Public Class ReportViewerTests
     <Fact>
     Public Sub TrialBalanceDebitsEqualCredits()
         Dim engine As appEngine = NewCompany()
-        ' As 016's options pass them for a trial balance over all dates.
+        ' As BRAROZO.SME.Ledger.UI.Win's options pass them for a trial balance over all dates.
         Dim arguments As New Collection
         arguments.Add(DateSelector.OPT_BUTTONS.BUTTON_ALL_TRANS)
         arguments.Add("All Transactions")
@@ -200,7 +200,7 @@ Public Class ReportViewerTests
     <Fact>
     Public Sub StockValuationShowsTheLevelAndCost()
         Dim engine As appEngine = NewCompany()
-        ' As 006's options pass them for every bin and category, not grouped.
+        ' As BRAROZO.SME.Stock.UI.Win's options pass them for every bin and category, not grouped.
         Dim arguments As New Collection
         arguments.Add(New Collection)
         arguments.Add(New Collection)
@@ -219,7 +219,7 @@ Public Class ReportViewerTests
         Dim shelf As New cBin(engine.ConnectionBroker)
         shelf.Description = "Shelf A1"
         shelf.Save()
-        ' As 006's options pass them for the default bin chosen, every category.
+        ' As BRAROZO.SME.Stock.UI.Win's options pass them for the default bin chosen, every category.
         Dim bins As New Collection
         bins.Add(1)
         Dim arguments As New Collection
@@ -266,7 +266,7 @@ Public Class ReportViewerTests
                   Assert.Equal(48.0, CDbl(rows.Select("Code = '2100'").Single()("Credits")), 2)
                   Assert.Equal(12.0, CDbl(rows.Select("Code = '2200'").Single()("Credits")), 2)
               End Sub)
-        ' As 016's Quick Figures passes them: the stocks and work in progress typed.
+        ' As BRAROZO.SME.Ledger.UI.Win's Quick Figures passes them: the stocks and work in progress typed.
         Dim arguments As New Collection
         arguments.Add("90.00")
         arguments.Add("0.00")
@@ -284,7 +284,7 @@ Public Class ReportViewerTests
     <Fact>
     Public Sub StockCodeTablesShowTheUnits()
         Dim engine As appEngine = NewCompany()
-        ' As 006's options pass them: categories, bins and units included.
+        ' As BRAROZO.SME.Stock.UI.Win's options pass them: categories, bins and units included.
         Dim arguments As New Collection
         arguments.Add(True)
         arguments.Add(True)
@@ -365,7 +365,7 @@ Public Class ReportViewerTests
         address.ContactID = CType(engine.CurrentCompany, CContact).ContactID
         address.Address1 = "1 High Street"
         address.Save()
-        ' As 039's statement options pass them: the statement lines, all transactions, no period range, paid hidden.
+        ' As BRAROZO.SME.Contact.UI.Win's statement options pass them: the statement lines, all transactions, no period range, paid hidden.
         Dim lines As New DataTable("Statement")
         For Each column As String In New String() {"InvoiceID", "ContactID", "PeriodID", "Code", "TransDate", "Reference"}
             lines.Columns.Add(column)

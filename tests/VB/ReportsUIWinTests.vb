@@ -8,7 +8,7 @@ Imports BRAROZO.SME.Reports.UI.Win
 Imports Infragistics.Win.UltraWinGrid
 
 ''' <summary>
-''' 051 ReportViewer: the nominal ledger report (a compiled report class) opened on a company file
+''' BRAROZO.SME.Reports.UI.Win ReportViewer: the nominal ledger report (a compiled report class) opened on a company file
 ''' made by appEngine.NewCompany with the standard chart.
 ''' </summary>
 Public Class ReportsUIWinTests
@@ -34,7 +34,7 @@ Public Class ReportsUIWinTests
         appEngine.ImportCharts(connect)
         Dim engine As New appEngine(connect, False)
 
-        ' As 016's report options pass them for all accounts over all transactions.
+        ' As BRAROZO.SME.Ledger.UI.Win's report options pass them for all accounts over all transactions.
         Dim arguments As New Collection
         arguments.Add(New Collection)
         arguments.Add(False)

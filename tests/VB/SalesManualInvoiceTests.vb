@@ -9,7 +9,7 @@ Imports Infragistics.Win.UltraWinGrid
 Imports Infragistics.Win.UltraWinToolbars
 
 ''' <summary>
-''' 046 ManualInvoice on the sales ledger, opened as Customer > Sales Manual Invoice opens it: a credit
+''' BRAROZO.SME.Invoice.UI.Win ManualInvoice on the sales ledger, opened as Customer > Sales Manual Invoice opens it: a credit
 ''' note is posted, and with no customer chosen the screen's own check answers and nothing is posted.
 ''' </summary>
 Public Class SalesManualInvoiceTests

@@ -8,7 +8,7 @@ Imports BRAROZO.SME.Functions
 Imports BRAROZO.SME.Licensing.UI.Win
 
 ''' <summary>
-''' 009 FinApp started on the last company: the licence file missing, Bank > List Bank Accounts closed
+''' BRAROZO.SME.Financials.Win.FinApp FinApp started on the last company: the licence file missing, Bank > List Bank Accounts closed
 ''' and opened again, and the company file deleted while open; and a first start's company made by the wizard.
 ''' </summary>
 Partial Public Class FinAppTests
@@ -141,7 +141,7 @@ Partial Public Class FinAppTests
         Using New FreshSettings(dir)
             Dim charts As String = Path.GetDirectoryName(New ConfigReaderWriter().GetXMLFilename(ConfigReaderWriter.ConfigFileType.Application).Replace("\"c, "/"c)) & "/Charts.mdb"
             Dim hadCharts As Boolean = IO.File.Exists(charts)
-            Dim settings As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../009_BRAROZOSMEFinancialsWinFinApp/src/Settings/")
+            Dim settings As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../src/BRAROZO.SME.Financials.Win.FinApp/Settings/")
             If Not hadCharts Then dataLayer.CreateNewDatabase(charts, "", settings & "Charts.xsd", settings & "Charts.xml", settings & "Charts_qry.xml")
             Dim answer As New Windows.Forms.Timer With {.Interval = 200}
             AddHandler answer.Tick, Sub()

@@ -7,7 +7,7 @@ Imports BRAROZO.SME.Financials.BusinessLogic
 Imports BRAROZO.SME.Functions
 
 ''' <summary>
-''' 009 FinApp: Stock > Stock Code Tables, opened from the main window's menu on the last company.
+''' BRAROZO.SME.Financials.Win.FinApp FinApp: Stock > Stock Code Tables, opened from the main window's menu on the last company.
 ''' </summary>
 Partial Public Class FinAppTests
 

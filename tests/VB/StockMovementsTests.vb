@@ -8,7 +8,7 @@ Imports Infragistics.Win.UltraWinGrid
 Imports Infragistics.Win.UltraWinToolbars
 
 ''' <summary>
-''' 006 StockMovements (Receive and Dispatch Goods) and StockDetailsNew, each opened by the
+''' BRAROZO.SME.Stock.UI.Win StockMovements (Receive and Dispatch Goods) and StockDetailsNew, each opened by the
 ''' program's windows manager on a company with a second bin: stock codes and bins picked by
 ''' name in the grids as the user picks them.
 ''' </summary>

@@ -9,7 +9,7 @@ Imports BRAROZO.SME.Stock.UI.Win
 Imports Infragistics.Win.UltraWinToolbars
 
 ''' <summary>
-''' 006 StockListView: the stock list opened on a company file made by appEngine.NewCompany,
+''' BRAROZO.SME.Stock.UI.Win StockListView: the stock list opened on a company file made by appEngine.NewCompany,
 ''' after a stock item was saved through cStock or from the toolbar of the new stock item screen.
 ''' </summary>
 Public Class StockUIWinTests

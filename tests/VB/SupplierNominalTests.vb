@@ -7,7 +7,7 @@ Imports BRAROZO.SME.Financials.BusinessLogic
 Imports BRAROZO.SME.Financials.Win.WinManager
 
 ''' <summary>
-''' Supplier > Create New Supplier: the supplier screen (039 pContactDetails) offers the purchase
+''' Supplier > Create New Supplier: the supplier screen (BRAROZO.SME.Contact.UI.Win pContactDetails) offers the purchase
 ''' nominal accounts with the default 5000, and a supplier is stored, then changed, with its nominal.
 ''' </summary>
 Public Class SupplierNominalTests

@@ -13,7 +13,7 @@ Imports Infragistics.Win.UltraWinToolbars
 
 ''' <summary>
 ''' The screens that look their tools up by ToolbuttonKey, opened through the windows manager on a
-''' company file made by appEngine.NewCompany, as FinApp opens them: each shows the tools 015 makes.
+''' company file made by appEngine.NewCompany, as FinApp opens them: each shows the tools BRAROZO.SME.Financials.Win.Tools makes.
 ''' </summary>
 Public Class ToolbarKeysTests
 

@@ -7,7 +7,7 @@ Imports Infragistics.Win.UltraWinToolbars
 Imports AppEvents = BRAROZO.SME.Financials.Win.Events.Events
 
 ''' <summary>
-''' 015 Tools: the toolbars of the screens, built on a form's toolbars manager for the company open in
+''' BRAROZO.SME.Financials.Win.Tools Tools: the toolbars of the screens, built on a form's toolbars manager for the company open in
 ''' the engine (a company file made by dataLayer.CreateNewDatabase).
 ''' </summary>
 Public Class ToolsTests

@@ -12,7 +12,7 @@ Imports Infragistics.Win.UltraWinGrid
 Imports Infragistics.Win.UltraWinToolbars
 
 ''' <summary>
-''' 046 TradingInvoice as Customer > Sales Trading Invoice and Sales Service Invoice open it: the
+''' BRAROZO.SME.Invoice.UI.Win TradingInvoice as Customer > Sales Trading Invoice and Sales Service Invoice open it: the
 ''' account chosen, two lines entered in the grid and the invoice posted, on a company file made by
 ''' appEngine.NewCompany.
 ''' </summary>

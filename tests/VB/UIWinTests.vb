@@ -5,7 +5,7 @@ Imports BRAROZO.SME.Financials.BusinessLogic
 Imports BRAROZO.SME.UI.Win
 
 ''' <summary>
-''' 053 ChartsList: the chart choice of the new-company wizard, on an engine over a company file
+''' BRAROZO.SME.UI.Win ChartsList: the chart choice of the new-company wizard, on an engine over a company file
 ''' made by dataLayer.CreateNewDatabase.
 ''' </summary>
 Public Class UIWinTests

@@ -1,7 +1,7 @@
 Imports System.Xml
 
 ''' <summary>
-''' 009's shipped settings and update feed (src/Settings, which start.sh copies and serves on this machine): the
+''' BRAROZO.SME.Financials.Win.FinApp's shipped settings and update feed (src/Settings, which start.sh copies and serves on this machine): the
 ''' update check at start reads the feed at the address the settings give, which publishes this build's version,
 ''' so the check finds it up to date (AutoUpdateTests covers the check itself).
 ''' </summary>
@@ -9,7 +9,7 @@ Public Class UpdateFeedTests
 
     <Fact>
     Public Sub TheShippedFeedPublishesThisBuildsVersionAtAnAddressOnThisMachine()
-        Dim settings As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../009_BRAROZOSMEFinancialsWinFinApp/src/Settings/")
+        Dim settings As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../src/BRAROZO.SME.Financials.Win.FinApp/Settings/")
         Dim doc As New XmlDocument
         doc.Load(settings & "FinancialsSettings.xml")
         Dim address As New Uri(doc.SelectSingleNode("/FinancialsSettings/UserPreferences/AutoUpdateRSSUrl").InnerText)

@@ -7,7 +7,7 @@ Imports BRAROZO.SME.Period.UI.Win
 
 ''' <summary>
 ''' VAT > VAT Statistics and VAT > VAT Period End on the VAT rows of a bank payment posted as the bank
-''' payments screen (039) posts it: the rows written in the open VAT period are the ones the
+''' payments screen (BRAROZO.SME.Contact.UI.Win) posts it: the rows written in the open VAT period are the ones the
 ''' statistics count and the period end takes.
 ''' </summary>
 Partial Public Class PeriodUIWinTests

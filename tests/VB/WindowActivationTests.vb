@@ -4,7 +4,7 @@ Imports BRAROZO.SME.Stock
 Imports Infragistics.Win.UltraWinGrid
 
 ''' <summary>
-''' 009 FinApp on the last company: Stock > List Stock Items opens the row clicked, the first one too, and once Receive
+''' BRAROZO.SME.Financials.Win.FinApp FinApp on the last company: Stock > List Stock Items opens the row clicked, the first one too, and once Receive
 ''' Goods opened from it is closed the list's own tools are back and the row clicked next is the one opened.
 ''' </summary>
 Partial Public Class FinAppTests

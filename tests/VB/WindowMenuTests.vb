@@ -5,7 +5,7 @@ Imports BRAROZO.SME.Financials.BusinessLogic
 Imports Infragistics.Win.UltraWinGrid
 
 ''' <summary>
-''' 009 FinApp on the last company: with Supplier > List Suppliers and the supplier's form opened from it, Windows > List Suppliers
+''' BRAROZO.SME.Financials.Win.FinApp FinApp on the last company: with Supplier > List Suppliers and the supplier's form opened from it, Windows > List Suppliers
 ''' brings the list forward with its own tools, and Open Supplier from it brings the row's supplier forward again.
 ''' </summary>
 Partial Public Class FinAppTests

@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports BRAROZO.SME.Financials.Win.WinManager
 
 ''' <summary>
-''' 018 finWindowsManager: every screen of FinApp opens as a window through CreateForm.
+''' BRAROZO.SME.Financials.Win.WinManager finWindowsManager: every screen of FinApp opens as a window through CreateForm.
 ''' </summary>
 Public Class WindowsManagerTests
 

@@ -1,5 +1,5 @@
 // Stand-in for the enumerations of Infragistics.Win.UltraWinGrid (Infragistics WinForms grid): the values the own code names.
-// Where 024's Enums.vb lists an enumeration its values are kept; the rest are numbered here, and the numbers the own code
+// Where Infragistics.Win.UltraWinGrid's Enums.vb lists an enumeration its values are kept; the rest are numbered here, and the numbers the own code
 // casts (actions 7, 34, 39, 44; event ids 4, 60) are given to the members its callers imply.
 namespace Infragistics.Win.UltraWinGrid
 {
