@@ -84,10 +84,10 @@ namespace AxPVPROPBROWSERLib {
 		public virtual System.Drawing.Color SelForeColor { 
 			get {
 				if (ocx == null) throw new AxHost.InvalidActiveXStateException("SelForeColor", AxHost.ActiveXInvokeKind.PropertyGet);
-				// OLE colours travel as unsigned 32-bit values; the cast reinterprets the
-				// control's value before converting it, so high-bit values such as system colours
-				// are not treated as negative.
-				return AxHost.GetColorFromOleColor((uint)ocx.SelForeColor);
+				// OLE colours travel as unsigned 32-bit values, as the control's property is typed,
+				// so high-bit values such as system colours reach the conversion without being
+				// treated as negative.
+				return AxHost.GetColorFromOleColor(ocx.SelForeColor);
 			}
 			set {
 				if (ocx == null) throw new AxHost.InvalidActiveXStateException("SelForeColor", AxHost.ActiveXInvokeKind.PropertySet);
@@ -100,7 +100,7 @@ namespace AxPVPROPBROWSERLib {
 		public virtual System.Drawing.Color SelBackColor { 
 			get {
 				if (ocx == null) throw new AxHost.InvalidActiveXStateException("SelBackColor", AxHost.ActiveXInvokeKind.PropertyGet);
-				return AxHost.GetColorFromOleColor((uint)ocx.SelBackColor);
+				return AxHost.GetColorFromOleColor(ocx.SelBackColor);
 			}
 			set {
 				if (ocx == null) throw new AxHost.InvalidActiveXStateException("SelBackColor", AxHost.ActiveXInvokeKind.PropertySet);
@@ -116,7 +116,7 @@ namespace AxPVPROPBROWSERLib {
 				// CtlBackColor maps to the control's own BackColor rather than the inherited
 				// Control.BackColor, so setting the managed BackColor does not reach the grid's
 				// background.
-				return AxHost.GetColorFromOleColor((uint)ocx.BackColor);
+				return AxHost.GetColorFromOleColor(ocx.BackColor);
 			}
 			set {
 				if (ocx == null) throw new AxHost.InvalidActiveXStateException("CtlBackColor", AxHost.ActiveXInvokeKind.PropertySet);
@@ -131,7 +131,7 @@ namespace AxPVPROPBROWSERLib {
 				if (ocx == null) throw new AxHost.InvalidActiveXStateException("CtlForeColor", AxHost.ActiveXInvokeKind.PropertyGet);
 				// Likewise CtlForeColor maps to the control's ForeColor, separate from the
 				// inherited Control.ForeColor.
-				return AxHost.GetColorFromOleColor((uint)ocx.ForeColor);
+				return AxHost.GetColorFromOleColor(ocx.ForeColor);
 			}
 			set {
 				if (ocx == null) throw new AxHost.InvalidActiveXStateException("CtlForeColor", AxHost.ActiveXInvokeKind.PropertySet);

@@ -1493,7 +1493,7 @@ namespace CRVIEWERLib
             // If this throws, neither field has been assigned yet. The provider stays
             // uninitialised and the next add_ call tries again.
             this.m_ConnectionPointContainer.FindConnectionPoint(ref iid, out ppCP);
-            this.m_ConnectionPoint = (UCOMIConnectionPoint) ppCP;
+            this.m_ConnectionPoint = ppCP;
             // This is the only place the list is created. After teardown it comes back only
             // through the next Init.
             this.m_aEventSinkHelpers = new ArrayList();

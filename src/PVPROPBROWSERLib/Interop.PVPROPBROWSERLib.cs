@@ -54,7 +54,7 @@ namespace PVPROPBROWSERLib
 			// If the component has no connection point for this ID, the interop layer throws here
 			// and m_ConnectionPoint stays null.
 			m_ConnectionPointContainer.FindConnectionPoint(ref tmp_guid, out pCP);
-			m_ConnectionPoint = (UCOMIConnectionPoint) pCP;
+			m_ConnectionPoint = pCP;
 			m_aEventSinkHelpers = new ArrayList();
 		}
 
