@@ -12,7 +12,7 @@ using Xunit;
 namespace FinApp.Tests
 {
     /// <summary>
-    /// ClientSynch (ClientSynch): the review copy for the accountant, exported through Broker and its
+    /// ClientSynch: the review copy for the accountant, exported through Broker and its
     /// wizard into a zip, on a company file made by dataLayer.CreateNewDatabase.
     /// </summary>
     public class ClientSynchTests

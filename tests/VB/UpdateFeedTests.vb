@@ -1,7 +1,7 @@
 Imports System.Xml
 
 ''' <summary>
-''' BRAROZO.SME.Financials.Win.FinApp's shipped settings and update feed (src/Settings, which start.sh copies and serves on this machine): the
+''' BRAROZO.SME.Financials.Win.FinApp's shipped settings and update feed (its Settings folder, which start.sh copies and serves on this machine): the
 ''' update check at start reads the feed at the address the settings give, which publishes this build's version,
 ''' so the check finds it up to date (AutoUpdateTests covers the check itself).
 ''' </summary>
