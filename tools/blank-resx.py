@@ -2,7 +2,7 @@
 """Writes a .resx with blank placeholders for the resources a form's designer code reads.
 
 Usage: python3 tools/blank-resx.py FILE [FILE...]
-       FILE: the source file(s) of one or more forms or controls (X.vb, X.Designer.vb, X.N.vb, X.cs).
+       FILE: the source file(s) of one or more forms or controls (X.vb, X.Designer.vb, X.cs).
 
 For each `Dim resources As [...ResourceManager =] New ...ResourceManager(GetType(C))` (or the C# form) found,
 the names read through that variable (`resources.GetObject("...")`, `resources.GetString("...")`) get one
