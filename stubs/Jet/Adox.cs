@@ -322,10 +322,10 @@ namespace ADOX
 			}
 		}
 
-		/// <summary>Declared types that Mono.Data.Sqlite reads back as the .NET types Jet gives.</summary>
 		internal bool NotNull { get { return !(bool)Properties["Nullable"].Value; } }
 		internal bool AutoIncrement { get { return (bool)Properties["Autoincrement"].Value; } }
 
+		/// <summary>Declared types that Mono.Data.Sqlite reads back as the .NET types Jet gives.</summary>
 		internal string Definition()
 		{
 			if (AutoIncrement) return JetSql.Quote(Name) + " INTEGER PRIMARY KEY";
