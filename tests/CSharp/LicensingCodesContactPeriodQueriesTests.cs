@@ -16,9 +16,9 @@ namespace FinApp.Tests
     /// The saved queries of bk.dat and of the codes, contact and period parts, run through the parts' own classes on
     /// files made by dataLayer.CreateNewDatabase from the shipped schema, data and query files.
     /// </summary>
-    public class SavedQueriesPart1Tests
+    public class LicensingCodesContactPeriodQueriesTests
     {
-        static readonly string Bin = Path.GetDirectoryName(typeof(SavedQueriesPart1Tests).Assembly.Location);
+        static readonly string Bin = Path.GetDirectoryName(typeof(LicensingCodesContactPeriodQueriesTests).Assembly.Location);
 
         static string NewFile(string name, string schema, string data, string queries)
         {
