@@ -45,7 +45,7 @@ Public Class OpeningBalsTests
                 Dim tabs As UltraTabControl = CType(c.Controls.Find("ultraTabOpeningBals", True)(0), UltraTabControl)
                 tabs.SelectedTab = tabs.Tabs(1)
                 Application.DoEvents()
-                Dim screen As Control = CType(c.Controls.Find("ultTabPageSuppliers", True)(0), Control).Controls(0)
+                Dim screen As Control = c.Controls.Find("ultTabPageSuppliers", True)(0).Controls(0)
                 Dim account As UltraCombo = CType(screen.Controls.Find("UltraCombo1", True)(0), UltraCombo)
                 account.SelectedRow = account.Rows(0)
                 account.ToggleDropdown()
