@@ -201,11 +201,11 @@ Public Class ReportViewer
     End Sub
 
     ''' <summary>
-    ''' The numeric values matter, not just the order. OpenReport tests the literals 10, 11, 12
-    ''' and 13 for TradingInvoiceLaser, ServiceInvoiceLaser, AuditTrails and BankReconciliation.
+    ''' The numeric values matter, not just the order, because nReportType is an Integer and
+    ''' some callers set it with the bare number.
     ''' Counting on from NominalCodesList = 17 gives Customer_Ledger 18 through
     ''' NominalControlAccounts 30, so VATStatistics = 31 fills the gap before QuickFigures = 32.
-    ''' Inserting or reordering a member shifts these values and breaks the literal cases.
+    ''' Inserting or reordering a member shifts these values and breaks those callers.
     ''' </summary>
     Public Enum eReportType As Integer
         StockCodesList = 0
@@ -523,15 +523,15 @@ Public Class ReportViewer
                 End If
 
 
-            Case 10
+            Case eReportType.TradingInvoiceLaser
                 oReport.SetParameterValue("pfInvoiceID", InvoiceID)
                 oReport.SetParameterValue("pfPrintCaptions", True)
 
-            Case 11
+            Case eReportType.ServiceInvoiceLaser
                 oReport.SetParameterValue("pfInvoiceID", InvoiceID)
                 oReport.SetParameterValue("pfPrintCaptions", True)
 
-            Case 13
+            Case eReportType.BankReconciliation
                 oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
                 oReport.SetParameterValue("pfReportTitle", "Bank Reconciliation Report - " & accName)
@@ -545,7 +545,7 @@ Public Class ReportViewer
                 oSubReport2 = oReport.OpenSubreport("Remittances")
                 oSubReport2.RecordSelectionFormula = "({qrySelectBankRecsRemittances.NominalID} = " & nomID & ")"
 
-            Case 12
+            Case eReportType.AuditTrails
                 oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
                 ' ReportDataSet must be set beforehand, with the data in table 0.
