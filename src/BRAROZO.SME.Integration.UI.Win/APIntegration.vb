@@ -197,7 +197,7 @@ Public Class APIntegration
 
     Private Function GetAPDataTableTB() As DataTable
         Dim dtRow As DataRow
-        Dim MoreRef As Boolean
+        Dim allTransferred As Boolean
         Dim dblTotal As Double
         Dim NLItem As SME.Ledger.cLedgerItem
         Dim LedgerAccounts As New SME.Codes.cNominalList
@@ -213,12 +213,12 @@ Public Class APIntegration
             dblTotal = 0
             ' This stays True only when the account has no untransferred items. An account with no
             ' items at all shows "Yes" with a total of 0.
-            MoreRef = True
+            allTransferred = True
             For Each NLItem In NomLedger
                 If Not NLItem.TransAP Then
                     ' Only untransferred amounts count towards the total.
                     dblTotal = dblTotal + NLItem.BaseAmount
-                    MoreRef = False
+                    allTransferred = False
                 End If
             Next
             dtRow = dtSource.NewRow()
@@ -227,7 +227,7 @@ Public Class APIntegration
             dtRow.Item("Period") = "ALL"
             dtRow.Item("Reference") = "TB From " & "IFIN"
             dtRow.Item("Amount") = dblTotal
-            If MoreRef Then
+            If allTransferred Then
                 dtRow.Item("TransAP") = "Yes"
             Else
                 dtRow.Item("TransAP") = "No"
@@ -292,11 +292,11 @@ Public Class APIntegration
             Me.SaveFileDialog.FileName = sFile
 
 
-            Dim reader As IO.StreamWriter
+            Dim writer As IO.StreamWriter
             Dim NominalCode As String
             Dim NominalDescription As String
             Dim AmountCode As String
-            Dim pennies As Double
+            Dim amount As Double
             Dim DateCode As String
             Dim ReferenceCode As String
             Dim csvLine As String
@@ -306,18 +306,18 @@ Public Class APIntegration
             If Me.SaveFileDialog.ShowDialog = DialogResult.OK Then
 
                 ' An existing file with this name is overwritten.
-                reader = New IO.StreamWriter(Me.SaveFileDialog.FileName)
-                If Not reader Is Nothing Then
+                writer = New IO.StreamWriter(Me.SaveFileDialog.FileName)
+                If Not writer Is Nothing Then
 
                     For Each row1 In grdAPExport.Rows
                         ' Only rows not yet transferred are written. In Trial Balance view, each
                         ' row is an account total.
                         If row1.Cells("TransAP").Text.ToUpper <> "YES" Then
 
-                            pennies = CDbl(row1.Cells(grdAPExport.DisplayLayout.Bands(0).Columns("AMOUNT")).Value)
+                            amount = CDbl(row1.Cells(grdAPExport.DisplayLayout.Bands(0).Columns("AMOUNT")).Value)
                             ' This negates the amount: 12.50 becomes -12.50.
-                            pennies = pennies - (pennies * 2)
-                            AmountCode = pennies.ToString
+                            amount = amount - (amount * 2)
+                            AmountCode = amount.ToString
                             NominalCode = row1.Cells(grdAPExport.DisplayLayout.Bands(0).Columns("NOMINALID")).Value.ToString
                             nomAccount = appFinancials.GetNominalAccount(NominalCode)
                             NominalDescription = nomAccount.Description
@@ -327,12 +327,12 @@ Public Class APIntegration
                             csvLine = AmountCode + "," + NominalCode + "," + NominalDescription + "," + DateCode + "," + ReferenceCode
                             ' A trailing comma left by an empty reference is dropped, so
                             ' "5,A,B,D," becomes "5,A,B,D".
-                            reader.WriteLine(csvLine.TrimEnd(","))
+                            writer.WriteLine(csvLine.TrimEnd(","))
                             csvLine = ""
 
                         End If
                     Next
-                    reader.Close()
+                    writer.Close()
 
                     'Mark lines to exclude from next export
                     Dim ledgeritem As Ledger.cLedgerItem
@@ -378,12 +378,12 @@ Public Class APIntegration
     Private Sub grdAPExport_BeforeRowFilterDropDown(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinGrid.BeforeRowFilterDropDownEventArgs) Handles grdAPExport.BeforeRowFilterDropDown
         ' The count is read before any removal. The loop removes index 0 that many times, which
         ' empties the list.
-        Dim lColumnCount As Integer = e.ValueList.ValueListItems.Count
+        Dim lItemCount As Integer = e.ValueList.ValueListItems.Count
         Dim dtEnum As ValueListItemEnumerator
 
         If UCase(e.Column.Key) = "TRANSAP" Then
             Dim I As Integer
-            For I = 0 To lColumnCount - 1
+            For I = 0 To lItemCount - 1
                 e.ValueList.ValueListItems.Remove(0)
             Next
 
