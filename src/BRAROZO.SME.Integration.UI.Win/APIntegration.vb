@@ -60,13 +60,11 @@ Public Class APIntegration
 
 #Region " Methods "
     Private Sub setupGridColumns()
-        '// 18.06.04 - Faults/15876a
         Dim I As Integer
         ' The 40 is a margin, and negative widths are clamped to 0. At a width of 920, W is 880
         ' and Reference gets 264.
         Dim W As Integer = Me.Width - 40
         If W < 0 Then W = 0
-        '//end
 
         With grdAPExport.DisplayLayout.Bands(0)
 
@@ -88,26 +86,20 @@ Public Class APIntegration
                         .Columns(I).Header.VisiblePosition = 5
                         .Columns(I).CellActivation = Activation.NoEdit
                     Case "REFERENCE"
-                        '// 18.06.04 - Faults/15876a
                         .Columns(I).Width = W * 0.3
-                        '//end
                         .Columns(I).Header.VisiblePosition = 3
                         .Columns(I).CellActivation = Activation.NoEdit
 
                     Case "AMOUNT"
                         .Columns(I).Header.VisiblePosition = 1
-                        '// 18.06.04 - Faults/15876a
                         .Columns(I).Width = W * 0.2
-                        '//end
                         .Columns(I).CellActivation = Activation.NoEdit
                         .Columns(I).CellAppearance.TextHAlign = HAlign.Right
                         .Columns(I).Format = "#0.00"
 
                     Case "TRANSAP"
                         .Columns(I).Header.VisiblePosition = 6
-                        '// 18.06.04 - Faults/15876a
                         .Columns(I).Width = W * 0.1
-                        '//end
                         .Columns(I).CellActivation = Activation.NoEdit
                         .Columns(I).AllowRowFiltering = DefaultableBoolean.True
                     Case Else
