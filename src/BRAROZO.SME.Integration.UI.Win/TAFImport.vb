@@ -287,7 +287,7 @@ Public Class TAFImport
         Dim TAFRow As DataRow
         Dim client As String
         Dim Found As Boolean
-        Dim intLoop As Integer
+        Dim nominalCodeColumn As Integer
 
         ProgressBar.Show()
         ProgressMessage.Show()
@@ -320,14 +320,14 @@ Public Class TAFImport
 
                     ' Column 2 is "Nominal Code" once btnPopulateTransactions has renamed the
                     ' positional columns. It is read by index here and by name in AddTransaction.
-                    intLoop = 2
+                    nominalCodeColumn = 2
                     nomMappingList.ConnectionBroker = CStr(ConnectBroker)
-                    Dim nominalMapping As cNominalMapping = nomMappingList.Item(TAFRow.ItemArray(intLoop))
+                    Dim nominalMapping As cNominalMapping = nomMappingList.Item(TAFRow.ItemArray(nominalCodeColumn))
 
                     If Not nominalMapping Is Nothing Then
 
                     Else
-                        CriticalExceptions.Text = CriticalExceptions.Text & "TAF Code " & TAFRow.ItemArray(intLoop) & " has no mapping to a Bookkeeping nominal code. You must create a mapping before performing the import." & Chr(13) & Chr(10)
+                        CriticalExceptions.Text = CriticalExceptions.Text & "TAF Code " & TAFRow.ItemArray(nominalCodeColumn) & " has no mapping to a Bookkeeping nominal code. You must create a mapping before performing the import." & Chr(13) & Chr(10)
                         exceptionsExist = True
                     End If
 
@@ -484,7 +484,7 @@ Public Class TAFImport
         ' CheckIntegrity rebuilds CriticalExceptions from scratch, so any text there blocks the
         ' whole import. Non-critical text never does.
         If CriticalExceptions.Text <> "" Then
-            MsgBox("Critical exceptions exist, these must be dealt with before an import can take place", 16, "Critical Exceptions Exists")
+            MsgBox("Critical exceptions exist, these must be dealt with before an import can take place", MsgBoxStyle.Critical, "Critical Exceptions Exists")
             AddDefaultMappingLine()
 
             ' Tabs(4) is the Exceptions tab only because of the AddRange order in
@@ -1229,9 +1229,9 @@ Public Class TAFImport
     End Sub
 
     Private Function KeyShouldActivateDropdownBox(ByVal KeyCode As Integer, ByVal Shift As Boolean) As Boolean
-        ' 65 to 90 are the A to Z key codes and 96 to 105 the numeric keypad digits. Top-row
-        ' digits and all other keys return False and do not open the list.
-        If ((KeyCode >= 65 And KeyCode <= 90) Or (KeyCode >= 96 And KeyCode <= 105)) Then
+        ' Only the letter keys and the numeric keypad digits open the list; top-row
+        ' digits and all other keys return False.
+        If ((KeyCode >= Keys.A And KeyCode <= Keys.Z) Or (KeyCode >= Keys.NumPad0 And KeyCode <= Keys.NumPad9)) Then
             KeyShouldActivateDropdownBox = True
         End If
     End Function
