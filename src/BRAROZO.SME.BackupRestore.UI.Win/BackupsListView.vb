@@ -243,19 +243,16 @@ Public Class BackupsListView
                             BRAROZO.SME.BackupRestore.Restore.RestoreFile(m_FileToRestore, m_AppEngine)
                             MessageBox.Show("File """ & m_FileToRestore & """ successfully restored.", "Restore Completed", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
                         Catch ex As UpgradeException
-                            Dim err As UpgradeException = CType(ex, UpgradeException)
-                            MessageBox.Show(err.UserFriendlyErrorMessage, "Restore Error", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
+                            MessageBox.Show(ex.UserFriendlyErrorMessage, "Restore Error", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
                         Catch ex As FileNotFoundException
-                            Dim err As FileNotFoundException = CType(ex, FileNotFoundException)
-                            MessageBox.Show(err.Message, "Restore Error", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
+                            MessageBox.Show(ex.Message, "Restore Error", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
                         End Try
                     End If
 
                 End If
             End If
         Else
-            ' Style 16 is the critical (stop) icon.
-            MsgBox("Restorations are not allowed from the backup screen", 16, "Not allowed")
+            MsgBox("Restorations are not allowed from the backup screen", MsgBoxStyle.Critical, "Not allowed")
         End If
         ' This runs after every outcome, including a refused or declined restore. It closes
         ' the host only when its caption is exactly "Restore Database".
