@@ -98,8 +98,7 @@ Public NotInheritable Class Tools
                     End If
                 End While
 
-                Dim groupByRow As Inf.UltraGridGroupByRow = groupByRows
-                For Each groupRow As Inf.UltraGridRow In groupByRow.Rows
+                For Each groupRow As Inf.UltraGridRow In groupByRows.Rows
                     rowDataValues = New Object(nNumColumns) {}
                     ' Rows hidden by a filter are not exported, so the output matches the
                     ' grid.
