@@ -101,7 +101,7 @@ Public Class RestoreAfterDisaster
         Dim oCompany As New BRAROZO.SME.Licensing.Company
         Dim path As String
         Dim resultType As BRAROZO.SME.Functions.Functions.DatabaseType
-        Dim isDemoSet As Boolean
+        Dim isNewDatabase As Boolean
         Dim oConfig As New ConfigReaderWriter
         m_FileToRestore = txtPathFilename.Text
         path = config.GetPath(m_FileToRestore)
@@ -126,25 +126,25 @@ Public Class RestoreAfterDisaster
         ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & txtPathFilename.Text
 
         resultType = psFunctions.VerifyOldDatabase(ConnectionString)
-        isDemoSet = False
+        isNewDatabase = False
         Select Case resultType
             Case BRAROZO.SME.Functions.Functions.DatabaseType.NewDatabase
-                isDemoSet = True
+                isNewDatabase = True
             Case BRAROZO.SME.Functions.Functions.DatabaseType.OldDatabase
                 MsgBox("The file you are trying to restore is a Financials datafile." & _
                        Chr(13) & Chr(10) & "You will need to upgrade the datafile first in " & _
                        "order to continue.", MsgBoxStyle.ApplicationModal + MsgBoxStyle.Information, "Old Datafile Selected")
                 txtPathFilename.Focus()
                 txtPathFilename.SelectAll()
-                isDemoSet = False
+                isNewDatabase = False
             Case Else
                 MsgBox("This file cannot be identified as a valid Bookkeeping datafile." & _
                        Chr(13) & Chr(10) & "Please try again with a valid Bookkeeping datafile.", MsgBoxStyle.ApplicationModal + MsgBoxStyle.Critical, "Invalid File")
-                isDemoSet = False
+                isNewDatabase = False
         End Select
         ' This is True only when VerifyOldDatabase returned Bookkeeping; old Financials files
         ' and unknown files stop here after their message.
-        If isDemoSet Then
+        If isNewDatabase Then
             Try
                 ' m_AppEngine is passed as it stands and is Nothing unless
                 ' SetApplicationEngine was called first.
