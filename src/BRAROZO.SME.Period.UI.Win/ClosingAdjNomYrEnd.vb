@@ -365,7 +365,7 @@ Public Class ClosingAdjNomYrEnd
         objJourneyItem.ConversionRate = 1.0
 
         objJourneyItem.CurrencyCode = m_appIfin.GetCurrencyCode("GBP")
-        objJourneyItem.TransactionType = 15
+        objJourneyItem.TransactionType = BRAROZO.SME.TransactionType.APAdjustment
         objJourneyItem.PeriodID = m_PeriodID
 
         ' Add To the List - This should refresh automatically the grid

@@ -195,17 +195,17 @@ Public Class NominalYearEnd
 
         Dim plReport As New ManagementReport(ConnectString, sCompany, m_AppIfin.NominalFormat, mode)
         reportControl = New ReportViewerControl(plReport.Report)
-        m_oForms.CreateForm(reportControl, "Generic", "Management Accounts Report", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", 0)
+        m_oForms.CreateForm(reportControl, "Generic", "Management Accounts Report", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", DuplicateFormTypes.None)
 
         Dim bsReport As New BalanceSheetReport(ConnectString, sCompany, mode, m_AppIfin.RunDate.ToShortDateString(), m_AppIfin.NominalFormat)
         reportControl = New ReportViewerControl(bsReport.Report)
-        m_oForms.CreateForm(reportControl, "Generic", "Balance Sheet Report", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", 0)
+        m_oForms.CreateForm(reportControl, "Generic", "Balance Sheet Report", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", DuplicateFormTypes.None)
 
         ' The capital accounts schedule is built only when NominalFormat is 2.
-        If m_AppIfin.NominalFormat = 2 Then
+        If m_AppIfin.NominalFormat = NominalFormat.Partnership Then
             Dim caSchedule As New CapitalAccountsSchedule(ConnectString, sCompany, mode)
             reportControl = New ReportViewerControl(caSchedule.Report)
-            m_oForms.CreateForm(reportControl, "Generic", "Capital Accounts Schedule", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", 0)
+            m_oForms.CreateForm(reportControl, "Generic", "Capital Accounts Schedule", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", DuplicateFormTypes.None)
         End If
     End Sub
 End Class

@@ -430,7 +430,7 @@ Partial Public Class PeriodEnd
         oNominalRates.WindowsManager = m_oForms
         oNominalRates.setFormType = NominalRates.formUse.Fixed_Asset_Depreciation
 
-        m_oForms.CreateForm(oNominalRates, "Generic", "Fixed Assets", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", 0)
+        m_oForms.CreateForm(oNominalRates, "Generic", "Fixed Assets", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", DuplicateFormTypes.None)
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -485,25 +485,25 @@ Partial Public Class PeriodEnd
         r = New BalanceSheetReport(ConnectString, m_AppIfin.CurrentCompany.Name, ReportMode.Draft, m_AppIfin.RunDate.ToShortDateString(), m_AppIfin.NominalFormat, nPeriod)
         ' The capital accounts schedule is built only when NominalFormat is 2. Otherwise
         ' caSchedule stays Nothing and is skipped below.
-        If m_AppIfin.NominalFormat = 2 Then
+        If m_AppIfin.NominalFormat = NominalFormat.Partnership Then
             caSchedule = New YearEndReports.CapitalAccountsSchedule(ConnectString, m_AppIfin.CurrentCompany.Name, ReportMode.Draft, nPeriod)
         End If
 
         Dim reportControl As ReportViewerControl
         If plReport IsNot Nothing Then
             reportControl = New ReportViewerControl(plReport.Report)
-            m_oForms.CreateForm(reportControl, "Generic", "Management Accounts Report", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", 0)
+            m_oForms.CreateForm(reportControl, "Generic", "Management Accounts Report", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", DuplicateFormTypes.None)
         End If
 
         If r IsNot Nothing Then
             reportControl = New ReportViewerControl(r.Report)
-            m_oForms.CreateForm(reportControl, "Generic", "Balance Sheet Report", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", 0)
+            m_oForms.CreateForm(reportControl, "Generic", "Balance Sheet Report", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", DuplicateFormTypes.None)
         End If
 
-        If m_AppIfin.NominalFormat = 2 Then
+        If m_AppIfin.NominalFormat = NominalFormat.Partnership Then
             If caSchedule IsNot Nothing Then
                 reportControl = New ReportViewerControl(caSchedule.Report)
-                m_oForms.CreateForm(reportControl, "Generic", "Capital Accounts Schedule", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", 0)
+                m_oForms.CreateForm(reportControl, "Generic", "Capital Accounts Schedule", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", DuplicateFormTypes.None)
             End If
         End If
     End Sub

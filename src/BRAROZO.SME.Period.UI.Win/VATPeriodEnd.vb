@@ -180,15 +180,15 @@ Public Class VATPeriodEnd
         ' appear.
         If oDetVatrep.HasData Then
             rReport = New ReportViewerControl(oDetVatrep.Report)
-            m_oForms.CreateForm(rReport, "Generic", "Detailed VAT Report", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", 0)
+            m_oForms.CreateForm(rReport, "Generic", "Detailed VAT Report", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", BRAROZO.SME.DuplicateFormTypes.None)
         End If
         If oVat100.HasData Then
             rReport = New ReportViewerControl(oVat100.Report)
-            m_oForms.CreateForm(rReport, "Generic", "VAT 100 Report", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", 0)
+            m_oForms.CreateForm(rReport, "Generic", "VAT 100 Report", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", BRAROZO.SME.DuplicateFormTypes.None)
         End If
         If oVat101.HasData Then
             rReport = New ReportViewerControl(oVat101.Report)
-            m_oForms.CreateForm(rReport, "Generic", "VAT 101 Report", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", 0)
+            m_oForms.CreateForm(rReport, "Generic", "VAT 101 Report", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", BRAROZO.SME.DuplicateFormTypes.None)
         End If
         ' The message is shown only when all three reports are empty.
         If Not oVat101.HasData And Not oVat100.HasData And Not oDetVatrep.HasData Then

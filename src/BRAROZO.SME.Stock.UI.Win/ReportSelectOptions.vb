@@ -454,25 +454,25 @@ Public Class ReportSelectOptions
         Select Case reportType
             Case eReportType.CodesList
                 reportTitle = "Report Stock Codes List"
-                reportViewer.nReportType = 0
+                reportViewer.nReportType = BRAROZO.SME.Reports.UI.Win.ReportViewer.eReportType.StockCodesList
             Case eReportType.CodesListPerBin
                 reportTitle = "Report Stock Codes Per Bin"
-                reportViewer.nReportType = 1
+                reportViewer.nReportType = BRAROZO.SME.Reports.UI.Win.ReportViewer.eReportType.StockCodesListPerBin
             Case eReportType.Turnover
-                reportViewer.nReportType = 3
+                reportViewer.nReportType = BRAROZO.SME.Reports.UI.Win.ReportViewer.eReportType.StockTurnover
                 reportTitle = "Report Stock Turnover"
             Case eReportType.Valuation
                 reportTitle = "Report Stock Valuation"
-                reportViewer.nReportType = 2
+                reportViewer.nReportType = BRAROZO.SME.Reports.UI.Win.ReportViewer.eReportType.StockValuation
             Case eReportType.Pricelist
                 reportTitle = "Report Stock Price List"
-                reportViewer.nReportType = 5
+                reportViewer.nReportType = BRAROZO.SME.Reports.UI.Win.ReportViewer.eReportType.StockPriceList
             Case eReportType.ReorderList
                 reportTitle = "Report Stock Reorder Level"
-                reportViewer.nReportType = 4
+                reportViewer.nReportType = BRAROZO.SME.Reports.UI.Win.ReportViewer.eReportType.StockReorderList
             Case eReportType.CodeTables
                 reportTitle = "Report Stock Code Tables"
-                reportViewer.nReportType = 6
+                reportViewer.nReportType = BRAROZO.SME.Reports.UI.Win.ReportViewer.eReportType.StockCodeTables
         End Select
 
 

@@ -1140,17 +1140,17 @@ Public Class StockCodes
             ' BeforeEditModeEnter is switched off just for this action and switched back on
             ' straight after, so the action does not raise that event. The category and unit grids
             ' repeat the same pattern.
-            grdBin.PerformAction(CType(44, UltraGridAction))
+            grdBin.PerformAction(UltraGridAction.CommitRow)
             grdBin.EventManager.SetEnabled(GridEventIds.BeforeEditModeEnter, True)
 
 
             grdCategory.EventManager.SetEnabled(GridEventIds.BeforeEditModeEnter, False)
-            grdCategory.PerformAction(CType(44, UltraGridAction))
+            grdCategory.PerformAction(UltraGridAction.CommitRow)
             grdCategory.EventManager.SetEnabled(GridEventIds.BeforeEditModeEnter, True)
 
 
             grdUnit.EventManager.SetEnabled(GridEventIds.BeforeEditModeEnter, False)
-            grdUnit.PerformAction(CType(44, UltraGridAction))
+            grdUnit.PerformAction(UltraGridAction.CommitRow)
             grdUnit.EventManager.SetEnabled(GridEventIds.BeforeEditModeEnter, True)
 
 

@@ -282,7 +282,7 @@ Public Class StockDetailsNew
               CodeTables.Dock = DockStyle.Fill
               CodeTables.WindowsManager = m_oForms
               CodeTables.setAppEngine = appFinancials
-              m_oForms.CreateForm(CodeTables, "Stock", "View Stock Codes", CType(1, GenericForm.genTabs), CType(999, GenericForm.genTabs), "Code Tables", CType(0, BRAROZO.SME.DuplicateFormTypes))
+              m_oForms.CreateForm(CodeTables, "Stock", "View Stock Codes", GenericForm.genTabs.Advanced, GenericForm.genTabs.ShowAllTabs, "Code Tables", BRAROZO.SME.DuplicateFormTypes.None)
               CodeTables.tabCodeTables.ActiveTab = CodeTables.tabCodeTables.Tabs(1)
 
             Else
@@ -567,7 +567,7 @@ Public Class StockDetailsNew
           tmpExistingStock.setAppEngine = appFinancials
           tmpExistingStock.Dock = DockStyle.Fill
 
-          m_oForms.CreateForm(tmpExistingStock, "Stock", "Stock Item: " & mStockBObject.Code, CType(1, GenericForm.genTabs), CType(999, GenericForm.genTabs), mStockBObject.StockID, CType(0, BRAROZO.SME.DuplicateFormTypes))
+          m_oForms.CreateForm(tmpExistingStock, "Stock", "Stock Item: " & mStockBObject.Code, GenericForm.genTabs.Advanced, GenericForm.genTabs.ShowAllTabs, mStockBObject.StockID, BRAROZO.SME.DuplicateFormTypes.None)
           m_Events.FireStockItemChangeEvent()
           tmpExistingStock.isNew = True
         End If
