@@ -189,7 +189,7 @@ Public Class NominalYearEnd
     Private Sub btnPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPrint.Click
         Dim reportControl As ReportViewerControl
         Dim mode As ReportMode = ReportMode.Final
-        Dim sCompany As String = CType(m_AppIfin.CurrentCompany, cContact).Name
+        Dim sCompany As String = m_AppIfin.CurrentCompany.Name
 
         If optDraft.Checked Then mode = ReportMode.Draft
 

@@ -155,7 +155,7 @@ Partial Public Class PeriodEnd
                     f.Backup1.CloseAfterUse = True
                     f.Backup1.BringBackToFocus = ParentForm
                     f.StartPosition = FormStartPosition.CenterParent
-                    f.ShowDialog(CType(Me.ParentForm.MdiParent, IWin32Window))
+                    f.ShowDialog(Me.ParentForm.MdiParent)
 
                     ' Only a backup that did not return OK asks again. Cancel there abandons the
                     ' period end with nothing closed.

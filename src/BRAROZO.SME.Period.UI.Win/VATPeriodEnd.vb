@@ -88,7 +88,7 @@ Public Class VATPeriodEnd
     Private Sub Initialize_Btns()
         ' A period end may only start while the company is in Viewing mode. In any other mode the
         ' button stays disabled for the life of the control.
-        If CType(m_AppIfin.CurrentCompany, BRAROZO.SME.Contact.cContact).CurrentMode <> EditingMode.Viewing Then
+        If m_AppIfin.CurrentCompany.CurrentMode <> EditingMode.Viewing Then
             btnOK.Enabled = False
         End If
     End Sub
@@ -172,9 +172,9 @@ Public Class VATPeriodEnd
         Dim oVat100 As VAT100Report
         Dim oVat101 As VAT101Report
         Dim oDetVatrep As DetailedVATReport
-        oDetVatrep = New DetailedVATReport(DateType.FromObject(dteVATPE.Value), m_AppIfin.RunDate, CType(m_AppIfin.CurrentCompany, cContact).Name, optDraft.Checked, m_AppIfin.ConnectionBroker)
-        oVat100 = New VAT100Report(DateType.FromObject(dteVATPE.Value), m_AppIfin.RunDate, CType(m_AppIfin.CurrentCompany, cContact).Name, optDraft.Checked, m_AppIfin.ConnectionBroker)
-        oVat101 = New VAT101Report(DateType.FromObject(dteVATPE.Value), m_AppIfin.RunDate, CType(m_AppIfin.CurrentCompany, cContact).Name, optDraft.Checked, m_AppIfin.ConnectionBroker)
+        oDetVatrep = New DetailedVATReport(DateType.FromObject(dteVATPE.Value), m_AppIfin.RunDate, m_AppIfin.CurrentCompany.Name, optDraft.Checked, m_AppIfin.ConnectionBroker)
+        oVat100 = New VAT100Report(DateType.FromObject(dteVATPE.Value), m_AppIfin.RunDate, m_AppIfin.CurrentCompany.Name, optDraft.Checked, m_AppIfin.ConnectionBroker)
+        oVat101 = New VAT101Report(DateType.FromObject(dteVATPE.Value), m_AppIfin.RunDate, m_AppIfin.CurrentCompany.Name, optDraft.Checked, m_AppIfin.ConnectionBroker)
 
         ' Each report opens in its own window only when it has rows, so zero to three windows may
         ' appear.

@@ -104,7 +104,7 @@ namespace BRAROZO.SME.Period
 		{
 			// Load the records
 			cVatList objVATList					= new cVatList();
-			((cSMEBindingList)objVATList).ConnectionBroker	= ConnectionString;
+			objVATList.ConnectionBroker	= ConnectionString;
 			// The list is filled from the draft or the final tables, matching DraftFormat.
 			objVATList.Populate(ConnectionString, DraftFormat);
 

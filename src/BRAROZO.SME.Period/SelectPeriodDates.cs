@@ -47,7 +47,7 @@ namespace BRAROZO.SME.Period
 			{
 				// The list must be populated first; on an empty list this indexer is reached with
 				// cnt 0 before Count is checked.
-				objAPeriod = (cPeriod)PeriodList[cnt];
+				objAPeriod = PeriodList[cnt];
 				if(periodID == objAPeriod.PeriodId)
 				{
 					// For example "3: 01/03/2024 - 31/03/2024"; the date format follows the

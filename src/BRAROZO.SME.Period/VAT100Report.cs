@@ -103,7 +103,7 @@ namespace BRAROZO.SME.Period
 		{
 			// Load the records
 			cVatList objVATList					= new cVatList();
-			((cSMEBindingList)objVATList).ConnectionBroker	= ConnectionString;
+			objVATList.ConnectionBroker	= ConnectionString;
 			// Draft or final VAT data is chosen by DraftFormat.
 			objVATList.Populate(ConnectionString, DraftFormat);
 

@@ -800,7 +800,7 @@ Public Class StockDetailsNew
       If Len(cmbMainSupp.Text) > 0 Then
         ' Scans the list for the supplier whose Code equals the trimmed text. If none matches,
         ' the supplier already on the stock item is left as it was.
-        For count = 0 To CType(suppList, ArrayList).Count - 1
+        For count = 0 To suppList.Count - 1
           If CType(suppList(count), BRAROZO.SME.Contact.cContact).Code = Trim(cmbMainSupp.Text) Then
             mStockBObject.MainSupplier = suppList(count)
             Exit For
@@ -818,7 +818,7 @@ Public Class StockDetailsNew
       If Not formLoading Then ChangesMade = True
       If Len(cmbAltSupp.Text) > 0 Then
         ' Same code lookup as for the main supplier.
-        For count = 0 To CType(suppList, ArrayList).Count - 1
+        For count = 0 To suppList.Count - 1
           If CType(suppList(count), BRAROZO.SME.Contact.cContact).Code = Trim(cmbAltSupp.Text) Then
             mStockBObject.AlternativeSupplier = suppList(count)
             Exit For
@@ -1160,13 +1160,13 @@ Public Class StockDetailsNew
         bin.Description = grdBinLevels.ActiveCell.Text
         bin.HasChanged = True
 
-        CType(binList, ArrayList).Add(bin)
+        binList.Add(bin)
         binList.Update()
         ' Raises the code tables change, so every open screen, including this one, repopulates
         ' its drop-downs. The shared bin lookup is then cleared and reloaded so it includes the
         ' new bin.
         m_Events.FireStockCodeTablesChangeEvent()
-        CType(appFinancials.LookupCodes.Bins, ArrayList).Clear()
+        appFinancials.LookupCodes.Bins.Clear()
         appFinancials.LookupCodes.Bins.Populate(connectionString)
       Else
         'no so we need to set the text in the cell to a blank string

@@ -376,7 +376,7 @@ Public Class StockListView
 
                     ' Get the Selected ListView Item.
                     For i = 1 To lvwStockRecs.SelectedItems.Count
-                        lviDeleteItem = CType(lvwStockRecs.SelectedItems(i - 1), ListViewItem)
+                        lviDeleteItem = lvwStockRecs.SelectedItems(i - 1)
                         objStockItem = CType(lviDeleteItem.Tag, cStock)
                         ' After the loop, nStockID holds the last selected item's ID. Only
                         ' that ID is used below to find a window to close.
@@ -428,7 +428,7 @@ Public Class StockListView
                             ' Delete the Stock Code itself.
                             For i = 1 To lvwStockRecs.SelectedItems.Count
                                 ' SelectedItems is zero-based, so the index is i - 1.
-                                lviDeleteItem = CType(lvwStockRecs.SelectedItems(i - 1), ListViewItem)
+                                lviDeleteItem = lvwStockRecs.SelectedItems(i - 1)
                                 objStockItem = CType(lviDeleteItem.Tag, cStock)
                                 objStockItem.Delete()
                             Next

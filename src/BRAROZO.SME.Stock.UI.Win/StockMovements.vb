@@ -317,9 +317,9 @@ Public Class StockMovements
     Private Sub grdStockMoves_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles grdStockMoves.KeyPress
         ' Let's do some validation checking
         ' Are we attempting to save a value into DP?
-        If Not CType(grdStockMoves.ActiveCell, Infragistics.Win.UltraWinGrid.UltraGridCell) Is Nothing Then
+        If Not grdStockMoves.ActiveCell Is Nothing Then
 
-            If UCase(CType(grdStockMoves.ActiveCell, Infragistics.Win.UltraWinGrid.UltraGridCell).Column.Header.Caption) = "QUANTITY" Then
+            If UCase(grdStockMoves.ActiveCell.Column.Header.Caption) = "QUANTITY" Then
                 ' The result of ValidateNumericInputChar decides whether the key is swallowed. The
                 ' decimal-place limit is tested only for keys it lets through.
                 e.Handled = m_oFuncs.ValidateNumericInputChar(e.KeyChar, False)
@@ -530,11 +530,11 @@ Public Class StockMovements
         If Not Me.ParentForm Is Nothing Then
             ' m_oForms is built lazily from the form that contains this control's parent form.
             If m_oForms Is Nothing Then
-                m_oForms = New Financials.Win.WinManager.finWindowsManager(CType(Me.ParentForm, System.Windows.Forms.ContainerControl).ParentForm)
+                m_oForms = New Financials.Win.WinManager.finWindowsManager(Me.ParentForm.ParentForm)
             End If
             ' The events are shared, so every open StockMovements receives them. This test limits
             ' the work to the instance whose form is active.
-            If m_oFuncs.checkIfActive(Me.ParentForm, CType(Me.ParentForm, System.Windows.Forms.ContainerControl).ParentForm, m_oForms) Then
+            If m_oFuncs.checkIfActive(Me.ParentForm, Me.ParentForm.ParentForm, m_oForms) Then
                 ' The item comes from the drop-down's current selection, not from the row. This
                 ' fills the hidden Stock ID and DP columns that saving and the key checks rely on.
                 stock = CType(StockListDropDown1.setStockBO, cStock)
@@ -568,9 +568,9 @@ Public Class StockMovements
         ' active.
         If Not Me.ParentForm Is Nothing Then
             If m_oForms Is Nothing Then
-                m_oForms = New Financials.Win.WinManager.finWindowsManager(CType(Me.ParentForm, System.Windows.Forms.ContainerControl).ParentForm)
+                m_oForms = New Financials.Win.WinManager.finWindowsManager(Me.ParentForm.ParentForm)
             End If
-            If m_oFuncs.checkIfActive(Me.ParentForm, CType(Me.ParentForm, System.Windows.Forms.ContainerControl).ParentForm, m_oForms) Then
+            If m_oFuncs.checkIfActive(Me.ParentForm, Me.ParentForm.ParentForm, m_oForms) Then
                 bin = CType(BinDropDown1.setBinBO, cBin)
                 ' Only the hidden Bin ID is set here. The Bin text comes from the cell's own value
                 ' list.
@@ -598,9 +598,9 @@ Public Class StockMovements
 
         If Not Me.ParentForm Is Nothing Then
             If m_oForms Is Nothing Then
-                m_oForms = New Financials.Win.WinManager.finWindowsManager(CType(Me.ParentForm, System.Windows.Forms.ContainerControl).ParentForm)
+                m_oForms = New Financials.Win.WinManager.finWindowsManager(Me.ParentForm.ParentForm)
             End If
-            If m_oFuncs.checkIfActive(Me.ParentForm, CType(Me.ParentForm, System.Windows.Forms.ContainerControl).ParentForm, m_oForms) Then
+            If m_oFuncs.checkIfActive(Me.ParentForm, Me.ParentForm.ParentForm, m_oForms) Then
                 ' Refreshing updates the row's stock object. StockItemSelectedHandler then refills
                 ' the row from the drop-down's current item.
                 If grdStockMoves.ActiveRow.Cells("Stock ID").Value IsNot DBNull.Value Then
@@ -617,9 +617,9 @@ Public Class StockMovements
     Protected Sub UpdateCodes()
         If Not Me.ParentForm Is Nothing Then
             If m_oForms Is Nothing Then
-                m_oForms = New Financials.Win.WinManager.finWindowsManager(CType(Me.ParentForm, System.Windows.Forms.ContainerControl).ParentForm)
+                m_oForms = New Financials.Win.WinManager.finWindowsManager(Me.ParentForm.ParentForm)
             End If
-            If m_oFuncs.checkIfActive(Me.ParentForm, CType(Me.ParentForm, System.Windows.Forms.ContainerControl).ParentForm, m_oForms) Then
+            If m_oFuncs.checkIfActive(Me.ParentForm, Me.ParentForm.ParentForm, m_oForms) Then
                 populateBinList(CType(grdStockMoves.ActiveRow.Cells("Stock ID").Value, cStock))
             End If
         End If
@@ -660,9 +660,9 @@ Public Class StockMovements
     Protected Sub SaveAndClose()
         If Not Me.ParentForm Is Nothing Then
             If m_oForms Is Nothing Then
-                m_oForms = New Financials.Win.WinManager.finWindowsManager(CType(Me.ParentForm, System.Windows.Forms.ContainerControl).ParentForm)
+                m_oForms = New Financials.Win.WinManager.finWindowsManager(Me.ParentForm.ParentForm)
             End If
-            If m_oFuncs.checkIfActive(Me.ParentForm, CType(Me.ParentForm, System.Windows.Forms.ContainerControl).ParentForm, m_oForms) Then
+            If m_oFuncs.checkIfActive(Me.ParentForm, Me.ParentForm.ParentForm, m_oForms) Then
                 ' With no changes or no rows the form closes without validating. Closing itself is
                 ' deferred: CloseSavedForm closes the parent form when OnCloseSavedFormEvent
                 ' arrives and m_CloseForm is set.
@@ -683,9 +683,9 @@ Public Class StockMovements
     Protected Sub CloseSavedForm()
         If Not Me.ParentForm Is Nothing Then
             If m_oForms Is Nothing Then
-                m_oForms = New Financials.Win.WinManager.finWindowsManager(CType(Me.ParentForm, System.Windows.Forms.ContainerControl).ParentForm)
+                m_oForms = New Financials.Win.WinManager.finWindowsManager(Me.ParentForm.ParentForm)
             End If
-            If m_oFuncs.checkIfActive(Me.ParentForm, CType(Me.ParentForm, System.Windows.Forms.ContainerControl).ParentForm, m_oForms) Then
+            If m_oFuncs.checkIfActive(Me.ParentForm, Me.ParentForm.ParentForm, m_oForms) Then
                 If m_CloseForm Then
                     Me.ParentForm.Close()
                 End If
@@ -696,9 +696,9 @@ Public Class StockMovements
     Protected Sub SaveAndNew()
         If Not Me.ParentForm Is Nothing Then
             If m_oForms Is Nothing Then
-                m_oForms = New Financials.Win.WinManager.finWindowsManager(CType(Me.ParentForm, System.Windows.Forms.ContainerControl).ParentForm)
+                m_oForms = New Financials.Win.WinManager.finWindowsManager(Me.ParentForm.ParentForm)
             End If
-            If m_oFuncs.checkIfActive(Me.ParentForm, CType(Me.ParentForm, System.Windows.Forms.ContainerControl).ParentForm, m_oForms) Then
+            If m_oFuncs.checkIfActive(Me.ParentForm, Me.ParentForm.ParentForm, m_oForms) Then
                 If (DoNotSave() = False) Then
                     Call SaveData(False)
 
@@ -719,9 +719,9 @@ Public Class StockMovements
     Protected Sub Cancel()
         If Not Me.ParentForm Is Nothing Then
             If m_oForms Is Nothing Then
-                m_oForms = New Financials.Win.WinManager.finWindowsManager(CType(Me.ParentForm, System.Windows.Forms.ContainerControl).ParentForm)
+                m_oForms = New Financials.Win.WinManager.finWindowsManager(Me.ParentForm.ParentForm)
             End If
-            If m_oFuncs.checkIfActive(Me.ParentForm, CType(Me.ParentForm, System.Windows.Forms.ContainerControl).ParentForm, m_oForms) Then
+            If m_oFuncs.checkIfActive(Me.ParentForm, Me.ParentForm.ParentForm, m_oForms) Then
 
                 ChangesMade = False
 
@@ -751,7 +751,7 @@ Public Class StockMovements
             errorSaving = False
             If Not Me.ParentForm Is Nothing Then
                 If m_oForms Is Nothing Then
-                    m_oForms = New Financials.Win.WinManager.finWindowsManager(CType(Me.ParentForm, System.Windows.Forms.ContainerControl).ParentForm)
+                    m_oForms = New Financials.Win.WinManager.finWindowsManager(Me.ParentForm.ParentForm)
                 End If
                 ' Force a complete data sync.
                 grdStockMoves.PerformAction(Infragistics.Win.UltraWinGrid.UltraGridAction.DataAreaFirstRow)
@@ -763,7 +763,7 @@ Public Class StockMovements
                 movenum = appBookkeeping.LookupCodes.Counters.StockCount
                 appBookkeeping.LookupCodes.Counters.StockCount += 1
 
-                If m_oFuncs.checkIfActive(Me.ParentForm, CType(Me.ParentForm, System.Windows.Forms.ContainerControl).ParentForm, m_oForms) Then
+                If m_oFuncs.checkIfActive(Me.ParentForm, Me.ParentForm.ParentForm, m_oForms) Then
                     ' Next we have a whole grid of updating things.
                     ' Work out if it is a Goods In/Goods Out situation
                     ' OK, we can access the Row prop of the UltraGridCell to return the UltraGridRow
