@@ -189,23 +189,23 @@ Public Class NominalYearEnd
     Private Sub btnPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPrint.Click
         Dim reportControl As ReportViewerControl
         Dim mode As ReportMode = ReportMode.Final
-        Dim sCompany As String = CType(m_AppIfin.CurrentCompany, cContact).Name
+        Dim sCompany As String = m_AppIfin.CurrentCompany.Name
 
         If optDraft.Checked Then mode = ReportMode.Draft
 
         Dim plReport As New ManagementReport(ConnectString, sCompany, m_AppIfin.NominalFormat, mode)
         reportControl = New ReportViewerControl(plReport.Report)
-        m_oForms.CreateForm(reportControl, "Generic", "Management Accounts Report", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", 0)
+        m_oForms.CreateForm(reportControl, "Generic", "Management Accounts Report", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", DuplicateFormTypes.None)
 
         Dim bsReport As New BalanceSheetReport(ConnectString, sCompany, mode, m_AppIfin.RunDate.ToShortDateString(), m_AppIfin.NominalFormat)
         reportControl = New ReportViewerControl(bsReport.Report)
-        m_oForms.CreateForm(reportControl, "Generic", "Balance Sheet Report", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", 0)
+        m_oForms.CreateForm(reportControl, "Generic", "Balance Sheet Report", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", DuplicateFormTypes.None)
 
         ' The capital accounts schedule is built only when NominalFormat is 2.
-        If m_AppIfin.NominalFormat = 2 Then
+        If m_AppIfin.NominalFormat = NominalFormat.Partnership Then
             Dim caSchedule As New CapitalAccountsSchedule(ConnectString, sCompany, mode)
             reportControl = New ReportViewerControl(caSchedule.Report)
-            m_oForms.CreateForm(reportControl, "Generic", "Capital Accounts Schedule", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", 0)
+            m_oForms.CreateForm(reportControl, "Generic", "Capital Accounts Schedule", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", DuplicateFormTypes.None)
         End If
     End Sub
 End Class
