@@ -4,7 +4,7 @@ using System.Data.OleDb;
 namespace BRAROZO.SME.Codes
 {
 	/// <summary>
-	/// Constructors of cNominalAccount; the rest of the class is in cCode.2.cs.
+	/// Constructors of cNominalAccount; the rest of the class is in cNominalAccount.MembersAndList.cs.
 	/// </summary>
 	public partial class cNominalAccount
 	{
