@@ -26,9 +26,9 @@ Partial Public Class pContactDetails
 		Dim btnTool As Infragistics.Win.UltraWinToolbars.ButtonTool
 		Dim defaultTool As Infragistics.Win.UltraWinToolbars.ButtonTool
 		Dim popupTools As Collection
-		Dim cCustomer As New cCustomer(m_ConnectionString)
-		Dim cSupplier As New cSupplier(m_ConnectionString)
-		Dim cBank As New cBank(m_ConnectionString)
+		Dim oCustomer As New cCustomer(m_ConnectionString)
+		Dim oSupplier As New cSupplier(m_ConnectionString)
+		Dim oBank As New cBank(m_ConnectionString)
 		Dim oTools As New BRAROZO.SME.Financials.Win.Tools.Tools(m_AppEngine)
 		Dim toolsToInsert As New Collection
 		Dim newPopupButtons As New Collection
@@ -36,13 +36,13 @@ Partial Public Class pContactDetails
 
 		' The button collections are built once per panel and reused on later calls.
 		If Not bLocalToolbarCreated Then
-			' The cCustomer, cSupplier and cBank instances exist only to supply a type. Is
+			' The oCustomer, oSupplier and oBank instances exist only to supply a type. Is
 			' compares exact types, so a subclass of one of them matches no branch.
-			If m_BObject.GetType Is cCustomer.GetType Then
+			If m_BObject.GetType Is oCustomer.GetType Then
 				toolsToInsert = oTools.CreateCustomerButtons(False, False)
-			ElseIf m_BObject.GetType Is cSupplier.GetType Then
+			ElseIf m_BObject.GetType Is oSupplier.GetType Then
 				toolsToInsert = oTools.CreateSupplierButtons(False, False)
-			ElseIf m_BObject.GetType Is cBank.GetType Then
+			ElseIf m_BObject.GetType Is oBank.GetType Then
 				toolsToInsert = oTools.CreateBankButtons(False, False)
 			End If
 
@@ -50,17 +50,17 @@ Partial Public Class pContactDetails
 
 			'find the default button for this type of contact
 			For Each btnTool In popupTools
-				If m_BObject.GetType Is cCustomer.GetType Then
+				If m_BObject.GetType Is oCustomer.GetType Then
 					If btnTool.Key = ToolbuttonKey.btNewCustomer.ToString Then
 						defaultTool = btnTool
 						Exit For
 					End If
-				ElseIf m_BObject.GetType Is cSupplier.GetType Then
+				ElseIf m_BObject.GetType Is oSupplier.GetType Then
 					If btnTool.Key = ToolbuttonKey.btNewSupplier.ToString Then
 						defaultTool = btnTool
 						Exit For
 					End If
-				ElseIf m_BObject.GetType Is cBank.GetType Then
+				ElseIf m_BObject.GetType Is oBank.GetType Then
 					If btnTool.Key = ToolbuttonKey.btNewBank.ToString Then
 						defaultTool = btnTool
 						Exit For
@@ -101,25 +101,25 @@ Partial Public Class pContactDetails
 	End Sub
 
 	Protected Sub UpdateBalanceNow()
-		Dim cBank As New cBank(m_ConnectionString)
-		Dim cCustomer As New cCustomer(m_ConnectionString)
-		Dim cSupplier As New cSupplier(m_ConnectionString)
+		Dim oBank As New cBank(m_ConnectionString)
+		Dim oCustomer As New cCustomer(m_ConnectionString)
+		Dim oSupplier As New cSupplier(m_ConnectionString)
 
 		If m_BObject IsNot Nothing Then
 			' BalNow from the panel object is set on a freshly loaded record of the same type. The
 			' text box always shows m_BObject.BalNow.
-			If m_BObject.GetType Is cBank.GetType Then
-				cBank.ContactID = m_BObject.ContactID
-				cBank.Refresh()
-				cBank.BalNow = m_BObject.BalNow
-			ElseIf m_BObject.GetType Is cCustomer.GetType Then
-				cCustomer.ContactID = m_BObject.ContactID
-				cCustomer.Refresh()
-				cCustomer.BalNow = m_BObject.BalNow
-			ElseIf m_BObject.GetType Is cSupplier.GetType Then
-				cSupplier.ContactID = m_BObject.ContactID
-				cSupplier.Refresh()
-				cSupplier.BalNow = m_BObject.BalNow
+			If m_BObject.GetType Is oBank.GetType Then
+				oBank.ContactID = m_BObject.ContactID
+				oBank.Refresh()
+				oBank.BalNow = m_BObject.BalNow
+			ElseIf m_BObject.GetType Is oCustomer.GetType Then
+				oCustomer.ContactID = m_BObject.ContactID
+				oCustomer.Refresh()
+				oCustomer.BalNow = m_BObject.BalNow
+			ElseIf m_BObject.GetType Is oSupplier.GetType Then
+				oSupplier.ContactID = m_BObject.ContactID
+				oSupplier.Refresh()
+				oSupplier.BalNow = m_BObject.BalNow
 			End If
 			txtBalNow.Text = m_BObject.BalNow
 		End If
@@ -168,13 +168,13 @@ Partial Public Class pContactDetails
 	Private Function CheckStepIsComplete() As Boolean
 		Dim bValid As Boolean
 
-		Dim cCustomer As New cCustomer(m_ConnectionString)
-		Dim cSupplier As New cSupplier(m_ConnectionString)
-		Dim cBank As New cBank(m_ConnectionString)
+		Dim oCustomer As New cCustomer(m_ConnectionString)
+		Dim oSupplier As New cSupplier(m_ConnectionString)
+		Dim oBank As New cBank(m_ConnectionString)
 		bValid = True
 
 		' m_BObject must already be set when this runs.
-		If m_BObject.GetType Is cBank.GetType Then
+		If m_BObject.GetType Is oBank.GetType Then
 			' A bank needs at least one account. This is checked before the reference code, so it
 			' is the first message a bank gets.
 			If BankAccounts1.BankAccountList.Count < 1 Then
@@ -222,19 +222,19 @@ Partial Public Class pContactDetails
 		If Contact1 IsNot Nothing Then
 			If Contact1.txtName.Text = "" Then
 				If m_BObject IsNot Nothing Then
-					If m_BObject.GetType Is cCustomer.GetType Then
+					If m_BObject.GetType Is oCustomer.GetType Then
 						bValid = False
 						MsgBox("You must enter a customer name to continue.", MsgBoxStyle.Information, "Incomplete details")
 						If BankAccounts1 IsNot Nothing Then BankAccounts1.ShowSaveMode(True)
 						Contact1.txtName.Focus()
 						Return bValid
-					ElseIf m_BObject.GetType Is cSupplier.GetType Then
+					ElseIf m_BObject.GetType Is oSupplier.GetType Then
 						bValid = False
 						MsgBox("You must enter a supplier name to continue.", MsgBoxStyle.Information, "Incomplete details")
 						If BankAccounts1 IsNot Nothing Then BankAccounts1.ShowSaveMode(True)
 						Contact1.txtName.Focus()
 						Return bValid
-					ElseIf m_BObject.GetType Is cBank.GetType Then
+					ElseIf m_BObject.GetType Is oBank.GetType Then
 						bValid = False
 						MsgBox("You must enter a bank name to continue.", MsgBoxStyle.Information, "Incomplete details")
 						Contact1.txtName.Focus()
@@ -254,11 +254,11 @@ Partial Public Class pContactDetails
 			If m_BObject IsNot Nothing Then
 				If DefaultNominalCodes.ucmbNominalCodes.Text.Trim = "" Then
 					NominalCodeWarning.Visible = True
-					If m_BObject.GetType Is cCustomer.GetType Then
+					If m_BObject.GetType Is oCustomer.GetType Then
 						bValid = False
 						MsgBox("You must enter a nominal code to associate with a customer.", MsgBoxStyle.Information, "Incomplete details")
 						DefaultNominalCodes.Focus()
-					ElseIf m_BObject.GetType Is cSupplier.GetType Then
+					ElseIf m_BObject.GetType Is oSupplier.GetType Then
 						bValid = False
 						MsgBox("You must enter a nominal code to associate with a supplier.", MsgBoxStyle.Information, "Incomplete details")
 						DefaultNominalCodes.Focus()
@@ -345,31 +345,31 @@ Partial Public Class pContactDetails
 	''' returns nothing, that field keeps whatever copy it held before.
 	''' </summary>
 	Private Function CopyObject(ByVal obj As Object)
-		Dim cCustomer As New cCustomer(m_ConnectionString)
-		Dim cSupplier As New cSupplier(m_ConnectionString)
-		Dim cBank As New cBank(m_ConnectionString)
-		Dim cCustomerList As New cCustomerList
-		Dim cSupplierList As New cSupplierList
-		Dim cBankList As New cBankList
+		Dim oCustomer As New cCustomer(m_ConnectionString)
+		Dim oSupplier As New cSupplier(m_ConnectionString)
+		Dim oBank As New cBank(m_ConnectionString)
+		Dim oCustomerList As New cCustomerList
+		Dim oSupplierList As New cSupplierList
+		Dim oBankList As New cBankList
 
 		If obj IsNot Nothing Then
-			If obj.GetType Is cCustomer.GetType Then
-				cCustomerList.Populate(m_ConnectionString, obj.ContactID)
-				If (cCustomerList.Count > 0) Then
+			If obj.GetType Is oCustomer.GetType Then
+				oCustomerList.Populate(m_ConnectionString, obj.ContactID)
+				If (oCustomerList.Count > 0) Then
 					' Only the first row returned is kept.
-					m_CopyCustomer = cCustomerList.Item(0)
+					m_CopyCustomer = oCustomerList.Item(0)
 				End If
 			End If
-			If obj.GetType Is cSupplier.GetType Then
-				cSupplierList.Populate(m_ConnectionString, obj.ContactID)
-				If (cSupplierList.Count > 0) Then
-					m_CopySupplier = cSupplierList.Item(0)
+			If obj.GetType Is oSupplier.GetType Then
+				oSupplierList.Populate(m_ConnectionString, obj.ContactID)
+				If (oSupplierList.Count > 0) Then
+					m_CopySupplier = oSupplierList.Item(0)
 				End If
 			End If
-			If obj.GetType Is cBank.GetType Then
-				cBankList.Populate(m_ConnectionString, obj.ContactID)
-				If (cBankList.Count > 0) Then
-					m_CopyBank = cBankList.Item(0)
+			If obj.GetType Is oBank.GetType Then
+				oBankList.Populate(m_ConnectionString, obj.ContactID)
+				If (oBankList.Count > 0) Then
+					m_CopyBank = oBankList.Item(0)
 				End If
 			End If
 		End If
