@@ -12,7 +12,7 @@ Partial Public Class pContactDetails
 #Region " Form Validation Cat2 "
     Private Function ChangesHaveBeenMade(ByVal obj As Object) As Boolean
         Dim bHasChanged As Boolean
-        Dim bIsSame As Boolean
+        Dim bLinkedCodeChanged As Boolean
         ' These instances only supply the types compared against in the dispatch below.
         Dim oCustomer As New BRAROZO.SME.Contact.cCustomer(m_ConnectionString)
         Dim oSupplier As New BRAROZO.SME.Contact.cSupplier(m_ConnectionString)
@@ -37,9 +37,9 @@ Partial Public Class pContactDetails
                     'following section added to ensure no problems related to changing code rather than currency code
                     If oCustomer.CurrCode IsNot Nothing And m_CopyCustomer.CurrCode IsNot Nothing Then
                         ' The linked-code checks run only when both objects hold the code. Going
-                        ' to or from Nothing does not set bIsSame here.
+                        ' to or from Nothing does not set bLinkedCodeChanged here.
                         If oCustomer.CurrCode.CurrencyCode <> m_CopyCustomer.CurrCode.CurrencyCode Then
-                            bIsSame = True
+                            bLinkedCodeChanged = True
                         End If
                     End If
                     'End of new Section
@@ -47,7 +47,7 @@ Partial Public Class pContactDetails
                     'following section added to ensure_no problems related to changing Nominal Code account.
                     If oCustomer.NominalAccount IsNot Nothing And m_CopyCustomer.NominalAccount IsNot Nothing Then
                         If oCustomer.NominalAccount.AccountID <> m_CopyCustomer.NominalAccount.AccountID Then
-                            bIsSame = True
+                            bLinkedCodeChanged = True
                         End If
                     End If
                     'end of new section
@@ -55,7 +55,7 @@ Partial Public Class pContactDetails
                     'following section added to ensure no problems related to changing Reporting Currency Code.
                     If oCustomer.ReportingCurrencyCode IsNot Nothing And m_CopyCustomer.ReportingCurrencyCode IsNot Nothing Then
                         If oCustomer.ReportingCurrencyCode.CurrencyCode <> m_CopyCustomer.ReportingCurrencyCode.CurrencyCode Then
-                            bIsSame = True
+                            bLinkedCodeChanged = True
                         End If
                     End If
                     'End of new section
@@ -63,7 +63,7 @@ Partial Public Class pContactDetails
                     'following section added to ensure no problems related to changing EECCode.
                     If oCustomer.EECCode IsNot Nothing And m_CopyCustomer.EECCode IsNot Nothing Then
                         If oCustomer.EECCode.Code <> m_CopyCustomer.EECCode.Code Then
-                            bIsSame = True
+                            bLinkedCodeChanged = True
                         End If
                     End If
                     'End of new section
@@ -78,14 +78,14 @@ Partial Public Class pContactDetails
                         oCustomer.Company <> m_CopyCustomer.Company Or _
                         oCustomer.ContactID <> m_CopyCustomer.ContactID Or _
                         oCustomer.CreditLimit <> m_CopyCustomer.CreditLimit Or _
-                        bIsSame = True Or _
-                        bIsSame = True Or _
+                        bLinkedCodeChanged = True Or _
+                        bLinkedCodeChanged = True Or _
                         oCustomer.Email <> m_CopyCustomer.Email Or _
                         oCustomer.Fax <> m_CopyCustomer.Fax Or _
                         oCustomer.Name <> m_CopyCustomer.Name Or _
-                        bIsSame = True Or _
+                        bLinkedCodeChanged = True Or _
                         oCustomer.PrimaryContact <> m_CopyCustomer.PrimaryContact Or _
-                        bIsSame = True Or _
+                        bLinkedCodeChanged = True Or _
                         oCustomer.Telephone <> m_CopyCustomer.Telephone Or _
                         oCustomer.ToAT <> m_CopyCustomer.ToAT Or _
                     oCustomer.ToEE <> m_CopyCustomer.ToEE Or _
@@ -94,7 +94,7 @@ Partial Public Class pContactDetails
                     oCustomer.ToYTD <> m_CopyCustomer.ToYTD Or _
                     oCustomer.VatCode <> m_CopyCustomer.VatCode Or _
                     oCustomer.Web <> m_CopyCustomer.Web Then
-                        ' bIsSame is True when any of the four linked codes differed above. Cat1
+                        ' bLinkedCodeChanged is True when any of the four linked codes differed above. Cat1
                         ' and Cat2 are dereferenced without a check, so both objects need them
                         ' set.
                         bHasChanged = True
@@ -122,7 +122,7 @@ Partial Public Class pContactDetails
                         'following section added to ensure no problems related to changing code rather than currency code
                         If oSupplier.CurrCode IsNot Nothing And m_CopySupplier.CurrCode IsNot Nothing Then
                             If oSupplier.CurrCode.CurrencyCode <> m_CopySupplier.CurrCode.CurrencyCode Then
-                                bIsSame = True
+                                bLinkedCodeChanged = True
                             End If
                         End If
                         'End of new section
@@ -130,7 +130,7 @@ Partial Public Class pContactDetails
                         'following section added to ensure no problems related to changing Nominal Code account.
                         If oSupplier.NominalAccount IsNot Nothing And m_CopySupplier.NominalAccount IsNot Nothing Then
                             If oSupplier.NominalAccount.AccountID <> m_CopySupplier.NominalAccount.AccountID Then
-                                bIsSame = True
+                                bLinkedCodeChanged = True
                             End If
                         End If
                         'end of new section
@@ -138,7 +138,7 @@ Partial Public Class pContactDetails
                         'following section added to ensure no problems related to changing Reporting Currency Code.
                         If oSupplier.ReportingCurrencyCode IsNot Nothing And m_CopySupplier.ReportingCurrencyCode IsNot Nothing Then
                             If oSupplier.ReportingCurrencyCode.CurrencyCode <> m_CopySupplier.ReportingCurrencyCode.CurrencyCode Then
-                                bIsSame = True
+                                bLinkedCodeChanged = True
                             End If
                         End If
                         'End of new section
@@ -146,7 +146,7 @@ Partial Public Class pContactDetails
                         'following section added to ensure no problems related to changing EECCode.
                         If oSupplier.EECCode IsNot Nothing And m_CopySupplier.EECCode IsNot Nothing Then
                             If oSupplier.EECCode.Code <> m_CopySupplier.EECCode.Code Then
-                                bIsSame = True
+                                bLinkedCodeChanged = True
                             End If
                         End If
                         'End of new section
@@ -162,14 +162,14 @@ Partial Public Class pContactDetails
                             oSupplier.Company <> m_CopySupplier.Company Or _
                             oSupplier.ContactID <> m_CopySupplier.ContactID Or _
                             oSupplier.CreditLimit <> m_CopySupplier.CreditLimit Or _
-                            bIsSame = True Or _
-                            bIsSame = True Or _
+                            bLinkedCodeChanged = True Or _
+                            bLinkedCodeChanged = True Or _
                             oSupplier.Email <> m_CopySupplier.Email Or _
                             oSupplier.Fax <> m_CopySupplier.Fax Or _
                             oSupplier.Name <> m_CopySupplier.Name Or _
-                            bIsSame = True Or _
+                            bLinkedCodeChanged = True Or _
                            oSupplier.PrimaryContact <> m_CopySupplier.PrimaryContact Or _
-                           bIsSame = True Or _
+                           bLinkedCodeChanged = True Or _
                            oSupplier.Telephone <> m_CopySupplier.Telephone Or _
                            oSupplier.ToAT <> m_CopySupplier.ToAT Or _
                          oSupplier.ToEE <> m_CopySupplier.ToEE Or _
@@ -202,7 +202,7 @@ Partial Public Class pContactDetails
                     'following section added to ensure no problems related to changing code rather than currency code
                     If oBank.CurrCode IsNot Nothing And m_CopyBank.CurrCode IsNot Nothing Then
                         If oBank.CurrCode.CurrencyCode <> m_CopyBank.CurrCode.CurrencyCode Then
-                            bIsSame = True
+                            bLinkedCodeChanged = True
                         End If
                     End If
                     'End of new section
@@ -210,7 +210,7 @@ Partial Public Class pContactDetails
                     'following section added to ensure no problems related to changing Nominal Code account.
                     If oBank.NominalAccount IsNot Nothing And m_CopyBank.NominalAccount IsNot Nothing Then
                         If oBank.NominalAccount.AccountID <> m_CopyBank.NominalAccount.AccountID Then
-                            bIsSame = True
+                            bLinkedCodeChanged = True
                         End If
                     End If
                     'end of new section
@@ -218,7 +218,7 @@ Partial Public Class pContactDetails
                     'following section added to ensure no problems related to changing Reporting Currency Code.
                     If oBank.ReportingCurrencyCode IsNot Nothing And m_CopyBank.ReportingCurrencyCode IsNot Nothing Then
                         If oBank.ReportingCurrencyCode.CurrencyCode <> m_CopyBank.ReportingCurrencyCode.CurrencyCode Then
-                            bIsSame = True
+                            bLinkedCodeChanged = True
                         End If
                     End If
                     'End of new section
@@ -226,7 +226,7 @@ Partial Public Class pContactDetails
                     'following section added to ensure no problems related to changing EECCode.
                     If oBank.EECCode IsNot Nothing And m_CopyBank.EECCode IsNot Nothing Then
                         If oBank.EECCode.Code <> m_CopyBank.EECCode.Code Then
-                            bIsSame = True
+                            bLinkedCodeChanged = True
                         End If
                     End If
 
@@ -240,14 +240,14 @@ Partial Public Class pContactDetails
                     oBank.Code <> m_CopyBank.Code Or _
                     oBank.Company <> m_CopyBank.Company Or _
                     oBank.ContactID <> m_CopyBank.ContactID Or _
-                    bIsSame = True Or _
-                    bIsSame = True Or _
+                    bLinkedCodeChanged = True Or _
+                    bLinkedCodeChanged = True Or _
                     oBank.Email <> m_CopyBank.Email Or _
                     oBank.Fax <> m_CopyBank.Fax Or _
                     oBank.Name <> m_CopyBank.Name Or _
-                    bIsSame = True Or _
+                    bLinkedCodeChanged = True Or _
                     oBank.PrimaryContact <> m_CopyBank.PrimaryContact Or _
-                    bIsSame = True Or _
+                    bLinkedCodeChanged = True Or _
                     oBank.Telephone <> m_CopyBank.Telephone Or _
                     oBank.ToAT <> m_CopyBank.ToAT Or _
                 oBank.ToEE <> m_CopyBank.ToEE Or _
