@@ -19,8 +19,6 @@ Partial Public Class pContactDetails
 
     Private Sub LoadDefaults(ByVal Type As BRAROZO.SME.DefaultsType)
         Dim sDefaultValue As String
-        Dim sDefaultContacts As String
-        Dim sDefaultDateIN As String
 
         Dim sDefaultCreditLimit As String
 
@@ -39,8 +37,7 @@ Partial Public Class pContactDetails
             ' kept. If the default lookup returns Nothing, the blank code stays in place.
             If Me.m_BObject.Cat1.Code = "" Then
                 If Not Me.m_AppEngine Is Nothing Then
-                    sDefaultContacts = Me.m_AppEngine.GetDefault(Type, BRAROZO.SME.DefaultsSubType.DefaultCat1).DefaultValue
-                    sDefaultValue = sDefaultContacts
+                    sDefaultValue = Me.m_AppEngine.GetDefault(Type, BRAROZO.SME.DefaultsSubType.DefaultCat1).DefaultValue
                     oCat1 = m_AppEngine.GetCategoryCode(sDefaultValue.Trim)
                 End If
 
@@ -58,8 +55,7 @@ Partial Public Class pContactDetails
             If Not Me.m_AppEngine Is Nothing Then oCat2 = m_AppEngine.GetCategoryCode(ucmbCat2.Text.Trim)
             If Me.m_BObject.Cat2.Code = "" Then
                 If Not Me.m_AppEngine Is Nothing Then
-                    sDefaultContacts = Me.m_AppEngine.GetDefault(Type, BRAROZO.SME.DefaultsSubType.DefaultCat2).DefaultValue
-                    sDefaultValue = sDefaultContacts
+                    sDefaultValue = Me.m_AppEngine.GetDefault(Type, BRAROZO.SME.DefaultsSubType.DefaultCat2).DefaultValue
                     oCat2 = m_AppEngine.GetCategoryCode(sDefaultValue.Trim)
                 End If
 
@@ -77,8 +73,7 @@ Partial Public Class pContactDetails
             If Me.m_BObject.EECCode Is Nothing Then Me.m_BObject.EECCode = oECCode
             If Me.m_BObject.EECCode.Code = "" Then
                 If Not Me.m_AppEngine Is Nothing Then
-                    sDefaultDateIN = Me.m_AppEngine.GetDefault(Type, BRAROZO.SME.DefaultsSubType.DefaultEECCode).DefaultValue
-                    sDefaultValue = sDefaultDateIN
+                    sDefaultValue = Me.m_AppEngine.GetDefault(Type, BRAROZO.SME.DefaultsSubType.DefaultEECCode).DefaultValue
                     oECCode = m_AppEngine.GetEuroCode(sDefaultValue.Trim)
                 End If
                 ' Unlike the category codes, the EC code is assigned whether or not a default
