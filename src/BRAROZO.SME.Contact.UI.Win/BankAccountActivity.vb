@@ -506,7 +506,7 @@ Public Class BankAccountActivity
         If Not Me.ParentForm Is Nothing Then
             ' The wait cursor is restored at the end of the method, whether or not a window was
             ' opened.
-            CType(Me.ParentForm, Form).Cursor = Cursors.WaitCursor
+            Me.ParentForm.Cursor = Cursors.WaitCursor
         End If
 
 
@@ -550,7 +550,7 @@ Public Class BankAccountActivity
             End If
         End If
         If Not Me.ParentForm Is Nothing Then
-            CType(Me.ParentForm, Form).Cursor = Cursors.Default
+            Me.ParentForm.Cursor = Cursors.Default
         End If
     End Sub
 

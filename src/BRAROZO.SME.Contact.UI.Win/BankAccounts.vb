@@ -603,7 +603,7 @@ Partial Public Class BankAccounts
                 .TransDate = AppEngine.RunDate
                 .BatchRef = "B" & sBatchNumber
                 .UserReference = "Opening Balance"
-                .LedgerRef = CType("BANK", String)
+                .LedgerRef = "BANK"
                 .TransactionType = 19
                 .VATCode.Code = 9
                 .ConversionRate = 1
@@ -622,7 +622,7 @@ Partial Public Class BankAccounts
                 .TransDate = AppEngine.RunDate
                 .BatchRef = "B" & sBatchNumber
                 .UserReference = "Opening Balance"
-                .LedgerRef = CType("BANK", String)
+                .LedgerRef = "BANK"
                 .TransactionType = 19
                 .VATCode.Code = 9
                 .ConversionRate = 1

@@ -789,7 +789,7 @@ Public Class BankReconciliation
                 SaveData(False)
 
                 'get values
-                bankAccountName = Trim(CType(Me.BankAccountDropDown1.UltraCombo1.Text, String))
+                bankAccountName = Trim(Me.BankAccountDropDown1.UltraCombo1.Text)
 
                 ' get the start dateReport
                 dMinDate = Nothing

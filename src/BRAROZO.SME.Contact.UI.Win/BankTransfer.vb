@@ -175,7 +175,7 @@ Public Class BankTransfer
                 Exit Function
             End If
 
-            If Not CType(Me.dtTransDate.Text, String).Trim.Length > 0 Then
+            If Not Me.dtTransDate.Text.Trim.Length > 0 Then
                 errorSaving = True
                 MessageBox.Show("A Transfer Date is required.", "Bank Transfer Error", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Exit Function

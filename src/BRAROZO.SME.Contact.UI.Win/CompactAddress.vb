@@ -237,7 +237,7 @@ Public Class CompactAddress
                 ' ReDim Preserve sizes the array to exactly the loaded count, and the loop
                 ' overwrites it from index 0. Only one type block can match, so n starts at 0 in
                 ' whichever block runs.
-                ReDim Preserve oAddresses(CInt(dbCustomer.Addresses.Count) - 1)
+                ReDim Preserve oAddresses(dbCustomer.Addresses.Count - 1)
                 Do While n < dbCustomer.Addresses.Count
                     oAddresses(n) = dbCustomer.Addresses.Items(n)
                     dbAddress.Address1 = oAddresses(n).Address1
@@ -259,7 +259,7 @@ Public Class CompactAddress
         If m_BObject.GetType Is dbCompany.GetType Then
             dbCompany.Addresses.Populate(m_ConnectionString, CInt(iContactID))
             If dbCompany.Addresses.Count > 0 Then
-                ReDim Preserve oAddresses(CInt(dbCompany.Addresses.Count) - 1)
+                ReDim Preserve oAddresses(dbCompany.Addresses.Count - 1)
                 Do While n < dbCompany.Addresses.Count
                     oAddresses(n) = dbCompany.Addresses.Items(n)
                     n = n + 1
@@ -270,7 +270,7 @@ Public Class CompactAddress
         If m_BObject.GetType Is dbSupplier.GetType Then
             dbSupplier.Addresses.Populate(m_ConnectionString, CInt(iContactID))
             If dbSupplier.Addresses.Count > 0 Then
-                ReDim Preserve oAddresses(CInt(dbSupplier.Addresses.Count) - 1)
+                ReDim Preserve oAddresses(dbSupplier.Addresses.Count - 1)
 
                 Do While n < dbSupplier.Addresses.Count
                     oAddresses(n) = dbSupplier.Addresses.Items(n)
@@ -283,7 +283,7 @@ Public Class CompactAddress
         If m_BObject.GetType Is dbBank.GetType Then
             dbBank.Addresses.Populate(m_ConnectionString, CInt(iContactID))
             If dbBank.Addresses.Count > 0 Then
-                ReDim Preserve oAddresses(CInt(dbBank.Addresses.Count) - 1)
+                ReDim Preserve oAddresses(dbBank.Addresses.Count - 1)
                 While n < dbBank.Addresses.Count
                     oAddresses(n) = dbBank.Addresses.Items(n)
                     n = n + 1

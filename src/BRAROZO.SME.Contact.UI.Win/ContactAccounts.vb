@@ -293,7 +293,7 @@ Public Class ContactAccounts
                 If Not UltraCombo1.SelectedRow Is Nothing Then
                     Dim sCustomerCode As String
 
-                    sCustomerCode = CType(UltraCombo1.SelectedRow.Cells("CODE").Text.Trim(), String)
+                    sCustomerCode = UltraCombo1.SelectedRow.Cells("CODE").Text.Trim()
                     cCustomers.Populate(m_ConnectionString, sCustomerCode)
                 End If
 
@@ -323,7 +323,7 @@ Public Class ContactAccounts
                 If Not UltraCombo1.SelectedRow Is Nothing Then
 
                     Dim sSupplierCode As String
-                    sSupplierCode = CType(UltraCombo1.SelectedRow.Cells("CODE").Text.Trim(), String)
+                    sSupplierCode = UltraCombo1.SelectedRow.Cells("CODE").Text.Trim()
                     cSuppliers.Populate(m_ConnectionString, sSupplierCode)
 
                 End If

@@ -307,7 +307,7 @@ Public Class ReportSelectOptions
                 End If
                 ' Only the exact text "Ascending" sorts ascending. Any other text, including
                 ' empty, sorts descending.
-                If CStr(OrderByChoices.cmbSort.Text) = "Ascending" Then
+                If OrderByChoices.cmbSort.Text = "Ascending" Then
                     DatesColl.Add(("AscendingOrder"), Nothing, Nothing, Nothing)
                 Else : DatesColl.Add(("DescendingOrder"), Nothing, Nothing, Nothing)
                 End If

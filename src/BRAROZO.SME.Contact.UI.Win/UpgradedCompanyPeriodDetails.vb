@@ -160,7 +160,7 @@ Public Class UpgradedCompanyPeriodDetails
                 Dim dTmpDate As Date
                 dTmpDate = CDate(m_YearDates(m_YearDates.Count - 1))
                 dtpPeriodEnd.Value() = dTmpDate.AddYears(1)
-                m_PeriodEnd = CDate(dtpPeriodEnd.DateTime)
+                m_PeriodEnd = dtpPeriodEnd.DateTime
             Else
                 Call SetDefaultPeriodEndDate()
             End If
@@ -180,7 +180,7 @@ Public Class UpgradedCompanyPeriodDetails
                 Dim dTmpDate As Date
                 dTmpDate = CDate(m_YearDates(m_YearDates.Count - 1))
                 dtpPeriodEnd.Value() = dTmpDate.AddDays(28)
-                m_PeriodEnd = CDate(dtpPeriodEnd.DateTime)
+                m_PeriodEnd = dtpPeriodEnd.DateTime
             Else
                 Call SetDefaultPeriodEndDate()
             End If

@@ -574,7 +574,7 @@ Partial Public Class pContactDetails
         If Not m_oForms Is Nothing Then
             'BC5555
             Me.Contact1.txtEmail.Text = ""
-            If m_oForms.ActiveGenericForm Is CType(Me.ParentForm, Form) Then
+            If m_oForms.ActiveGenericForm Is Me.ParentForm Then
                 'BC5296 START
                 'Refresh Bobject from DB on cancel to make sure IsDirty flag is Reset to False
                 'If IsDirty = True then previous Records will be lost.
