@@ -128,7 +128,7 @@ Partial Public Class pContactDetails
 	Private Sub txtCreditLimit_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles _
 		txtCreditLimit.KeyPress, txtBalNow.KeyPress
 		'If the character is not a number
-		If Not IsNumeric(e.KeyChar) And e.KeyChar <> ChrW(8) And e.KeyChar.ToString <> "." Then
+		If Not IsNumeric(e.KeyChar) And e.KeyChar <> ControlChars.Back And e.KeyChar.ToString <> "." Then
 			e.Handled = True 'Not a number - dont add to the textbox
 		End If
 	End Sub
