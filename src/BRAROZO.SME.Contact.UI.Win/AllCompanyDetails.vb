@@ -82,11 +82,11 @@ Public Class AllCompanyDetails
     End Sub
 
     Private Sub PanelPaint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Panel4.Paint, Panel1.Paint
-        Dim PenolBorder As New Pen(BRAROZO.SME.UI.Win.ExtendedControlsVB.VisualStyles.Colors.Border)
+        Dim borderPen As New Pen(BRAROZO.SME.UI.Win.ExtendedControlsVB.VisualStyles.Colors.Border)
         ' Width - 1 and Height - 1 keep the right and bottom edges of the outline inside the
         ' panel; without them those two edges are clipped.
-        e.Graphics.DrawRectangle(PenolBorder, 0, 0, DirectCast(sender, Panel).Width - 1, DirectCast(sender, Panel).Height - 1)
-        PenolBorder.Dispose()
+        e.Graphics.DrawRectangle(borderPen, 0, 0, DirectCast(sender, Panel).Width - 1, DirectCast(sender, Panel).Height - 1)
+        borderPen.Dispose()
     End Sub
 
     Private Sub RenamedCompany(ByVal Company As Object)

@@ -940,7 +940,7 @@ Public Class CompactAddress
         Dim dtpBottom As System.Drawing.Point = New System.Drawing.Point
         Dim btnSingleTool As Infragistics.Win.UltraWinToolbars.ButtonTool
         Dim mcToolButton As Microsoft.VisualBasic.Collection
-        Dim atcructATCRUCFactory As Tools
+        Dim oTools As Tools
         Dim dbDummyCustomer As New cCustomer(m_ConnectionString)
         Dim dbDummySupplier As New cSupplier(m_ConnectionString)
         Dim dbDummyBank As New cBank(m_ConnectionString)
@@ -981,9 +981,9 @@ Public Class CompactAddress
 
                 uToolbarManager.Tools.Add(uContextMenu)
                 uToolbar.Tools.AddTool(uContextMenu.Key)
-                atcructATCRUCFactory = New Tools(m_AppEngine)
+                oTools = New Tools(m_AppEngine)
                 'Lets add in the buttons
-                mcToolButton = atcructATCRUCFactory.CreateAddressButtons
+                mcToolButton = oTools.CreateAddressButtons
 
                 For Each btnSingleTool In mcToolButton
                     ' Nothing entries from CreateAddressButtons are skipped.

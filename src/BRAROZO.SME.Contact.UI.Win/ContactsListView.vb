@@ -600,8 +600,8 @@ Public Class ContactsListView
 
                 ' Customers and suppliers count as having activity when LastInvoiceDate differs
                 ' from this fixed date.
-                Dim India As New Date(1899, 1, 1)
-                If oContact.LastInvoiceDate <> India Then
+                Dim dtNeverInvoiced As New Date(1899, 1, 1)
+                If oContact.LastInvoiceDate <> dtNeverInvoiced Then
                     bActivity = True
                 End If
 

@@ -72,9 +72,9 @@ Public Class ListBankAccounts
         Dim i As Integer
         Dim bKey As String
         Dim subGrid As Infragistics.Win.UltraWinGrid.UltraGrid
-        Dim oVguControl As BRAROZO.SME.Codes.cNominalAccount
+        Dim oTestNominalAccount As BRAROZO.SME.Codes.cNominalAccount
 
-        oVguControl = New BRAROZO.SME.Codes.cNominalAccount(m_connectionString)
+        oTestNominalAccount = New BRAROZO.SME.Codes.cNominalAccount(m_connectionString)
 
         subGrid = sender
         With subGrid.DisplayLayout.Bands(0)
@@ -357,8 +357,8 @@ Public Class ListBankAccounts
     Private Function OpenCashInHandAccount()
         Dim oAllocNomAcc As BRAROZO.SME.Codes.cNominalAccount
         Dim oNomAcc As BRAROZO.SME.Ledger.UI.Win.NominalAccount
-        Dim oVguControl As BRAROZO.SME.Codes.cNominalAccount
-        oVguControl = New BRAROZO.SME.Codes.cNominalAccount(m_connectionString)
+        Dim oTestNominalAccount As BRAROZO.SME.Codes.cNominalAccount
+        oTestNominalAccount = New BRAROZO.SME.Codes.cNominalAccount(m_connectionString)
 
         Dim oAllocCont As Object
         Dim oNominalObj As Object
@@ -372,7 +372,7 @@ Public Class ListBankAccounts
 
         ' The exact runtime type must be cNominalAccount. The instance built above only supplies
         ' that type, and a derived type would not match.
-        If Not oNominalObj Is Nothing AndAlso oNominalObj.GetType() Is oVguControl.GetType Then
+        If Not oNominalObj Is Nothing AndAlso oNominalObj.GetType() Is oTestNominalAccount.GetType Then
 
             oAllocNomAcc = oNominalObj
             oNomAcc.setAppEngine = m_AppEngine
@@ -578,14 +578,14 @@ Public Class ListBankAccounts
 
         Dim oNominal As BRAROZO.SME.Codes.cNominalAccount
         Dim oDeletingAcc As Object
-        Dim oVguControl As BRAROZO.SME.Codes.cNominalAccount
+        Dim oTestNominalAccount As BRAROZO.SME.Codes.cNominalAccount
         Dim oAcct As BRAROZO.SME.Codes.cNominalAccount
 
-        oVguControl = New BRAROZO.SME.Codes.cNominalAccount(m_connectionString)
+        oTestNominalAccount = New BRAROZO.SME.Codes.cNominalAccount(m_connectionString)
         oDeletingAcc = GetSelection()
 
         If Not oDeletingAcc Is Nothing Then
-            If oDeletingAcc.GetType Is oVguControl.GetType Then
+            If oDeletingAcc.GetType Is oTestNominalAccount.GetType Then
                 oNominal = oDeletingAcc
                 oNominal.Delete()
             Else

@@ -667,7 +667,7 @@ Public Class ListContacts
         ' The company editor is used only when the selected object is exactly a cCompany.
         ' Customer, supplier and bank objects each open the contact form with their own group and
         ' caption.
-        Dim oGroupObths As ExplorerGroups
+        Dim oGroups As ExplorerGroups
         Dim mBank As cBank
         Dim mCustomer As New cCustomer(m_ConnectionString)
         Dim mSupplier As New cSupplier(m_ConnectionString)
@@ -688,13 +688,13 @@ Public Class ListContacts
 
         oContactDetails.BusinessObject = oObj
 
-        oGroupObths = New ExplorerGroups
+        oGroups = New ExplorerGroups
 
         If oObj IsNot Nothing Then
             If m_oForms.OpenForm(CStr(oObj.ContactID), "", DuplicateFormTypes.ftContact_Details) = False Then
 
                 If mCustomer.GetType Is oObj.GetType Then
-                    m_Events.FireGoToGroup(oGroupObths.Customers)
+                    m_Events.FireGoToGroup(oGroups.Customers)
                     m_oForms.CreateForm(oContactDetails, _
                     "Customers", _
                     "Customer: " & oObj.Name, _
@@ -703,7 +703,7 @@ Public Class ListContacts
                 End If
 
                 If mSupplier.GetType Is oObj.GetType Then
-                    m_Events.FireGoToGroup(oGroupObths.Suppliers)
+                    m_Events.FireGoToGroup(oGroups.Suppliers)
                     m_oForms.CreateForm(oContactDetails, _
                     "Suppliers", _
                     "Supplier: " & oObj.Name, _
@@ -712,7 +712,7 @@ Public Class ListContacts
                 End If
 
                 If mBank.GetType Is oObj.GetType Then
-                    m_Events.FireGoToGroup(oGroupObths.Banks)
+                    m_Events.FireGoToGroup(oGroups.Banks)
                     m_oForms.CreateForm(oContactDetails, _
                     "Banks", _
                     "Bank: " & oObj.Name, _
@@ -726,7 +726,7 @@ Public Class ListContacts
                 If oObj.GetType Is mCompany.GetType Then
                     oCompanyDetails.AppEngine = m_AppEngine
                     oCompanyDetails.BusinessObject = oObj
-                    m_Events.FireGoToGroup(oGroupObths.Companies)
+                    m_Events.FireGoToGroup(oGroups.Companies)
                     m_oForms.CreateForm(oCompanyDetails, _
                     "Companies", _
                     "Edit Company: " & oObj.Name, _
@@ -1011,7 +1011,7 @@ Public Class ListContacts
     '    Create a new contact tab
     '---------------------------------------------------------------
     Protected Sub CreateNewContact(ByVal pBObject As Object)
-        Dim oGroupObths As ExplorerGroups
+        Dim oGroups As ExplorerGroups
         Dim mCustomer As New cCustomer(m_ConnectionString)
         Dim mSupplier As New cSupplier(m_ConnectionString)
         Dim mBank As New cBank(m_ConnectionString)
@@ -1030,7 +1030,7 @@ Public Class ListContacts
         oContactDetails.NewContact = True
 
 
-        oGroupObths = New ExplorerGroups
+        oGroups = New ExplorerGroups
 
         If Not m_oForms Is Nothing Then
             If m_oForms.ActiveGenericForm Is Me.ParentForm Then
@@ -1038,7 +1038,7 @@ Public Class ListContacts
                     'if the object passed in is a customer...
                     If pBObject.GetType Is mCustomer.GetType Then
                         oContactDetails.BusinessObject = mCustomer
-                        m_Events.FireGoToGroup(oGroupObths.Customers)
+                        m_Events.FireGoToGroup(oGroups.Customers)
                         m_oForms.CreateForm(oContactDetails, "Customers", _
                          "Customer", Financials.Win.WinManager.GenericForm.genTabs.Introduction, _
                          Financials.Win.WinManager.GenericForm.genTabs.Advanced, "NO GUID", DuplicateFormTypes.ftContact_Details)
@@ -1047,7 +1047,7 @@ Public Class ListContacts
                     'if the object passed in is a supplier...
                     If pBObject.GetType Is mSupplier.GetType Then
                         oContactDetails.BusinessObject = mSupplier
-                        m_Events.FireGoToGroup(oGroupObths.Suppliers)
+                        m_Events.FireGoToGroup(oGroups.Suppliers)
                         m_oForms.CreateForm(oContactDetails, "Suppliers", _
                         "Supplier", Financials.Win.WinManager.GenericForm.genTabs.Introduction, _
                          Financials.Win.WinManager.GenericForm.genTabs.Advanced, "NO GUID", DuplicateFormTypes.ftContact_Details)
@@ -1056,7 +1056,7 @@ Public Class ListContacts
                     'if the object passed in is a bank...
                     If pBObject.GetType Is mBank.GetType Then
                         oContactDetails.BusinessObject = mBank
-                        m_Events.FireGoToGroup(oGroupObths.Banks)
+                        m_Events.FireGoToGroup(oGroups.Banks)
                         m_oForms.CreateForm(oContactDetails, "Banks", _
                         "Bank", Financials.Win.WinManager.GenericForm.genTabs.Introduction, _
                          Financials.Win.WinManager.GenericForm.genTabs.Advanced, "NO GUID", DuplicateFormTypes.ftContact_Details)
@@ -1156,14 +1156,14 @@ Public Class ListContacts
     Protected Sub ViewExistingContact()
         ' Acts only for the list on the active generic form. The company record opens in
         ' CompanyDetails, and every other record opens in pContactDetails keyed by its ContactID.
-        Dim oGroupObths As ExplorerGroups
+        Dim oGroups As ExplorerGroups
         Dim mCustomer As New cCustomer(m_ConnectionString)
         Dim oContactDetails As pContactDetails
         Dim mSupplier As New cSupplier(m_ConnectionString)
         Dim mBank As New cBank(m_ConnectionString)
         Dim mCompany As New cCompany(m_ConnectionString)
 
-        oGroupObths = New ExplorerGroups
+        oGroups = New ExplorerGroups
 
         '-- Create a form
         If m_oForms Is Nothing Then
@@ -1181,7 +1181,7 @@ Public Class ListContacts
                     oCompanyDetails.AppEngine = m_AppEngine
                     oCompanyDetails.BusinessObject = mObject
 
-                    m_Events.FireGoToGroup(oGroupObths.Companies)
+                    m_Events.FireGoToGroup(oGroups.Companies)
                     m_oForms.CreateForm(oCompanyDetails, _
                     "Companies", _
                     "Edit Company: " & mObject.Name, _
@@ -1198,7 +1198,7 @@ Public Class ListContacts
 
                             If mObject.GetType Is mCustomer.GetType Then
                                 '-- Fire the event to update the explorer bar
-                                m_Events.FireGoToGroup(oGroupObths.Customers)
+                                m_Events.FireGoToGroup(oGroups.Customers)
                                 m_oForms.CreateForm(oContactDetails, _
                                 "Customers", _
                                 "Customer: " & mObject.Name, _
@@ -1209,7 +1209,7 @@ Public Class ListContacts
                             If mObject.GetType Is mSupplier.GetType Then
                                 '-- Fire the event to update the explorer bar
 
-                                m_Events.FireGoToGroup(oGroupObths.Suppliers)
+                                m_Events.FireGoToGroup(oGroups.Suppliers)
                                 m_oForms.CreateForm(oContactDetails, "Suppliers", _
                                 "Supplier: " & mObject.Name, _
                                 Financials.Win.WinManager.GenericForm.genTabs.Introduction, _
@@ -1218,7 +1218,7 @@ Public Class ListContacts
 
                             If mObject.GetType Is mBank.GetType Then
                                 '-- Fire the event to update the explorer bar
-                                m_Events.FireGoToGroup(oGroupObths.Banks)
+                                m_Events.FireGoToGroup(oGroups.Banks)
                                 m_oForms.CreateForm(oContactDetails, _
                                 "Banks", _
                                 "Bank: " & mObject.Name, _
@@ -1238,11 +1238,11 @@ Public Class ListContacts
     Protected Sub EditCompany()
         '-- Create a form
 
-        Dim oGroupObths As ExplorerGroups
+        Dim oGroups As ExplorerGroups
         ' Opens whatever GetSelectedContacts returns in the company editor. Name and ContactID are
         ' read late-bound, so a row must be selected or active.
         Dim oCompanyDetails As New CompanyDetails
-        oGroupObths = New ExplorerGroups
+        oGroups = New ExplorerGroups
 
         If Not m_oForms Is Nothing Then
             If m_oForms.ActiveGenericForm Is Me.ParentForm Then
@@ -1254,7 +1254,7 @@ Public Class ListContacts
                 oCompanyDetails.AppEngine = m_AppEngine
                 oCompanyDetails.BusinessObject = mCompany
 
-                m_Events.FireGoToGroup(oGroupObths.Companies)
+                m_Events.FireGoToGroup(oGroups.Companies)
                 m_oForms.CreateForm(oCompanyDetails, "Companies", _
                 "Edit Company: " & mCompany.Name, _
                 Financials.Win.WinManager.GenericForm.genTabs.Introduction, Financials.Win.WinManager.GenericForm.genTabs.Advanced, mCompany.ContactID, DuplicateFormTypes.ftContact_Details)
@@ -1618,13 +1618,13 @@ Public Class ListContacts
         '-- If we are just selecting invoices for a report or a statement, or on the overview screen, then do nothing
         If Report Or m_ForOverviewScreen Then Exit Sub
 
-        Dim oGroupObths As ExplorerGroups
+        Dim oGroups As ExplorerGroups
         Dim mCustomer As New cCustomer(m_ConnectionString)
         Dim oContactDetails As pContactDetails
         Dim mSupplier As New cSupplier(m_ConnectionString)
         Dim mBank As New cBank(m_ConnectionString)
 
-        oGroupObths = New ExplorerGroups
+        oGroups = New ExplorerGroups
 
         Dim mObject As Object = GetSelectedContacts()
 
@@ -1647,7 +1647,7 @@ Public Class ListContacts
 
                 If mObject.GetType Is mCustomer.GetType Then
                     '-- Fire the event to update the explorer bar
-                    m_Events.FireGoToGroup(oGroupObths.Customers)
+                    m_Events.FireGoToGroup(oGroups.Customers)
                     m_oForms.CreateForm(oContactDetails, "Customers", _
                     "Edit Customer: " & mObject.Name, Financials.Win.WinManager.GenericForm.genTabs.Introduction, _
                     Financials.Win.WinManager.GenericForm.genTabs.Advanced, mObject.ContactID, DuplicateFormTypes.ftContact_Details)
@@ -1656,7 +1656,7 @@ Public Class ListContacts
                 If mObject.GetType Is mSupplier.GetType Then
                     '-- Fire the event to update the explorer bar
 
-                    m_Events.FireGoToGroup(oGroupObths.Suppliers)
+                    m_Events.FireGoToGroup(oGroups.Suppliers)
                     m_oForms.CreateForm(oContactDetails, "Suppliers", _
                     "Edit Supplier: " & mObject.Name, Financials.Win.WinManager.GenericForm.genTabs.Introduction, _
                     Financials.Win.WinManager.GenericForm.genTabs.Advanced, mObject.ContactID, DuplicateFormTypes.ftContact_Details)
@@ -1664,7 +1664,7 @@ Public Class ListContacts
 
                 If mObject.GetType Is mBank.GetType Then
                     '-- Fire the event to update the explorer bar
-                    m_Events.FireGoToGroup(oGroupObths.Banks)
+                    m_Events.FireGoToGroup(oGroups.Banks)
                     m_oForms.CreateForm(oContactDetails, _
                     "Banks", _
                     "Edit Bank: " & mObject.Name, _
@@ -1680,7 +1680,7 @@ Public Class ListContacts
                     oCompanyDetails.AppEngine = m_AppEngine
                     oCompanyDetails.BusinessObject = mObject
 
-                    m_Events.FireGoToGroup(oGroupObths.Companies)
+                    m_Events.FireGoToGroup(oGroups.Companies)
                     m_oForms.CreateForm(oCompanyDetails, _
                     "Companies", _
                     "Edit Company: " & mObject.Name, _
@@ -2116,8 +2116,8 @@ Public Class ListContacts
             ' The cell values are converted to text by late binding and parsed as Double. A value
             ' that cannot be parsed makes the call throw.
             Dim mBAl As Double = Double.Parse(row.Cells("BalNow").Value)
-            Dim mpr As Double = Double.Parse(row.Cells("CreditLimit").Value)
-            If mBAl > mpr Then
+            Dim mCreditLimit As Double = Double.Parse(row.Cells("CreditLimit").Value)
+            If mBAl > mCreditLimit Then
                 Return True
             Else
                 Return False

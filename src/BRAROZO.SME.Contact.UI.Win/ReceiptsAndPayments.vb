@@ -1134,7 +1134,7 @@ Public Class ReceiptsAndPayments
                         m_Events.FireUpdateBalanceNow()
 
                         ' Refresh contact list
-                        Dim eZGs As New ExplorerGroups
+                        Dim oGroups As New ExplorerGroups
                         Dim objCust As New cCustomer(m_ConnectionString)
                         Dim objSupp As New cSupplier(m_ConnectionString)
                         Dim objBank As New cBank(m_ConnectionString)
@@ -1155,7 +1155,7 @@ Public Class ReceiptsAndPayments
                             m_AppIFin.CustomerMasterList(index) = objGotCust
 
                             ' Refresh customer list view
-                            If BRAROZO.SME.Financials.Win.WinManager.finWindowsManager.m_CurrentCategory = eZGs.Customers Then
+                            If BRAROZO.SME.Financials.Win.WinManager.finWindowsManager.m_CurrentCategory = oGroups.Customers Then
                                 m_Events.FireRefreshContactsListView(objContactList)
                             End If
 
@@ -1174,14 +1174,14 @@ Public Class ReceiptsAndPayments
                             m_AppIFin.SupplierMasterList(index) = objGotSupp
 
                             ' Refresh supplier list view
-                            If BRAROZO.SME.Financials.Win.WinManager.finWindowsManager.m_CurrentCategory = eZGs.Suppliers Then
+                            If BRAROZO.SME.Financials.Win.WinManager.finWindowsManager.m_CurrentCategory = oGroups.Suppliers Then
                                 m_Events.FireRefreshContactsListView(objContactList)
                             End If
 
                         End If
 
                         If Not m_oForms Is Nothing Then
-                            If BRAROZO.SME.Financials.Win.WinManager.finWindowsManager.m_CurrentCategory = eZGs.Banks Then
+                            If BRAROZO.SME.Financials.Win.WinManager.finWindowsManager.m_CurrentCategory = oGroups.Banks Then
                                 If objContactList.IsBank = True Then
                                     m_Events.FireRefreshContactsListView(objContactList)
                                 End If
@@ -1210,7 +1210,7 @@ Public Class ReceiptsAndPayments
 
                             ' Refresh bank list view
                             If Not m_oForms Is Nothing Then
-                                If BRAROZO.SME.Financials.Win.WinManager.finWindowsManager.m_CurrentCategory = eZGs.Banks Then
+                                If BRAROZO.SME.Financials.Win.WinManager.finWindowsManager.m_CurrentCategory = oGroups.Banks Then
                                     m_Events.FireRefreshContactsListView(BankUpdated)
                                 End If
                             End If
