@@ -669,8 +669,7 @@ Public Class CompCreationWiz
     ''' </summary>
     Public Function GetFilename(ByVal sFullFilename As String)
         Dim sChDelimiter As String = "\"
-        Dim sFilename As String = Mid$(sFullFilename, InStrRev(sFullFilename, sChDelimiter, , CompareMethod.Text) + 1, Len(sFullFilename) - InStrRev(sFullFilename, sChDelimiter, , CompareMethod.Text))
-        Return sFilename
+        Return Mid$(sFullFilename, InStrRev(sFullFilename, sChDelimiter, , CompareMethod.Text) + 1, Len(sFullFilename) - InStrRev(sFullFilename, sChDelimiter, , CompareMethod.Text))
     End Function
 
     ''' <summary>
@@ -678,8 +677,7 @@ Public Class CompCreationWiz
     ''' "C:\Data\", and text without a backslash gives "".
     ''' </summary>
     Public Function GetPath(ByVal sFullFilename As String) As String
-        Dim sPath As String = Mid$(sFullFilename, 1, InStrRev(sFullFilename, "\", , CompareMethod.Text))
-        Return sPath
+        Return Mid$(sFullFilename, 1, InStrRev(sFullFilename, "\", , CompareMethod.Text))
     End Function
 
     ''' <summary>

@@ -63,19 +63,15 @@ Public Class OpenExistingCompany
 
     Public Function GetFilename(ByVal sFullFilename As String)
         Dim iPathSeparator As String
-        Dim lFilename As String
         iPathSeparator = "\"
         ' Example: "C:\Data\Shop.ACC" has its last "\" at 8 and length 16, so Mid(s, 9, 8) gives
         ' "Shop.ACC"; with no "\", the whole string is returned.
-        lFilename = Mid(sFullFilename, InStrRev(sFullFilename, iPathSeparator) + 1, Len(sFullFilename) - InStrRev(sFullFilename, iPathSeparator))
-        GetFilename = lFilename
+        GetFilename = Mid(sFullFilename, InStrRev(sFullFilename, iPathSeparator) + 1, Len(sFullFilename) - InStrRev(sFullFilename, iPathSeparator))
     End Function
     Public Function GetPath(ByVal sFullFilename As String) As String
-        Dim lFilePath As String
         ' Keeps the trailing separator, so "C:\Data\Shop.ACC" gives "C:\Data\", and a name with no
         ' "\" gives "".
-        lFilePath = Mid(sFullFilename, 1, InStrRev(sFullFilename, "\"))
-        GetPath = lFilePath
+        GetPath = Mid(sFullFilename, 1, InStrRev(sFullFilename, "\"))
     End Function
 
     ''' <summary>
