@@ -30,10 +30,10 @@ namespace BRAROZO.SME.Contact
 		private string connectString;
 
 		//Delegate to handle event after saving to database.
-		private AfterSaveEventHandler e;
+		private AfterSaveEventHandler afterSave;
 
 		//Delegate to handle event before deleting from the database.
-		private BeforeDeleteEventHandler f;
+		private BeforeDeleteEventHandler beforeDelete;
 
 		//Stops delete from going ahead.
 		private bool bCancelDelete;
@@ -104,7 +104,7 @@ namespace BRAROZO.SME.Contact
 		public cContact()
 		{
 			// Create event trigger to handler.
-			this.e += new AfterSaveEventHandler(this.AfterSaveHandler);
+			this.afterSave += new AfterSaveEventHandler(this.AfterSaveHandler);
 		}
 
 		/// <summary>
@@ -117,7 +117,7 @@ namespace BRAROZO.SME.Contact
 			this.ConnectionBroker = connectString;
 
 			// Create event trigger to handler.
-			this.e += new AfterSaveEventHandler(this.AfterSaveHandler);
+			this.afterSave += new AfterSaveEventHandler(this.AfterSaveHandler);
 		}
 
 		/// <summary>
@@ -134,7 +134,7 @@ namespace BRAROZO.SME.Contact
 			MessageQueue.NewException += target;
 
 			// Create event trigger to handler.
-			this.e += new AfterSaveEventHandler(this.AfterSaveHandler);
+			this.afterSave += new AfterSaveEventHandler(this.AfterSaveHandler);
 		}
 
 		/// <summary>
@@ -152,7 +152,7 @@ namespace BRAROZO.SME.Contact
 			this.OleTransaction = oleTransaction;
 
 			// Create event trigger to handler.
-			this.e += new AfterSaveEventHandler(this.AfterSaveHandler);
+			this.afterSave += new AfterSaveEventHandler(this.AfterSaveHandler);
 		}
 
 		/// <summary>
@@ -172,7 +172,7 @@ namespace BRAROZO.SME.Contact
 			MessageQueue.NewException += target;
 
 			// Create event trigger to handler.
-			this.e += new AfterSaveEventHandler(this.AfterSaveHandler);
+			this.afterSave += new AfterSaveEventHandler(this.AfterSaveHandler);
 		}
 		#endregion
 
@@ -259,10 +259,10 @@ namespace BRAROZO.SME.Contact
 			// removed.
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			add
-			{this.e += value;}
+			{this.afterSave += value;}
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			remove
-			{this.e -= value;}
+			{this.afterSave -= value;}
 		}
 
 		// Calls a method before the contact is deleted.
@@ -270,10 +270,10 @@ namespace BRAROZO.SME.Contact
 		{
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			add
-			{this.f += value;}
+			{this.beforeDelete += value;}
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			remove
-			{this.f -= value;}
+			{this.beforeDelete -= value;}
 		}
 
 		// Cancel a delete.
@@ -606,7 +606,7 @@ namespace BRAROZO.SME.Contact
 			}
 
 			// Raise the after save event.
-			this.e((IObject)this);
+			this.afterSave((IObject)this);
 
 			// Save any loaded narrative notes.
 			this.SaveNarratives();
@@ -683,8 +683,8 @@ namespace BRAROZO.SME.Contact
 		public virtual int Delete()
 		{
 			// Raise event.
-			if (this.f != null)
-				this.f(this);
+			if (this.beforeDelete != null)
+				this.beforeDelete(this);
 
 			// If the delete is not cancelled, delete the object.
 			if (!this.bCancelDelete)

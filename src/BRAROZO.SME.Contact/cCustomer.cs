@@ -14,29 +14,29 @@ namespace BRAROZO.SME.Contact
 	[TypedCollection(typeof(cCustomer))]
 	public class cCustomer : cContact, IObject
 	{
-		private AfterSaveEventHandler l;
+		private AfterSaveEventHandler afterSave;
 		public override event AfterSaveEventHandler AfterSave
 		{
 			add
 			{
-				l = (AfterSaveEventHandler)System.Delegate.Combine(l, value);
+				afterSave = (AfterSaveEventHandler)System.Delegate.Combine(afterSave, value);
 			}
 			remove
 			{
-				l = (AfterSaveEventHandler)System.Delegate.Remove(l, value);
+				afterSave = (AfterSaveEventHandler)System.Delegate.Remove(afterSave, value);
 			}
 		}
 
-		private BeforeDeleteEventHandler m;
+		private BeforeDeleteEventHandler beforeDelete;
 		public override event BeforeDeleteEventHandler BeforeDelete
 		{
 			add
 			{
-				m = (BeforeDeleteEventHandler)System.Delegate.Combine(m, value);
+				beforeDelete = (BeforeDeleteEventHandler)System.Delegate.Combine(beforeDelete, value);
 			}
 			remove
 			{
-				m = (BeforeDeleteEventHandler)System.Delegate.Remove(m, value);
+				beforeDelete = (BeforeDeleteEventHandler)System.Delegate.Remove(beforeDelete, value);
 			}
 		}
 
@@ -426,8 +426,8 @@ namespace BRAROZO.SME.Contact
 					else
 						address.Save(oleConnection, oleTransaction);
 				}
-				if(l != null)
-					l(this);
+				if(afterSave != null)
+					afterSave(this);
 			}
 			catch (Exception e)
 			{
@@ -561,8 +561,8 @@ namespace BRAROZO.SME.Contact
 
 		public override int Delete()
 		{
-			if(m != null)
-				m(this);
+			if(beforeDelete != null)
+				beforeDelete(this);
 
 			if (!CancelDelete)
 			{

@@ -11,29 +11,29 @@ namespace BRAROZO.SME.Contact
 	[TypedCollection(typeof(cSupplier))]
 	public partial class cSupplier : cContact, IObject
 	{
-		private AfterSaveEventHandler l;
+		private AfterSaveEventHandler afterSave;
 		public override event AfterSaveEventHandler AfterSave
 		{
 			add
 			{
-				l = (AfterSaveEventHandler)System.Delegate.Combine(l, value);
+				afterSave = (AfterSaveEventHandler)System.Delegate.Combine(afterSave, value);
 			}
 			remove
 			{
-				l = (AfterSaveEventHandler)System.Delegate.Remove(l, value);
+				afterSave = (AfterSaveEventHandler)System.Delegate.Remove(afterSave, value);
 			}
 		}
 
-		private BeforeDeleteEventHandler m;
+		private BeforeDeleteEventHandler beforeDelete;
 		public override event BeforeDeleteEventHandler BeforeDelete
 		{
 			add
 			{
-				m = (BeforeDeleteEventHandler)System.Delegate.Combine(m, value);
+				beforeDelete = (BeforeDeleteEventHandler)System.Delegate.Combine(beforeDelete, value);
 			}
 			remove
 			{
-				m = (BeforeDeleteEventHandler)System.Delegate.Remove(m, value);
+				beforeDelete = (BeforeDeleteEventHandler)System.Delegate.Remove(beforeDelete, value);
 			}
 		}
 
@@ -377,8 +377,8 @@ namespace BRAROZO.SME.Contact
 				}
 				// AfterSave subscribers run only when every step above succeeded, because an
 				// exception jumps past this call.
-				if(l != null) 
-					l(this);
+				if(afterSave != null) 
+					afterSave(this);
 			}
 			catch (Exception e)
 			{
@@ -452,8 +452,8 @@ namespace BRAROZO.SME.Contact
 					address.ConnectionBroker = ConnectionBroker;
 					address.Save(oleConnection, oleTransaction);
 				}
-				if(l != null) 
-					l(this);
+				if(afterSave != null) 
+					afterSave(this);
 
 			}
 			catch (Exception e)
@@ -608,8 +608,8 @@ namespace BRAROZO.SME.Contact
 		public override int Delete()
 		{
 			// BeforeDelete handlers may set CancelDelete to stop the delete.
-			if(m != null)
-				m(this);
+			if(beforeDelete != null)
+				beforeDelete(this);
 
 			if (!CancelDelete)
 			{
