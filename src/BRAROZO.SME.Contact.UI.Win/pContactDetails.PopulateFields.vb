@@ -58,9 +58,7 @@ Partial Public Class pContactDetails
         Dim oCustomerA As New cCustomer(m_ConnectionString)
 
 
-        'BC8048 start
         ucmbPSDisc.setAppEngine = m_AppEngine
-        'BC8048 end
 
         Dim bFormLookupExists As Boolean = False
 
@@ -69,7 +67,6 @@ Partial Public Class pContactDetails
         End If
 
         Me.ContactAddress1.ContactObject = m_BObject
-        '4064----------------
         Me.ContactAddress1.Location = New System.Drawing.Point(376, 16)
         ' Any lookup of this control by Name must use "CompactAddress1", not the field name.
         Me.ContactAddress1.Name = "CompactAddress1"
@@ -80,14 +77,12 @@ Partial Public Class pContactDetails
             Contact1 = New Contact
             AddHandler Contact1.TextChanged, AddressOf Me.Contact_TextChanged
         End If
-        'TG1860
         Contact1.WindowsManager = m_oForms
 
 
         Contact1.BackColor = MyBase.BackColor
         Me.Contact1.Location = New System.Drawing.Point(16, 16)
         Me.Contact1.Name = "Contact1"
-        'END TG1860
         Contact1.Size = New System.Drawing.Size(360, 224)
         Contact1.BusinessObject = m_BObject
         Me.Contact1.Dock = DockStyle.None
@@ -116,7 +111,6 @@ Partial Public Class pContactDetails
             Me.TabPage2.Location = New System.Drawing.Point(4, 22)
             Me.TabPage2.Name = "TabPage2"
             Me.TabPage2.Size = New System.Drawing.Size(696, 254)
-            '4064 
             Me.TabPage2.TabIndex = Me.TabPage1.TabIndex + 1
             Me.TabPage2.Text = "Summary"
             Me.TabPage2.Visible = True
@@ -129,7 +123,6 @@ Partial Public Class pContactDetails
                 bFormLookupExists = True
             End If
             ContactSummary.AppEngine = AppEngine
-            'BC7337
             ContactSummary.BackColor = MyBase.BackColor
             ' The summary's object is reset to Nothing before the real object is assigned further
             ' down; keep that order.
@@ -178,9 +171,7 @@ Partial Public Class pContactDetails
                 ' this block on every call.
                 If tabActivity Is Nothing Then
                     tabActivity = New TabPage
-                    'BC5252
                     Me.tabActivity.SuspendLayout()
-                    'end BC5252
                     Me.tcContactInfo.Controls.Add(Me.tabActivity)
                 End If
 
@@ -188,7 +179,6 @@ Partial Public Class pContactDetails
                 ' refresh it and keep that first object.
                 If CustSuppActivity1 Is Nothing Then
                     CustSuppActivity1 = New CustSuppActivity
-                    'BC6400
                     CustSuppActivity1.BackColor = MyBase.BackColor
                     CustSuppActivity1.setAppEngine = m_AppEngine
                     CustSuppActivity1.contactAcc = m_BObject
@@ -197,7 +187,6 @@ Partial Public Class pContactDetails
                     CustSuppActivity1.Location = New System.Drawing.Point(7, 7)
                     CustSuppActivity1.Name = "CustSuppActivity1"
                     CustSuppActivity1.Size = New System.Drawing.Size(682, 240)
-                    'BC5252
                     Me.tabActivity.Controls.Add(CustSuppActivity1)
                 Else
                     'RefreshData added 22/10/2008
@@ -215,7 +204,6 @@ Partial Public Class pContactDetails
                     Me.tabActivity.TabIndex = 3
                 End If
                 Me.tabActivity.Text = "Activity"
-                'BC5252
                 Me.tabActivity.ResumeLayout(False)
             End If
         End If
@@ -235,7 +223,6 @@ Partial Public Class pContactDetails
             Me.TabPage2.Location = New System.Drawing.Point(4, 22)
             Me.TabPage2.Name = "TabPage2"
             Me.TabPage2.Size = New System.Drawing.Size(696, 254)
-            '4064 
             Me.TabPage2.TabIndex = Me.TabPage1.TabIndex + 1
             Me.TabPage2.Text = "Bank Accounts"
             Me.TabPage2.Visible = True
@@ -244,7 +231,6 @@ Partial Public Class pContactDetails
                 BankAccounts1 = New BankAccounts
                 bFormLookupExists = True
             End If
-            'BC7337
             BankAccounts1.BackColor = MyBase.BackColor
             BankAccounts1.BusinessObject = Nothing
 
@@ -307,7 +293,6 @@ Partial Public Class pContactDetails
             Me.ucmbCat2.DisplayLayout.Bands(0).Columns("Code").Style = 7
         End If
 
-        'BC6944
         With Me.ucmbCat1.DisplayLayout
             ' Only the Code and Description columns stay visible in the drop-down.
             For i = 0 To .Bands(0).Columns.Count - 1
@@ -318,7 +303,7 @@ Partial Public Class pContactDetails
         End With
 
 
-        ' RJCT19 - only run is there are any rowns in the combos columns collection 
+        ' only run is there are any rowns in the combos columns collection 
         If Me.ucmbCat1.DisplayLayout.Bands(0).Columns.Count > 0 Then
 
             Me.ucmbCat1.ValueMember = "Code"
@@ -333,7 +318,6 @@ Partial Public Class pContactDetails
             End With
         End If
 
-        'BC6944
         With Me.ucmbCat2.DisplayLayout
             For i = 0 To .Bands(0).Columns.Count - 1
                 If Not .Bands(0).Columns(i).Key = "Code" And Not .Bands(0).Columns(i).Key = "Description" Then
@@ -464,7 +448,7 @@ Partial Public Class pContactDetails
         Dim bankAccountList As cBankList
         Dim bankAccount As New cBank(m_ConnectionString)
 
-        '4064 --- Contact code change for LICENCE 
+        ' Contact code change for LICENCE 
         If Not m_bSuppressEvents Then
 
             If m_BObject.GetType Is oCustomer.GetType Then
@@ -559,7 +543,6 @@ Partial Public Class pContactDetails
     End Sub
 
     Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        ' BC6660
         SaveData(True, False, False)
     End Sub
 
@@ -569,37 +552,33 @@ Partial Public Class pContactDetails
     ''' when it is not.
     ''' </summary>
     Public Sub CancelSave()
-        Dim frmGenericForm As BRAROZO.SME.Financials.Win.WinManager.GenericForm 'BC5252
-        Dim toolbar As ToolbarMaster 'BC5252
+        Dim frmGenericForm As BRAROZO.SME.Financials.Win.WinManager.GenericForm
+        Dim toolbar As ToolbarMaster
         If Not m_oForms Is Nothing Then
-            'BC5555
             Me.Contact1.txtEmail.Text = ""
             If m_oForms.ActiveGenericForm Is Me.ParentForm Then
-                'BC5296 START
                 'Refresh Bobject from DB on cancel to make sure IsDirty flag is Reset to False
                 'If IsDirty = True then previous Records will be lost.
                 If Not m_BObject Is Nothing Then
                     ' This re-reads the object, so edits made since the last save are lost.
                     m_BObject.Refresh()
                 End If
-                'BC4622
-                'BC5296 END
                 If Not Me.ParentForm Is Nothing Then
                     ' If the parent is not a GenericForm, a new, unused GenericForm stands in for
                     ' it. Its FormClosing state then decides whether the toolbar is reset.
                     frmGenericForm = New BRAROZO.SME.Financials.Win.WinManager.GenericForm
 
-                    'BC5551 If the this form is a GenericForm, then...
+                    'If the this form is a GenericForm, then...
                     If Me.ParentForm.GetType Is frmGenericForm.GetType Then
 
-                        'BC5551 ...Set as Generic
+                        '...Set as Generic
                         frmGenericForm = CType(Me.ParentForm, BRAROZO.SME.Financials.Win.WinManager.GenericForm)
 
                     End If
 
-                    'BC5551 If the Parent is being closed then...
+                    'If the Parent is being closed then...
                     If frmGenericForm.FormClosing Then
-                        'BC5551 ...Reset the toolbar
+                        '...Reset the toolbar
                         toolbar = New ToolbarMaster(m_AppEngine)
                         ' The toolbar instance is used only for the reset and is disposed straight
                         ' away.
@@ -607,10 +586,9 @@ Partial Public Class pContactDetails
                         toolbar.Dispose()
                     End If
 
-                    'BC6376
                     m_Events.FireGenericFormClosed(CType(frmGenericForm, Form))
 
-                    'BC5483 04/11/2008 added dispose
+                    '04/11/2008 added dispose
                     frmGenericForm.Dispose()
                     ' When the parent is a GenericForm, the Dispose above disposes the form that
                     ' hosts this control.
@@ -620,7 +598,7 @@ Partial Public Class pContactDetails
         End If
     End Sub
 
-    ' 71602 some functionality required to use this workflow in frmContactWizard
+    ' some functionality required to use this workflow in frmContactWizard
     Public Function TasksCompleted() As Boolean
         ' Used by the contact wizard to ask whether this step is complete.
         Return CheckStepIsComplete()
