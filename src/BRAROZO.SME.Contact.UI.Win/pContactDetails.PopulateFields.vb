@@ -586,7 +586,7 @@ Partial Public Class pContactDetails
                         toolbar.Dispose()
                     End If
 
-                    m_Events.FireGenericFormClosed(CType(frmGenericForm, Form))
+                    m_Events.FireGenericFormClosed(frmGenericForm)
 
                     '04/11/2008 added dispose
                     frmGenericForm.Dispose()
