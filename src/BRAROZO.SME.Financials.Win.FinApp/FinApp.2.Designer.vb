@@ -1,4 +1,0 @@
-Partial Public Class FinApp
-    Inherits System.Windows.Forms.Form
-
-End Class
