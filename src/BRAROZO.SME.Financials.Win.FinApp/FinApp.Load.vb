@@ -183,19 +183,19 @@ Partial Public Class FinApp : Inherits System.Windows.Forms.Form
 
 
             If screenWidth <> -999 Then
-                Me.Width = Integer.Parse(CStr(screenWidth))
+                Me.Width = screenWidth
             End If
 
             If screenHeight <> -999 Then
-                Me.Height = Integer.Parse(CStr(screenHeight))
+                Me.Height = screenHeight
             End If
 
             If screenTop <> -999 Then
-                Me.Top = Integer.Parse(CStr(screenTop))
+                Me.Top = screenTop
             End If
 
             If screenLeft <> -999 Then
-                Me.Left = Integer.Parse(CStr(screenLeft))
+                Me.Left = screenLeft
             End If
 #End Region
 
@@ -245,8 +245,7 @@ Partial Public Class FinApp : Inherits System.Windows.Forms.Form
                                     Dim newUpgradeDatafile As New UpgradeDatafile(connectionstring)
                                     DataUpgraded = True
                                 Catch ex As UpgradeException
-                                    Dim theException As UpgradeException = CType(ex, UpgradeException)
-                                    MsgBox(theException.UserFriendlyErrorMessage, MsgBoxStyle.Exclamation, "Upgrade Error")
+                                    MsgBox(ex.UserFriendlyErrorMessage, MsgBoxStyle.Exclamation, "Upgrade Error")
                                     DataUpgraded = False
 
                                 End Try
@@ -543,8 +542,7 @@ Partial Public Class FinApp : Inherits System.Windows.Forms.Form
                             Dim newUpgradeDatafile As New UpgradeDatafile(connectionstring)
                             DataUpgraded = True
                         Catch ex As UpgradeException
-                            Dim theException As UpgradeException = CType(ex, UpgradeException)
-                            MsgBox(theException.UserFriendlyErrorMessage, MsgBoxStyle.Exclamation, "Upgrade Error")
+                            MsgBox(ex.UserFriendlyErrorMessage, MsgBoxStyle.Exclamation, "Upgrade Error")
                             DataUpgraded = False
                         End Try
 

@@ -366,7 +366,7 @@ Partial Public Class FinApp
         UpdateStatusBar(GetMode(appFinancials.CurrentCompany.CurrentMode), StatusBarPanels.FormMode)
         ' The message follows the mode the sync left behind. A review copy gets no message, but
         ' the status bar, menus and session settings are still updated below.
-        Select Case CType(appFinancials.CurrentCompany.CurrentMode, SME.EditingMode)
+        Select Case appFinancials.CurrentCompany.CurrentMode
             Case SME.EditingMode.BeingReviewed
                 MsgBox("The export to accountant has been completed. The database is now marked as 'Being Reviewed'.", MsgBoxStyle.Information, "Export To Accountant Complete")
             Case SME.EditingMode.BeingReviewedCopy
@@ -392,7 +392,7 @@ Partial Public Class FinApp
         If fldBrowse.ShowDialog() = Windows.Forms.DialogResult.OK Then
             ' The clicked tool's key is recorded before the import starts. The cast throws unless
             ' the sender is a ButtonTool.
-            appFinancials.senderKey = CType(CType(sender, Infragistics.Win.UltraWinToolbars.ButtonTool), Global.Infragistics.Win.UltraWinToolbars.ToolBase).Key
+            appFinancials.senderKey = CType(sender, Infragistics.Win.UltraWinToolbars.ButtonTool).Key
             ' The import report is written to ClientSync.html in My Documents, and an earlier
             ' report there shares that path.
             appFinancials.ImportAccountantAdjustments(fldBrowse.SelectedPath, appFinancials.CompanyGuid, Environment.GetFolderPath( _
@@ -409,7 +409,7 @@ Partial Public Class FinApp
 
         fldBrowse.Description = "Select import folder"
         If fldBrowse.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            appFinancials.senderKey = CType(CType(sender, Infragistics.Win.UltraWinToolbars.ButtonTool), Global.Infragistics.Win.UltraWinToolbars.ToolBase).Key
+            appFinancials.senderKey = CType(sender, Infragistics.Win.UltraWinToolbars.ButtonTool).Key
             ' Uses the same report path as the accountant import, so the two reports share one
             ' file.
             appFinancials.ImportPAYEMasterAdjustments(fldBrowse.SelectedPath, appFinancials.CompanyGuid, Environment.GetFolderPath( _

@@ -228,7 +228,7 @@ Partial Public Class FinApp
 
         ' The audit trail is filed under the Generic group. DoOverviewSettings keeps Generic tabs
         ' visible whatever category is current.
-        m_oForms.CreateForm(CType(oAudit, Control), ExGroups.Generic, "Audit Trails", _
+        m_oForms.CreateForm(oAudit, ExGroups.Generic, "Audit Trails", _
                   GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.NoDuplication)
 
     End Sub

@@ -70,7 +70,7 @@ Public Class OpenWindows
             MDIParent = m_MDIParent
         End Get
         Set(ByVal Value As Form)
-            m_MDIParent = CType(Value, Form)
+            m_MDIParent = Value
         End Set
     End Property
 
@@ -79,7 +79,7 @@ Public Class OpenWindows
             AllForms = m_FormArray
         End Get
         Set(ByVal Value As Array)
-            m_FormArray = CType(Value, Array)
+            m_FormArray = Value
         End Set
     End Property
 

@@ -46,11 +46,11 @@ Public Class ConfigReaderWriter
 
         Select Case cFileType
             Case ConfigFileType.FinancialsSettings
-                sFullFilename = System.Environment.GetFolderPath(CType(System.Environment.SpecialFolder.CommonApplicationData, Environment.SpecialFolder)) & sCompany & "\FinancialsSettings.xml"
+                sFullFilename = System.Environment.GetFolderPath(System.Environment.SpecialFolder.CommonApplicationData) & sCompany & "\FinancialsSettings.xml"
             Case ConfigFileType.CommonFiles
-                sFullFilename = System.Environment.GetFolderPath(CType(System.Environment.SpecialFolder.CommonApplicationData, Environment.SpecialFolder)) & sCompany & "\Common.XML"
+                sFullFilename = System.Environment.GetFolderPath(System.Environment.SpecialFolder.CommonApplicationData) & sCompany & "\Common.XML"
             Case ConfigFileType.FinancialsUserPreferences
-                sFullFilename = System.Environment.GetFolderPath(CType(System.Environment.SpecialFolder.LocalApplicationData, Environment.SpecialFolder)) & sCompany & "\Financials.xml"
+                sFullFilename = System.Environment.GetFolderPath(System.Environment.SpecialFolder.LocalApplicationData) & sCompany & "\Financials.xml"
         End Select
 
         Return sFullFilename
@@ -360,8 +360,8 @@ Public Class ConfigReaderWriter
 
         ' Save fails if the target folder is missing, so the per-user company folder is created
         ' first.
-        If Directory.Exists(System.Environment.GetFolderPath(CType(System.Environment.SpecialFolder.LocalApplicationData, Environment.SpecialFolder)) & "\" & Application.CompanyName) = False Then
-            Directory.CreateDirectory(System.Environment.GetFolderPath(CType(System.Environment.SpecialFolder.LocalApplicationData, Environment.SpecialFolder)) & "\" & Application.CompanyName)
+        If Directory.Exists(System.Environment.GetFolderPath(System.Environment.SpecialFolder.LocalApplicationData) & "\" & Application.CompanyName) = False Then
+            Directory.CreateDirectory(System.Environment.GetFolderPath(System.Environment.SpecialFolder.LocalApplicationData) & "\" & Application.CompanyName)
         End If
 
         Try
