@@ -163,7 +163,7 @@ Partial Public Class FinApp
         End If
         DeleteObject(oCust)
     End Sub
-    Private Sub CustMenuOption4_ToolClick(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinToolbars.ToolClickEventArgs) Handles CustomerMenuRaiseSalesInv.ToolClick
+    Private Sub CustomerMenuRaiseSalesInv_ToolClick(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinToolbars.ToolClickEventArgs) Handles CustomerMenuRaiseSalesInv.ToolClick
         SalesManualInvoice()
     End Sub
     Private Sub ToolsMenuEnterOpeningBal_ToolClick(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinToolbars.ToolClickEventArgs) Handles ToolsMenuEnterOpeningBal.ToolClick
@@ -178,10 +178,10 @@ Partial Public Class FinApp
         ' No open-form lookup is made here, so each click adds another Opening Balances window.
         Me.m_oForms.CreateForm(c, ExGroups.Generic, "Opening Balances")
     End Sub
-    Private Sub CustMenuOption5_ToolClick(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinToolbars.ToolClickEventArgs) Handles CustomerMenuRaiseTradingInv.ToolClick
+    Private Sub CustomerMenuRaiseTradingInv_ToolClick(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinToolbars.ToolClickEventArgs) Handles CustomerMenuRaiseTradingInv.ToolClick
         SalesTradingInvoice()
     End Sub
-    Private Sub CustMenuOptionListInvoices_ToolClick(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinToolbars.ToolClickEventArgs) Handles CustomerMenuListInvoices.ToolClick
+    Private Sub CustomerMenuListInvoices_ToolClick(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinToolbars.ToolClickEventArgs) Handles CustomerMenuListInvoices.ToolClick
 
         Dim l As BRAROZO.SME.Invoice.UI.Win.InvoiceList
         l = New BRAROZO.SME.Invoice.UI.Win.InvoiceList(BRAROZO.SME.Invoice.UI.Win.InvoiceList.enumLedgerType.Sales)
@@ -276,10 +276,10 @@ Partial Public Class FinApp
         End If
         DeleteObject(oSupp)
     End Sub
-    Private Sub SuppMenuOption3_ToolClick(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinToolbars.ToolClickEventArgs) Handles SupplierMenuRaisePurchInv.ToolClick
+    Private Sub SupplierMenuRaisePurchInv_ToolClick(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinToolbars.ToolClickEventArgs) Handles SupplierMenuRaisePurchInv.ToolClick
         PurchaseInvoice()
     End Sub
-    Private Sub SupplierMenuOptionListInvoices_ToolClick(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinToolbars.ToolClickEventArgs) Handles SupplierMenuListInvoices.ToolClick
+    Private Sub SupplierMenuListInvoices_ToolClick(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinToolbars.ToolClickEventArgs) Handles SupplierMenuListInvoices.ToolClick
 
         Dim l As New BRAROZO.SME.Invoice.UI.Win.InvoiceList(BRAROZO.SME.Invoice.UI.Win.InvoiceList.enumLedgerType.Purchase)
 

@@ -110,7 +110,7 @@ Partial Public Class FinApp
 
     End Sub
 
-    Private Sub ReportingMenuCustListDetaied_ToolClick(ByVal sender As System.Object, ByVal e As Infragistics.Win.UltraWinToolbars.ToolClickEventArgs) Handles ReportingMenuCustListDetailed.ToolClick
+    Private Sub ReportingMenuCustListDetailed_ToolClick(ByVal sender As System.Object, ByVal e As Infragistics.Win.UltraWinToolbars.ToolClickEventArgs) Handles ReportingMenuCustListDetailed.ToolClick
 
         SelectGroup(ExGroups.Customers)
         m_Events.FireReportContactListDetailed(True)
