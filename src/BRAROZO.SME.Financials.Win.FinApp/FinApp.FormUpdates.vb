@@ -133,14 +133,14 @@ Partial Public Class FinApp
     Private Sub FinAppCreateRemoteStockItem()
         Dim newstockitem As Stock.UI.win.StockDetailsNew
         Dim stkitem As Stock.cStock
-        Dim liststio As Stock.cStockLevelList
+        Dim stockLevelList As Stock.cStockLevelList
 
         If UltraExplorerBar1.SelectedGroup.Text <> ExGroups.Stock Then
             SelectGroup(ExGroups.Stock)
 
             newstockitem = New Stock.UI.win.StockDetailsNew
             stkitem = New Stock.cStock(connectionstring)
-            liststio = New Stock.cStockLevelList
+            stockLevelList = New Stock.cStockLevelList
 
             ' The window manager is created on demand, parented to this form's ParentForm.
             If Me.m_oForms Is Nothing Then
@@ -150,7 +150,7 @@ Partial Public Class FinApp
             newstockitem.WindowsManager = m_oForms
             newstockitem.setAppEngine = Me.appFinancials
             newstockitem.setStockBO = stkitem
-            newstockitem.setStockLevelBO = liststio
+            newstockitem.setStockLevelBO = stockLevelList
             newstockitem.Dock = DockStyle.Fill
 
             m_oForms.CreateForm(newstockitem, ExGroups.Stock, "Add New Stock Item", WinManager.GenericForm.genTabs.Introduction, WinManager.GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.NoDuplicates)

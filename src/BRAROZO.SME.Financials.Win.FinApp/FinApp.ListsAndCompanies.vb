@@ -624,30 +624,30 @@ Partial Public Class FinApp
     End Sub
 
     Private Sub BankMenuReceivePayment_ToolClick(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinToolbars.ToolClickEventArgs) Handles BankMenuReceivePayment.ToolClick
-        Dim pPaymentsAndPayments As Contact.UI.Win.ReceiptsAndPayments
+        Dim pReceiptsAndPayments As Contact.UI.Win.ReceiptsAndPayments
         Dim nonguid As New StringConstants
 
         SelectGroup(ExGroups.Banks)
 
-        pPaymentsAndPayments = New Contact.UI.Win.ReceiptsAndPayments(Me.appFinancials.ConnectionBroker, 0)
+        pReceiptsAndPayments = New Contact.UI.Win.ReceiptsAndPayments(Me.appFinancials.ConnectionBroker, 0)
         ' This entry always opens receipts against the sales ledger.
-        pPaymentsAndPayments.Ledger = Contact.UI.Win.ReceiptsAndPayments.enumLedgerType.Sales
+        pReceiptsAndPayments.Ledger = Contact.UI.Win.ReceiptsAndPayments.enumLedgerType.Sales
 
-        pPaymentsAndPayments.ConnectString = Me.appFinancials.ConnectionBroker
-        pPaymentsAndPayments.AppEngine = Me.appFinancials
-        pPaymentsAndPayments.Toolbar = tStandardMenuBar
-        pPaymentsAndPayments.ToolbarManager = UltraToolbarsManager1
-        pPaymentsAndPayments.WindowsManager = m_oForms
+        pReceiptsAndPayments.ConnectString = Me.appFinancials.ConnectionBroker
+        pReceiptsAndPayments.AppEngine = Me.appFinancials
+        pReceiptsAndPayments.Toolbar = tStandardMenuBar
+        pReceiptsAndPayments.ToolbarManager = UltraToolbarsManager1
+        pReceiptsAndPayments.WindowsManager = m_oForms
 
         If Not m_oForms Is Nothing Then
             ' If a receipts form is already open, it is refreshed in place and the instance
             ' built here is disposed unused.
-            If Not m_oForms.OpenForm(nonguid.NO_GUID, pPaymentsAndPayments.Name, DuplicateFormTypes.RefreshContents) Then
-                m_oForms.CreateForm(pPaymentsAndPayments, ExGroups.Banks, "Sales Receipts", , , "NO GUID", DuplicateFormTypes.RefreshContents)
+            If Not m_oForms.OpenForm(nonguid.NO_GUID, pReceiptsAndPayments.Name, DuplicateFormTypes.RefreshContents) Then
+                m_oForms.CreateForm(pReceiptsAndPayments, ExGroups.Banks, "Sales Receipts", , , "NO GUID", DuplicateFormTypes.RefreshContents)
 
             Else
-                pPaymentsAndPayments.Dispose()
-                pPaymentsAndPayments = Nothing
+                pReceiptsAndPayments.Dispose()
+                pReceiptsAndPayments = Nothing
             End If
         End If
     End Sub

@@ -288,13 +288,13 @@ Partial Public Class FinApp
         openExisto.ShowDialog()
 
 
-        Dim namehere As String
+        Dim sMode As String
         If Not appFinancials Is Nothing Then
             ' This runs after the modal dialog closes, so the status bar shows the mode of
             ' whichever company is current at that point.
-            namehere = GetMode(appFinancials.CurrentCompany.CurrentMode)
+            sMode = GetMode(appFinancials.CurrentCompany.CurrentMode)
         End If
-        UpdateStatusBar(namehere, StatusBarPanels.CURRENTMODE)
+        UpdateStatusBar(sMode, StatusBarPanels.CURRENTMODE)
     End Sub
 
 

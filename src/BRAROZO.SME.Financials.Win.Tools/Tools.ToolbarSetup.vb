@@ -336,7 +336,6 @@ Partial Public Class Tools
 
     Private Function SetupNewButton(ByVal pCategory As Category, ByVal pToolbar As UltraToolbar, ByVal pToolbarManager As UltraToolbarsManager)
         Dim pButton As ButtonTool
-        Dim sStylu As String
         ' Only the first button whose category matches pCategory is placed, because the loop exits
         ' after it.
         For Each pButton In m_NewButtonColl
@@ -344,7 +343,6 @@ Partial Public Class Tools
 
                 pToolbarManager.Tools.Add(pButton)
                 pToolbar.Tools.AddTool(pButton.Key)
-                sStylu = pButton.Key
                 Exit For
             End If
         Next
