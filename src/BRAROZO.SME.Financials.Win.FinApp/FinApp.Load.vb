@@ -57,10 +57,10 @@ Partial Public Class FinApp : Inherits System.Windows.Forms.Form
         Dim locateDBDialog As New LocateCentralDBDialog
         Dim commonConfigRW As New BRAROZO.SME.Functions.ConfigReaderWriter
         Dim Success As Boolean
-        ' Renames the old CommonFilesPath element to CommonFilesLocation in config file 3, only
+        ' Renames the old CommonFilesPath element to CommonFilesLocation in Common.XML, only
         ' when the old element still holds a value.
-        If commonConfigRW.ReadXMLData("configuration", "CommonFilesPath", 3) <> "" Then
-            commonConfigRW.ModifyXMLElementName(commonConfigRW.GetXMLFilename(3), _
+        If commonConfigRW.ReadXMLData("configuration", "CommonFilesPath", BRAROZO.SME.Functions.ConfigReaderWriter.ConfigFileType.CommonFiles) <> "" Then
+            commonConfigRW.ModifyXMLElementName(commonConfigRW.GetXMLFilename(BRAROZO.SME.Functions.ConfigReaderWriter.ConfigFileType.CommonFiles), _
                                         "configuration", _
                                         "CommonFilesPath", _
                                         "CommonFilesLocation")
@@ -211,11 +211,11 @@ Partial Public Class FinApp : Inherits System.Windows.Forms.Form
             UltraExplorerBar1.BackColor = System.Drawing.SystemColors.ControlLight
 
             ' Try to load the last company...
-            If myConfigRW.ConvertToBoolean(myConfigRW.ReadXMLData("UserPreferences", "SelectPreviousCompany", 1)) Then
+            If myConfigRW.ConvertToBoolean(myConfigRW.ReadXMLData("UserPreferences", "SelectPreviousCompany", BRAROZO.SME.Functions.ConfigReaderWriter.ConfigFileType.FinancialsMainUserPrefsFile)) Then
 
                 ' connectionstring is set only when a last selection was saved. Otherwise
                 ' RefreshApplication sees whatever value it already held.
-                connectionStringPart2 = myConfigRW.ReadXMLData("LastCompanySelected", "LastSelection", 1)
+                connectionStringPart2 = myConfigRW.ReadXMLData("LastCompanySelected", "LastSelection", BRAROZO.SME.Functions.ConfigReaderWriter.ConfigFileType.FinancialsMainUserPrefsFile)
                 If connectionStringPart2 <> "" Then
                     connectionstring = connectionStringPart1 + connectionStringPart2
                 End If
