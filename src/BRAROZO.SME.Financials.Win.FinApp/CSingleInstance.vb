@@ -31,6 +31,6 @@ Public Class CSingleInstance
     ''' Dispose catches ReleaseMutex failures when not owned.
     ''' </summary>
     Public Function IsRunning() As Boolean
-        Return Not CBool(m_mutex.WaitOne(10, True))
+        Return Not m_mutex.WaitOne(10, True)
     End Function
 End Class

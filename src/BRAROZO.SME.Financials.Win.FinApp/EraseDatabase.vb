@@ -89,7 +89,7 @@ Public Class EraseDatabase
     Private Sub EraseDatabase_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Dim MyControl As Control
-        HelpProvider1.HelpNamespace = CStr(Application.StartupPath) & "\bkhelp.chm"
+        HelpProvider1.HelpNamespace = Application.StartupPath & "\bkhelp.chm"
         For Each MyControl In Me.Controls
             HelpProvider1.SetHelpKeyword(MyControl, "erase_database_transactions.htm")
             HelpProvider1.SetHelpNavigator(MyControl, HelpNavigator.Topic)
