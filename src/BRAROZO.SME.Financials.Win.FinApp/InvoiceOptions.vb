@@ -2,7 +2,7 @@ Option Strict On
 Option Explicit On
 
 ''' <summary>
-''' Tools > Options > Invoices: the invoice print mode and stock-level options (046 InvOptions) in
+''' Tools > Options > Invoices: the invoice print mode and stock-level options (BRAROZO.SME.Invoice.UI.Win InvOptions) in
 ''' a dialog of their own, as Categories shows the contact categories.
 ''' </summary>
 Public Class InvoiceOptions
