@@ -629,7 +629,7 @@ Partial Public Class FinApp
 
         SelectGroup(ExGroups.Banks)
 
-        pReceiptsAndPayments = New Contact.UI.Win.ReceiptsAndPayments(Me.appFinancials.ConnectionBroker, 0)
+        pReceiptsAndPayments = New Contact.UI.Win.ReceiptsAndPayments(Me.appFinancials.ConnectionBroker, Contact.UI.Win.ReceiptsAndPayments.enumLedgerType.Sales)
         ' This entry always opens receipts against the sales ledger.
         pReceiptsAndPayments.Ledger = Contact.UI.Win.ReceiptsAndPayments.enumLedgerType.Sales
 

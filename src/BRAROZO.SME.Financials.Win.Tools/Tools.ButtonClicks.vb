@@ -11,7 +11,7 @@ Partial Public Class Tools
 
 #Region " SetupStandardToolbar "
     ''' <summary>
-    ''' Builds one toolbar as the common tools (category 1) followed by the tools whose category
+    ''' Builds one toolbar as the common tools (Category.Generic) followed by the tools whose category
     ''' equals pCategory. Tools appear in the order they sit in m_SuperCollection, so reordering
     ''' that collection reorders every toolbar. Every item in the collection must be a
     ''' ButtonTool, because the typed For Each casts each element and throws on anything else.
@@ -28,7 +28,7 @@ Partial Public Class Tools
         Dim nNewGroup As Boolean
         'Add common tools
         For Each lTool As Infragistics.Win.UltraWinToolbars.ButtonTool In m_SuperCollection
-            If lTool.SharedProps.Category = 1 Then
+            If lTool.SharedProps.Category = Category.Generic Then
                 ' The tool is registered with the manager before the toolbar adds it by key.
                 ' AddTool looks the key up among the manager's tools, so the two calls must
                 ' stay in this order.
