@@ -7,7 +7,7 @@ namespace BRAROZO.SME.Financials.Win.Events
 
         /// <summary>
         /// Each notification keeps its combined handlers in a private field here; its delegate type
-        /// is declared in Events.7.cs or Events.8.cs, and its event's add and remove accessors
+        /// is declared in Events.ApplicationEventsAndDelegates.cs or EventDelegates.cs, and its event's add and remove accessors
         /// store into the field. All fields below are static, so there is one subscriber list per
         /// notification for the whole application. The exceptions are the two instance fields marked
         /// further down.
