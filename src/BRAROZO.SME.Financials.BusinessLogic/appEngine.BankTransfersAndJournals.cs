@@ -43,8 +43,8 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                 cNote tNote = new cNote();
                 bool updateBank = false;
                 int tLedgerTransNo = 0;
-                string t_nomgrp_letter = Functions.Functions.GetNominalGroupLetter((NominalGroupIndex)NominalGroupIndex.Bank);
-                string t_nomsubgrp_letter = Functions.Functions.GetNominalSubGroupLetter((NominalSubGroupIndex)NominalSubGroupIndex.Bank_All);
+                string t_nomgrp_letter = Functions.Functions.GetNominalGroupLetter(NominalGroupIndex.Bank);
+                string t_nomsubgrp_letter = Functions.Functions.GetNominalSubGroupLetter(NominalSubGroupIndex.Bank_All);
                 #endregion Setup
 
                 // The reference is taken from BankCount once, before the loop, so every line of
@@ -313,7 +313,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                         {
 
                             #region NC011
-                            objBank.ContactID = (int)BankAcct.ContactID;
+                            objBank.ContactID = BankAcct.ContactID;
                             objBank.Refresh();
                             BankAcct.CurrentBalance -= journal.BaseAmount;
                             BankAcct.TransactionsPosted = true;
@@ -486,7 +486,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                             if (BankAcct.ContactID > 0) {
 
                                 #region NC011
-                                objBank.ContactID = (int)BankAcct.ContactID;
+                                objBank.ContactID = BankAcct.ContactID;
                                 objBank.Refresh();
                                 BankAcct.CurrentBalance -= journal.BaseAmount;
                                 BankAcct.TransactionsPosted = true;

@@ -303,7 +303,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 
                 string sTaFTrType = "";
                 int nTaFAnID = 0;
-                sTaFTrType = ( ( TransactionType ) TransactionType.SaleInvoice ).ToString();
+                sTaFTrType = TransactionType.SaleInvoice.ToString();
                 nTaFAnID = ( int ) TransactionType.SaleInvoice;
 
                 cNominalAccount oNominal = new cNominalAccount( connectBroker );
@@ -598,7 +598,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 
                 string sTaFTrType = "";
                 int nTaFAnID = 0;
-                sTaFTrType = ( ( TransactionType ) TransactionType.InvoiceTrading ).ToString();
+                sTaFTrType = TransactionType.InvoiceTrading.ToString();
                 nTaFAnID = ( int ) TransactionType.InvoiceTrading;
 
                 cNominalAccount oNominal = new cNominalAccount( connectBroker );

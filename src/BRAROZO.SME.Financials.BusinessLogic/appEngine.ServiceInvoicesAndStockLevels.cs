@@ -163,7 +163,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                 for (z = 0; z < accountNos.Count; z++)
                 {
                     // Post net transaction line amounts to ledger
-                    ledger = new cLedgerItem(((cTransaction)salesInvoice).ConnectionBroker, new ExceptionEnqueued(ObjectErrorEnqueued));
+                    ledger = new cLedgerItem(salesInvoice.ConnectionBroker, new ExceptionEnqueued(ObjectErrorEnqueued));
                     ledger.PeriodID = period.PeriodId;
                     ledger.NominalAccount.AccountID = (int)accountNos[z];
                     ledger.TransDate = salesInvoice.TransDate;
@@ -188,7 +188,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                 }
 
                 //  Post Vat amount to ledger
-                ledger = new cLedgerItem(((cTransaction)salesInvoice).ConnectionBroker, new ExceptionEnqueued(ObjectErrorEnqueued));
+                ledger = new cLedgerItem(salesInvoice.ConnectionBroker, new ExceptionEnqueued(ObjectErrorEnqueued));
                 ledger.PeriodID = period.PeriodId;
                 ledger.NominalAccount.AccountID = controlAccounts.VatNominalAccount.AccountID;
                 ledger.TransDate = salesInvoice.TransDate;
@@ -212,7 +212,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                     }
 
                 //  Post Invoice Total - positive amount for Debit, negative amount for Credit 
-                ledger = new cLedgerItem(((cTransaction)salesInvoice).ConnectionBroker, new ExceptionEnqueued(ObjectErrorEnqueued));
+                ledger = new cLedgerItem(salesInvoice.ConnectionBroker, new ExceptionEnqueued(ObjectErrorEnqueued));
                 ledger.PeriodID = period.PeriodId;
                 ledger.NominalAccount.AccountID = controlAccounts.DebtorControlAccount.AccountID;
                 ledger.TransDate = salesInvoice.TransDate;
@@ -236,7 +236,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                         throw (new Exception("The ledger entry failed to save"));
                     }
 
-                customer = new cCustomer(((cTransaction)salesInvoice).ConnectionBroker, m_objConnection.ConnectionObject, m_objTransaction, new ExceptionEnqueued(ObjectErrorEnqueued));
+                customer = new cCustomer(salesInvoice.ConnectionBroker, m_objConnection.ConnectionObject, m_objTransaction, new ExceptionEnqueued(ObjectErrorEnqueued));
                 customer.MessageQueue.NewException += new ExceptionEnqueued(ObjectErrorEnqueued);
 
                 customer.ContactID = salesInvoice.Contact.ContactID;
@@ -256,16 +256,16 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                 // issued number applies only to the invoice saved here and to the audit rows
                 // below.
                 objLookupCodes.Counters.InvoiceNo += 1;
-                salesInvoice.InvoiceNumber = (int)(objLookupCodes.Counters.InvoiceNo);
-                ((cTransaction)salesInvoice).TransactionNumber = (int)objLookupCodes.Counters.LedgerTransNo;
-                ((cTransaction)salesInvoice).PeriodID = period.PeriodId;
-                ((cSalesInvoice)salesInvoice).Save(m_objConnection.ConnectionObject, m_objTransaction);
+                salesInvoice.InvoiceNumber = objLookupCodes.Counters.InvoiceNo;
+                salesInvoice.TransactionNumber = objLookupCodes.Counters.LedgerTransNo;
+                salesInvoice.PeriodID = period.PeriodId;
+                salesInvoice.Save(m_objConnection.ConnectionObject, m_objTransaction);
                 // Under standard VAT accounting the VAT-paid update runs twice for the same
                 // invoice and batch, once for output tax and once with no VAT ledger.
                 if (standardVatAccounting)
                 {
-                    PostVatPaid(m_objConnection.ConnectionObject, m_objTransaction, ((cTransaction)salesInvoice).InvoiceID, "S" + nBatchNo, ((cTransaction)salesInvoice).UserRef, VatLedger.vdtOutputTax);
-                    PostVatPaid(m_objConnection.ConnectionObject, m_objTransaction, ((cTransaction)salesInvoice).InvoiceID, "S" + nBatchNo, ((cTransaction)salesInvoice).UserRef, VatLedger.vdtNone);
+                    PostVatPaid(m_objConnection.ConnectionObject, m_objTransaction, salesInvoice.InvoiceID, "S" + nBatchNo, salesInvoice.UserRef, VatLedger.vdtOutputTax);
+                    PostVatPaid(m_objConnection.ConnectionObject, m_objTransaction, salesInvoice.InvoiceID, "S" + nBatchNo, salesInvoice.UserRef, VatLedger.vdtNone);
                 }
                 // Decrement StockLevels
                 if (DecrementStockLevels)
@@ -290,12 +290,12 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                                     ((cServiceLine)salesInvoice.Lines[z]).Stock,
                                     ((cServiceLine)salesInvoice.Lines[z]).Bin,
                                     -1,
-                                    ((cTransaction)salesInvoice).TransDate,
-                                    ((cTransaction)salesInvoice).Reference,
+                                    salesInvoice.TransDate,
+                                    salesInvoice.Reference,
                                     "INV",
                                     period.PeriodId,
                                     true,
-                                    ((cTransactionLine)((cServiceLine)salesInvoice.Lines[z])).BaseNet,
+                                    ((cServiceLine)salesInvoice.Lines[z]).BaseNet,
                                     stockTransNo);
                             else
                                 ShipGoods(m_objConnection.ConnectionObject,
@@ -303,19 +303,19 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                                     ((cServiceLine)salesInvoice.Lines[z]).Stock,
                                     ((cServiceLine)salesInvoice.Lines[z]).Bin,
                                     1,
-                                    ((cTransaction)salesInvoice).TransDate,
-                                    ((cTransaction)salesInvoice).Reference,
+                                    salesInvoice.TransDate,
+                                    salesInvoice.Reference,
                                     "INV",
                                     period.PeriodId,
                                     true,
-                                    ((cTransactionLine)((cServiceLine)salesInvoice.Lines[z])).BaseNet,
+                                    ((cServiceLine)salesInvoice.Lines[z]).BaseNet,
                                     stockTransNo);
                         }
                     }
                 }
 
                 // fin is not read again in this method.
-                fin = ((TransactionType)TransactionType.ttCS).ToString();
+                fin = TransactionType.ttCS.ToString();
                 finnum = (int)TransactionType.ttCS;
 
                 pNA = new cNominalAccount(connectBroker);

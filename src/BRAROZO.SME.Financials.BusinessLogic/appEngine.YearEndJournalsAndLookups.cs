@@ -38,24 +38,24 @@ namespace BRAROZO.SME.Financials.BusinessLogic
             DestinationAccount = this.GetNominalAccount(this.ControlAccounts.ProfitLossAccount.AccountID);
 
             BRAROZO.SME.Codes.cNominalList AccountList = new cNominalList();
-            ((ArrayList)AccountList).Clear();
+            AccountList.Clear();
             // The Clear before each Populate makes each pass hold only the accounts of the one
             // group and subgroup being closed, so no account is transferred twice.
             AccountList.Populate(this.ConnectionBroker, Functions.GetNominalGroupLetter(NominalGroupIndex.Balancesheet), Functions.GetNominalSubGroupLetter(NominalSubGroupIndex.CurrentAssets), false);
 
             AddJournalsToYearEndProcessingList(JournalListForYearEndTransfers, AccountList, DestinationAccount, nPeriodID, sBatchRef, TransDate, bDraft);
 
-            ((ArrayList)AccountList).Clear();
+            AccountList.Clear();
             AccountList.Populate(this.ConnectionBroker, Functions.GetNominalGroupLetter(NominalGroupIndex.Balancesheet), Functions.GetNominalSubGroupLetter(NominalSubGroupIndex.FixedAssets), false);
 
             AddJournalsToYearEndProcessingList(JournalListForYearEndTransfers, AccountList, DestinationAccount, nPeriodID, sBatchRef, TransDate, bDraft);
 
-            ((ArrayList)AccountList).Clear();
+            AccountList.Clear();
             AccountList.Populate(this.ConnectionBroker, Functions.GetNominalGroupLetter(NominalGroupIndex.Balancesheet), Functions.GetNominalSubGroupLetter(NominalSubGroupIndex.Intangibles), false);
 
             AddJournalsToYearEndProcessingList(JournalListForYearEndTransfers, AccountList, DestinationAccount, nPeriodID, sBatchRef, TransDate, bDraft);
 
-            ((ArrayList)AccountList).Clear();
+            AccountList.Clear();
             // Cost of sales, expenses and income, and capital account subgroups follow. All of
             // them are closed into the same profit and loss destination with the same batch
             // reference and period end date.
@@ -63,57 +63,57 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 
             AddJournalsToYearEndProcessingList(JournalListForYearEndTransfers, AccountList, DestinationAccount, nPeriodID, sBatchRef, TransDate, bDraft);
 
-            ((ArrayList)AccountList).Clear();
+            AccountList.Clear();
             AccountList.Populate(this.ConnectionBroker, Functions.GetNominalGroupLetter(NominalGroupIndex.CostOfSales), Functions.GetNominalSubGroupLetter(NominalSubGroupIndex.DirectOverheads), false);
 
             AddJournalsToYearEndProcessingList(JournalListForYearEndTransfers, AccountList, DestinationAccount, nPeriodID, sBatchRef, TransDate, bDraft);
 
-            ((ArrayList)AccountList).Clear();
+            AccountList.Clear();
             AccountList.Populate(this.ConnectionBroker, Functions.GetNominalGroupLetter(NominalGroupIndex.CostOfSales), Functions.GetNominalSubGroupLetter(NominalSubGroupIndex.OtherDirectCosts), false);
 
             AddJournalsToYearEndProcessingList(JournalListForYearEndTransfers, AccountList, DestinationAccount, nPeriodID, sBatchRef, TransDate, bDraft);
 
-            ((ArrayList)AccountList).Clear();
+            AccountList.Clear();
             AccountList.Populate(this.ConnectionBroker, Functions.GetNominalGroupLetter(NominalGroupIndex.ExpensesIncome), Functions.GetNominalSubGroupLetter(NominalSubGroupIndex.Admin), false);
 
             AddJournalsToYearEndProcessingList(JournalListForYearEndTransfers, AccountList, DestinationAccount, nPeriodID, sBatchRef, TransDate, bDraft);
 
-            ((ArrayList)AccountList).Clear();
+            AccountList.Clear();
             AccountList.Populate(this.ConnectionBroker, Functions.GetNominalGroupLetter(NominalGroupIndex.ExpensesIncome), Functions.GetNominalSubGroupLetter(NominalSubGroupIndex.AdministrativeExpenses), false);
 
             AddJournalsToYearEndProcessingList(JournalListForYearEndTransfers, AccountList, DestinationAccount, nPeriodID, sBatchRef, TransDate, bDraft);
 
-            ((ArrayList)AccountList).Clear();
+            AccountList.Clear();
             AccountList.Populate(this.ConnectionBroker, Functions.GetNominalGroupLetter(NominalGroupIndex.ExpensesIncome), Functions.GetNominalSubGroupLetter(NominalSubGroupIndex.DistributionExpenses), false);
 
             AddJournalsToYearEndProcessingList(JournalListForYearEndTransfers, AccountList, DestinationAccount, nPeriodID, sBatchRef, TransDate, bDraft);
 
-            ((ArrayList)AccountList).Clear();
+            AccountList.Clear();
             AccountList.Populate(this.ConnectionBroker, Functions.GetNominalGroupLetter(NominalGroupIndex.ExpensesIncome), Functions.GetNominalSubGroupLetter(NominalSubGroupIndex.ExceptionalEvents), false);
 
             AddJournalsToYearEndProcessingList(JournalListForYearEndTransfers, AccountList, DestinationAccount, nPeriodID, sBatchRef, TransDate, bDraft);
 
-            ((ArrayList)AccountList).Clear();
+            AccountList.Clear();
             AccountList.Populate(this.ConnectionBroker, Functions.GetNominalGroupLetter(NominalGroupIndex.ExpensesIncome), Functions.GetNominalSubGroupLetter(NominalSubGroupIndex.Interest), false);
 
             AddJournalsToYearEndProcessingList(JournalListForYearEndTransfers, AccountList, DestinationAccount, nPeriodID, sBatchRef, TransDate, bDraft);
 
-            ((ArrayList)AccountList).Clear();
+            AccountList.Clear();
             AccountList.Populate(this.ConnectionBroker, Functions.GetNominalGroupLetter(NominalGroupIndex.ExpensesIncome), Functions.GetNominalSubGroupLetter(NominalSubGroupIndex.UnpaidLeave), false);
 
             AddJournalsToYearEndProcessingList(JournalListForYearEndTransfers, AccountList, DestinationAccount, nPeriodID, sBatchRef, TransDate, bDraft);
 
-            ((ArrayList)AccountList).Clear();
+            AccountList.Clear();
             AccountList.Populate(this.ConnectionBroker, Functions.GetNominalGroupLetter(NominalGroupIndex.ExpensesIncome), Functions.GetNominalSubGroupLetter(NominalSubGroupIndex.Taxation), false);
 
             AddJournalsToYearEndProcessingList(JournalListForYearEndTransfers, AccountList, DestinationAccount, nPeriodID, sBatchRef, TransDate, bDraft);
 
-            ((ArrayList)AccountList).Clear();
+            AccountList.Clear();
             AccountList.Populate(this.ConnectionBroker, Functions.GetNominalGroupLetter(NominalGroupIndex.ExpensesIncome), Functions.GetNominalSubGroupLetter(NominalSubGroupIndex.DeferredTaxation), false);
 
             AddJournalsToYearEndProcessingList(JournalListForYearEndTransfers, AccountList, DestinationAccount, nPeriodID, sBatchRef, TransDate, bDraft);
 
-            ((ArrayList)AccountList).Clear();
+            AccountList.Clear();
             AccountList.Populate(this.ConnectionBroker, Functions.GetNominalGroupLetter(NominalGroupIndex.ExpensesIncome), Functions.GetNominalSubGroupLetter(NominalSubGroupIndex.FinalDividend), false);
 
             AddJournalsToYearEndProcessingList(JournalListForYearEndTransfers, AccountList, DestinationAccount, nPeriodID, sBatchRef, TransDate, bDraft);
@@ -126,13 +126,13 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                 subGroups.Populate(this.ConnectionBroker, Functions.GetNominalGroupLetter(group));
                 foreach (cNominalSubGroups subGroup in subGroups)
                 {
-                    ((ArrayList)AccountList).Clear();
+                    AccountList.Clear();
                     AccountList.Populate(this.ConnectionBroker, Functions.GetNominalGroupLetter(group), subGroup.SubGroup, false);
                     AddJournalsToYearEndProcessingList(JournalListForYearEndTransfers, AccountList, DestinationAccount, nPeriodID, sBatchRef, TransDate, bDraft);
                 }
             }
 
-            ((ArrayList)AccountList).Clear();
+            AccountList.Clear();
             // PartnersCapitalAc and PropriatorsCapitalAc are separate groups, and this list mixes
             // them. Each block must pair the group with the subgroup that belongs to it, or
             // Populate finds no accounts.
@@ -140,27 +140,27 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 
             AddJournalsToYearEndProcessingList(JournalListForYearEndTransfers, AccountList, DestinationAccount, nPeriodID, sBatchRef, TransDate, bDraft);
 
-            ((ArrayList)AccountList).Clear();
+            AccountList.Clear();
             AccountList.Populate(this.ConnectionBroker, Functions.GetNominalGroupLetter(NominalGroupIndex.PropriatorsCapitalAc), Functions.GetNominalSubGroupLetter(NominalSubGroupIndex.DrawingsOffice), false);
 
             AddJournalsToYearEndProcessingList(JournalListForYearEndTransfers, AccountList, DestinationAccount, nPeriodID, sBatchRef, TransDate, bDraft);
 
-            ((ArrayList)AccountList).Clear();
+            AccountList.Clear();
             AccountList.Populate(this.ConnectionBroker, Functions.GetNominalGroupLetter(NominalGroupIndex.PartnersCapitalAc), Functions.GetNominalSubGroupLetter(NominalSubGroupIndex.PartnershipTaxation), false);
 
             AddJournalsToYearEndProcessingList(JournalListForYearEndTransfers, AccountList, DestinationAccount, nPeriodID, sBatchRef, TransDate, bDraft);
 
-            ((ArrayList)AccountList).Clear();
+            AccountList.Clear();
             AccountList.Populate(this.ConnectionBroker, Functions.GetNominalGroupLetter(NominalGroupIndex.PartnersCapitalAc), Functions.GetNominalSubGroupLetter(NominalSubGroupIndex.DrawingsPartnerOne), false);
 
             AddJournalsToYearEndProcessingList(JournalListForYearEndTransfers, AccountList, DestinationAccount, nPeriodID, sBatchRef, TransDate, bDraft);
 
-            ((ArrayList)AccountList).Clear();
+            AccountList.Clear();
             AccountList.Populate(this.ConnectionBroker, Functions.GetNominalGroupLetter(NominalGroupIndex.PartnersCapitalAc), Functions.GetNominalSubGroupLetter(NominalSubGroupIndex.DrawingsPartnerTwo), false);
 
             AddJournalsToYearEndProcessingList(JournalListForYearEndTransfers, AccountList, DestinationAccount, nPeriodID, sBatchRef, TransDate, bDraft);
 
-            ((ArrayList)AccountList).Clear();
+            AccountList.Clear();
             AccountList.Populate(this.ConnectionBroker, Functions.GetNominalGroupLetter(NominalGroupIndex.PartnersCapitalAc), Functions.GetNominalSubGroupLetter(NominalSubGroupIndex.DrawingsPartnerThree), false);
 
             AddJournalsToYearEndProcessingList(JournalListForYearEndTransfers, AccountList, DestinationAccount, nPeriodID, sBatchRef, TransDate, bDraft);

@@ -82,7 +82,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 					objPeriod.PeriodId = YE;
 					objPeriod.Refresh();
 					objPeriodList.Populate(this.ConnectionBroker, objPeriod.PeriodYearID);
-					objPeriod = (cPeriod)objPeriodList[objPeriodList.Count - 1];
+					objPeriod = objPeriodList[objPeriodList.Count - 1];
 					
 					switch (InvoiceLedger)
 					{
