@@ -304,7 +304,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 			OleDbCommand objCommand = new OleDbCommand();
 			objCommand.CommandType = System.Data.CommandType.StoredProcedure;
 			objCommand.CommandText = "qrySelectInvoiceNumber";
-			objCommand.Parameters.Add("pnInvoiceID", System.Convert.ToInt32(invoiceID));
+			objCommand.Parameters.Add("pnInvoiceID", invoiceID);
 
 			objCommand.Connection = oleConnection;
 			objCommand.Transaction = oleTransaction;

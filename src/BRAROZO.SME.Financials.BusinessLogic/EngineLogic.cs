@@ -334,8 +334,8 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 
 
                     auditTrail audit = new auditTrail(newConnection.ConnectionObject, newTransaction, sBatchRef, nEvent, paymentAccount.NominalAccount.AnalysisCode,
-                                                      dtTransDate, salesAccount.AnalysisCode, sNarrative, sUserRef, codeVAT.Code, System.Convert.ToDouble((dBaseAmount - vatAmount) * dConvRate),
-                                                      System.Convert.ToDouble(vatAmount * dConvRate), 0, vatAmount);
+                                                      dtTransDate, salesAccount.AnalysisCode, sNarrative, sUserRef, codeVAT.Code, (dBaseAmount - vatAmount) * dConvRate,
+                                                      vatAmount * dConvRate, 0, vatAmount);
                     // This flags the reconciled bank account as having posted transactions, inside
                     // the same transaction as the postings.
                     bankAccount.TransactionsPosted = true;
@@ -502,8 +502,8 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 
 
                     auditTrail audit = new auditTrail(newConnection.ConnectionObject, newTransaction, sBatchRef, nEvent, paymentAccount.NominalAccount.AnalysisCode,
-                                                      dtTransDate, purchaseAccount.AnalysisCode, sNarrative, sUserRef, codeVAT.Code, System.Convert.ToDouble((dBaseAmount - vatAmount) * dConvRate),
-                                                      System.Convert.ToDouble(vatAmount * dConvRate), 0, vatAmount);
+                                                      dtTransDate, purchaseAccount.AnalysisCode, sNarrative, sUserRef, codeVAT.Code, (dBaseAmount - vatAmount) * dConvRate,
+                                                      vatAmount * dConvRate, 0, vatAmount);
 
                     bankAccount.TransactionsPosted = true;
                     bankAccount.Save(newConnection.ConnectionObject, newTransaction);

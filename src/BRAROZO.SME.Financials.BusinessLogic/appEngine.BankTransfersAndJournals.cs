@@ -111,7 +111,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                     // base of 50.00 at rate 1.2 is recorded as -60.0. A missing VATCode is
                     // recorded as an empty code.
                     auditTrail pAudit = new auditTrail(m_objConnection.ConnectionObject, m_objTransaction, t_banktransref, transtype, ledgerItem.NominalAccount.AnalysisCode, ledgerItem.TransDate, ledgerItem.NominalAccount.AnalysisCode,
-                        tNote.Narrative, ledgerItem.UserReference, (ledgerItem.VATCode != null ? ledgerItem.VATCode.Code : ""), Convert.ToDouble(-ledgerItem.BaseAmount * ledgerItem.ConversionRate), 0, 0, 0);
+                        tNote.Narrative, ledgerItem.UserReference, (ledgerItem.VATCode != null ? ledgerItem.VATCode.Code : ""), -ledgerItem.BaseAmount * ledgerItem.ConversionRate, 0, 0, 0);
                     // Saving inside the loop keeps each item's LedgerTransNo persisted in the same
                     // transaction as its ledger entry.
                     this.objLookupCodes.Counters.Save(m_objConnection.ConnectionObject, m_objTransaction);

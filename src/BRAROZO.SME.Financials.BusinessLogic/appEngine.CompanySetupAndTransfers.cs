@@ -117,10 +117,10 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 			cmd2.Parameters.Add("pbOpeningBalancesMode", Convert.ToInt16(this.OpeningBalancesMode));
 			cmd2.Parameters.Add("pbPrePrintedStatements", Convert.ToInt16(this.PrePrintedStatements));
 			cmd2.Parameters.Add("pbCompanyLogoStatements", Convert.ToInt16(this.CompanyLogoStatements));
-			cmd2.Parameters.Add("pdblInvoiceMarginLeft", Convert.ToDouble(this.InvoiceMarginLeft));
-			cmd2.Parameters.Add("pdblInvoiceMarginTop", Convert.ToDouble(this.InvoiceMarginTop));
-			cmd2.Parameters.Add("pdblStatementMarginLeft", Convert.ToDouble(this.StatementMarginLeft));
-			cmd2.Parameters.Add("pdblStatementMarginTop", Convert.ToDouble(this.StatementMarginTop));
+			cmd2.Parameters.Add("pdblInvoiceMarginLeft", this.InvoiceMarginLeft);
+			cmd2.Parameters.Add("pdblInvoiceMarginTop", this.InvoiceMarginTop);
+			cmd2.Parameters.Add("pdblStatementMarginLeft", this.StatementMarginLeft);
+			cmd2.Parameters.Add("pdblStatementMarginTop", this.StatementMarginTop);
 
 			// The version is sent only on insert, so the parameter lists of the insert and update
 			// queries differ here. OleDb binds parameters by position, so the order of every Add

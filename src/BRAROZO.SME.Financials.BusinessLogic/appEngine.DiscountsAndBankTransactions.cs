@@ -399,9 +399,9 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 							bankAcc.NominalAccount.AnalysisCode,
 							ledgerItem.TransDate, ledgerItem.NominalAccount.AnalysisCode, note.Narrative,
 							ledgerItem.UserReference, ledgerItem.VATCode != null ? ledgerItem.VATCode.Code : "", 
-							System.Convert.ToDouble((ledgerItem.BaseAmount - ledgerItem.BaseVATAmount) * ledgerItem.ConversionRate),
-							System.Convert.ToDouble(ledgerItem.BaseVATAmount * ledgerItem.ConversionRate), 
-							System.Convert.ToDouble(0)
+							(ledgerItem.BaseAmount - ledgerItem.BaseVATAmount) * ledgerItem.ConversionRate,
+							ledgerItem.BaseVATAmount * ledgerItem.ConversionRate, 
+							0
 							, ledgerItem.BaseVATAmount);
 					}
 				}
@@ -617,9 +617,9 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 							bankAcc.NominalAccount.AnalysisCode,
 							ledgerItem.TransDate, ledgerItem.NominalAccount.AnalysisCode, note.Narrative,
 							ledgerItem.UserReference, ledgerItem.VATCode != null ? ledgerItem.VATCode.Code : "", 
-							System.Convert.ToDouble((ledgerItem.BaseAmount - ledgerItem.BaseVATAmount) * ledgerItem.ConversionRate),
-							System.Convert.ToDouble(ledgerItem.BaseVATAmount * ledgerItem.ConversionRate), 
-							System.Convert.ToDouble(0)
+							(ledgerItem.BaseAmount - ledgerItem.BaseVATAmount) * ledgerItem.ConversionRate,
+							ledgerItem.BaseVATAmount * ledgerItem.ConversionRate, 
+							0
 							, ledgerItem.BaseVATAmount);
 					}
 				}

@@ -333,9 +333,9 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                             oLedgerItem.BatchRef, nTaFAnID, salesInvoice.Contact.Code, oLedgerItem.TransDate,
                             oLine1.NominalAccount.AnalysisCode,
                             oNote1.Narrative, salesInvoice.Reference,
-                            oLine1.VATCode.Code, Convert.ToDouble( oLine1.BaseNet * oLine1.ConvRate ),
-                            Convert.ToDouble( oLine1.BaseVat * oLine1.ConvRate ),
-                            Convert.ToDouble( 0 ), 0 );
+                            oLine1.VATCode.Code, oLine1.BaseNet * oLine1.ConvRate,
+                            oLine1.BaseVat * oLine1.ConvRate,
+                            0, 0 );
                     }
                 }
 

@@ -288,7 +288,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 			objCommand.CommandType = System.Data.CommandType.StoredProcedure;
 		
 			objCommand.Parameters.Add("psBatchRef",batchRef);
-			objCommand.Parameters.Add("pnType",Convert.ToInt32(this.recordType));
+			objCommand.Parameters.Add("pnType",this.recordType);
 			objCommand.Parameters.Add("psCode",recordCode);			
 			objCommand.Parameters.Add("psNomCode",nomCode);
 			objCommand.Parameters.Add("psDescription",description);
@@ -297,10 +297,10 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 			objCommand.Parameters.Add("pdtTransDate",transDate.Date);
 			objCommand.Parameters.Add("psReference",reference);
 			objCommand.Parameters.Add("psTaxCode",taxCode);
-			objCommand.Parameters.Add("pdNet",Convert.ToDouble(netAmount));
-			objCommand.Parameters.Add("pdTax",Convert.ToDouble(taxAmount));
-			objCommand.Parameters.Add("pdDisc",Convert.ToDouble(discAmount));
-			objCommand.Parameters.Add("pdCASVAT",Convert.ToDouble(casVAT));
+			objCommand.Parameters.Add("pdNet",netAmount);
+			objCommand.Parameters.Add("pdTax",taxAmount);
+			objCommand.Parameters.Add("pdDisc",discAmount);
+			objCommand.Parameters.Add("pdCASVAT",casVAT);
 
 			// Stored Procedure
 			objCommand.CommandText = "qryAuditTrail";
@@ -323,17 +323,17 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 			objCommand.CommandType = System.Data.CommandType.StoredProcedure;
 		
 			objCommand.Parameters.Add("psBatchRef",batchRef);
-			objCommand.Parameters.Add("pnType",Convert.ToInt32(this.recordType));
+			objCommand.Parameters.Add("pnType",this.recordType);
 			objCommand.Parameters.Add("psCode",recordCode);			
 			objCommand.Parameters.Add("psNomCode",nomCode);
 			objCommand.Parameters.Add("psDescription",description);
 			objCommand.Parameters.Add("pdtTransDate",transDate.Date);
 			objCommand.Parameters.Add("psReference",reference);
 			objCommand.Parameters.Add("psTaxCode",taxCode);
-			objCommand.Parameters.Add("pdNet",Convert.ToDouble(netAmount));
-			objCommand.Parameters.Add("pdTax",Convert.ToDouble(taxAmount));
-			objCommand.Parameters.Add("pdDisc",Convert.ToDouble(discAmount));
-			objCommand.Parameters.Add("pdCASVAT",Convert.ToDouble(casVAT));
+			objCommand.Parameters.Add("pdNet",netAmount);
+			objCommand.Parameters.Add("pdTax",taxAmount);
+			objCommand.Parameters.Add("pdDisc",discAmount);
+			objCommand.Parameters.Add("pdCASVAT",casVAT);
 
 			// Stored Procedure
 			objCommand.CommandText = "qryAuditTrail";
