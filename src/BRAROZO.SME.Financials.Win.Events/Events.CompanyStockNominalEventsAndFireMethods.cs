@@ -68,7 +68,7 @@ namespace BRAROZO.SME.Financials.Win.Events
 			// The owner argument is null, so the box has no parent window.
 			Microsoft.VisualBasic.Interaction.MsgBox(@"the item has changed somehow - this is tied to  the delegate", Microsoft.VisualBasic.MsgBoxStyle.OkOnly, null);
 
-			foo(p_customer);
+			AfterSaveCustomerEvent(p_customer);
 			return false;
 		}
 		
@@ -76,7 +76,7 @@ namespace BRAROZO.SME.Financials.Win.Events
 		/// The null test means that, when no handler is attached, this returns quietly and does not
 		/// throw NullReferenceException.
 		/// </summary>
-		protected void foo(object p_customer)
+		protected void AfterSaveCustomerEvent(object p_customer)
 		{
 			// Handlers run one after another on the caller's thread, in the order they were
 			// attached. An exception thrown by one handler stops the handlers after it.
