@@ -173,10 +173,10 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                         tVATCode = Int32.Parse(journal.VATCode.Code);
                 }
 
-                #region NC011
+                #region Bank balance
                 Contact.cBankAccount BankAcct = new Contact.cBankAccount(ConnectionBroker);
                 Contact.cBank objBank = new Contact.cBank(ConnectionBroker);
-                #endregion NC011
+                #endregion Bank balance
 
                 // Items with zero net and zero VAT are skipped completely and get no transaction
                 // number.
@@ -238,7 +238,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                                                                 journal.VATCode, tInvoiceLine, VAT_Type, vatLocalAmount, vatLocalAmount, 
                                                                 netLocalAmount, netLocalAmount);
 
-                                        #region NC028
+                                        #region Cash accounting VAT
                                         // Under cash accounting the VAT is also moved between the
                                         // CASVAT and CASVATContra accounts in opposite signs. For
                                         // sales VAT of 20.00 that gives CASVAT -20.00 and contra
@@ -271,7 +271,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                                                     journal.TransDate, journal.LedgerRef, journal.BatchRef, tContraLocalAmount, journal.TransactionNumber,
                                                     TransactionType.Journal, journal.UserReference, 1, tPeriod.PeriodId, journal.Narrative, tVATCode);
                                         }
-                                        #endregion NC028
+                                        #endregion Cash accounting VAT
                                     }
                             }
                         }
@@ -312,7 +312,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                         if (BankAcct.ContactID > 0)
                         {
 
-                            #region NC011
+                            #region Bank balance
                             objBank.ContactID = BankAcct.ContactID;
                             objBank.Refresh();
                             BankAcct.CurrentBalance -= journal.BaseAmount;
@@ -324,7 +324,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                             objBank.Refresh();
                             objBank.BalNow -= journal.BaseAmount;
                             objBank.Save();
-                            #endregion NC011
+                            #endregion Bank balance
                         }
                     } else
                         return 0;
@@ -365,10 +365,10 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                             tVATCode = System.Int32.Parse(journal.VATCode.Code);
                     }
 
-                    #region NC011
+                    #region Bank balance
                     Contact.cBankAccount BankAcct = new Contact.cBankAccount(this.ConnectionBroker, m_objConnection.ConnectionObject, m_objTransaction);
                     Contact.cBank objBank = new Contact.cBank(this.m_objConnection.ConnectionObject, m_objTransaction);
-                    #endregion NC011
+                    #endregion Bank balance
 
                     if (journal.BaseAmount != 0 || journal.BaseVATAmount != 0) {
                         this.LookupCodes.Counters.LedgerTransNo += 1;
@@ -425,7 +425,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                                                                 journal.VATCode, tInvoiceLine, VAT_Type, invVat, invVat,
                                                                 invNet, invNet);
 
-                                        #region NC028
+                                        #region Cash accounting VAT
                                         if (this.CashAccounting)
                                         {
                                             int tVatCtrlAcctId = this.controlAccounts.CASVAT.AccountID;
@@ -452,7 +452,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                                                     journal.TransDate, journal.LedgerRef, journal.BatchRef, tContraLocalAmount, journal.TransactionNumber,
                                                     TransactionType.Journal, journal.UserReference, 1, tPeriod.PeriodId, journal.Narrative, tVATCode);
                                         }
-                                        #endregion NC028
+                                        #endregion Cash accounting VAT
                                     }
                                 }
                             }
@@ -485,7 +485,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                             BankAcct.Refresh();
                             if (BankAcct.ContactID > 0) {
 
-                                #region NC011
+                                #region Bank balance
                                 objBank.ContactID = BankAcct.ContactID;
                                 objBank.Refresh();
                                 BankAcct.CurrentBalance -= journal.BaseAmount;
@@ -495,7 +495,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                                 objBank.Refresh();
                                 objBank.BalNow -= journal.BaseAmount;
                                 objBank.Save(this.m_objConnection.ConnectionObject, m_objTransaction);
-                                #endregion NC011
+                                #endregion Bank balance
                             }
                         } else {
                             this.m_objTransaction.Rollback();
