@@ -49,7 +49,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 				// This check runs before any save, so a receipt dated outside a usable period
 				// changes nothing.
 				if (!SetPeriodID(oleConnection, oleTransaction, paymentReceipt.TransDate, objPeriod, PeriodEndLedger.Ledger, TAFImport))
-					return 1;
+					return (int)Errors.PeriodEndLocked;
 
 				// The counter goes up once per receipt. Every ledger line posted below, including
 				// the CASVAT pair, reuses this same number, which groups them as one double-entry

@@ -219,7 +219,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                     newTransaction.Rollback();
                     newTransaction = null;
                     newConnection = null;
-                    return 1;
+                    return (int)Errors.PeriodEndLocked;
 
                 }
 
@@ -398,7 +398,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                     newTransaction.Rollback();
                     newTransaction = null;
                     newConnection = null;
-                    return 1;
+                    return (int)Errors.PeriodEndLocked;
                 }
 
 

@@ -69,7 +69,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                         this.m_objTransaction = null;
                         this.m_objConnection = null;
                         this.m_hasTransactionBeenInitialized = false;
-                        return 1;
+                        return (int)Errors.PeriodEndLocked;
                     }
                     int vatCode = 0;
                     // An empty code leaves vatCode at 0. A code that is not numeric makes
@@ -189,7 +189,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                     // Returning 1 here leaves earlier items posted and the counter increments
                     // unsaved.
                     if (this.SetPeriodID(journal.TransDate, tPeriod, PeriodEndLedger.Nominal, false) == false)
-                            return 1;
+                            return (int)Errors.PeriodEndLocked;
 
                     // A return value of 0 from the ledger post ends the method with 0, and the
                     // counters are not saved.
@@ -380,7 +380,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                             this.m_objTransaction.Rollback();
                             this.m_objTransaction = null;
                             this.m_objConnection = null;
-                            return 1;
+                            return (int)Errors.PeriodEndLocked;
                         }
                         tLedgerTransNo = this.PostSingleLedgerEntry(this.m_objConnection.ConnectionObject, m_objTransaction, journal.NominalAccount.AccountID,
                                                     journal.TransDate, journal.LedgerRef, journal.BatchRef, journal.BaseAmount, journal.TransactionNumber,

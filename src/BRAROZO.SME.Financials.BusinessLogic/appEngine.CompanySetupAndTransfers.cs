@@ -575,7 +575,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 
 			// Get the period ID
 			if (!SetPeriodID(paymentRemittance.TransDate, objPeriod, PeriodEndLedger.SalesLedger, TAFImport))
-				return 1;
+				return (int)Errors.PeriodEndLocked;
 			else
 				periodID = objPeriod.PeriodId;
 

@@ -69,7 +69,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 			}
 			if (!success)
 			{
-				return 1;
+				return (int)Errors.PeriodEndLocked;
 			}
 			
 			nTranCode = 0;
@@ -178,7 +178,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 			}
 			if (!success)
 			{
-				return 1;
+				return (int)Errors.PeriodEndLocked;
 			}
 			
 			nTranCode = 0;
@@ -299,7 +299,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                         
 						if (!success)
 						{
-							return 1;
+							return (int)Errors.PeriodEndLocked;
 						}
 						// Every item takes its own ledger transaction number. It is saved after
 						// the item's postings have been made.
@@ -529,7 +529,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 							m_hasTransactionBeenInitialized = false;
 							m_objConnection = null;
 							m_objTransaction = null;
-							return 1;
+							return (int)Errors.PeriodEndLocked;
 						}
 						LookupCodes.Counters.LedgerTransNo ++;
 						ledgerItem.TransactionNumber = LookupCodes.Counters.LedgerTransNo;

@@ -35,7 +35,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 
 
             if (SetPeriodID(oleConnection, oleTransaction, paymentRemittance.TransDate, lPeriodCls, PeriodEndLedger.PeriodPurchase, TAFImport) == false)
-                return 1;
+                return (int)Errors.PeriodEndLocked;
 
             try
             {
@@ -281,7 +281,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                             m_objTransaction = null;
                             m_objConnection = null;
                             m_hasTransactionBeenInitialized = false;
-                            return 1;
+                            return (int)Errors.PeriodEndLocked;
                         }
 				        flag = false;
 
@@ -481,7 +481,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                             m_objTransaction = null;
                             m_objConnection = null;
                             m_hasTransactionBeenInitialized = false;
-                            return 1;
+                            return (int)Errors.PeriodEndLocked;
                         }
 
                         flag = false;
@@ -646,7 +646,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                 
                 cPeriod lPeriodCls = new cPeriod(ConnectionBroker);
                 if (SetPeriodID(paymentReceipt.TransDate, lPeriodCls,	PeriodEndLedger.PeriodSalesPurchase, TAFImport) == false)
-                    return 1;
+                    return (int)Errors.PeriodEndLocked;
 
                 objLookupCodes.Counters.LedgerTransNo = objLookupCodes.Counters.LedgerTransNo + 1;
 		

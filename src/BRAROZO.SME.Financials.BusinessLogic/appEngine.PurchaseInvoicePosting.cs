@@ -128,7 +128,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                     m_objTransaction.Rollback();
                     // Returns 1 when the posting date is not allowed, -1 on success and 0 when an
                     // exception is caught. Callers must tell these three apart.
-                    return 1;
+                    return (int)Errors.PeriodEndLocked;
                 }
 
 

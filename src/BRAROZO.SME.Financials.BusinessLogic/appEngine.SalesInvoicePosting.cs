@@ -85,7 +85,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                 if ( !SetPeriodID( m_objConnection.ConnectionObject, m_objTransaction, salesInvoice.TransDate, Period, PeriodEndLedger.Sales, TAFImport ) )
                 {
                     m_objTransaction.Rollback();
-                    return 1;
+                    return (int)Errors.PeriodEndLocked;
                 }
 
                 // This code is done to enable the net values to be added to the 
@@ -425,7 +425,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                 if ( !SetPeriodID( m_objConnection.ConnectionObject, m_objTransaction, salesInvoice.TransDate, Period, PeriodEndLedger.Sales, false ) )
                 {
                     m_objTransaction.Rollback();
-                    return 1;
+                    return (int)Errors.PeriodEndLocked;
                 }
                 // This code is done to enable the net values to be added to the 
                 // correct nominal account, for credit notes, we need to reverse

@@ -100,7 +100,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                 {
                     if (m_objTransaction != null)
                         m_objTransaction.Rollback();
-                    return 1;
+                    return (int)Errors.PeriodEndLocked;
                 }
 
                 // This pass gathers each distinct nominal account once, in first-seen order, with

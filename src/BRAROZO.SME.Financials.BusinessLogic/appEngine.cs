@@ -363,7 +363,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
             // counter is changed. The value 1 signals this failure; a completed posting always
             // returns -1.
             if (!SetPeriodID(Receipt.TransDate, objPeriod, PeriodEndLedger.SL, TAFImport) )
-                return 1;
+                return (int)Errors.PeriodEndLocked;
 
 			cBankAccount objBankAccount = new cBankAccount(this.ConnectionBroker);
             cBank objBank = new cBank(this.ConnectionBroker);
