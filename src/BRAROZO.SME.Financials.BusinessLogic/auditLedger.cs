@@ -293,7 +293,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 			objCommand.Parameters.Add("psNomCode",nomCode);
 			objCommand.Parameters.Add("psDescription",description);
 			// The date is sent as a DateTime, not as text, so the procedure receives no
-			// culture-dependent text. As before, only the date part is stored.
+			// culture-dependent text. Only the date part is stored.
 			objCommand.Parameters.Add("pdtTransDate",transDate.Date);
 			objCommand.Parameters.Add("psReference",reference);
 			objCommand.Parameters.Add("psTaxCode",taxCode);

@@ -163,8 +163,8 @@ namespace BRAROZO.SME
         NominalRates_Save = 153,
         NominalRates_SaveAndNew = 154,
         NominalRates_SaveAndClose = 155,
-        // A key that a screen looks a tool up by, under another name than 015 makes the tool under,
-        // is that tool's value, so that ToString gives 015's key.
+        // A key that a screen looks a tool up by, under another name than the toolbar builder
+        // (BRAROZO.SME.Financials.Win.Tools) makes the tool under, is that tool's value, so that ToString gives the builder's key.
         AbandonCustomerCategoryChanges = 156,
         AbandonGoodsOrServiceInvoice = 157,
         AbandonManualOrPurchaseInvoice = 158,
@@ -318,7 +318,7 @@ namespace BRAROZO.SME
         cmdBankRecCancel = ReconcileCancel,
         cmdBankRecSaveAndClose = ReconcileSaveAndClose,
         cmdBankRecSaveAndNew = ReconcileSaveAndNew,
-        // The stock screens (006) pick their tools by these keys, so each names a stock tool.
+        // The stock screens (BRAROZO.SME.Stock.UI.Win) pick their tools by these keys, so each names a stock tool.
         mnuBin = btSaveAndCloseStock,
         mnuBinTransfer = btSaveAndNewStock,
         mnuCredit = btDeleteStock,

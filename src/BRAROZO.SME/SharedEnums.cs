@@ -27,8 +27,8 @@ namespace BRAROZO.SME
 	}
 
 	/// <summary>
-	/// The sub-kind of an invoice, stored as a number in its SubType column as 044's GetInvoiceSubTypeDesc reads it: 0 a
-	/// standard invoice, 1 on-going, 2 recurring, 3 a quote (the templates 045 posts no VAT for), 4 a credit note.
+	/// The sub-kind of an invoice, stored as a number in its SubType column as Functions.GetInvoiceSubTypeDesc (BRAROZO.SME.Functions) reads it: 0 a
+	/// standard invoice, 1 on-going, 2 recurring, 3 a quote (the templates BRAROZO.SME.Invoice posts no VAT for), 4 a credit note.
 	/// </summary>
 	public enum InvoiceSubType
 	{
