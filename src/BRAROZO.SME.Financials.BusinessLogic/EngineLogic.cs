@@ -294,7 +294,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                     vatTransno.VATPaid = vatTransno.InvVAT;
                     // VatLedger 5 marks this VAT row as a bank reconciliation receipt, so it can
                     // be told apart from invoice-based VAT.
-                    vatTransno.VatLedger = 5; // 5 is BRPayment, another way to distinguish which are bank invoices and which are sales/puchase invoices
+                    vatTransno.VatLedger = (int)VatLedger.BankReceipt; // 5 is BRPayment, another way to distinguish which are bank invoices and which are sales/puchase invoices
                     // Preiod ID will be put in automatically
                     vatTransno.VATCode.Code = codeVAT.Code;
                     vatTransno.Save(newConnection.ConnectionObject, newTransaction);
@@ -463,7 +463,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                     vatTransno.NetPaid = vatTransno.InvNet;
                     vatTransno.VATPaid = vatTransno.InvVAT;
                     // VatLedger 6 marks a bank reconciliation remittance in the VAT records.
-                    vatTransno.VatLedger = 6; // 6 is BRRemittance, another way to distinguish which are bank invoices and which are sales/puchase invoices
+                    vatTransno.VatLedger = (int)VatLedger.BankPayment; // 6 is BRRemittance, another way to distinguish which are bank invoices and which are sales/puchase invoices
                     // Preiod ID will be put in automatically
                     vatTransno.VATCode.Code = codeVAT.Code;
                     vatTransno.Save(newConnection.ConnectionObject, newTransaction);

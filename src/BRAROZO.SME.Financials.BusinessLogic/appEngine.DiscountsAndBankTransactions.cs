@@ -366,9 +366,9 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 								// item is stored as fully paid, so the invoice and paid figures
 								// are equal.
 								if (bReceipt)
-									objVatTrans.VatLedger = 5;
+									objVatTrans.VatLedger = (int)VatLedger.BankReceipt;
 								else
-									objVatTrans.VatLedger = 6;
+									objVatTrans.VatLedger = (int)VatLedger.BankPayment;
 								objVatTrans.Save();
 							}
 						}
@@ -585,9 +585,9 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 								objVatTrans.InvNet = ledgerItem.BaseAmount - ledgerItem.BaseVATAmount;
 								objVatTrans.NetPaid = ledgerItem.BaseAmount - ledgerItem.BaseVATAmount;
 								if (bReceipt)
-									objVatTrans.VatLedger = 5;
+									objVatTrans.VatLedger = (int)VatLedger.BankReceipt;
 								else
-									objVatTrans.VatLedger = 6;
+									objVatTrans.VatLedger = (int)VatLedger.BankPayment;
 								objVatTrans.Save(m_objConnection.ConnectionObject, m_objTransaction);
 							}
 						}

@@ -468,7 +468,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                     // Purchase invoices with SubType 4 make the remittance Type 2, and all others
                     // make it Type 0. This is set before posting, so it is saved with the
                     // remittance.
-                    if (cInvoice.SubType == 4)
+                    if (cInvoice.SubType == (int)InvoiceSubType.CreditNote)
                         cRemittance.Type = 2;
                     else
                         cRemittance.Type = 0;

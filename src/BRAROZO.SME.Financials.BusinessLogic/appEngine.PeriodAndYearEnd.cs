@@ -70,7 +70,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 			objInvoice = new cServiceInvoice(connectBroker, new ExceptionEnqueued(ObjectErrorEnqueued));
 			try
 			{
-				objInvoice.Type = 2;
+				objInvoice.Type = (int)InvoiceType.Service;
 				if(invoiceSubType == InvoiceSubType.Ongoing)
 					objInvoice.Ongoing = true;
 				if(invoiceSubType == InvoiceSubType.Recurring)
@@ -404,7 +404,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 			this.PostNominalYearEndAdjustments(journalList, bDraft, TransactionType.Year_End_Adjustment);
 
 			// Partner profit-share journals are produced only when NominalFormat is 2.
-			if(this.NominalFormat == 2)
+			if(this.NominalFormat == (int)BRAROZO.SME.NominalFormat.Partnership)
 			{
 				journalList = this.GeneratePartnershareNominalTrans(periodId, sbatchRef, bDraft);
 				this.PostNominalYearEndAdjustments(journalList, bDraft, TransactionType.Year_End_Adjustment);

@@ -43,7 +43,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
             salesInvoice.CashAccounting = this.CashAccounting;
 
             // We need to flip the invoice total,net and vat value for credit notes
-            if (salesInvoice.SubType == 4)
+            if (salesInvoice.SubType == (int)InvoiceSubType.CreditNote)
             {
                 // The header totals are negated here, outside the try block, so a credit note's
                 // sign change happens before posting starts. The caller's object is changed
@@ -104,7 +104,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                     // AccountID with a line that was kept.
                     if ( oLine.BaseGross != 0 )
                     {
-                        if ( salesInvoice.SubType == 4 )
+                        if ( salesInvoice.SubType == (int)InvoiceSubType.CreditNote )
                         {
                             // A line's amounts are negated in place, matching the header flip
                             // above. For example, a credit line of 100 net, 20 VAT and 120 gross
@@ -366,7 +366,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                 // and looks up the connection again.
                 m_objTransaction = null;
                 m_objConnection = null;
-                if ( !bPosted && salesInvoice.SubType == 4 )
+                if ( !bPosted && salesInvoice.SubType == (int)InvoiceSubType.CreditNote )
                     RestoreCreditNoteSigns( salesInvoice, alFlipped );
             }
         }
@@ -394,7 +394,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 
             // As with manual invoices, credit note totals are negated in place before the try
             // block.
-            if ( salesInvoice.SubType == 4 )
+            if ( salesInvoice.SubType == (int)InvoiceSubType.CreditNote )
             {
                 salesInvoice.BaseVatTotal = -1 * salesInvoice.BaseVatTotal;
                 salesInvoice.BaseInvoiceNet = -1 * salesInvoice.BaseInvoiceNet;
@@ -447,7 +447,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                     if ( bWriteLine )
                     {
 
-                        if ( salesInvoice.SubType == 4 )
+                        if ( salesInvoice.SubType == (int)InvoiceSubType.CreditNote )
                         {
                             oLine.BaseNet = -1 * oLine.BaseNet;
                             oLine.BaseVat = -1 * oLine.BaseVat;
@@ -642,7 +642,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                         {
                             // A credit note ships a negative quantity, which puts goods back into
                             // stock. Its BaseNet was already negated earlier in this method.
-                            if ( salesInvoice.SubType == 4 ) // CREDIT
+                            if ( salesInvoice.SubType == (int)InvoiceSubType.CreditNote ) // CREDIT
                                 ShipGoods(
                                     m_objConnection.ConnectionObject, m_objTransaction,
                                     ( ( cGoodsLine ) salesInvoice.Lines[x] ).Stock,
@@ -690,7 +690,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                 // Don't close the connection as it may still be needed
                 m_objTransaction = null;
                 m_objConnection = null;
-                if ( !bPosted && salesInvoice.SubType == 4 )
+                if ( !bPosted && salesInvoice.SubType == (int)InvoiceSubType.CreditNote )
                     RestoreCreditNoteSigns( salesInvoice, alFlipped );
             }
         }

@@ -288,7 +288,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                         _parent.LookupCodes.Counters.Save();
                         // SubType 4 invoices have their totals negated, and so does every line
                         // with a non-zero BaseGross. Lines with zero gross keep their sign.
-                        if (((cSalesInvoice)_salesList[n]).SubType == 4)
+                        if (((cSalesInvoice)_salesList[n]).SubType == (int)InvoiceSubType.CreditNote)
                         {
                             ((cSalesInvoice)_salesList[n]).BaseVatTotal = -1 * ((cSalesInvoice)_salesList[n]).BaseVatTotal;
                             ((cSalesInvoice)_salesList[n]).BaseInvoiceNet = -1 * ((cSalesInvoice)_salesList[n]).BaseInvoiceNet;
@@ -296,7 +296,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                             for (ctB = 0; ctB < ((cSalesInvoice)_salesList[n]).Lines.Count; ctB++)
                             {
                                 tranLine = (cTransactionLine)((cSalesInvoice)_salesList[n]).Lines[ctB];
-                                if (tranLine.BaseGross != 0 && ((cSalesInvoice)_salesList[n]).SubType == 4)
+                                if (tranLine.BaseGross != 0 && ((cSalesInvoice)_salesList[n]).SubType == (int)InvoiceSubType.CreditNote)
                                 {
                                     ((cTransactionLine)((cSalesInvoice)_salesList[n]).Lines[ctB]).BaseNet = -1 * tranLine.BaseNet;
                                     ((cTransactionLine)((cSalesInvoice)_salesList[n]).Lines[ctB]).BaseVat = -1 * tranLine.BaseVat;
@@ -318,7 +318,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                         cnt = _parent.LookupCodes.Counters.PurchCount;
                         _parent.LookupCodes.Counters.PurchCount += 1;
                         _parent.LookupCodes.Counters.Save();
-                        if (((cPurchaseInvoice)_invList[n]).SubType == 4)
+                        if (((cPurchaseInvoice)_invList[n]).SubType == (int)InvoiceSubType.CreditNote)
                         {
                             ((cPurchaseInvoice)_invList[n]).BaseVatTotal = -1 * ((cPurchaseInvoice)_invList[n]).BaseVatTotal;
                             ((cPurchaseInvoice)_invList[n]).BaseInvoiceNet = -1 * ((cPurchaseInvoice)_invList[n]).BaseInvoiceNet;
@@ -329,7 +329,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                         for (ctB = 0; ctB < ((cPurchaseInvoice)_invList[n]).Lines.Count; ctB++)
                         {
                             tranLine = (cTransactionLine)((cPurchaseInvoice)_invList[n]).Lines[ctB];
-                            if (tranLine.BaseGross != 0 && ((cPurchaseInvoice)_invList[n]).SubType == 4)
+                            if (tranLine.BaseGross != 0 && ((cPurchaseInvoice)_invList[n]).SubType == (int)InvoiceSubType.CreditNote)
                             {
                                 ((cTransactionLine)((cPurchaseInvoice)_invList[n]).Lines[ctB]).BaseNet = -1 * tranLine.BaseNet;
                                 ((cTransactionLine)((cPurchaseInvoice)_invList[n]).Lines[ctB]).BaseVat = -1 * tranLine.BaseVat;
