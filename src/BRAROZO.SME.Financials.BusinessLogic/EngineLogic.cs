@@ -65,8 +65,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 
             if (!Found)
             {
-                cNominalGroups nominalGroup = new cNominalGroups();
-                return nominalGroup;
+                return new cNominalGroups();
             }
             else
                 return (cNominalGroups)objLookupCodes.NominalGroups[SearchIndex];
@@ -92,8 +91,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 
             if (!Found)
             {
-                cNominalSubGroups nominalSubGroup = new cNominalSubGroups();
-                return nominalSubGroup;
+                return new cNominalSubGroups();
             }
             else
                 return (cNominalSubGroups)subGroupList[SearchIndex];
@@ -171,8 +169,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
             }
             if (Found == false)
             {
-                cDefaults defaults = new cDefaults();
-                return defaults;
+                return new cDefaults();
             }
             else
                 return (cDefaults)Defaults[SearchIndex];
