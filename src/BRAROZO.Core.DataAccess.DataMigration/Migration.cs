@@ -125,7 +125,7 @@ namespace BRAROZO.Core.DataAccess.DataMigration
 					continue;
 
 				strm    = System.IO.File.OpenText(nm);
-				sql     = strm.ReadToEnd().ToString();
+				sql     = strm.ReadToEnd();
 				strm.Close();
 
 				odc = new OleDbCommand (sql);
@@ -153,7 +153,7 @@ namespace BRAROZO.Core.DataAccess.DataMigration
 			string[] execOrderArray;
 			execOrder = migrateQuerySourceDir+"\\aaaMigrateExecOrder.csv";
 			strm    = System.IO.File.OpenText(execOrder);
-			sql     = strm.ReadToEnd().ToString();
+			sql     = strm.ReadToEnd();
 			// Splitting on the separate characters '\r' and '\n' leaves an empty entry between
 			// each CR and LF. The empty-name check in the loop skips those entries.
 			execOrderArray = sql.Split("\r\n".ToCharArray());
@@ -173,7 +173,7 @@ namespace BRAROZO.Core.DataAccess.DataMigration
 					continue;
 
 				strm    = System.IO.File.OpenText(migrateQuerySourceDir+"\\"+nm);
-				sql     = strm.ReadToEnd().ToString();
+				sql     = strm.ReadToEnd();
 				strm.Close();
 
 				odc = new OleDbCommand (sql);
@@ -209,7 +209,7 @@ namespace BRAROZO.Core.DataAccess.DataMigration
 		OleDbCommand odc;
 
 		strm    = System.IO.File.OpenText(dropTableSourceFile);
-		sql     = strm.ReadToEnd().ToString();
+		sql     = strm.ReadToEnd();
 
 		odc = new OleDbCommand (sql);
 		odc.CommandType = System.Data.CommandType.Text;
@@ -240,7 +240,7 @@ namespace BRAROZO.Core.DataAccess.DataMigration
 					if ( nm == "" || nm==null) 
 						continue;
 					strm    = System.IO.File.OpenText(nm);
-					sql     = strm.ReadToEnd().ToString();
+					sql     = strm.ReadToEnd();
 					strm.Close();
                 
 					// An empty script creates nothing and raises no event.

@@ -126,7 +126,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 			// queries differ here. OleDb binds parameters by position, so the order of every Add
 			// call has to match the stored query.
 			if (!flag)
-				cmd2.Parameters.Add("psVersion", Application.ProductVersion.ToString());
+				cmd2.Parameters.Add("psVersion", Application.ProductVersion);
 
 			cmd2.Parameters.Add("pbAddressPositionInvoice", Convert.ToInt16(this.AddressPositionInvoice));
 			cmd2.Parameters.Add("pbAddressPositionStatements", Convert.ToInt16(this.AddressPositionStatements));
