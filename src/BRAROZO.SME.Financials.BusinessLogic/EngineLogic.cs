@@ -65,8 +65,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 
             if (!Found)
             {
-                cNominalGroups nominalGroup = new cNominalGroups();
-                return nominalGroup;
+                return new cNominalGroups();
             }
             else
                 return (cNominalGroups)objLookupCodes.NominalGroups[SearchIndex];
@@ -92,8 +91,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 
             if (!Found)
             {
-                cNominalSubGroups nominalSubGroup = new cNominalSubGroups();
-                return nominalSubGroup;
+                return new cNominalSubGroups();
             }
             else
                 return (cNominalSubGroups)subGroupList[SearchIndex];
@@ -171,8 +169,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
             }
             if (Found == false)
             {
-                cDefaults defaults = new cDefaults();
-                return defaults;
+                return new cDefaults();
             }
             else
                 return (cDefaults)Defaults[SearchIndex];
@@ -219,7 +216,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                     newTransaction.Rollback();
                     newTransaction = null;
                     newConnection = null;
-                    return 1;
+                    return (int)Errors.PeriodEndLocked;
 
                 }
 
@@ -294,7 +291,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                     vatTransno.VATPaid = vatTransno.InvVAT;
                     // VatLedger 5 marks this VAT row as a bank reconciliation receipt, so it can
                     // be told apart from invoice-based VAT.
-                    vatTransno.VatLedger = 5; // 5 is BRPayment, another way to distinguish which are bank invoices and which are sales/puchase invoices
+                    vatTransno.VatLedger = (int)VatLedger.BankReceipt; // 5 is BRPayment, another way to distinguish which are bank invoices and which are sales/puchase invoices
                     // Preiod ID will be put in automatically
                     vatTransno.VATCode.Code = codeVAT.Code;
                     vatTransno.Save(newConnection.ConnectionObject, newTransaction);
@@ -334,8 +331,8 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 
 
                     auditTrail audit = new auditTrail(newConnection.ConnectionObject, newTransaction, sBatchRef, nEvent, paymentAccount.NominalAccount.AnalysisCode,
-                                                      dtTransDate, salesAccount.AnalysisCode, sNarrative, sUserRef, codeVAT.Code, System.Convert.ToDouble((dBaseAmount - vatAmount) * dConvRate),
-                                                      System.Convert.ToDouble(vatAmount * dConvRate), 0, vatAmount);
+                                                      dtTransDate, salesAccount.AnalysisCode, sNarrative, sUserRef, codeVAT.Code, (dBaseAmount - vatAmount) * dConvRate,
+                                                      vatAmount * dConvRate, 0, vatAmount);
                     // This flags the reconciled bank account as having posted transactions, inside
                     // the same transaction as the postings.
                     bankAccount.TransactionsPosted = true;
@@ -398,7 +395,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                     newTransaction.Rollback();
                     newTransaction = null;
                     newConnection = null;
-                    return 1;
+                    return (int)Errors.PeriodEndLocked;
                 }
 
 
@@ -463,7 +460,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                     vatTransno.NetPaid = vatTransno.InvNet;
                     vatTransno.VATPaid = vatTransno.InvVAT;
                     // VatLedger 6 marks a bank reconciliation remittance in the VAT records.
-                    vatTransno.VatLedger = 6; // 6 is BRRemittance, another way to distinguish which are bank invoices and which are sales/puchase invoices
+                    vatTransno.VatLedger = (int)VatLedger.BankPayment; // 6 is BRRemittance, another way to distinguish which are bank invoices and which are sales/puchase invoices
                     // Preiod ID will be put in automatically
                     vatTransno.VATCode.Code = codeVAT.Code;
                     vatTransno.Save(newConnection.ConnectionObject, newTransaction);
@@ -502,8 +499,8 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 
 
                     auditTrail audit = new auditTrail(newConnection.ConnectionObject, newTransaction, sBatchRef, nEvent, paymentAccount.NominalAccount.AnalysisCode,
-                                                      dtTransDate, purchaseAccount.AnalysisCode, sNarrative, sUserRef, codeVAT.Code, System.Convert.ToDouble((dBaseAmount - vatAmount) * dConvRate),
-                                                      System.Convert.ToDouble(vatAmount * dConvRate), 0, vatAmount);
+                                                      dtTransDate, purchaseAccount.AnalysisCode, sNarrative, sUserRef, codeVAT.Code, (dBaseAmount - vatAmount) * dConvRate,
+                                                      vatAmount * dConvRate, 0, vatAmount);
 
                     bankAccount.TransactionsPosted = true;
                     bankAccount.Save(newConnection.ConnectionObject, newTransaction);

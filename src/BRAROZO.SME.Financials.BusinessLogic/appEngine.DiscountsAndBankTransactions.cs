@@ -69,7 +69,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 			}
 			if (!success)
 			{
-				return 1;
+				return (int)Errors.PeriodEndLocked;
 			}
 			
 			nTranCode = 0;
@@ -178,7 +178,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 			}
 			if (!success)
 			{
-				return 1;
+				return (int)Errors.PeriodEndLocked;
 			}
 			
 			nTranCode = 0;
@@ -299,7 +299,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                         
 						if (!success)
 						{
-							return 1;
+							return (int)Errors.PeriodEndLocked;
 						}
 						// Every item takes its own ledger transaction number. It is saved after
 						// the item's postings have been made.
@@ -366,9 +366,9 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 								// item is stored as fully paid, so the invoice and paid figures
 								// are equal.
 								if (bReceipt)
-									objVatTrans.VatLedger = 5;
+									objVatTrans.VatLedger = (int)VatLedger.BankReceipt;
 								else
-									objVatTrans.VatLedger = 6;
+									objVatTrans.VatLedger = (int)VatLedger.BankPayment;
 								objVatTrans.Save();
 							}
 						}
@@ -399,9 +399,9 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 							bankAcc.NominalAccount.AnalysisCode,
 							ledgerItem.TransDate, ledgerItem.NominalAccount.AnalysisCode, note.Narrative,
 							ledgerItem.UserReference, ledgerItem.VATCode != null ? ledgerItem.VATCode.Code : "", 
-							System.Convert.ToDouble((ledgerItem.BaseAmount - ledgerItem.BaseVATAmount) * ledgerItem.ConversionRate),
-							System.Convert.ToDouble(ledgerItem.BaseVATAmount * ledgerItem.ConversionRate), 
-							System.Convert.ToDouble(0)
+							(ledgerItem.BaseAmount - ledgerItem.BaseVATAmount) * ledgerItem.ConversionRate,
+							ledgerItem.BaseVATAmount * ledgerItem.ConversionRate, 
+							0
 							, ledgerItem.BaseVATAmount);
 					}
 				}
@@ -529,7 +529,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 							m_hasTransactionBeenInitialized = false;
 							m_objConnection = null;
 							m_objTransaction = null;
-							return 1;
+							return (int)Errors.PeriodEndLocked;
 						}
 						LookupCodes.Counters.LedgerTransNo ++;
 						ledgerItem.TransactionNumber = LookupCodes.Counters.LedgerTransNo;
@@ -585,9 +585,9 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 								objVatTrans.InvNet = ledgerItem.BaseAmount - ledgerItem.BaseVATAmount;
 								objVatTrans.NetPaid = ledgerItem.BaseAmount - ledgerItem.BaseVATAmount;
 								if (bReceipt)
-									objVatTrans.VatLedger = 5;
+									objVatTrans.VatLedger = (int)VatLedger.BankReceipt;
 								else
-									objVatTrans.VatLedger = 6;
+									objVatTrans.VatLedger = (int)VatLedger.BankPayment;
 								objVatTrans.Save(m_objConnection.ConnectionObject, m_objTransaction);
 							}
 						}
@@ -617,9 +617,9 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 							bankAcc.NominalAccount.AnalysisCode,
 							ledgerItem.TransDate, ledgerItem.NominalAccount.AnalysisCode, note.Narrative,
 							ledgerItem.UserReference, ledgerItem.VATCode != null ? ledgerItem.VATCode.Code : "", 
-							System.Convert.ToDouble((ledgerItem.BaseAmount - ledgerItem.BaseVATAmount) * ledgerItem.ConversionRate),
-							System.Convert.ToDouble(ledgerItem.BaseVATAmount * ledgerItem.ConversionRate), 
-							System.Convert.ToDouble(0)
+							(ledgerItem.BaseAmount - ledgerItem.BaseVATAmount) * ledgerItem.ConversionRate,
+							ledgerItem.BaseVATAmount * ledgerItem.ConversionRate, 
+							0
 							, ledgerItem.BaseVATAmount);
 					}
 				}

@@ -43,8 +43,8 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                 cNote tNote = new cNote();
                 bool updateBank = false;
                 int tLedgerTransNo = 0;
-                string t_nomgrp_letter = Functions.Functions.GetNominalGroupLetter((NominalGroupIndex)NominalGroupIndex.Bank);
-                string t_nomsubgrp_letter = Functions.Functions.GetNominalSubGroupLetter((NominalSubGroupIndex)NominalSubGroupIndex.Bank_All);
+                string t_nomgrp_letter = Functions.Functions.GetNominalGroupLetter(NominalGroupIndex.Bank);
+                string t_nomsubgrp_letter = Functions.Functions.GetNominalSubGroupLetter(NominalSubGroupIndex.Bank_All);
                 #endregion Setup
 
                 // The reference is taken from BankCount once, before the loop, so every line of
@@ -69,7 +69,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                         this.m_objTransaction = null;
                         this.m_objConnection = null;
                         this.m_hasTransactionBeenInitialized = false;
-                        return 1;
+                        return (int)Errors.PeriodEndLocked;
                     }
                     int vatCode = 0;
                     // An empty code leaves vatCode at 0. A code that is not numeric makes
@@ -111,7 +111,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                     // base of 50.00 at rate 1.2 is recorded as -60.0. A missing VATCode is
                     // recorded as an empty code.
                     auditTrail pAudit = new auditTrail(m_objConnection.ConnectionObject, m_objTransaction, t_banktransref, transtype, ledgerItem.NominalAccount.AnalysisCode, ledgerItem.TransDate, ledgerItem.NominalAccount.AnalysisCode,
-                        tNote.Narrative, ledgerItem.UserReference, (ledgerItem.VATCode != null ? ledgerItem.VATCode.Code : ""), Convert.ToDouble(-ledgerItem.BaseAmount * ledgerItem.ConversionRate), 0, 0, 0);
+                        tNote.Narrative, ledgerItem.UserReference, (ledgerItem.VATCode != null ? ledgerItem.VATCode.Code : ""), -ledgerItem.BaseAmount * ledgerItem.ConversionRate, 0, 0, 0);
                     // Saving inside the loop keeps each item's LedgerTransNo persisted in the same
                     // transaction as its ledger entry.
                     this.objLookupCodes.Counters.Save(m_objConnection.ConnectionObject, m_objTransaction);
@@ -173,10 +173,10 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                         tVATCode = Int32.Parse(journal.VATCode.Code);
                 }
 
-                #region NC011
+                #region Bank balance
                 Contact.cBankAccount BankAcct = new Contact.cBankAccount(ConnectionBroker);
                 Contact.cBank objBank = new Contact.cBank(ConnectionBroker);
-                #endregion NC011
+                #endregion Bank balance
 
                 // Items with zero net and zero VAT are skipped completely and get no transaction
                 // number.
@@ -189,7 +189,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                     // Returning 1 here leaves earlier items posted and the counter increments
                     // unsaved.
                     if (this.SetPeriodID(journal.TransDate, tPeriod, PeriodEndLedger.Nominal, false) == false)
-                            return 1;
+                            return (int)Errors.PeriodEndLocked;
 
                     // A return value of 0 from the ledger post ends the method with 0, and the
                     // counters are not saved.
@@ -238,7 +238,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                                                                 journal.VATCode, tInvoiceLine, VAT_Type, vatLocalAmount, vatLocalAmount, 
                                                                 netLocalAmount, netLocalAmount);
 
-                                        #region NC028
+                                        #region Cash accounting VAT
                                         // Under cash accounting the VAT is also moved between the
                                         // CASVAT and CASVATContra accounts in opposite signs. For
                                         // sales VAT of 20.00 that gives CASVAT -20.00 and contra
@@ -271,7 +271,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                                                     journal.TransDate, journal.LedgerRef, journal.BatchRef, tContraLocalAmount, journal.TransactionNumber,
                                                     TransactionType.Journal, journal.UserReference, 1, tPeriod.PeriodId, journal.Narrative, tVATCode);
                                         }
-                                        #endregion NC028
+                                        #endregion Cash accounting VAT
                                     }
                             }
                         }
@@ -312,8 +312,8 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                         if (BankAcct.ContactID > 0)
                         {
 
-                            #region NC011
-                            objBank.ContactID = (int)BankAcct.ContactID;
+                            #region Bank balance
+                            objBank.ContactID = BankAcct.ContactID;
                             objBank.Refresh();
                             BankAcct.CurrentBalance -= journal.BaseAmount;
                             BankAcct.TransactionsPosted = true;
@@ -324,7 +324,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                             objBank.Refresh();
                             objBank.BalNow -= journal.BaseAmount;
                             objBank.Save();
-                            #endregion NC011
+                            #endregion Bank balance
                         }
                     } else
                         return 0;
@@ -365,10 +365,10 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                             tVATCode = System.Int32.Parse(journal.VATCode.Code);
                     }
 
-                    #region NC011
+                    #region Bank balance
                     Contact.cBankAccount BankAcct = new Contact.cBankAccount(this.ConnectionBroker, m_objConnection.ConnectionObject, m_objTransaction);
                     Contact.cBank objBank = new Contact.cBank(this.m_objConnection.ConnectionObject, m_objTransaction);
-                    #endregion NC011
+                    #endregion Bank balance
 
                     if (journal.BaseAmount != 0 || journal.BaseVATAmount != 0) {
                         this.LookupCodes.Counters.LedgerTransNo += 1;
@@ -380,7 +380,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                             this.m_objTransaction.Rollback();
                             this.m_objTransaction = null;
                             this.m_objConnection = null;
-                            return 1;
+                            return (int)Errors.PeriodEndLocked;
                         }
                         tLedgerTransNo = this.PostSingleLedgerEntry(this.m_objConnection.ConnectionObject, m_objTransaction, journal.NominalAccount.AccountID,
                                                     journal.TransDate, journal.LedgerRef, journal.BatchRef, journal.BaseAmount, journal.TransactionNumber,
@@ -425,7 +425,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                                                                 journal.VATCode, tInvoiceLine, VAT_Type, invVat, invVat,
                                                                 invNet, invNet);
 
-                                        #region NC028
+                                        #region Cash accounting VAT
                                         if (this.CashAccounting)
                                         {
                                             int tVatCtrlAcctId = this.controlAccounts.CASVAT.AccountID;
@@ -452,7 +452,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                                                     journal.TransDate, journal.LedgerRef, journal.BatchRef, tContraLocalAmount, journal.TransactionNumber,
                                                     TransactionType.Journal, journal.UserReference, 1, tPeriod.PeriodId, journal.Narrative, tVATCode);
                                         }
-                                        #endregion NC028
+                                        #endregion Cash accounting VAT
                                     }
                                 }
                             }
@@ -485,8 +485,8 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                             BankAcct.Refresh();
                             if (BankAcct.ContactID > 0) {
 
-                                #region NC011
-                                objBank.ContactID = (int)BankAcct.ContactID;
+                                #region Bank balance
+                                objBank.ContactID = BankAcct.ContactID;
                                 objBank.Refresh();
                                 BankAcct.CurrentBalance -= journal.BaseAmount;
                                 BankAcct.TransactionsPosted = true;
@@ -495,7 +495,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                                 objBank.Refresh();
                                 objBank.BalNow -= journal.BaseAmount;
                                 objBank.Save(this.m_objConnection.ConnectionObject, m_objTransaction);
-                                #endregion NC011
+                                #endregion Bank balance
                             }
                         } else {
                             this.m_objTransaction.Rollback();

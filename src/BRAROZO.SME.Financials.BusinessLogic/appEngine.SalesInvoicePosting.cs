@@ -43,7 +43,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
             salesInvoice.CashAccounting = this.CashAccounting;
 
             // We need to flip the invoice total,net and vat value for credit notes
-            if (salesInvoice.SubType == 4)
+            if (salesInvoice.SubType == (int)InvoiceSubType.CreditNote)
             {
                 // The header totals are negated here, outside the try block, so a credit note's
                 // sign change happens before posting starts. The caller's object is changed
@@ -85,7 +85,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                 if ( !SetPeriodID( m_objConnection.ConnectionObject, m_objTransaction, salesInvoice.TransDate, Period, PeriodEndLedger.Sales, TAFImport ) )
                 {
                     m_objTransaction.Rollback();
-                    return 1;
+                    return (int)Errors.PeriodEndLocked;
                 }
 
                 // This code is done to enable the net values to be added to the 
@@ -104,7 +104,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                     // AccountID with a line that was kept.
                     if ( oLine.BaseGross != 0 )
                     {
-                        if ( salesInvoice.SubType == 4 )
+                        if ( salesInvoice.SubType == (int)InvoiceSubType.CreditNote )
                         {
                             // A line's amounts are negated in place, matching the header flip
                             // above. For example, a credit line of 100 net, 20 VAT and 120 gross
@@ -303,7 +303,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 
                 string sTaFTrType = "";
                 int nTaFAnID = 0;
-                sTaFTrType = ( ( TransactionType ) TransactionType.SaleInvoice ).ToString();
+                sTaFTrType = TransactionType.SaleInvoice.ToString();
                 nTaFAnID = ( int ) TransactionType.SaleInvoice;
 
                 cNominalAccount oNominal = new cNominalAccount( connectBroker );
@@ -333,9 +333,9 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                             oLedgerItem.BatchRef, nTaFAnID, salesInvoice.Contact.Code, oLedgerItem.TransDate,
                             oLine1.NominalAccount.AnalysisCode,
                             oNote1.Narrative, salesInvoice.Reference,
-                            oLine1.VATCode.Code, Convert.ToDouble( oLine1.BaseNet * oLine1.ConvRate ),
-                            Convert.ToDouble( oLine1.BaseVat * oLine1.ConvRate ),
-                            Convert.ToDouble( 0 ), 0 );
+                            oLine1.VATCode.Code, oLine1.BaseNet * oLine1.ConvRate,
+                            oLine1.BaseVat * oLine1.ConvRate,
+                            0, 0 );
                     }
                 }
 
@@ -366,7 +366,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                 // and looks up the connection again.
                 m_objTransaction = null;
                 m_objConnection = null;
-                if ( !bPosted && salesInvoice.SubType == 4 )
+                if ( !bPosted && salesInvoice.SubType == (int)InvoiceSubType.CreditNote )
                     RestoreCreditNoteSigns( salesInvoice, alFlipped );
             }
         }
@@ -394,7 +394,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 
             // As with manual invoices, credit note totals are negated in place before the try
             // block.
-            if ( salesInvoice.SubType == 4 )
+            if ( salesInvoice.SubType == (int)InvoiceSubType.CreditNote )
             {
                 salesInvoice.BaseVatTotal = -1 * salesInvoice.BaseVatTotal;
                 salesInvoice.BaseInvoiceNet = -1 * salesInvoice.BaseInvoiceNet;
@@ -425,7 +425,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                 if ( !SetPeriodID( m_objConnection.ConnectionObject, m_objTransaction, salesInvoice.TransDate, Period, PeriodEndLedger.Sales, false ) )
                 {
                     m_objTransaction.Rollback();
-                    return 1;
+                    return (int)Errors.PeriodEndLocked;
                 }
                 // This code is done to enable the net values to be added to the 
                 // correct nominal account, for credit notes, we need to reverse
@@ -447,7 +447,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                     if ( bWriteLine )
                     {
 
-                        if ( salesInvoice.SubType == 4 )
+                        if ( salesInvoice.SubType == (int)InvoiceSubType.CreditNote )
                         {
                             oLine.BaseNet = -1 * oLine.BaseNet;
                             oLine.BaseVat = -1 * oLine.BaseVat;
@@ -598,7 +598,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 
                 string sTaFTrType = "";
                 int nTaFAnID = 0;
-                sTaFTrType = ( ( TransactionType ) TransactionType.InvoiceTrading ).ToString();
+                sTaFTrType = TransactionType.InvoiceTrading.ToString();
                 nTaFAnID = ( int ) TransactionType.InvoiceTrading;
 
                 cNominalAccount oNominal = new cNominalAccount( connectBroker );
@@ -642,7 +642,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                         {
                             // A credit note ships a negative quantity, which puts goods back into
                             // stock. Its BaseNet was already negated earlier in this method.
-                            if ( salesInvoice.SubType == 4 ) // CREDIT
+                            if ( salesInvoice.SubType == (int)InvoiceSubType.CreditNote ) // CREDIT
                                 ShipGoods(
                                     m_objConnection.ConnectionObject, m_objTransaction,
                                     ( ( cGoodsLine ) salesInvoice.Lines[x] ).Stock,
@@ -690,7 +690,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                 // Don't close the connection as it may still be needed
                 m_objTransaction = null;
                 m_objConnection = null;
-                if ( !bPosted && salesInvoice.SubType == 4 )
+                if ( !bPosted && salesInvoice.SubType == (int)InvoiceSubType.CreditNote )
                     RestoreCreditNoteSigns( salesInvoice, alFlipped );
             }
         }
