@@ -394,12 +394,12 @@ Public Class NominalActivity
     Private Sub PopulateNominalDrillDown(ByVal e As Infragistics.Win.UltraWinGrid.CancelableRowEventArgs)
 
         Dim oLedger As New cLedger
-        Dim neolimit As String
+        Dim batchRef As String
         Dim LineItem As cLedgerItem
         Dim row As DataRow
         Dim total As Double
-        neolimit = CType(e.Row.Cells("Batch Ref").Value, String)
-        oLedger.Populate(Me.connectionString, nomID, neolimit)
+        batchRef = CType(e.Row.Cells("Batch Ref").Value, String)
+        oLedger.Populate(Me.connectionString, nomID, batchRef)
         For Each LineItem In oLedger
             row = Me.mTransactionDataSet.Tables("tableDrillDown").NewRow()
             row("Nominal ID") = LineItem.NominalAccount.AccountID
