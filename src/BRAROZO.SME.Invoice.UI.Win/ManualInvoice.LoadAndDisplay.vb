@@ -183,7 +183,7 @@ Partial Public Class ManualInvoice
                 SetInvoiceBatchTotals()
 
                 'If the invoice is a contra then reverse the signs of the values
-                If Me.m_Invoice.SubType = 4 Then
+                If Me.m_Invoice.SubType = InvoiceSubType.INV_SUBTYPE_Credit Then
                     ReverseInvoiceTotals(m_Invoice)
                 End If
 

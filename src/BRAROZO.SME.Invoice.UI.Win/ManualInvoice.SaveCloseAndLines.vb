@@ -163,7 +163,7 @@ Partial Public Class ManualInvoice
         m_bChangesMade = True
 
         ' Reapplies the checkbox state after the new line has been added.
-        If m_InvLedger = 1 Then
+        If m_InvLedger = eInvoiceLedger.invoicePurchase Then
             SetECPurchaseOfServiceFlag(chkIsPurchaseService.Checked, True)
         End If
 
