@@ -788,7 +788,7 @@ namespace BRAROZO.SME.Invoice
 				{
 					if (((cTradingInvoice)this[nCount]).ConnectionBroker == "")
 						((cTradingInvoice)this[nCount]).ConnectionBroker = connectString;
-					((cTradingInvoice)(object)this[nCount]).Save();
+					((cTradingInvoice)this[nCount]).Save();
 				}
 			}
 		}

@@ -316,7 +316,7 @@ namespace BRAROZO.SME.Invoice
 					// again. Example: net 100 at rate 20 posts 20, and BaseVat goes back to 0. The
 					// line row has already been written with the earlier VAT value.
 					if (IndicatorCode==IndicatorCodeEnum.NotTaxable)
-						BaseVat = BaseNet * ((double)VATRate/100);
+						BaseVat = BaseNet * (VATRate/100);
 
 					if (IsNew)
 						SaveVatTransaction();
@@ -374,7 +374,7 @@ namespace BRAROZO.SME.Invoice
 				{
 					if (IndicatorCode==IndicatorCodeEnum.NotTaxable)
 					{
-						BaseVat = BaseNet * ((double)VATRate/100);
+						BaseVat = BaseNet * (VATRate/100);
 						// Sets the field itself, so the line keeps this ledger for any later
 						// posting.
 						vatPostingLedger = VatLedger.VatControlAccountRC;

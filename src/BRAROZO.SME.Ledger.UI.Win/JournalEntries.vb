@@ -659,7 +659,7 @@ Public Class JournalEntries
                                 ' Narrative is the last visible column. Enter or Tab there moves
                                 ' to the first cell of the next row, and a balancing default line
                                 ' is added first when on the last row.
-                                If Not CType(Me.grdJournals, Infragistics.Win.UltraWinGrid.UltraGrid).ActiveRow Is Nothing Then
+                                If Not Me.grdJournals.ActiveRow Is Nothing Then
                                     If grdJournals.ActiveRow.Index = (m_TempJournals.Count - 1) Then
                                         AddDefaultJELine()
                                     End If

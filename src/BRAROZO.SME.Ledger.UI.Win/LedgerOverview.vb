@@ -65,7 +65,7 @@ Public Class LedgerOverview
             ' Only controls already on the panel at Load get the help topic; controls added later
             ' get none.
             HelpProvider1.SetHelpKeyword(c, "Nominal_Ledger_General_Information.htm")
-            HelpProvider1.SetHelpNavigator(c, CType(HelpNavigator.TopicId, System.Windows.Forms.HelpNavigator))
+            HelpProvider1.SetHelpNavigator(c, HelpNavigator.TopicId)
         Next
     End Sub
 

@@ -169,7 +169,7 @@ Public Class LedgerSearchAndSelect
                 'If we havent found anything yet, get the next first row to search
                 If Not StrComp(FindNow.Text, "Find First") = 0 Then
                     'Get the next row
-                    row = row.GetSibling(CType(UltraWinGrid.SiblingRow.Next, UltraWinGrid.SiblingRow))
+                    row = row.GetSibling(UltraWinGrid.SiblingRow.Next)
                 End If
 
                 If MatchText(row) Then
@@ -185,7 +185,7 @@ Public Class LedgerSearchAndSelect
                         If Not row.HasNextSibling Then
                             row = Nothing
                         ElseIf StrComp(FindNow.Text, "Find First") = 0 Then
-                            row = row.GetSibling(CType(UltraWinGrid.SiblingRow.Next, UltraWinGrid.SiblingRow))
+                            row = row.GetSibling(UltraWinGrid.SiblingRow.Next)
                         End If
                     End If
                 End If
