@@ -96,7 +96,7 @@ Partial Public Class ManualInvoice
                     If chkIsPurchaseService.Visible = True And chkIsPurchaseService.Checked = True Then
                         .VATCode = g_AppIFin.GetVatCode(1)
                     Else
-                        .VATCode = g_AppIFin.GetVatCode(9)
+                        .VATCode = g_AppIFin.GetVatCode(Codes.cVATCode.enumVATCode.OUTSCOPE)
                     End If
                 End If
             End If

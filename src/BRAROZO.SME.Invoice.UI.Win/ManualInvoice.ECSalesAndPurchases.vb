@@ -252,7 +252,7 @@ Partial Public Class ManualInvoice
         If InvoiceLedger = eInvoiceLedger.invoicePurchase Then
 
             ' GetVatCode is called with VAT code numbers 9, 8 and 1. Only vat1 is used below.
-            Dim vatNone As cVATCode = Invoicing.g_AppIFin.GetVatCode(9)
+            Dim vatNone As cVATCode = Invoicing.g_AppIFin.GetVatCode(cVATCode.enumVATCode.OUTSCOPE)
             Dim vatGBS As cVATCode = Invoicing.g_AppIFin.GetVatCode(8)
             Dim vat1 As cVATCode = Invoicing.g_AppIFin.GetVatCode(1)
             Dim purInv As cPurchaseInvoice = DirectCast(m_Invoice, cPurchaseInvoice)

@@ -257,7 +257,7 @@ Partial Public Class ManualInvoice
                 If g_AppIFin.CashAccounting Then
                     line.VATCode = g_AppIFin.GetVatCode(1)
                 Else
-                    line.VATCode = g_AppIFin.GetVatCode(9)
+                    line.VATCode = g_AppIFin.GetVatCode(cVATCode.enumVATCode.OUTSCOPE)
                 End If
             Else
                 line.VATCode = g_AppIFin.GetVatCode(line.NominalAccount.VATCode)
@@ -272,7 +272,7 @@ Partial Public Class ManualInvoice
                 line.VATCode = g_AppIFin.GetVatCode(7)
             Else
                 If OpeningBalance Then
-                    line.VATCode = g_AppIFin.GetVatCode(9)
+                    line.VATCode = g_AppIFin.GetVatCode(cVATCode.enumVATCode.OUTSCOPE)
                 Else
                     line.VATCode = g_AppIFin.GetVatCode(7)
                 End If
@@ -287,7 +287,7 @@ Partial Public Class ManualInvoice
                     line.VATCode = g_AppIFin.GetVatCode(8)
                 Else
                     If OpeningBalance Then
-                        line.VATCode = g_AppIFin.GetVatCode(9)
+                        line.VATCode = g_AppIFin.GetVatCode(cVATCode.enumVATCode.OUTSCOPE)
                     Else
                         line.VATCode = g_AppIFin.GetVatCode(8)
                     End If

@@ -314,7 +314,7 @@ Public Class DepreciationAdjuster
                     accountJournal.BatchRef = batchReference
                     accountJournal.LedgerRef = "JE"
                     accountJournal.UserReference = "DPN ADJUST"
-                    accountJournal.VATCode = applicationEngine.GetVatCode(9)
+                    accountJournal.VATCode = applicationEngine.GetVatCode(cVATCode.enumVATCode.OUTSCOPE)
 
                     ' The running total is the negative of every non-zero adjustment, so the
                     ' control-account line added below makes the batch sum to zero. With
@@ -340,7 +340,7 @@ Public Class DepreciationAdjuster
             journal = New cJournalItem(applicationEngine.ConnectionBroker)
 
             journal.NominalAccount = account
-            journal.VATCode = applicationEngine.GetVatCode(9)
+            journal.VATCode = applicationEngine.GetVatCode(cVATCode.enumVATCode.OUTSCOPE)
             journal.PeriodID = applicationEngine.CurrentNominalPeriodID
             journal.TransDate = applicationEngine.RunDate
             journal.BatchRef = batchReference

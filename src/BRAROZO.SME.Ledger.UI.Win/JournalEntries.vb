@@ -193,9 +193,9 @@ Public Class JournalEntries
             LI.VatType = GetDefaultVATType(LI.NominalAccount)
             Me.grdJournals.DisplayLayout.Bands(0).Columns(KEY_VATCODE).CellActivation = Infragistics.Win.UltraWinGrid.Activation.AllowEdit
             Me.grdJournals.DisplayLayout.Bands(0).Columns(KEY_BASEVATAMOUNT).CellActivation = Infragistics.Win.UltraWinGrid.Activation.AllowEdit
-            ' Changing the account always resets the VAT code to GetVatCode(9) and recomputes the
+            ' Changing the account always resets the VAT code to out of scope (9) and recomputes the
             ' VAT amount from it. Any VAT the user keyed in before is lost.
-            LI.VATCode = m_AppIFin.GetVatCode(9)
+            LI.VATCode = m_AppIFin.GetVatCode(cVATCode.enumVATCode.OUTSCOPE)
             LI.BaseVATAmount = LI.DefaultVatAmount
             m_TempJournals(Me.grdJournals.ActiveRow.Index) = LI
 
@@ -317,7 +317,7 @@ Public Class JournalEntries
         End If
         LI.BaseAmount = Math.Abs(dblTempTotal)
         LI.BaseVATAmount = LI.DefaultVatAmount
-        LI.VATCode = m_AppIFin.GetVatCode(9)
+        LI.VATCode = m_AppIFin.GetVatCode(cVATCode.enumVATCode.OUTSCOPE)
         m_TempJournals.Add(LI)
         Me.grdJournals.Rows.Refresh(RefreshRow.RefreshDisplay)
         m_bChangesMade = True
@@ -709,7 +709,7 @@ Public Class JournalEntries
         LI = m_TempJournals.Item(e.Cell.Row.Index)
         LI.NominalAccount = m_AppIFin.GetNominalAccount(e.Cell.Value)
         LI.VatType = GetDefaultVATType(LI.NominalAccount)
-        LI.VATCode = m_AppIFin.GetVatCode(9)
+        LI.VATCode = m_AppIFin.GetVatCode(cVATCode.enumVATCode.OUTSCOPE)
 
         Me.grdJournals.Rows.Refresh(RefreshRow.ReloadData)
         LI.BaseVATAmount = LI.DefaultVatAmount
