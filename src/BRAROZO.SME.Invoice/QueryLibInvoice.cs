@@ -548,10 +548,10 @@ namespace BRAROZO.SME.Invoice
         }
 
         /// <summary>
-        /// ExcludereditNotes is not read. Exclusion comes from the query itself, filtered by
+        /// ExcludeCreditNotes is not read. Exclusion comes from the query itself, filtered by
         /// contact and period.
         /// </summary>
-        static public OleDbDataReader SelectSalesInvoices(string connectBroker, int ContactID, bool ExcludereditNotes, int CurrentPeriod)
+        static public OleDbDataReader SelectSalesInvoices(string connectBroker, int ContactID, bool ExcludeCreditNotes, int CurrentPeriod)
         {
             OleDbDataReader dataRead;
             OleDbCommand dataCommand = new OleDbCommand();

@@ -212,7 +212,7 @@ namespace BRAROZO.SME.Invoice
 			get
 			{
 				double vatAmt = 0;
-				double dVlTmp = 0;
+				double discountPercent = 0;
 				// With no VAT code the default amount is zero, whatever the net value is.
 				if(this.VATCode !=null)
 				{
@@ -220,13 +220,13 @@ namespace BRAROZO.SME.Invoice
 					// this property is read whenever VATCode is not null. With no discount code
 					// the full rounded VAT is returned.
 					if(this.Invoice.DiscountCode !=null)
-						dVlTmp = this.Invoice.DiscountCode.Percentage;
+						discountPercent = this.Invoice.DiscountCode.Percentage;
 					// VAT is worked out in converted currency and rounded to 2 places before the
 					// invoice discount is taken off. The result after discount is not rounded
 					// again. Example: BaseNet 100, ConvRate 1.5, rate 20 gives 30.00; a 12.5%
 					// discount gives 30 - 3.75 = 26.25.
 					vatAmt = Math.Round((this.BaseNet * this.ConvRate) * (this.VATCode.Rate/100),2);
-					return vatAmt - (vatAmt *( dVlTmp /100));
+					return vatAmt - (vatAmt *( discountPercent /100));
 				}
 				return 0.0;
 			}

@@ -563,7 +563,7 @@ namespace BRAROZO.SME.Invoice
 		public void Populate( string connectBroker, int nQuoteID )
 		{
 			OleDbDataReader idr = QueryLibInvoice.SelectQuoteLines( connectBroker, nQuoteID );
-			cQuoteLine iqu = new cQuoteLine( connectBroker, VatLedger.PurchaseLedger );
+			cQuoteLine quoteLine = new cQuoteLine( connectBroker, VatLedger.PurchaseLedger );
 
 			// The list is cleared only after the query has run.
 			this.Clear();
@@ -573,33 +573,33 @@ namespace BRAROZO.SME.Invoice
 			{
 				// A NULL column becomes an empty string and Parse throws; nothing here catches it,
 				// so the exception reaches the caller and rows already added stay in the list.
-				iqu.QuoteID				=	Int32.Parse( idr[ Resource.QuoteID ].ToString() );
-				iqu.QuoteLine			=	Int32.Parse( idr[ Resource.QuoteLine ].ToString() );
-				iqu.BaseNet				=	double.Parse( idr[ Resource.BaseNet ].ToString() );
-				iqu.BaseVat				=	double.Parse( idr[ Resource.BaseVat ].ToString() );
-				iqu.BaseGross			=	double.Parse( idr[ Resource.BaseGross ].ToString() );
-				iqu.ConvRate			=	double.Parse( idr[ Resource.ConvRate ].ToString() );
-				iqu.NominalAccount.AccountID	=	Int32.Parse( idr[ Resource.NominalID ].ToString() );
-				iqu.VATCode.Code		=	idr[ Resource.VATCode ].ToString() ;
-				iqu.CurrCode.CurrencyCode	=	idr [ Resource.CurrCode ] .ToString();
-				iqu.IndicatorCode		=	(IndicatorCodeEnum)idr[Resource.IndCode];
+				quoteLine.QuoteID				=	Int32.Parse( idr[ Resource.QuoteID ].ToString() );
+				quoteLine.QuoteLine			=	Int32.Parse( idr[ Resource.QuoteLine ].ToString() );
+				quoteLine.BaseNet				=	double.Parse( idr[ Resource.BaseNet ].ToString() );
+				quoteLine.BaseVat				=	double.Parse( idr[ Resource.BaseVat ].ToString() );
+				quoteLine.BaseGross			=	double.Parse( idr[ Resource.BaseGross ].ToString() );
+				quoteLine.ConvRate			=	double.Parse( idr[ Resource.ConvRate ].ToString() );
+				quoteLine.NominalAccount.AccountID	=	Int32.Parse( idr[ Resource.NominalID ].ToString() );
+				quoteLine.VATCode.Code		=	idr[ Resource.VATCode ].ToString() ;
+				quoteLine.CurrCode.CurrencyCode	=	idr [ Resource.CurrCode ] .ToString();
+				quoteLine.IndicatorCode		=	(IndicatorCodeEnum)idr[Resource.IndCode];
 		
 				// Marking the line as not new makes a later Save update the existing rows instead
 				// of inserting.
-				iqu.NewLine				=	false;
+				quoteLine.NewLine				=	false;
 
-				iqu.Price				=	double.Parse(idr[Resource.Price].ToString());
-				iqu.Stock.StockID		=	Int32.Parse(idr[Resource.StockID].ToString());
-				iqu.Description			=	idr[Resource.Description].ToString();
-				iqu.Quantity			=	double.Parse(idr[Resource.Quantity].ToString());
-				iqu.Units.Code			=	Int32.Parse(idr[Resource.Units].ToString());
-				iqu.TotalDiscount		=	double.Parse(idr[Resource.TotalDiscount].ToString());
-				iqu.DPPrices			=	Int32.Parse(idr[Resource.DPPrices].ToString());
-				iqu.DPQuant				=	Int32.Parse(idr[Resource.DPQuant].ToString());
-				this.Add( iqu );
+				quoteLine.Price				=	double.Parse(idr[Resource.Price].ToString());
+				quoteLine.Stock.StockID		=	Int32.Parse(idr[Resource.StockID].ToString());
+				quoteLine.Description			=	idr[Resource.Description].ToString();
+				quoteLine.Quantity			=	double.Parse(idr[Resource.Quantity].ToString());
+				quoteLine.Units.Code			=	Int32.Parse(idr[Resource.Units].ToString());
+				quoteLine.TotalDiscount		=	double.Parse(idr[Resource.TotalDiscount].ToString());
+				quoteLine.DPPrices			=	Int32.Parse(idr[Resource.DPPrices].ToString());
+				quoteLine.DPQuant				=	Int32.Parse(idr[Resource.DPQuant].ToString());
+				this.Add( quoteLine );
 				// A fresh instance is needed for each row because the list stores references;
-				// reusing iqu would make every entry the same object.
-				iqu = new cQuoteLine( connectBroker, VatLedger.PurchaseLedger );
+				// reusing quoteLine would make every entry the same object.
+				quoteLine = new cQuoteLine( connectBroker, VatLedger.PurchaseLedger );
 			}
 
 			if ( idr != null && !idr.IsClosed )

@@ -197,7 +197,7 @@ namespace BRAROZO.SME.Invoice
 			get
 			{
 				double vatAmt = 0;
-				double dVlTmp = 0;
+				double discountPercent = 0;
 				double dVlAmt;
 
 				if(this.VATCode !=null)
@@ -205,12 +205,12 @@ namespace BRAROZO.SME.Invoice
 					// Needs Invoice set whenever VATCode is not null. A missing discount code
 					// means no reduction.
 					if(this.Invoice.DiscountCode !=null)
-						dVlTmp = this.Invoice.DiscountCode.Percentage;
+						discountPercent = this.Invoice.DiscountCode.Percentage;
 					vatAmt = Math.Round((this.BaseNet * this.ConvRate) * (this.VATCode.Rate/100),2);
 					// Unlike the goods line, the discounted VAT is rounded to 2 places again.
 					// Example: 30.00 with a 12.5% discount gives 26.25; 30.01 with 12.5% gives
 					// 26.26 instead of 26.25875.
-					dVlAmt = Math.Round(vatAmt - (vatAmt *( dVlTmp /100)),2);
+					dVlAmt = Math.Round(vatAmt - (vatAmt *( discountPercent /100)),2);
 					return dVlAmt;
 				}
 				return 0.0;
