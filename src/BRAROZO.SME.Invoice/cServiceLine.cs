@@ -198,7 +198,6 @@ namespace BRAROZO.SME.Invoice
 			{
 				double vatAmt = 0;
 				double discountPercent = 0;
-				double dVlAmt;
 
 				if(this.VATCode !=null)
 				{
@@ -210,8 +209,7 @@ namespace BRAROZO.SME.Invoice
 					// Unlike the goods line, the discounted VAT is rounded to 2 places again.
 					// Example: 30.00 with a 12.5% discount gives 26.25; 30.01 with 12.5% gives
 					// 26.26 instead of 26.25875.
-					dVlAmt = Math.Round(vatAmt - (vatAmt *( discountPercent /100)),2);
-					return dVlAmt;
+					return Math.Round(vatAmt - (vatAmt *( discountPercent /100)),2);
 				}
 				return 0.0;
 			}
