@@ -563,7 +563,7 @@ Partial Public Class InvoiceList
         Dim nSalesPeriod As Integer
         Dim MsgBtnPressed As MsgBoxResult
         Dim sBatchRef As String
-        Dim langCodeInvoice As Object
+        Dim selectedInvoice As Object
         Dim lInvoiceNo As Integer
         Dim nBatchNo As Object
         Dim nLastID As Integer
@@ -623,12 +623,12 @@ Partial Public Class InvoiceList
                         If m_InvoiceList.Count > 0 Then
 
 
-                            ' The list row is kept as langCodeInvoice for its sub type and for
+                            ' The list row is kept as selectedInvoice for its sub type and for
                             ' deletion; CancelledInvoice is the copy that is reloaded and
                             ' reposted.
-                            langCodeInvoice = m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex)
-                            If Not langCodeInvoice Is Nothing Then
-                                lInvoiceNo = langCodeInvoice.InvoiceID
+                            selectedInvoice = m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex)
+                            If Not selectedInvoice Is Nothing Then
+                                lInvoiceNo = selectedInvoice.InvoiceID
                             End If
 
                         End If
@@ -636,8 +636,8 @@ Partial Public Class InvoiceList
                         ' Ongoing, quote and recurring invoices are deleted outright instead
                         ' of being reversed, then dropped from the list at the active row's
                         ' index and the grid reloaded.
-                        If langCodeInvoice.SubType = BRAROZO.SME.InvoiceSubType.Ongoing Or langCodeInvoice.SubType = BRAROZO.SME.InvoiceSubType.Quote Or langCodeInvoice.SubType = BRAROZO.SME.InvoiceSubType.Recurring Then
-                            langCodeInvoice.Delete()
+                        If selectedInvoice.SubType = BRAROZO.SME.InvoiceSubType.Ongoing Or selectedInvoice.SubType = BRAROZO.SME.InvoiceSubType.Quote Or selectedInvoice.SubType = BRAROZO.SME.InvoiceSubType.Recurring Then
+                            selectedInvoice.Delete()
                             m_InvoiceList.RemoveAt(Me.grdInvoiceList.ActiveRow.ListIndex)
                             Me.grdInvoiceList.Rows.Refresh(Infragistics.Win.UltraWinGrid.RefreshRow.ReloadData)
                         Else
