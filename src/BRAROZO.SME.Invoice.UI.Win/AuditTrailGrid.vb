@@ -122,10 +122,10 @@ Public Class AuditTrailGrid
                 ' CASVAT 20: types 4 and 5 show total 100; types 25 and 26 show both net and total
                 ' as 120; any other type shows net 100 and total 120.
                 If Not (objAuditTrail.CASVAT = 0) Then
-                    If objAuditTrail.RecordType = 4 Or objAuditTrail.RecordType = 5 Then
+                    If objAuditTrail.RecordType = TransactionType.TAF_TYPE_SREC Or objAuditTrail.RecordType = TransactionType.TAF_TYPE_PPAY Then
                         objFormattedAuditTrail.TotalAmount = objAuditTrail.NetAmount
                         objFormattedAuditTrail.NetAmount = objAuditTrail.NetAmount
-                    ElseIf objAuditTrail.RecordType = 25 Or objAuditTrail.RecordType = 26 Then
+                    ElseIf objAuditTrail.RecordType = TransactionType.TAF_TYPE_UCSREC Or objAuditTrail.RecordType = TransactionType.TAF_TYPE_UCPPAY Then
                         objFormattedAuditTrail.TotalAmount = objAuditTrail.NetAmount + objAuditTrail.CASVAT
                         objFormattedAuditTrail.NetAmount = objAuditTrail.NetAmount + objAuditTrail.CASVAT
                     Else
