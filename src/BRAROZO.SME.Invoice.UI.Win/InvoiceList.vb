@@ -1357,7 +1357,7 @@ Partial Public Class InvoiceList
                 m_oForms = New BRAROZO.SME.Financials.Win.WinManager.finWindowsManager(m_MDIParent)
             End If
 
-            RptType.nReportType = 36
+            RptType.nReportType = ReportViewer.eReportType.InvoiceListDetailed
             RptType.setAppEngine = Me.AppEngine
 
             RptType.Dock = DockStyle.Fill
@@ -1383,7 +1383,7 @@ Partial Public Class InvoiceList
             m_oForms = New BRAROZO.SME.Financials.Win.WinManager.finWindowsManager(Me.MDIParent)
         End If
 
-        RptType.nReportType = 36
+        RptType.nReportType = ReportViewer.eReportType.InvoiceListDetailed
         RptType.setAppEngine = Me.AppEngine
 
         RptType.Dock = DockStyle.Fill

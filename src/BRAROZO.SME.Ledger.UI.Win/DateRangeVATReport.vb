@@ -147,7 +147,7 @@ Partial Public Class DateRangeVATReport
                     If Vat101Table.Rows.Count > 0 Then
                         rptParameters.Add(Vat101Table)
                         If Not appBookkeeping Is Nothing Then
-                            rptReport.nReportType = 16
+                            rptReport.nReportType = BRAROZO.SME.Reports.UI.Win.ReportViewer.eReportType.VAT101
                             rptReport.setAppEngine = appBookkeeping
                             rptReport.Dock = System.Windows.Forms.DockStyle.Fill
                             rptReport.reportParameters = rptParameters
@@ -197,13 +197,13 @@ Partial Public Class DateRangeVATReport
                                 ' set a report type here.
                                 Select Case formType
                                     Case formUse.Detailed_VAT
-                                        rptReport.nReportType = 14
+                                        rptReport.nReportType = BRAROZO.SME.Reports.UI.Win.ReportViewer.eReportType.VATDetailed
                                         rptReport.XMLPath = xmlFilePath
                                     Case formUse.VAT_100
-                                        rptReport.nReportType = 15
+                                        rptReport.nReportType = BRAROZO.SME.Reports.UI.Win.ReportViewer.eReportType.VAT100
                                         rptReport.XMLPath = xmlFilePath
                                     Case formUse.VAT_Statistics
-                                        rptReport.nReportType = 31
+                                        rptReport.nReportType = BRAROZO.SME.Reports.UI.Win.ReportViewer.eReportType.VATStatistics
                                         rptReport.XMLPath = xmlFilePath
                                 End Select
                                 rptReport.setAppEngine = appBookkeeping

@@ -626,7 +626,7 @@ Public Class NominalListView
         End If
 
         ' set report type flag
-        rep.nReportType = 33
+        rep.nReportType = BRAROZO.SME.Reports.UI.Win.ReportViewer.eReportType.FixedAssets
         ' pass in appplication refererence
         rep.setAppEngine = appBookkeeping
         rep.Dock = DockStyle.Fill
@@ -692,7 +692,7 @@ Public Class NominalListView
         End If
 
         ' set report type to nominal trial balance
-        rep.nReportType = 9
+        rep.nReportType = BRAROZO.SME.Reports.UI.Win.ReportViewer.eReportType.TrialBalanceAll
         ' pass in appplication refererence
         rep.setAppEngine = appBookkeeping
         rep.Dock = DockStyle.Fill
@@ -711,7 +711,7 @@ Public Class NominalListView
         End If
 
         ' set report type to nominal codes list
-        rep.nReportType = 17
+        rep.nReportType = BRAROZO.SME.Reports.UI.Win.ReportViewer.eReportType.NominalCodesList
         ' pass in appplication refererence
         rep.setAppEngine = appBookkeeping
         rep.Dock = DockStyle.Fill
@@ -731,7 +731,7 @@ Public Class NominalListView
         End If
 
         ' set report type to nominal control accounts
-        rep.nReportType = 30
+        rep.nReportType = BRAROZO.SME.Reports.UI.Win.ReportViewer.eReportType.NominalControlAccounts
         ' pass in appplication refererence
         rep.setAppEngine = appBookkeeping
         rep.Dock = DockStyle.Fill

@@ -258,7 +258,7 @@ Public Class ReportSelectOptions
         ' The report is picked by nReportType alone. trialReport carries the nominal ledger
         ' too.
         If bTrialBalance Then
-            trialReport.nReportType = 8
+            trialReport.nReportType = BRAROZO.SME.Reports.UI.Win.ReportViewer.eReportType.TrialBalanceActive
             sTitle = "Report: Nominal Trial Balance"
         Else
             If Me.ReportTypeSelector.rbDetailed.Checked Then
@@ -270,7 +270,7 @@ Public Class ReportSelectOptions
             reportArguments.Add(Me.dateRangeSelect.chkShowBalanceBroughtForward.CheckState)
 
 
-            trialReport.nReportType = 26
+            trialReport.nReportType = BRAROZO.SME.Reports.UI.Win.ReportViewer.eReportType.Nominal_Ledger
             sTitle = "Report: Nominal Ledger"
         End If
 
