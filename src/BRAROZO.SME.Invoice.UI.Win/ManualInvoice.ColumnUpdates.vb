@@ -9,8 +9,6 @@ Imports BRAROZO.SME.UI.Win
 Partial Public Class ManualInvoice
     Inherits System.Windows.Forms.UserControl
 
-    'QMS691 04/07/05
-
 #Region " Global Variables "
 #End Region
 #Region " Event Handlers "
@@ -44,7 +42,6 @@ Partial Public Class ManualInvoice
         'Reset tab key flag...
         m_bTabKeyHandled = False
     End Sub
-    'QMS691 04/07/05
     Private Sub grdInvoice_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles grdInvoice.KeyPress
         If sender.ActiveCell Is Nothing = False Then
             If UCase(sender.ActiveCell.Column.Key) = KEY_NOMCODE Then
@@ -161,18 +158,14 @@ Partial Public Class ManualInvoice
         If Me.InvoiceLedger = eInvoiceLedger.invoicePurchase Then
             thisPurchInvoice = m_Invoice
             thisPurchInvoice.TotalInvoice()
-            'QMS634 27/06/05
             txtNetTotal.Text = Format(thisPurchInvoice.BaseInvoiceNet, "#,##0.00 ;#,##0.00-")
             txtVATTotal.Text = Format(thisPurchInvoice.BaseVatTotal, "#,##0.00 ;#,##0.00-")
             txtInvTotal.Text = Format(thisPurchInvoice.BaseInvoiceTotal, "#,##0.00 ;#,##0.00-")
-            '/QMS634
         Else
             m_Invoice.TotalInvoice()
-            'QMS634 27/06/05
             txtNetTotal.Text = Format(m_Invoice.BaseInvoiceNet, "#,##0.00 ;#,##0.00-")
             txtVATTotal.Text = Format(m_Invoice.BaseVATTotal, "#,##0.00 ;#,##0.00-")
             txtInvTotal.Text = Format(m_Invoice.BaseInvoiceTotal, "#,##0.00 ;#,##0.00-")
-            '/QMS634
         End If
     End Sub
 #End Region

@@ -84,7 +84,7 @@ Partial Public Class TradingInvoice
             ' Each fallback is tried only while AccountID is still 0: the form default first,
             ' then the sales_nominal default, then the sales control account.
             If .NominalAccount.AccountID = 0 Then
-                ' Bug 1744 - Default nomcode from defaults
+                ' Default nomcode from defaults
                 If Not m_DefaultNomAcc Is Nothing Then
                     .NominalAccount = m_DefaultNomAcc
                 End If
@@ -179,7 +179,7 @@ Partial Public Class TradingInvoice
         RefreshVATSummary()
 
         ' 16th Jan 06
-        ' BUG 1655, needed to set activation of Nom Code to DISABLED if the Row is EMPTY and vice-versa
+        ' Needed to set activation of Nom Code to DISABLED if the Row is EMPTY and vice-versa
         If Me.grdInvoice.ActiveRow.Cells(Me.KEY_STOCKCODE).Text.Trim.Length = 0 Then
             Me.grdInvoice.ActiveRow.Cells(Me.KEY_NOMCODE).Activation = Activation.Disabled
             Me.grdInvoice.ActiveRow.Cells(Me.KEY_BINDESC).Activation = Activation.Disabled

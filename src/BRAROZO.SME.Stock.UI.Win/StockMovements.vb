@@ -481,7 +481,7 @@ Public Class StockMovements
                         e.Cancel = True
 
                     Case "Date"
-                        'Fix for BUG #3510 When invalid date entered, message is cancelled and Date block cleared by original value.
+                        'When invalid date entered, message is cancelled and Date block cleared by original value.
                         MessageBox.Show("An invalid date has been entered.", "Invalid Date", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                         grdStockMoves.ActiveCell.Value = grdStockMoves.ActiveCell.OriginalValue
                         e.Cancel = True
@@ -501,7 +501,7 @@ Public Class StockMovements
                 e.Cancel = True
             End If
 
-            'Fix for BUG #3510 When invalid date entered, message is cancelled and Date block cleared by original value.
+            'When invalid date entered, message is cancelled and Date block cleared by original value.
 
         End If
 
