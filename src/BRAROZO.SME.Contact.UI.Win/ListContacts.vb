@@ -1909,10 +1909,10 @@ Public Class ListContacts
             ' this handler only for customer and supplier lists.
             Select Case mListType
                 Case ListType.Customer
-                    mReport.nReportType = 34
+                    mReport.nReportType = BRAROZO.SME.Reports.UI.Win.ReportViewer.eReportType.CustomerListDetailed
                     sReportTitle = "Customer List Report"
                 Case ListType.Supplier
-                    mReport.nReportType = 35
+                    mReport.nReportType = BRAROZO.SME.Reports.UI.Win.ReportViewer.eReportType.SupplierListDetailed
                     sReportTitle = "Supplier List Report"
 
             End Select
@@ -1949,9 +1949,9 @@ Public Class ListContacts
 
         Select Case mListType
             Case ListType.Customer
-                mReport.nReportType = 34
+                mReport.nReportType = BRAROZO.SME.Reports.UI.Win.ReportViewer.eReportType.CustomerListDetailed
             Case ListType.Supplier
-                mReport.nReportType = 35
+                mReport.nReportType = BRAROZO.SME.Reports.UI.Win.ReportViewer.eReportType.SupplierListDetailed
 
         End Select
 
@@ -1993,15 +1993,15 @@ Public Class ListContacts
             'Can use this screen for all three contact types
             Select Case mListType
                 Case ListType.Bank
-                    mReport.nReportType = 37
+                    mReport.nReportType = BRAROZO.SME.Reports.UI.Win.ReportViewer.eReportType.BankListDetailed
                 Case ListType.Customer
-                    mReport.nReportType = 34
+                    mReport.nReportType = BRAROZO.SME.Reports.UI.Win.ReportViewer.eReportType.CustomerListDetailed
                 Case ListType.Supplier
-                    mReport.nReportType = 35
+                    mReport.nReportType = BRAROZO.SME.Reports.UI.Win.ReportViewer.eReportType.SupplierListDetailed
 
             End Select
 
-            mReport.nReportType = 36
+            mReport.nReportType = BRAROZO.SME.Reports.UI.Win.ReportViewer.eReportType.InvoiceListDetailed
 
             mReport.setAppEngine = AppEngine
             mReport.Dock = DockStyle.Fill
@@ -2030,11 +2030,11 @@ Public Class ListContacts
 
         Select Case mListType
             Case ListType.Bank
-                mReport.nReportType = 37
+                mReport.nReportType = BRAROZO.SME.Reports.UI.Win.ReportViewer.eReportType.BankListDetailed
             Case ListType.Customer
-                mReport.nReportType = 34
+                mReport.nReportType = BRAROZO.SME.Reports.UI.Win.ReportViewer.eReportType.CustomerListDetailed
             Case ListType.Supplier
-                mReport.nReportType = 35
+                mReport.nReportType = BRAROZO.SME.Reports.UI.Win.ReportViewer.eReportType.SupplierListDetailed
 
         End Select
 
