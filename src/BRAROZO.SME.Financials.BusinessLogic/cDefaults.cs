@@ -17,7 +17,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 
 		private ExceptionQueue	exQueue = new ExceptionQueue();
 		private bool	bCancelDelete = false;
-		private AfterSaveEventHandler b;
+		private AfterSaveEventHandler afterSave;
 		private BeforeDeleteEventHandler	c;
 		private int type = 0 ;
 		private int subType = 0 ;
@@ -100,12 +100,12 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 			[System.Runtime.CompilerServices.MethodImpl ( System.Runtime.CompilerServices.MethodImplOptions.Synchronized ) ]
 			add
 			{
-				b += value; 
+				afterSave += value; 
 			} 
 			[System.Runtime.CompilerServices.MethodImpl ( System.Runtime.CompilerServices.MethodImplOptions.Synchronized ) ]
 			remove 
 			{
-				b -= value; 
+				afterSave -= value; 
 			} 
 		}
 		
@@ -229,7 +229,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 
 			// This runs only when the procedure succeeded. AfterSave fires, and the object is
 			// then marked as saved and no longer new.
-			if (b != null) {b(this);}
+			if (afterSave != null) {afterSave(this);}
 
 			this.HasChanged = false;
 			this.IsNew = false;

@@ -19,8 +19,8 @@ namespace BRAROZO.SME.Invoice
 		// Variables
 		#region Class variables
 
-		private AfterSaveEventHandler  o;
-		private BeforeDeleteEventHandler  p;
+		private AfterSaveEventHandler  afterSave;
+		private BeforeDeleteEventHandler  beforeDelete;
 		/// <summary>
 		/// Set to true by a BeforeDelete handler to stop Delete. Delete never clears it, so later
 		/// Delete calls stay blocked until CancelDelete is set back to false.
@@ -74,22 +74,22 @@ namespace BRAROZO.SME.Invoice
         {
             add
             {
-                o = (AfterSaveEventHandler)System.Delegate.Combine(o, value);
+                afterSave = (AfterSaveEventHandler)System.Delegate.Combine(afterSave, value);
             }
             remove
             {
-                o = (AfterSaveEventHandler)System.Delegate.Remove(o, value);
+                afterSave = (AfterSaveEventHandler)System.Delegate.Remove(afterSave, value);
             }
         }
         public event BeforeDeleteEventHandler BeforeDelete
         {
             add
             {
-                p = (BeforeDeleteEventHandler)System.Delegate.Combine(p, value);
+                beforeDelete = (BeforeDeleteEventHandler)System.Delegate.Combine(beforeDelete, value);
             }
             remove
             {
-                p = (BeforeDeleteEventHandler)System.Delegate.Remove(p, value);
+                beforeDelete = (BeforeDeleteEventHandler)System.Delegate.Remove(beforeDelete, value);
             }
         }
 		public bool CancelDelete 
@@ -516,9 +516,9 @@ namespace BRAROZO.SME.Invoice
 
 			// Runs whether or not the save succeeded, and the flags below are cleared either way.
 			// On failure the returned ID is whatever nRemittanceID already held.
-			if( o!= null )
+			if( afterSave!= null )
 			{
-				o(this);
+				afterSave(this);
 			}
 			IsNew = false;
 			HasChanged = false;
@@ -570,9 +570,9 @@ namespace BRAROZO.SME.Invoice
 			}
 
 
-			if( o!= null )
+			if( afterSave!= null )
 			{
-				o(this);
+				afterSave(this);
 			}
 			IsNew = false;
 			HasChanged = false;
@@ -739,8 +739,8 @@ namespace BRAROZO.SME.Invoice
 		{
 			// Handlers run before the check and may set CancelDelete to stop the delete. A stopped
 			// delete returns 0.
-			if (p != null)
-				p ( this );
+			if (beforeDelete != null)
+				beforeDelete ( this );
 			if (!bCancelDelete)
 				return QueryLibInvoice.DeleteRemittance(connectString, RemittanceID);
 			else
