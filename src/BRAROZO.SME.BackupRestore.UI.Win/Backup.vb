@@ -160,7 +160,7 @@ Public Class Backup
         Dim configRW As New ConfigReaderWriter
         Dim pathName As String
         Dim fileSize As Long
-        Dim freeMemory As String
+        Dim freeDiskSpace As String
 
         pathName = configRW.GetPath(txtDestination.Text)
 
@@ -172,7 +172,7 @@ Public Class Backup
             ' The size of the live database file is the estimate of the space the backup needs.
             Dim objFileInfo As New System.IO.FileInfo(txtCurrentDatabase.Text)
 
-            freeMemory = GetFreeMemory(txtDestination.Text)
+            freeDiskSpace = GetFreeDiskSpace(txtDestination.Text)
             fileSize = objFileInfo.Length
 
             If File.Exists(Me.txtDestination.Text) Then
@@ -182,7 +182,7 @@ Public Class Backup
                     ' never exceeds a file size. A "-1" means the free-space lookup failed and
                     ' already warned the user, so neither branch backs up or shows a second
                     ' message.
-                    If Not (freeMemory = "-1") And Convert.ToInt64(freeMemory) > fileSize Then
+                    If Not (freeDiskSpace = "-1") And Convert.ToInt64(freeDiskSpace) > fileSize Then
                         ' Takes both the licence database connection and the company connection.
                         backup.PerformBackup(m_AppEngine.Licence.ConnectionString, m_ConnectionString, txtDestination.Text, backupDets)
                         DialogResult() = Windows.Forms.DialogResult.OK
@@ -197,7 +197,7 @@ Public Class Backup
                             Me.m_BringBackToFocus.BringToFront()
                         End If
 
-                    ElseIf freeMemory <> "-1" Then
+                    ElseIf freeDiskSpace <> "-1" Then
                         MsgBox("The Destination does not have enough free disk space for your backup", MsgBoxStyle.Information, "BRAROZO Bookkeeping")
                     End If
 
@@ -206,7 +206,7 @@ Public Class Backup
                     txtDestination.SelectAll()
                 End If
             Else
-                If (Not (freeMemory = "-1") And Convert.ToInt64(freeMemory) > fileSize) Then
+                If (Not (freeDiskSpace = "-1") And Convert.ToInt64(freeDiskSpace) > fileSize) Then
                     backup.PerformBackup(m_AppEngine.Licence.ConnectionString, m_ConnectionString, txtDestination.Text, backupDets)
                     DialogResult() = Windows.Forms.DialogResult.OK
 
@@ -218,7 +218,7 @@ Public Class Backup
                         Me.m_BringBackToFocus.BringToFront()
                     End If
 
-                ElseIf freeMemory <> "-1" Then
+                ElseIf freeDiskSpace <> "-1" Then
                     MsgBox("The Destination does not have enough free disk space for your backup", MsgBoxStyle.Information, "BRAROZO Bookkeeping")
                 End If
 
@@ -227,8 +227,8 @@ Public Class Backup
 
     End Sub
 
-    Private Function GetFreeMemory(ByVal FileName As String) As String
-        Dim strFreeMem As String
+    Private Function GetFreeDiskSpace(ByVal FileName As String) As String
+        Dim strFreeSpace As String
         Dim root As String
         Try
 
@@ -238,9 +238,9 @@ Public Class Backup
 
             ' The free space is a byte count, so it compares directly with the database file length
             ' in the caller.
-            strFreeMem = New DriveInfo(root).AvailableFreeSpace.ToString()
+            strFreeSpace = New DriveInfo(root).AvailableFreeSpace.ToString()
 
-            Return strFreeMem
+            Return strFreeSpace
         Catch ex As Exception
             MsgBox("Unable to find Free Memory on Disk" & vbCrLf & "Please check there is enough room before continuing", MsgBoxStyle.OkOnly, Application.ProductName)
             Return "-1"
