@@ -28,11 +28,21 @@ Public Class CompactAndRepair
         oSourceJetEngine.CompactDatabase(sSourceConnectionString, sDestinationConnectionString)
         'destroy JetEngine
         oSourceJetEngine = Nothing
-        On Error Resume Next
-        ' File.Move fails if the target exists, so the original goes first; errors are skipped
-        ' here, so True is returned either way.
-        System.IO.File.Delete(sSource) ' Delete database
-        System.IO.File.Move(sDestination, sSource) ' Rename new database file to original file
+        Dim sBackup As String = sSource & "." & Guid.NewGuid().ToString("N") & ".tmp"
+        Try
+            ' File.Move fails if the target exists, so the original is moved aside first and
+            ' put back if the new file cannot take its place; False is returned on failure.
+            System.IO.File.Move(sSource, sBackup) ' Move database aside
+            Try
+                System.IO.File.Move(sDestination, sSource) ' Rename new database file to original file
+            Catch
+                System.IO.File.Move(sBackup, sSource)
+                Return False
+            End Try
+            System.IO.File.Delete(sBackup) ' Delete database
+        Catch
+            Return False
+        End Try
 
         Return True
     End Function
