@@ -37,6 +37,7 @@ Public Class BinDropDown
             mSpecificBinList = Value
 
             cmbBin.DataSource = mSpecificBinList
+            setupGridColumns()
 
         End Set
     End Property
@@ -100,9 +101,8 @@ Public Class BinDropDown
             Exit Sub
         End If
 
-        ' Assumes the data source is a cBinList and that the row index is the item's position in
-        ' that list.
-        Me.setBinBO = DirectCast(DirectCast(cmbBin.DataSource, cBinList)(e.Row.Index), cBin)
+        ' Assumes the data source is a cBinList, so each row's bound object is a cBin.
+        Me.setBinBO = DirectCast(e.Row.ListObject, cBin)
         m_Events.FireStockBinSelectedEvent()
     End Sub
 
