@@ -168,7 +168,7 @@ Public Class BinSearchAndSelect
         Dim iI As Integer
         Dim found As Boolean
         ' Only the DESCRIPTION column is searched, with the key compared ignoring case.
-        Do Until found Or iI = BinList1.grdBinList.DisplayLayout.Bands(0).Columns.Count - 1
+        Do Until found Or iI = BinList1.grdBinList.DisplayLayout.Bands(0).Columns.Count
             column = BinList1.grdBinList.DisplayLayout.Bands(0).Columns(iI)
 
             If column.Key.ToUpper = "DESCRIPTION" Then
