@@ -315,7 +315,7 @@ Partial Public Class FinApp
 
         Dim toolObj As New Tools.Tools(appFinancials)
 
-        toolObj.CreateMyToolbar(pButtonToolColl, pNewButtonTool, pNewPopupButtonToolColl, pToolbar, pToolbarManager)
+        Return toolObj.CreateMyToolbar(pButtonToolColl, pNewButtonTool, pNewPopupButtonToolColl, pToolbar, pToolbarManager)
     End Function
 
     Protected Sub CompanySelected(ByVal psConnectString As String)

@@ -806,6 +806,7 @@ ByVal e As Infragistics.Win.UltraWinGrid.FilterRowEventArgs) _
 
         m_Toolbar = oToolBar.CreateMyToolbar(pButtonToolColl, pNewButtonTool, pNewPopupButtonToolColl, pToolbar, pToolbarManager)
         m_ToolbarManager = pToolbarManager
+        Return m_Toolbar
 
     End Function
 

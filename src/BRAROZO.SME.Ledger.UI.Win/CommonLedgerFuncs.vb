@@ -135,6 +135,7 @@ Public Class CommonLedgerFuncs
         ' the shared toolbar and manager keep their earlier values.
         m_Toolbar = oTools.CreateMyToolbar(pButtonToolColl, pNewButtonTool, pNewPopupButtonToolColl, pToolbar, pToolbarManager)
         m_ToolbarManager = pToolbarManager
+        Return m_Toolbar
 
     End Function
 

@@ -189,6 +189,7 @@ Public Class CommonStockFuncs
         Dim tool As New Tools(appFinancials)
         stockToolbar = tool.CreateMyToolbar(pButtonToolColl, pNewButtonTool, pNewPopupButtonToolColl, pToolbar, pToolbarManager)
         stockToolbarManager = pToolbarManager
+        Return stockToolbar
     End Function
 
     ''' <summary>
