@@ -133,6 +133,7 @@ Public Class BinSearchAndSelect
 
         Dim iI As Integer
         Dim bFound As Boolean
+        Dim firstSearch As Boolean = (FindNow.Text = "Find First")
         Do Until bFound Or row Is Nothing
             ' Find First tests its starting row once without moving, then the caption flips so
             ' later passes advance.
@@ -149,11 +150,11 @@ Public Class BinSearchAndSelect
                 BinList1.grdBinList.ActiveRow.Selected = True
             End If
         Loop
-        ' The loop switches the caption to Find Next unless the grid has no rows, so this message
-        ' only shows for an empty grid.
-        If Not bFound And FindNow.Text = "Find First" Then
+        ' The caption as it was before the loop tells a fresh search from a Find Next.
+        If Not bFound And firstSearch Then
             MessageBox.Show("The string '" & searchString & "' could not be found.", "Search Contacts", MessageBoxButtons.OK, MessageBoxIcon.Warning)
-        ElseIf Not bFound And FindNow.Text <> "Find First" Then
+            FindNow.Text = "Find First"
+        ElseIf Not bFound And Not firstSearch Then
             MessageBox.Show("No more occurrences of '" & searchString & "' could be found.", "Search Contacts", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             ' The next click starts over from the top.
             FindNow.Text = "Find First"

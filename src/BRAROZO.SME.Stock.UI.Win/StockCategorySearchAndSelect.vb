@@ -128,6 +128,7 @@ Public Class StockCategorySearchAndSelect
         Dim colI As Integer
 
         Dim prevRow As Boolean
+        Dim firstSearch As Boolean = (FindNow.Text = "Find First")
         ' A fresh search tests the start row itself first; later passes step to the next sibling
         ' until a match or no row is left.
         Do Until prevRow Or row Is Nothing
@@ -144,9 +145,10 @@ Public Class StockCategorySearchAndSelect
 
             End If
         Loop
-        If Not prevRow And FindNow.Text = "Find First" Then
+        If Not prevRow And firstSearch Then
             MessageBox.Show("The string '" & searchString & "' could not be found.", "Search Contacts", MessageBoxButtons.OK, MessageBoxIcon.Warning)
-        ElseIf Not prevRow And FindNow.Text <> "Find First" Then
+            FindNow.Text = "Find First"
+        ElseIf Not prevRow And Not firstSearch Then
             MessageBox.Show("No more occurrences of '" & searchString & "' could be found.", "Search Contacts", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             ' The next click starts again from the first row.
             FindNow.Text = "Find First"
@@ -165,7 +167,7 @@ Public Class StockCategorySearchAndSelect
         Dim loopExit As Boolean
 
         I = 0
-        Do Until loopExit Or I = CCategoryGrid1.grdCatList.DisplayLayout.Bands(0).Columns.Count - 1
+        Do Until loopExit Or I >= CCategoryGrid1.grdCatList.DisplayLayout.Bands(0).Columns.Count
             'Loop through the columns and exit loop when we find what we're looking for.
             'So, get the column from the array of columns in the band.
             column = CCategoryGrid1.grdCatList.DisplayLayout.Bands(0).Columns(I)
