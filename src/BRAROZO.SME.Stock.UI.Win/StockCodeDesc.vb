@@ -21,6 +21,7 @@ Public Class StockCodeDesc
 #End Region
 
     Private mStockBObject As Object
+    Private mLoading As Boolean
     Public Property setStockBO() As Object
         Get
             Return mStockBObject
@@ -42,26 +43,29 @@ Public Class StockCodeDesc
     End Property
 
     Private Sub txtDesc_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtDesc.TextChanged
-        If Not mStockBObject Is Nothing Then
+        If Not mStockBObject Is Nothing AndAlso Not mLoading Then
             mStockBObject.Description = Trim(txtDesc.Text)
             m_Events.FireChangeMadeEvent()
         End If
     End Sub
 
     Private Sub txtCode_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtCode.TextChanged
-        If Not mStockBObject Is Nothing Then
-            ' An empty box leaves Code unchanged, yet the change event still fires.
-            If Len(txtCode.Text) > 0 Then
-                mStockBObject.Code = Trim(txtCode.Text)
-            End If
+        If Not mStockBObject Is Nothing AndAlso Not mLoading Then
+            ' An empty box clears Code, and the change event fires.
+            mStockBObject.Code = Trim(txtCode.Text)
             m_Events.FireChangeMadeEvent()
         End If
     End Sub
 
     Public Sub LoadStockCode()
         If Not mStockBObject Is Nothing Then
-            txtCode.Text = CType(mStockBObject.Code, String)
-            txtDesc.Text = CType(mStockBObject.Description, String)
+            mLoading = True
+            Try
+                txtCode.Text = CType(mStockBObject.Code, String)
+                txtDesc.Text = CType(mStockBObject.Description, String)
+            Finally
+                mLoading = False
+            End Try
         End If
     End Sub
 
@@ -82,7 +86,7 @@ Public Class StockCodeDesc
         Dim oStockList As New cStockList
         Dim oStock As New cStock
         ' Only new items, with StockID zero, are checked against the stored list.
-        If mStockBObject.StockID = 0 Then
+        If Not mStockBObject Is Nothing AndAlso mStockBObject.StockID = 0 Then
             oStockList.Populate(connectionString)
 
             While Not (retVal Or i = oStockList.Count)
@@ -90,7 +94,7 @@ Public Class StockCodeDesc
                 ' Comparison ignores case; only the typed code is trimmed.
                 If oStock.Code.ToUpper = txtCode.Text.Trim.ToUpper Then
                     MessageBox.Show("This is a duplicate Stock Code.", "Duplicate Stock Code", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                    ' Clearing the box raises TextChanged, which keeps Code but still signals a
+                    ' Clearing the box raises TextChanged, which clears Code and signals a
                     ' change.
                     txtCode.Text = ""
                     txtCode.Focus()
