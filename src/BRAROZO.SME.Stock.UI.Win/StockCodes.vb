@@ -556,7 +556,7 @@ Public Class StockCodes
 
             ' If conditions exist where cannot delete then do not allow
             For Each row As UltraGridRow In e.Rows
-                myBin = DirectCast(DirectCast(grdBin.DataSource, cBinList).Item(row.Index), cBin)
+                myBin = DirectCast(row.ListObject, cBin)
                 ' A bin that still holds stock items is kept and reported, and the other selected
                 ' bins are still deleted. The grid carries on with the removal.
                 ' grdBin_AfterRowsDeleted then repopulates listBins from the database, so the grid
@@ -638,7 +638,7 @@ Public Class StockCodes
 
             ' Delete if no conditions exist
             For Each row In e.Rows
-                myStockUnit = DirectCast(DirectCast(grdUnit.DataSource, BRAROZO.SME.Codes.cStockUnitList).Item(row.Index), BRAROZO.SME.Codes.cStockUnit)
+                myStockUnit = DirectCast(row.ListObject, BRAROZO.SME.Codes.cStockUnit)
                 myStockUnit.Delete()
             Next
 
@@ -1294,7 +1294,7 @@ Public Class StockCodes
         ' Remembered so that loadCategoryGrid and grdCategory_AfterRowsDeleted can restore the
         ' sort after rebinding.
         grdSortField = e.Band.SortedColumns.All(0).Key
-        grdSortIndicator = grdCategory.DisplayLayout.Bands(0).Columns(KEY_CATDESC).SortIndicator
+        grdSortIndicator = grdCategory.DisplayLayout.Bands(0).Columns(grdSortField).SortIndicator
     End Sub
 
     Protected Overrides Sub OnLoad(ByVal e As System.EventArgs)

@@ -59,4 +59,36 @@ Partial Public Class FinAppTests
             End Sub)
     End Sub
 
+    <Fact>
+    Public Sub StockCodeTablesDeleteRowOnTheBinGridSortedByNameDeletesTheBinShown()
+        OnLastCompany("Code Bins Ltd",
+            Sub(main, connect)
+                Dim bins As New BRAROZO.SME.Stock.cBinList
+                bins.Populate(connect)
+                Dim shelf As New BRAROZO.SME.Stock.cBin(connect)
+                shelf.Description = "Back shelf"
+                shelf.HasChanged = True
+                bins.Add(shelf)
+                bins.Update()
+                Dim menuItem As Object = main.GetType().GetField("_StockMenuStockTables", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(main)
+                menuItem.GetType().GetMethod("PerformClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(menuItem, Nothing)
+                Application.DoEvents()
+                Dim codes As BRAROZO.SME.Stock.UI.Win.StockCodes = CType(CType(Assert.Single(main.MdiChildren.Where(Function(f) f.Text = "View Stock Codes")), BRAROZO.SME.Financials.Win.WinManager.GenericForm).UserControl, BRAROZO.SME.Stock.UI.Win.StockCodes)
+                codes.tabCodeTables.ActiveTab = codes.tabCodeTables.Tabs(1)
+                Application.DoEvents()
+                Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = GridCompany.Grid(codes, "grdBin")
+                ' Sorted A to Z by bin name, as a header click does: Back shelf, the second bin stored, shows first.
+                grid.DisplayLayout.Bands(0).Columns("Description").SortIndicator = Infragistics.Win.UltraWinGrid.SortIndicator.Ascending
+                grid.ActiveRow = grid.Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow)().Single(Function(r) r.Cells("Description").Text = "Back shelf")
+                Using answer As Timer = AnswerOK(New List(Of String), DialogResult.Yes)
+                    main.Controls.Cast(Of Control)().SelectMany(Function(area) area.Controls.OfType(Of ToolStrip)()).SelectMany(Function(strip) strip.Items.Cast(Of ToolStripItem)()).Single(Function(i) i.Text = "Delete Row").PerformClick()
+                End Using
+                Using conn As New System.Data.OleDb.OleDbConnection(connect)
+                    conn.Open()
+                    Assert.Equal(0, CInt(New System.Data.OleDb.OleDbCommand("SELECT COUNT(*) FROM tblBin WHERE Description = 'Back shelf'", conn).ExecuteScalar()))
+                    Assert.Equal(1, CInt(New System.Data.OleDb.OleDbCommand("SELECT COUNT(*) FROM tblBin", conn).ExecuteScalar()))
+                End Using
+            End Sub)
+    End Sub
+
 End Class
