@@ -391,7 +391,8 @@ Public Class StockDetailsExisting
                         ' simply validate and add a stocklevel
 
                         If maxIndex = 0 Then
-                            validateStockLevelList(binCount, True)
+                            binMissing = validateStockLevelList(binCount, True)
+                            maxIndex = mStockLevelBObject.Count
                         Else
 
                             ' loop through grid to check for specified data
@@ -636,7 +637,7 @@ Public Class StockDetailsExisting
         Try
             ' If the row cannot be matched to a cStockLevel, the error is only written to the
             ' console. i then stays 0 and the row is treated as new.
-            i = CType(CType(grdBinLevels.DataSource, cStockLevelList)(e.Row.Index), cStockLevel).Bin.BinID
+            i = CType(CType(grdBinLevels.DataSource, cStockLevelList)(e.Row.ListIndex), cStockLevel).Bin.BinID
         Catch ex As Exception
             Console.WriteLine(ex.Message)
         End Try
@@ -651,7 +652,7 @@ Public Class StockDetailsExisting
         Try
             ' Once a level belongs to a saved stock item, its bin can no longer be changed from
             ' the grid.
-            If CType(CType(grdBinLevels.DataSource, cStockLevelList)(e.Row.Index), cStockLevel).StockID > 0 Then
+            If CType(CType(grdBinLevels.DataSource, cStockLevelList)(e.Row.ListIndex), cStockLevel).StockID > 0 Then
                 e.Row.Cells("Bin Name").Activation = Infragistics.Win.UltraWinGrid.Activation.NoEdit
             End If
         Catch ex As Exception
@@ -704,9 +705,9 @@ Public Class StockDetailsExisting
     Private Sub grdBinLevels_AfterRowsDeleted(ByVal sender As Object, ByVal e As System.EventArgs) Handles grdBinLevels.AfterRowsDeleted
         grdBinLevels.Rows.Refresh(Infragistics.Win.UltraWinGrid.RefreshRow.ReloadData)
         grdBinLevels.Rows.Refresh(Infragistics.Win.UltraWinGrid.RefreshRow.FireInitializeRow)
-        ' Keeps a blank trailing row for entry after a delete if the last remaining row already
-        ' has a bin.
-        If grdBinLevels.GetRow(Infragistics.Win.UltraWinGrid.ChildRow.Last).Cells("Bin Name").Text.Trim.Length > 0 Then
+        ' Keeps a blank trailing row for entry after a delete if no rows remain or the last
+        ' remaining row already has a bin.
+        If grdBinLevels.Rows.Count = 0 OrElse grdBinLevels.GetRow(Infragistics.Win.UltraWinGrid.ChildRow.Last).Cells("Bin Name").Text.Trim.Length > 0 Then
             AddNewRow()
         End If
     End Sub
@@ -835,20 +836,20 @@ Public Class StockDetailsExisting
             ' mStockLevelBObject may hold a single cStockLevel instead of a list. In that case its
             ' own turnover figures are shown without summing.
             If UCase(mStockLevelBObject.GetType.Name) = "CSTOCKLEVEL" Then
-                ' Each figure passes through Format before being stored in a Double column, so it
-                ' is rounded to two decimals first. For example, 1.2345 is stored as 1.23 and
-                ' still shows as 1.2300 at four-decimal precision.
-                dt.Rows(0)("TOQty") = Format(mStockLevelBObject.QtyTP, "#0.00")
-                dt.Rows(1)("TOQty") = Format(mStockLevelBObject.QtyTY, "#0.00")
-                dt.Rows(2)("TOQty") = Format(mStockLevelBObject.QtyLY, "#0.00")
-                dt.Rows(3)("TOQty") = Format(mStockLevelBObject.QtyAT, "#0.00")
+                ' Each figure is stored unrounded in a Double column, so the column format alone
+                ' sets the precision shown. For example, 1.2345 shows as 1.2345 at four-decimal
+                ' precision.
+                dt.Rows(0)("TOQty") = mStockLevelBObject.QtyTP
+                dt.Rows(1)("TOQty") = mStockLevelBObject.QtyTY
+                dt.Rows(2)("TOQty") = mStockLevelBObject.QtyLY
+                dt.Rows(3)("TOQty") = mStockLevelBObject.QtyAT
 
                 ' DataRow lookup by column name ignores case here, so "TOVAT" reaches the "TOVat"
                 ' column.
-                dt.Rows(0)("TOVAT") = Format(mStockLevelBObject.ToTP, "#0.00")
-                dt.Rows(1)("TOVAT") = Format(mStockLevelBObject.ToTY, "#0.00")
-                dt.Rows(2)("TOVAT") = Format(mStockLevelBObject.ToLY, "#0.00")
-                dt.Rows(3)("TOVAT") = Format(mStockLevelBObject.ToAT, "#0.00")
+                dt.Rows(0)("TOVAT") = mStockLevelBObject.ToTP
+                dt.Rows(1)("TOVAT") = mStockLevelBObject.ToTY
+                dt.Rows(2)("TOVAT") = mStockLevelBObject.ToLY
+                dt.Rows(3)("TOVAT") = mStockLevelBObject.ToAT
 
             Else
                 dblQtyAT = 0
@@ -878,15 +879,15 @@ Public Class StockDetailsExisting
                     dblToTY = dblToTY + stocklevel.ToTY
                 Next
 
-                dt.Rows(0)("TOQty") = Format(dblQtyTP, "#0.00")
-                dt.Rows(1)("TOQty") = Format(dblQtyTY, "#0.00")
-                dt.Rows(2)("TOQty") = Format(dblQtyLY, "#0.00")
-                dt.Rows(3)("TOQty") = Format(dblQtyAT, "#0.00")
+                dt.Rows(0)("TOQty") = dblQtyTP
+                dt.Rows(1)("TOQty") = dblQtyTY
+                dt.Rows(2)("TOQty") = dblQtyLY
+                dt.Rows(3)("TOQty") = dblQtyAT
 
-                dt.Rows(0)("TOVat") = Format(dblToTP, "#0.00")
-                dt.Rows(1)("TOVat") = Format(dblToTY, "#0.00")
-                dt.Rows(2)("TOVat") = Format(dblToLY, "#0.00")
-                dt.Rows(3)("TOVat") = Format(dblToAT, "#0.00")
+                dt.Rows(0)("TOVat") = dblToTP
+                dt.Rows(1)("TOVat") = dblToTY
+                dt.Rows(2)("TOVat") = dblToLY
+                dt.Rows(3)("TOVat") = dblToAT
             End If
         End If
         grdTurnover.DataSource = ds
@@ -1010,10 +1011,15 @@ Public Class StockDetailsExisting
         End If
     End Sub
     Protected Sub CancelChanges()
-        ' This has no active-form check, so every open instance reloads its stock object from
-        ' storage. The controls are not repopulated here.
-        If Not mStockBObject Is Nothing Then
-            mStockBObject.Refresh()
+        ' Only the active instance reloads its stock object from storage. The controls are not
+        ' repopulated here.
+        If Not Me.ParentForm Is Nothing Then
+            If m_oForms Is Nothing Then m_oForms = New finWindowsManager(Me.ParentForm.ParentForm)
+            If m_oFuncs.checkIfActive(Me.ParentForm, Me.ParentForm.ParentForm, m_oForms) Then
+                If Not mStockBObject Is Nothing Then
+                    mStockBObject.Refresh()
+                End If
+            End If
         End If
     End Sub
     Private Sub grdBinLevels_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles grdBinLevels.DoubleClick
@@ -1024,7 +1030,8 @@ Public Class StockDetailsExisting
             Dim oStockBin As StockDetailsPerBin = New StockDetailsPerBin(connectionString)
             Dim stocklevel As cStockLevel = New cStockLevel
 
-            stocklevel = CType(CType(grdBinLevels.DataSource, cStockLevelList)(grdBinLevels.ActiveRow.Index), cStockLevel)
+            If grdBinLevels.ActiveRow Is Nothing Then Exit Sub
+            stocklevel = CType(CType(grdBinLevels.DataSource, cStockLevelList)(grdBinLevels.ActiveRow.ListIndex), cStockLevel)
 
 
             oStockBin.WindowsManager = m_oForms
