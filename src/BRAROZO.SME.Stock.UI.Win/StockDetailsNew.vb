@@ -289,6 +289,7 @@ Public Class StockDetailsNew
               intListCount = CType(mStockLevelBObject.Count, Integer)
               If intListCount = 0 Then
                 SLValidated = validateStockLevelList(intCount, True)
+                intListCount = CType(mStockLevelBObject.Count, Integer)
               Else
                 n = 0
 
@@ -1119,12 +1120,11 @@ Public Class StockDetailsNew
           Case "LEADTIME"
             blnNotNumeric = m_oFuncs.ValidateIntegerInputChar(e.KeyChar, False)
 
-            If IsNumeric(grdBinLevels.ActiveCell.Text) Then
-              Try
-                m_oFuncs.IsWithinMaximumIntegerValue(CInt(grdBinLevels.ActiveCell.Text), 9999)
-              Catch
-                grdBinLevels.ActiveCell.Text.Remove(grdBinLevels.ActiveCell.Text.Length - 1, 1)
-              End Try
+            ' A digit typed at the end of the text must leave it within the maximum.
+            If IsNumeric(grdBinLevels.ActiveCell.Text & e.KeyChar) AndAlso grdBinLevels.ActiveCell.SelStart = grdBinLevels.ActiveCell.Text.Length Then
+              If Not m_oFuncs.IsWithinMaximumIntegerValue(grdBinLevels.ActiveCell.Text & e.KeyChar, 9999) Then
+                blnNotNumeric = True
+              End If
             End If
 
             e.Handled = blnNotNumeric
