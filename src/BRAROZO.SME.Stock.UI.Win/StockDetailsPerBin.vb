@@ -271,8 +271,16 @@ Partial Public Class StockDetailsPerBin
     End Function
 
     Protected Sub saveStockItem()
-        ' No active form check here, so every open instance that receives the event saves.
-        SaveData(False)
+        ' Only the instance whose parent form is active saves.
+        If Me.ParentForm IsNot Nothing Then
+            If m_oForms Is Nothing Then
+                m_oForms = New WinManager.finWindowsManager(Me.ParentForm.ParentForm)
+            End If
+
+            If m_oFuncs.checkIfActive(Me.ParentForm, Me.ParentForm.ParentForm, m_oForms) = True Then
+                SaveData(False)
+            End If
+        End If
     End Sub
 
     ''' <summary>
@@ -575,20 +583,19 @@ Partial Public Class StockDetailsPerBin
             ' This is for a single stockLevel object
             If UCase(mStockLevelBObject.GetType.Name) = "CSTOCKLEVEL" Then
 
-                ' The value is rounded to two places as text and converted back into the Double
-                ' column. Example: 1.237 is stored as 1.24, so a quantity precision of 3 shows
-                ' 1.240.
-                dSource.Rows.Item(0).Item("TOQty") = Format(mStockLevelBObject.QtyTP(), "#0.00")
-                dSource.Rows.Item(1).Item("TOQty") = Format(mStockLevelBObject.QtyTY(), "#0.00")
-                dSource.Rows.Item(2).Item("TOQty") = Format(mStockLevelBObject.QtyLY(), "#0.00")
-                dSource.Rows.Item(3).Item("TOQty") = Format(mStockLevelBObject.QtyAT(), "#0.00")
+                ' The quantity is stored unrounded in the Double column; the column format sets
+                ' the shown precision.
+                dSource.Rows.Item(0).Item("TOQty") = mStockLevelBObject.QtyTP()
+                dSource.Rows.Item(1).Item("TOQty") = mStockLevelBObject.QtyTY()
+                dSource.Rows.Item(2).Item("TOQty") = mStockLevelBObject.QtyLY()
+                dSource.Rows.Item(3).Item("TOQty") = mStockLevelBObject.QtyAT()
 
                 ' "TOVAT" still finds the "TOVat" column because DataTable column lookup falls
                 ' back to a case-insensitive match.
-                dSource.Rows.Item(0).Item("TOVAT") = Format(mStockLevelBObject.ToTP(), "#0.00")
-                dSource.Rows.Item(1).Item("TOVAT") = Format(mStockLevelBObject.ToTY(), "#0.00")
-                dSource.Rows.Item(2).Item("TOVAT") = Format(mStockLevelBObject.ToLY(), "#0.00")
-                dSource.Rows.Item(3).Item("TOVAT") = Format(mStockLevelBObject.ToAT(), "#0.00")
+                dSource.Rows.Item(0).Item("TOVAT") = mStockLevelBObject.ToTP()
+                dSource.Rows.Item(1).Item("TOVAT") = mStockLevelBObject.ToTY()
+                dSource.Rows.Item(2).Item("TOVAT") = mStockLevelBObject.ToLY()
+                dSource.Rows.Item(3).Item("TOVAT") = mStockLevelBObject.ToAT()
 
             Else
                 ' This is for a collection of stock objects
@@ -606,16 +613,16 @@ Partial Public Class StockDetailsPerBin
                 Next
 
                 'set all totals fields in the turnover control
-                dSource.Rows.Item(0).Item("TOQty") = Format(totalTP, "#0.00")
-                dSource.Rows.Item(1).Item("TOQty") = Format(totalTY, "#0.00")
-                dSource.Rows.Item(2).Item("TOQty") = Format(totalLY, "#0.00")
-                dSource.Rows.Item(3).Item("TOQty") = Format(totalAT, "#0.00")
+                dSource.Rows.Item(0).Item("TOQty") = totalTP
+                dSource.Rows.Item(1).Item("TOQty") = totalTY
+                dSource.Rows.Item(2).Item("TOQty") = totalLY
+                dSource.Rows.Item(3).Item("TOQty") = totalAT
 
 
-                dSource.Rows.Item(0).Item("TOVat") = Format(toTP, "#0.00")
-                dSource.Rows.Item(1).Item("TOVat") = Format(toTY, "#0.00")
-                dSource.Rows.Item(2).Item("TOVat") = Format(toLY, "#0.00")
-                dSource.Rows.Item(3).Item("TOVat") = Format(toAT, "#0.00")
+                dSource.Rows.Item(0).Item("TOVat") = toTP
+                dSource.Rows.Item(1).Item("TOVat") = toTY
+                dSource.Rows.Item(2).Item("TOVat") = toLY
+                dSource.Rows.Item(3).Item("TOVat") = toAT
             End If
         End If
 
