@@ -2,10 +2,9 @@ Public Class StockGroupBy
     Inherits System.Windows.Forms.UserControl
 
     ''' <summary>
-    ''' Starts as Nothing even though None is checked by default, so GroupBy returns Nothing until a
-    ''' button is clicked or a value is set.
+    ''' Starts as None to match the None button, which is checked by default.
     ''' </summary>
-    Private Grouping As String
+    Private Grouping As String = "None"
 
     Public Sub New()
         MyBase.New()
@@ -17,8 +16,11 @@ Public Class StockGroupBy
             Return Grouping
         End Get
         Set(ByVal Value As String)
-            ' Setting this does not move the radio buttons.
+            ' Setting this also moves the radio buttons to match.
             Grouping = Value
+            rbNoGrouping.Checked = (Value = "None")
+            rbCategory.Checked = (Value = "Category")
+            rbBin.Checked = (Value = "Bin")
         End Set
     End Property
 
