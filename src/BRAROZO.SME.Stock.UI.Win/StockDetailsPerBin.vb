@@ -156,13 +156,13 @@ Partial Public Class StockDetailsPerBin
         StockCodeDesc1.setStockBO = mStockBObject
         StockCodeDesc1.LoadStockCode()
 
+        'set up the decimal precision, which the level boxes format their values to
+        StockDP1.setStockBO = mStockBObject
+        StockDP1.LoadStockDP()
+
         'load stock levels
         StockLevels1.setStockLevelBO = mStockLevelBObject
         StockLevels1.LoadStockLevels()
-
-        'set up the decimal precision
-        StockDP1.setStockBO = mStockBObject
-        StockDP1.LoadStockDP()
 
         'load stock pricing
         StockPrices1.setStockBO = mStockBObject

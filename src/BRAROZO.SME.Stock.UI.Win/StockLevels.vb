@@ -125,28 +125,34 @@ Public Class StockLevels
         'Lead Time
         If mStockLevelBObject IsNot Nothing Then
             ' The business object is typed Object, so these members are late-bound and resolved
-            ' only at run time. "#0.00" shows 5 as "5.00" and 0.5 as "0.50".
-            Me.txtLeadTime.Text = Format(mStockLevelBObject.LeadTime, "#0.00")
+            ' only at run time. The format keeps at least two decimals (5 shows as "5.00" and 0.5
+            ' as "0.50"), and more when the quantity decimal places are higher.
+            Me.txtLeadTime.Text = Format(mStockLevelBObject.LeadTime, QtyFormat())
 
             'Reorder Level
-            Me.txtReorderLevel.Text = Format(mStockLevelBObject.ReorderLevel, "#0.00")
+            Me.txtReorderLevel.Text = Format(mStockLevelBObject.ReorderLevel, QtyFormat())
 
             'Minimum Level
-            Me.txtMinLevel.Text = Format(mStockLevelBObject.MinLevel, "#0.00")
+            Me.txtMinLevel.Text = Format(mStockLevelBObject.MinLevel, QtyFormat())
 
             'Maximum level
-            Me.txtMaxLevel.Text = Format(mStockLevelBObject.MaxLevel, "#0.00")
+            Me.txtMaxLevel.Text = Format(mStockLevelBObject.MaxLevel, QtyFormat())
 
             'Current Level
-            Me.txtCurrentLevel.Text = Format(mStockLevelBObject.CurrentLevel, "#0.00")
+            Me.txtCurrentLevel.Text = Format(mStockLevelBObject.CurrentLevel, QtyFormat())
         End If
 
         ' The flags are cleared after loading, so loaded values are not checked until the user
         ' types in a box.
         minLevelValidate = False
         maxLevelValidate = False
+        reorderLevelValidate = False
 
     End Sub
+
+    Private Function QtyFormat() As String
+        Return "#0." & New String("0"c, Math.Max(2, dpQty))
+    End Function
 
     Private Sub txtReorderLevel_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtReorderLevel.Leave
         ValidateReorderLevel()

@@ -182,4 +182,52 @@ Public Class StockUIWinTests
         Assert.Equal(11.49, stock("WID04").SalePrice)
     End Sub
 
+    <Fact>
+    Public Sub StockPerBinScreenShowsLevelsAndTurnoverToTheItemsDecimalPlaces()
+        Dim engine As appEngine = NewEngine("Stock Places Ltd")
+        Dim connect As String = engine.ConnectionBroker
+        Dim item As New cStock(connect)
+        item.Code = "WID05"
+        item.Description = "Spring"
+        item.DPPrices = 3
+        item.DPQuantity = 3
+        item.Save()
+        Dim level As New cStockLevel(connect)
+        level.Bin = engine.GetBin("Default bin")
+        level.StockID = item.StockID
+        level.MinLevel = 1.234
+        level.QtyTP = 1.234
+        level.ToTP = 2.345
+        level.Save()
+
+        Using main As New Form
+            main.IsMdiContainer = True
+            Dim toolbars As New UltraToolbarsManager
+            toolbars.DockWithinContainer = main
+            Call New CommonStockFuncs(engine).LoadStockToolbar(toolbars.Toolbars.AddToolbar("Standard"), toolbars, CommonStockFuncs.FormType.ListView)
+            main.Show()
+            OneWindowsManager.StartAfresh()
+            Dim manager As New finWindowsManager(main)
+            Try
+                ' Opened as a double-click on the item's bin row opens it.
+                Dim levels As New cStockLevelList
+                levels.PopulateByItem(connect, item.StockID)
+                Dim screen As New StockDetailsPerBin(connect)
+                screen.WindowsManager = manager
+                screen.setAppEngine = engine
+                screen.setStockBO = item
+                screen.setStockLevelBO = levels(0)
+                screen.Dock = DockStyle.Fill
+                manager.CreateForm(screen, "Stock", "Stock Item: WID05 Bin: Default bin", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, item.StockID & "/" & level.Bin.BinID, DuplicateFormTypes.Normal)
+                Application.DoEvents()
+
+                Assert.Equal("1.234", screen.StockLevels1.Controls.Find("txtMinLevel", True)(0).Text)
+                Assert.Equal("1.234", screen.grdTurnover.Rows(0).Cells("TOQty").Text)
+                Assert.Equal("2.345", screen.grdTurnover.Rows(0).Cells("TOVat").Text)
+            Finally
+                manager.Dispose()
+            End Try
+        End Using
+    End Sub
+
 End Class
