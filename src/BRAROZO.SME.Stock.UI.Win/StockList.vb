@@ -215,6 +215,7 @@ Partial Public Class StockList
     End Sub
 
     Private Sub grdStockRecs_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles grdStockRecs.DoubleClick
+        If Me.grdStockRecs.ActiveRow Is Nothing Then Exit Sub
         selectItemListView()
         m_Events.FireStockOpenItemEvent()
     End Sub
