@@ -51,6 +51,7 @@ Public Class StockListDropDown
 
                 ' AllowNonStockItem is read here and in RefreshList, so set it before assigning
                 ' the engine or the non-stock row never appears.
+                Me.stockList.Clear()
                 Me.stockList.Populate(Me.connectionString)
                 If Me.AllowNonStockItem Then
                     Dim stockItem As New cStock
