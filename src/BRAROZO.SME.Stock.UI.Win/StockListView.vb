@@ -203,11 +203,11 @@ Public Class StockListView
     End Sub
 
     ''' <summary>
-    ''' Whichever header is clicked, the sort is on column 0, so each click reverses the code
+    ''' The sort is on the clicked column, so each click on the same header reverses its
     ''' order.
     ''' </summary>
     Private Sub lvwStockRecs_ColumnClick(ByVal sender As Object, ByVal e As System.Windows.Forms.ColumnClickEventArgs) Handles lvwStockRecs.ColumnClick
-        SortList(0)
+        SortList(e.Column)
     End Sub
 
     ''' <summary>
@@ -308,10 +308,10 @@ Public Class StockListView
                 ' The selection count check above guarantees a non-Nothing result. With
                 ' several rows selected, only the last selected one opens.
                 objStock = GetSelectedItem(False)
-                StockLevelList.PopulateByItem(connectionString, objStock.StockID)
+                objStockLevelList.PopulateByItem(connectionString, objStock.StockID)
 
                 objStockDetails.setStockBO = objStock
-                objStockDetails.setStockLevelBO = StockLevelList
+                objStockDetails.setStockLevelBO = objStockLevelList
 
                 'add the form to the windows manager and the main form.
                 If Not m_oForms.OpenForm(CStr(objStock.StockID), "", BRAROZO.SME.DuplicateFormTypes.None) Then
