@@ -328,9 +328,10 @@ Public Class StockMovements
 
                 If e.Handled = False Then
                     ' Counts the digits after the point. For text 12.34, InStr gives 3 and Len
-                    ' gives 5, so there are 2 digits; with DP 2 any further character is refused.
+                    ' gives 5, so there are 2 digits; with DP 2 any further character other than
+                    ' a control key such as backspace is refused.
                     Dim iDP As Integer = InStr(grdStockMoves.ActiveCell.Text, ".")
-                    If iDP > 0 Then
+                    If iDP > 0 AndAlso Not IsDBNull(grdStockMoves.ActiveRow.Cells("DP").Value) AndAlso Not Char.IsControl(e.KeyChar) Then
                         If Len(grdStockMoves.ActiveCell.Text) - iDP = grdStockMoves.ActiveRow.Cells("DP").Value Then
                             e.Handled = True
                         End If
@@ -594,6 +595,7 @@ Public Class StockMovements
         ' the SalePrice
 
         Dim stock As New cStock
+        Dim unit As Codes.cStockUnit
 
 
         If Not Me.ParentForm Is Nothing Then
@@ -601,13 +603,17 @@ Public Class StockMovements
                 m_oForms = New Financials.Win.WinManager.finWindowsManager(Me.ParentForm.ParentForm)
             End If
             If m_oFuncs.checkIfActive(Me.ParentForm, Me.ParentForm.ParentForm, m_oForms) Then
-                ' Refreshing updates the row's stock object. StockItemSelectedHandler then refills
-                ' the row from the drop-down's current item.
+                ' Refreshing updates the row's stock object. The row's description, unit, decimal
+                ' places and bins are then taken from that same object.
                 If grdStockMoves.ActiveRow.Cells("Stock ID").Value IsNot DBNull.Value Then
                     stock = CType(grdStockMoves.ActiveRow.Cells("Stock ID").Value, cStock)
                     stock.Refresh()
 
-                    StockItemSelectedHandler()
+                    grdStockMoves.ActiveRow.Cells("Description").Value = stock.Description
+                    unit = appBookkeeping.GetStockUnit(stock.UnitCode.Code)
+                    grdStockMoves.ActiveRow.Cells("Unit").Value = If(unit Is Nothing, "", unit.Unit)
+                    grdStockMoves.ActiveRow.Cells("DP").Value = stock.DPQuantity
+                    populateBinList(stock)
                 End If
             End If
         End If
@@ -620,7 +626,9 @@ Public Class StockMovements
                 m_oForms = New Financials.Win.WinManager.finWindowsManager(Me.ParentForm.ParentForm)
             End If
             If m_oFuncs.checkIfActive(Me.ParentForm, Me.ParentForm.ParentForm, m_oForms) Then
-                populateBinList(CType(grdStockMoves.ActiveRow.Cells("Stock ID").Value, cStock))
+                If grdStockMoves.ActiveRow.Cells("Stock ID").Value IsNot DBNull.Value Then
+                    populateBinList(CType(grdStockMoves.ActiveRow.Cells("Stock ID").Value, cStock))
+                End If
             End If
         End If
 
@@ -670,7 +678,7 @@ Public Class StockMovements
                     If Not DoNotSave() Then
 
                         Call SaveData(False)
-                        m_CloseForm = True
+                        m_CloseForm = Not errorSaving
 
                     End If
                 Else
@@ -708,7 +716,7 @@ Public Class StockMovements
                     End If
                 End If
 
-                If grdStockMoves.Rows.Count > 0 Then
+                If grdStockMoves.Rows.Count > 0 And ChangesMade = False Then
                     ResetForm()
 
                 End If
@@ -732,6 +740,7 @@ Public Class StockMovements
                 ' m_CancelForm silences the validation messages in grdStockMoves_Error while the
                 ' rows are removed.
                 ResetForm()
+                m_CancelForm = False
 
             End If
         End If
@@ -912,10 +921,10 @@ Public Class StockMovements
                 If row.Cells("Quantity").Text.Trim.Length > 0 Then
 
                     Try
-                        ' CInt rounds, so a quantity of 0.4 counts as zero and is rejected. A
+                        ' Only a quantity of exactly zero is rejected, so 0.4 is accepted. A
                         ' value beyond the Int32 range throws into the Catch below. Any other
                         ' non-zero value, negative included, goes on to the bin check.
-                        If CInt(row.Cells("Quantity").Text.Trim) <> 0 Then
+                        If CInt(row.Cells("Quantity").Text.Trim) <> 0 Or CDbl(row.Cells("Quantity").Text.Trim) <> 0 Then
                             ' A bin passes only if its text is non-blank and appBookkeeping.GetBin
                             ' finds it by that text.
                             If row.Cells("Bin").Text.Trim.Length = 0 Or appBookkeeping.GetBin(row.Cells("Bin").Text.Trim) Is Nothing Then

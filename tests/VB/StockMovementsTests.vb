@@ -138,4 +138,41 @@ Public Class StockMovementsTests
         Assert.Equal(engine.GetBin("Back shelf").BinID, CInt(Scalar(engine, "SELECT BinID FROM tblBinStock WHERE StockID = (SELECT StockID FROM tblStock WHERE StockCode = 'NUT')")))
     End Sub
 
+    <Fact>
+    Public Sub ReceiveGoodsSaveAndNewPostsAQuantityBelowOneHalf()
+        Dim engine As appEngine = NewEngine("Stock Halves Ltd")
+        Dim connect As String = engine.ConnectionBroker
+        Dim item As New cStock(connect)
+        item.Code = "WIRE"
+        item.Description = "Wire"
+        item.DPQuantity = 2
+        item.Save()
+        Dim level As New cStockLevel(connect)
+        level.Bin = engine.GetBin("Default bin")
+        level.StockID = item.StockID
+        level.Save()
+
+        Dim seen As New List(Of String)
+        Using main As Form = StockMovementsTests.Main(engine), answer As Timer = AnswerOK(seen)
+            Dim manager As New finWindowsManager(main)
+            Try
+                Dim screen As New StockMovements
+                screen.setAppEngine = engine
+                screen.setFormType = "IN"
+                screen.WindowsManager = manager
+                Dim grid As UltraGrid = Open(manager, screen, "Receive Goods")
+                Dim row As UltraGridRow = grid.Rows(0)
+                GridScreensTests.Type(grid, row.Cells("Code"), "WIRE")
+                GridScreensTests.Type(grid, row.Cells("Quantity"), "0.4")
+                Assert.Equal("Default bin", row.Cells("Bin").Text)
+                main.Controls.Cast(Of Control)().SelectMany(Function(area) area.Controls.OfType(Of ToolStrip)()).SelectMany(Function(strip) strip.Items.Cast(Of ToolStripItem)()).Single(Function(i) i.Text = "Save and New").PerformClick()
+                Assert.False(screen.errorSaving)
+            Finally
+                manager.Dispose()
+            End Try
+        End Using
+        Assert.Empty(seen)
+        Assert.Equal(0.4, CDbl(Scalar(engine, "SELECT CurrentLevel FROM tblBinStock WHERE StockID = " & item.StockID)), 6)
+    End Sub
+
 End Class
