@@ -82,6 +82,10 @@ Partial Public Class FinApp
                 ' Cancelling keeps the previous group selected. m_LastGroup is left unchanged, so
                 ' every later attempt to enter Nominal asks for the password again.
                 e.Cancel = True
+                m_CurrentCategory = m_LastGroup
+                If Not Me.m_oForms Is Nothing Then
+                    BRAROZO.SME.Financials.Win.WinManager.finWindowsManager.m_CurrentCategory = m_CurrentCategory
+                End If
             End If
 
         End If
