@@ -203,6 +203,9 @@ Partial Public Class FinApp
             If Me.m_oForms.OpenForm(glcs.NO_GUID, "Sales Invoice List") = False Then
                 SelectGroup(ExGroups.Customers)
                 Me.m_oForms.CreateForm(l, ExGroups.Customers, "Sales Invoice List")
+            Else
+                l.Dispose()
+                l = Nothing
             End If
         End If
 
@@ -300,6 +303,9 @@ Partial Public Class FinApp
             If Me.m_oForms.OpenForm(glcs.NO_GUID, "Purchase Invoice List") = False Then
                 SelectGroup(ExGroups.Suppliers)
                 Me.m_oForms.CreateForm(l, ExGroups.Suppliers, "Purchase Invoice List")
+            Else
+                l.Dispose()
+                l = Nothing
             End If
         End If
 
@@ -598,6 +604,9 @@ Partial Public Class FinApp
             ' AllowDuplicates; dispatch uses AllowDuplicateForms.
             If Me.m_oForms.OpenForm(glcs.NO_GUID, invStockIn.Name, DuplicateFormTypes.AllowDuplicates) = False Then
                 Me.m_oForms.CreateForm(invStockIn, ExGroups.Stock, "Receive Goods", , , , DuplicateFormTypes.AllowDuplicates)
+            Else
+                invStockIn.Dispose()
+                invStockIn = Nothing
             End If
         End If
 
@@ -616,6 +625,9 @@ Partial Public Class FinApp
             ' Uses the MDI variant of multi-open, unlike loadStockReceiveForm.
             If Me.m_oForms.OpenForm(glcs.NO_GUID, invStockOut.Name, DuplicateFormTypes.AllowDuplicateForms) = False Then
                 Me.m_oForms.CreateForm(invStockOut, ExGroups.Stock, "Dispatch Goods", , , , DuplicateFormTypes.AllowDuplicateForms)
+            Else
+                invStockOut.Dispose()
+                invStockOut = Nothing
             End If
         End If
     End Sub

@@ -40,6 +40,9 @@ Partial Public Class FinApp
             If Not m_oForms.OpenForm(nonguid.NO_GUID, codeTable.Name) Then
                 m_oForms.CreateForm(codeTable, ExGroups.Stock, "View Stock Codes", , , "Code Tables")
 
+            Else
+                codeTable.Dispose()
+                codeTable = Nothing
             End If
         End If
     End Sub
@@ -392,6 +395,7 @@ Partial Public Class FinApp
                     If Me.tStandardMenuBar.Tools.Exists(toolbarToColl.Key) Then
                         Me.tStandardMenuBar.Tools.Remove(toolbarToColl)
                     End If
+                    a = a - 1
                 End If
 
                 a = a + 1
@@ -618,6 +622,9 @@ Partial Public Class FinApp
             ' creating a second one.
             If Not m_oForms.OpenForm(nonguid.NO_GUID, oBankActivity.Name) Then
                 m_oForms.CreateForm(oBankActivity, ExGroups.Banks, "View Bank Account Activity", , , "NO GUID")
+            Else
+                oBankActivity.Dispose()
+                oBankActivity = Nothing
             End If
         End If
 
