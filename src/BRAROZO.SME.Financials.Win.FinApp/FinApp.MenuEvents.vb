@@ -330,7 +330,7 @@ Partial Public Class FinApp
     ''' <summary>
     ''' The sender must be an ArrayList holding the cCompany to migrate at index 0 and the company
     ''' number at index 1, which is converted with CInt. Any exception from these steps ends the
-    ''' handler without a message.
+    ''' handler and its message is shown to the user.
     ''' </summary>
     Private Sub GrabMigrationFile(ByVal sender As Object, ByVal e As EventArgs) Handles oRegisterComp.MigrationFileSelected
         Dim objAr As New ArrayList
@@ -359,7 +359,7 @@ Partial Public Class FinApp
             End If
 
         Catch ex As Exception
-
+            MsgBox("The company migration could not be completed." + Chr(13) + ex.Message, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "Migrate Company")
         End Try
     End Sub
 
