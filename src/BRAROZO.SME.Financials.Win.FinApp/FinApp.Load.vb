@@ -122,11 +122,11 @@ Partial Public Class FinApp : Inherits System.Windows.Forms.Form
             UltraStatusBar1.WrapText = False
             usbImagesPanel.Key = StatusBarPanels.DesktopDrive.ToString
             ' Widths are fractions of the form width at this point, before the saved size below is
-            ' applied. For a 1000 pixel form they come to 100, 400, 400 and 200, which is 110% of
-            ' the width in total.
+            ' applied. For a 1000 pixel form they come to 100, 300, 400 and 200, which is the full
+            ' width in total, as FinApp_Resize sets them.
             usbImagesPanel.Width = Convert.ToInt32(Me.Width * 0.1)
             usbGenPanel.Key = StatusBarPanels.DateTalk.ToString
-            usbGenPanel.Width = Convert.ToInt32(Me.Width * 0.4)
+            usbGenPanel.Width = Convert.ToInt32(Me.Width * 0.3)
             usbClientSyncModePanel.Key = StatusBarPanels.ClientSync.ToString
             usbClientSyncModePanel.Width = Convert.ToInt32(Me.Width * 0.4)
 
@@ -222,6 +222,7 @@ Partial Public Class FinApp : Inherits System.Windows.Forms.Form
             End If
 
             Dim LastCompany As String
+            LastCompany = myConfigRW.ReadXMLData("UserPreferences", "SelectPreviousCompany", 1)
             If RefreshApplication(False, False, True) Then
                 If connectionStringPart2 = "" Then
                     If LastCompany = "Y" Then
@@ -576,6 +577,9 @@ Partial Public Class FinApp : Inherits System.Windows.Forms.Form
                                 commonFuncs.Dispose()
                                 commonFuncs = Nothing
                             End If
+                        Else
+                            commonFuncs.Dispose()
+                            commonFuncs = Nothing
                         End If
                     End If
                 End If
