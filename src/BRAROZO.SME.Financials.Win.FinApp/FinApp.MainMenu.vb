@@ -691,7 +691,7 @@ Partial Public Class FinApp : Inherits System.Windows.Forms.Form
 
             If bDisableItems = True Then
                 VMenuTop.SharedProps.Enabled = False
-                Dim Tools As Infragistics.Win.UltraWinToolbars.ToolEnumerator = PMenuTop.Tools.GetEnumerator
+                Dim Tools As Infragistics.Win.UltraWinToolbars.ToolEnumerator = VMenuTop.Tools.GetEnumerator
                 Dim tool As Infragistics.Win.UltraWinToolbars.ButtonTool
                 Do While Tools.MoveNext
                     tool = Tools.Current
@@ -699,7 +699,7 @@ Partial Public Class FinApp : Inherits System.Windows.Forms.Form
                 Loop
             Else
                 VMenuTop.SharedProps.Enabled = True
-                Dim Tools As Infragistics.Win.UltraWinToolbars.ToolEnumerator = PMenuTop.Tools.GetEnumerator
+                Dim Tools As Infragistics.Win.UltraWinToolbars.ToolEnumerator = VMenuTop.Tools.GetEnumerator
                 Dim tool As Infragistics.Win.UltraWinToolbars.ButtonTool
                 Do While Tools.MoveNext
                     tool = Tools.Current
