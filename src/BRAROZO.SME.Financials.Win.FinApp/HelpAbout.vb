@@ -41,8 +41,9 @@ Public Class HelpAbout
     End Function
 
     Private Sub btnCopyright_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCopyright.Click
-        Dim cw As Copyright = New Copyright
-        cw.ShowDialog()
+        Using cw As Copyright = New Copyright
+            cw.ShowDialog()
+        End Using
     End Sub
 
 End Class
