@@ -49,12 +49,14 @@ Public Class RunDate
             Me.HelpProvider1.SetHelpNavigator(c, HelpNavigator.Topic)
         Next
 
-        dtRunDate.Value = appBookKeeping.RunDate
         ' The round trip through a short date string drops the time of day, so it compares equal
         ' to the combo's Date values, e.g. 14:30 becomes midnight.
         Me.lastRunDate = CDate(appBookKeeping.LastRunDate().ToShortDateString())
+        dtRunDate.Value = appBookKeeping.RunDate
         If dtRunDate.Value.Date = Now().ToShortDateString Then
             rbToday.Checked = True
+        ElseIf dtRunDate.Value.Date = lastRunDate Then
+            rbLastRunDate.Checked = True
         Else
             rbAnotherDate.Checked = True
         End If

@@ -28,6 +28,22 @@ Public Class FinAppTests
     End Sub
 
     ''' <summary>
+    ''' Run Date opened on a later day for a company whose run date is its last run date, as Save leaves them, has
+    ''' the last run date option chosen.
+    ''' </summary>
+    <Fact>
+    Public Sub RunDateChoosesTheLastRunDateItWasSavedWith()
+        Dim engine As appEngine = GridCompany.NewEngine("Run Date Ltd")
+        engine.RunDate = #1/15/2026#
+        engine.LastRunDate = #1/15/2026#
+        Using dialog As New BRAROZO.SME.Financials.Win.FinApp.RunDate
+            dialog.setAppEngine = engine
+            dialog.Show()
+            Assert.True(CType(dialog.Controls.Find("rbLastRunDate", True)(0), RadioButton).Checked)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' With no company the main window runs in Application.Run on its own thread, as Main runs it.
     ''' </summary>
     <Fact>
