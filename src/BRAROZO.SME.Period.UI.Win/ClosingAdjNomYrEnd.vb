@@ -439,11 +439,11 @@ Public Class ClosingAdjNomYrEnd
                         EnterOrTabKeyDown(e, Grid, False)
                     Else    ' Else last column: move to the first cell of the next row
                         If Not Grid.ActiveRow Is Nothing Then
+                            grdClosingAdj.PerformAction(Infragistics.Win.UltraWinGrid.UltraGridAction.ExitEditMode)
                             ' If Last Row, add another default new row
                             If Grid.ActiveRow.Index = m_JournalList.Count - 1 Then
                                 AddDefaultJELine()
                             End If
-                            grdClosingAdj.PerformAction(Infragistics.Win.UltraWinGrid.UltraGridAction.ExitEditMode)
                             grdClosingAdj.PerformAction(Infragistics.Win.UltraWinGrid.UltraGridAction.BelowCell)
                             grdClosingAdj.PerformAction(Infragistics.Win.UltraWinGrid.UltraGridAction.FirstCellInRow)
                             e.Handled = True
