@@ -125,7 +125,7 @@ Partial Public Class PeriodAdjuster
 
         lngDiff = DateDiff(DateInterval.Day, dtpDate, dtLastDate)
 
-        If lvItem.SubItems(3).Text = dtpDate.ToShortDateString Then Exit Sub
+        If lvItem.SubItems(3).Text = dtpDate.ToShortDateString Then DateTimePicker1.Visible = False : Exit Sub
 
         ' A result of zero is rejected too, so the end date must be strictly after the start date.
         If dtpDate.CompareTo(dtPrevDate) < 1 Then
@@ -142,8 +142,8 @@ Partial Public Class PeriodAdjuster
             lvItem.SubItems(3).Text = DateTimePicker1.Value.ToShortDateString
             lvItem.SubItems(4).Text = (DateDiff(DateInterval.Day, dtPrevDate, dtpDate) + 1).ToString
 
-            ' The gap is spread evenly and rounded: a gap of 100 over 3 periods gives 33.
-            lngDays = CInt(lngDiff / lngDays)
+            ' The gap is spread evenly and rounded down: a gap of 100 over 3 periods gives 33.
+            lngDays = CInt(lngDiff \ lngDays)
 
             ' this ensures that subsequent periods dates are recalculated with correct days in between
             For lngCount = lvItem.Index + 1 To ListView1.Items.Count - 1
@@ -154,7 +154,7 @@ Partial Public Class PeriodAdjuster
                 ListView1.Items(lngCount).SubItems(2).Text = dtNextDate.ToShortDateString
 
                 If lngCount < ListView1.Items.Count - 1 Then
-                    ListView1.Items(lngCount).SubItems(3).Text = dtNextDate.AddDays(lngDays).ToShortDateString
+                    ListView1.Items(lngCount).SubItems(3).Text = dtNextDate.AddDays(lngDays - 1).ToShortDateString
                     ListView1.Items(lngCount).SubItems(4).Text = lngDays.ToString
                 Else
                     ' The final period keeps the year-end date and takes whatever days the

@@ -97,6 +97,7 @@ Public Class PeriodAdjuster2
         Dim sngNoOfItemstoAdjust As Integer = (ListView1.Items.Count - lvItem.Index - 1)
         Dim sngDaysDifference As Long = DateDiff(DateInterval.Day, selectedDate, nextPeriodNoDate)
         If lvItem.SubItems(3).Text = selectedDate.ToShortDateString Then 'if no change made to existing end date
+            DateTimePicker1.Visible = False
             Exit Sub
         End If
         ' A CompareTo result below 1 means the date is the same as or before the start date.
