@@ -164,6 +164,7 @@ Partial Public Class PeriodEnd
                         CheckDialogResult = MsgBox("Backup was not successful, do you still wish to perform a period end?", _
                                                     MsgBoxStyle.OKCancel, "Backup not completed")
                     End If
+                    f.Dispose()
                 End If
                 If CheckDialogResult = MsgBoxResult.OK Then
                     Me.Cursor = Cursors.WaitCursor
@@ -228,6 +229,7 @@ Partial Public Class PeriodEnd
                     chkPurchase.Checked = False
                     chkSales.Checked = False
                     chkStock.Checked = False
+                    CheckAllPeriodsComplete()
                 End If
             End If
         Else

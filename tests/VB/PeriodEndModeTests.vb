@@ -48,4 +48,37 @@ Partial Public Class PeriodUIWinTests
         Assert.Equal(0, Count(engine.ConnectionBroker, "SELECT COUNT(*) FROM tblPeriod WHERE NominalPeriodEnd <> 0"))
     End Sub
 
+    <Fact>
+    Public Sub PeriodEndOfTheLastOpenPeriodTurnsPerformOff()
+        Dim engine As appEngine = NewEngine("Last Period Ltd")
+        engine.LookupCodes.Counters.ConnectionBroker = engine.ConnectionBroker
+        engine.LookupCodes.Counters.Initialise()
+        ' Every ledger of the year is closed but the sales ledger of the first period.
+        Dim year As New BRAROZO.SME.Period.cPeriodList
+        year.Populate(engine.ConnectionBroker)
+        For Each p As BRAROZO.SME.Period.cPeriod In year
+            p.SalesPeriodEnd = p.PeriodNo <> 1
+            p.PurchasePeriodEnd = True
+            p.NominalPeriodEnd = True
+            p.StockPeriodEnd = True
+            p.Save()
+        Next
+        engine = New appEngine(engine.ConnectionBroker, True)
+
+        Dim answers As New Queue(Of DialogResult)(New DialogResult() {DialogResult.Yes, DialogResult.No, DialogResult.OK})
+        Using form As New Form
+            Dim screen As New PeriodEnd(engine)
+            form.Controls.Add(screen)
+            form.Show()
+            Dim perform As Button = Find(Of Button)(screen, "btnNext")
+            Assert.True(perform.Enabled)
+            Find(Of CheckBox)(screen, "chkSales").Checked = True
+            Dim answer As Timer = AnswerBoxes(answers)
+            perform.PerformClick()
+            answer.Stop()
+            Assert.Equal(0, answers.Count)
+            Assert.False(perform.Enabled)
+        End Using
+    End Sub
+
 End Class
