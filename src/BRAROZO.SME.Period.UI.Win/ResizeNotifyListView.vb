@@ -36,8 +36,8 @@ Public Class ResizeNotifyListView
 
     'Code creates a NMHDR structure from .h file
     Private Structure NMHDR
-        Friend hWndFrom As Integer
-        Friend idfrom As Integer
+        Friend hWndFrom As IntPtr
+        Friend idfrom As IntPtr
         Friend code As Integer
     End Structure
 
@@ -71,12 +71,12 @@ Public Class ResizeNotifyListView
     Protected Overrides Sub WndProc(ByRef m As Message)
 
 
-        ' An exception from the base handler is swallowed, and no event is raised for that
-        ' message.
+        ' An exception from the base handler is passed on to the caller, and no event is raised
+        ' for that message.
         Try
             MyBase.WndProc(m)
         Catch e As Exception
-            Return
+            Throw
         End Try
 
 
