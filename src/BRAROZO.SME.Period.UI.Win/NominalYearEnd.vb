@@ -134,6 +134,7 @@ Public Class NominalYearEnd
                             bOK = False
                         End If
                     End If
+                    oBackupShell.Dispose()
                 End If
             Else
                 bOK = False

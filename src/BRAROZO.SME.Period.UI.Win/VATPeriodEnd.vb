@@ -136,6 +136,7 @@ Public Class VATPeriodEnd
                             bOK = False
                         End If
                     End If
+                    oBackupShell.Dispose()
                 End If
             Else
                 bOK = False
