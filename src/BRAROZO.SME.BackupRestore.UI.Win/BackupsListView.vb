@@ -133,6 +133,7 @@ Public Class BackupsListView
             blnDBFileExists = True
             blnFileMoved = False
             lngDBID = 0
+            lngFileSize = 0
             blnDBFileMovedOverwritten = False
             blnFileMoved = False
             If File.Exists(BackupDetail.FilePath) Then
@@ -231,8 +232,8 @@ Public Class BackupsListView
 
                 If MessageBox.Show("Restore datafile '" & m_FileToRestore & "'?", "Restore Datafile", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                     'Do restore on this file
-                    Dim restoreObject As New Restore
-                    Dim backupObject As New Backup
+                    Dim restoreObject As Restore = Nothing
+                    Dim backupObject As Backup = Nothing
 
                     If m_AppEngine Is Nothing Then
                         MsgBox("Restore operation failed. Please restart Bookkeeping and try again.", MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation, "Restore Failed!")

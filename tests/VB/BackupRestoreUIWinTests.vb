@@ -65,6 +65,19 @@ Public Class BackupRestoreUIWinTests
 
                 Assert.True(IO.File.Exists(dir & "Backup/Books.FBF"))
                 Assert.Equal(DialogResult.OK, screen.DialogResult)
+
+                ' A later backup whose file has gone since is listed with no size, not with the size of the row before it.
+                destination.Text = (dir & "Backup/Gone.FBF").Replace("/"c, "\"c)
+                closer.Start()
+                CType(screen.Controls.Find("btnBackup", True)(0), Button).PerformClick()
+                closer.Stop()
+                IO.File.Delete(dir & "Backup/Gone.FBF")
+                Dim list As BRAROZO.SME.BackupRestore.UI.Win.BackupsListView = CType(screen.Controls.Find("BackupsListView1", True)(0), BRAROZO.SME.BackupRestore.UI.Win.BackupsListView)
+                list.RefreshList()
+                Dim rows As ListView = CType(list.Controls.Find("lvPrevBackups", True)(0), ListView)
+                Assert.Equal(2, rows.Items.Count)
+                Assert.NotEqual("0", rows.Items(0).SubItems(4).Text)
+                Assert.Equal("0", rows.Items(1).SubItems(4).Text)
             End Using
         Finally
             If savedPreferences Is Nothing Then IO.File.Delete(preferences) Else IO.File.WriteAllText(preferences, savedPreferences)
