@@ -73,8 +73,8 @@ Public Class RestoreAfterDisaster
         End With
 
         If dlgResult = DialogResult.OK Then
-            ' With no engine set, the prompt warns that the current company will be closed.
-            If m_AppEngine Is Nothing Then
+            ' With an engine set, the prompt warns that the current company will be closed.
+            If m_AppEngine IsNot Nothing Then
                 msgResult = MsgBox("By restoring this file, you will be closing down the current company." & Chr(13) & Chr(10) & _
                  "Do you wish to continue?", MsgBoxStyle.YesNo, "Recover Damaged/Deleted Database")
             Else
@@ -87,6 +87,7 @@ Public Class RestoreAfterDisaster
                 Me.txtPathFilename.Text = openFD.FileName
             End If
         End If
+        openFD.Dispose()
     End Sub
 
     Private Sub btnRestore_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRestore.Click
