@@ -199,6 +199,14 @@ Partial Public Class Tools
         m_SuperCollection.Add(pButton, eButtonKey.ToString)
     End Sub
 
+    Private Function IsKeyInButtonColl(ByVal pColl As Collection, ByVal sKey As String) As Boolean
+        Dim pTool As ButtonTool
+        For Each pTool In pColl
+            If Not pTool Is Nothing AndAlso pTool.Key = sKey Then Return True
+        Next
+        Return False
+    End Function
+
     Public Function CreateMyToolbar(ByVal pButtonToolColl As Collection, ByVal pNewButtonTool As ButtonTool, ByVal pNewPopupButtonToolColl As Collection, ByVal pToolbar As UltraToolbar, ByVal pToolbarManager As UltraToolbarsManager) As UltraToolbar
 
         Dim bFirst As Boolean = True
@@ -264,7 +272,7 @@ Partial Public Class Tools
                 End If
 
                 ' A key already shown directly on the toolbar is not repeated inside the popup.
-                If Not pToolbar.Tools.Exists(pNewPopupButtonTool.Key) Then
+                If Not IsKeyInButtonColl(pButtonToolColl, pNewPopupButtonTool.Key) Then
                     NewSuperPopup.Tools.AddTool(pNewPopupButtonTool.Key)
                 End If
 
