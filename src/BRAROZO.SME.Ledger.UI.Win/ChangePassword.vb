@@ -31,6 +31,11 @@ Public Class ChangePassword
         AddHandler BRAROZO.SME.Financials.Win.Events.Events.OnContinue, AddressOf [Continue]
     End Sub
 
+    Private Sub ChangePassword_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        RemoveHandler BRAROZO.SME.Financials.Win.Events.Events.OnActionCancelled, AddressOf ActionCancelled
+        RemoveHandler BRAROZO.SME.Financials.Win.Events.Events.OnContinue, AddressOf [Continue]
+    End Sub
+
 #End Region
 
 #Region "Properties"
@@ -221,6 +226,10 @@ Public Class ChangePassword
         txtConfirmPassword.CausesValidation = False
         Successful = False
     End Sub
+
+    Private Sub txtEnterOldPassword_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtEnterOldPassword.Enter
+        txtConfirmPassword.CausesValidation = True
+    End Sub
 #End Region
 
 #Region "Func - Public - CheckStepIsComplete"
@@ -301,13 +310,14 @@ Public Class ChangePassword
                         txtNewPassword.Text = ""
                         txtConfirmPassword.Text = ""
 
+                        Exit Function
+
                     End If
                 End If
 
 
-                ' This can be reached after a failed verification has just cleared the new and
-                ' confirm boxes. A blank old password then makes all three blank, and the step is
-                ' accepted.
+                ' A failed verification leaves the function above, so all three blank here means
+                ' nothing was entered, and the step is accepted.
                 If txtEnterOldPassword.Text = "" And txtNewPassword.Text = "" And txtConfirmPassword.Text = "" Then
                     NoAlterationsMade = True
                     bContinue = True
