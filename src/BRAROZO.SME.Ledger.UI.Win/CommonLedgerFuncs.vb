@@ -149,8 +149,9 @@ Public Class CommonLedgerFuncs
         ' Add the necessary tools to the new toolbar from the ToolsToInsert collection
         ' in which the required tools were added
         Dim newPopups As Infragistics.Win.UltraWinToolbars.ButtonTool
-        ' ToolsToInsert is never cleared here, so every Load call on the same instance appends
-        ' to the tools that earlier calls added.
+        ' ToolsToInsert starts empty on every Load call, so earlier calls add nothing to it.
+        ToolsToInsert = New Microsoft.VisualBasic.Collection
+        newPopupButtonsToInsertColl = New Microsoft.VisualBasic.Collection
         For Each newPopups In newToolsToInsertColl
             If IsNominalToolbarItem(newPopups.Key, Form) Then ToolsToInsert.Add(newPopups, , , )
 
@@ -213,8 +214,10 @@ Public Class CommonLedgerFuncs
         ' Add the necessary tools to the new toolbar from the ToolsToInsert collection
         ' in which the required tools were added
         Dim newPopups As Infragistics.Win.UltraWinToolbars.ButtonTool
-        ' This appends to the same instance-level ToolsToInsert as LoadNominalToolbar, so both
-        ' loaders share one accumulating list per instance.
+        ' This fills the same instance-level ToolsToInsert as LoadNominalToolbar, starting
+        ' from an empty list on every call.
+        ToolsToInsert = New Microsoft.VisualBasic.Collection
+        newPopupButtonsToInsertColl = New Microsoft.VisualBasic.Collection
         For Each newPopups In newToolsToInsertColl
             If IsNomRatesToolbarItem(newPopups.Key, Form) Then ToolsToInsert.Add(newPopups, , , )
 

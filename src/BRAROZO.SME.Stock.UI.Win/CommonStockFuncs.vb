@@ -39,8 +39,7 @@ Public Class CommonStockFuncs
 
     Private ToolsToInsert As New Collection
     ''' <summary>
-    ''' This is the same collection LoadStockToolbar appends to, so replacing it changes what
-    ''' gets inserted.
+    ''' This is the collection LoadStockToolbar fills, starting from an empty list on every call.
     ''' </summary>
     Public Property collToolsToInsert() As Collection
         Get
@@ -74,6 +73,8 @@ Public Class CommonStockFuncs
         ' Every stock button is fetched once, then filtered by review mode and screen type.
         Dim allHavingToolsColl As Collection = toolClass.CreateStockButtons(False, False)
         Dim toolsCorrect As Boolean
+        ToolsToInsert = New Collection
+        newPopupButtonsToInsertColl = New Collection
 
         For Each tool As Infragistics.Win.UltraWinToolbars.ButtonTool In allHavingToolsColl
             toolsCorrect = True
