@@ -459,9 +459,9 @@ Public Class DepreciationAdjuster
 
         ' Set display layout of depreciation accounts
         UltraGrid1.DisplayLayout.AutoFitColumns = True
-        ' Rate is made read-only here and the later Rate block does not change that, so
-        ' Adjustment is the only column left editable.
-        UltraGrid1.DisplayLayout.Bands(0).Columns("Rate").CellActivation = Infragistics.Win.UltraWinGrid.Activation.NoEdit
+        ' Rate is made editable here and the later Rate block does not change that, so
+        ' Rate and Adjustment are the columns left editable.
+        UltraGrid1.DisplayLayout.Bands(0).Columns("Rate").CellActivation = Infragistics.Win.UltraWinGrid.Activation.AllowEdit
 
         With UltraGrid1.DisplayLayout.Bands(0).Columns("Code")
             .Header.VisiblePosition = 0
