@@ -27,7 +27,7 @@ Partial Class FixedAssetsPartnerships
         '
         'grdCodes
         '
-        Me.grdCodes.Cursor = System.Windows.Forms.Cursors.SizeAll
+        Me.grdCodes.Cursor = System.Windows.Forms.Cursors.Default
         Me.grdCodes.DisplayLayout.Override.AllowDelete = Infragistics.Win.DefaultableBoolean.[False]
         Me.grdCodes.Dock = System.Windows.Forms.DockStyle.Fill
         Me.grdCodes.Location = New System.Drawing.Point(0, 28)
