@@ -422,13 +422,15 @@ Public Class FixedAssetsPartnerships
             End If
             If m_oFuncs.checkIfActive(Me.ParentForm, Me.ParentForm.ParentForm, m_oForms) Then
                 SaveData(False)
-                ' After saving, the panel is reset to a blank new set, and new default codes are
-                ' proposed against the accounts just saved.
-                nomSet = 0
-                nameEntered = ""
-                txtName.Text = ""
-                LoadAccountDetails()
-                ChangesMade = False
+                If errorSaving = False Then
+                    ' After saving, the panel is reset to a blank new set, and new default codes are
+                    ' proposed against the accounts just saved.
+                    nomSet = 0
+                    nameEntered = ""
+                    txtName.Text = ""
+                    LoadAccountDetails()
+                    ChangesMade = False
+                End If
                 errorSaving = False
             End If
         End If
@@ -456,9 +458,7 @@ Public Class FixedAssetsPartnerships
 
                 If m_oFuncs.checkIfActive(Me.ParentForm, Me.ParentForm.ParentForm, m_oForms) Then
                     SaveData(False)
-                End If
-                If errorSaving = False Then
-                    closeForm = True
+                    closeForm = (errorSaving = False)
                 End If
             End If
             errorSaving = False
@@ -567,7 +567,9 @@ Public Class FixedAssetsPartnerships
         Else                                        ' no existing Accounts in FA/Partners
 
             ' gets sensible default depending on whether using co or CIPFA chart
-            lowCode = CStr(Integer.Parse(getInitialCode(group, subGroup)))      ' get default setting for sub-group nominal from charts.mdb
+            Dim initialCode As String = getInitialCode(group, subGroup)
+            If String.IsNullOrEmpty(initialCode) Then Return ""
+            lowCode = CStr(Integer.Parse(initialCode))      ' get default setting for sub-group nominal from charts.mdb
 
             If appBookkeeping.ChartType = ChartTypeEnum.Industry Then
                 testInt = Integer.Parse(lowCode) + 1                           ' get next available company code
@@ -597,7 +599,7 @@ Public Class FixedAssetsPartnerships
         iUBound = nomList.Count
         ' The loop stops at the first problem found, and only one message is shown. A blank code
         ' is reported before a duplicate, and a duplicate before a blank name.
-        While Not (i = iUBound - 1 Or bMissingAnalCode Or bDuplicatedAnalCode Or bDupDesc)
+        While Not (i = iUBound Or bMissingAnalCode Or bDuplicatedAnalCode Or bDupDesc)
             nomChk = nomList.Item(i)
             ' An unsaved account (ID 0) is a duplicate if any account already has its code. A
             ' saved account is a duplicate only if its code belongs to a different account.
@@ -607,6 +609,11 @@ Public Class FixedAssetsPartnerships
                     If Not nomAcct Is Nothing Then
                         bDuplicatedAnalCode = True
                     End If
+                    For j As Integer = 0 To iUBound - 1
+                        If j <> i AndAlso nomList.Item(j).AnalysisCode = nomChk.AnalysisCode Then
+                            bDuplicatedAnalCode = True
+                        End If
+                    Next
                 Else
                     bMissingAnalCode = True
                 End If

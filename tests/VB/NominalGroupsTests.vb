@@ -52,6 +52,28 @@ Partial Public Class PeriodUIWinTests
     End Sub
 
     <Fact>
+    Public Sub NewFixedAssetRefusesTheSameCodeTwiceInItsSet()
+        Dim engine As appEngine = NewEngine("Fixed Asset Codes Ltd")
+        Using form As New Form
+            Dim asset As New FixedAssetsPartnerships
+            asset.setFormType = FixedAssetsPartnerships.formUse.Fixed_Assets
+            form.Controls.Add(asset)
+            asset.setAppEngine = engine
+            form.Show()
+            Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = Find(Of Infragistics.Win.UltraWinGrid.UltraGrid)(asset, "grdCodes")
+            Find(Of TextBox)(asset, "txtName").Text = "Van"
+            ' The last row is given the code proposed for the first.
+            Dim code As String = CStr(grid.Rows(0).Cells("AnalysisCode").Value)
+            grid.Rows(grid.Rows.Count - 1).Cells("AnalysisCode").Value = code
+            Dim answer As Timer = AnswerBoxes(New Queue(Of DialogResult)(New DialogResult() {DialogResult.OK, DialogResult.OK}))
+            asset.SaveData(False)
+            answer.Stop()
+            Assert.True(asset.errorSaving)
+            Assert.Equal(0, Count(engine.ConnectionBroker, "SELECT COUNT(*) FROM tblNominalList WHERE AnalysisCode1 = '" & code & "'"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub DepreciationAdjustmentOfAnAssetIsPostedBalanced()
         Dim engine As appEngine = NewEngine("Depreciation Ltd")
         engine.RunDate = #1/31/2026#
