@@ -280,6 +280,7 @@ Public Class JournalEntries
                 e.Cancel = True
             ElseIf MsgBRes = MsgBoxResult.Yes Then
                 bSaved = SaveJournals()
+                If Not bSaved Then e.Cancel = True
             Else
                 Me.Dispose()
             End If
@@ -513,7 +514,7 @@ Public Class JournalEntries
         temp = Format(System.Math.Abs(CType(grid.DataSource, cJournalList).Item(e.Row.Index).Credits), JE_VALUE_FORMAT)
         e.Row.Cells(KEY_CREDIT).Value = temp
 
-        temp = CType(grid.DataSource, cJournalList).Item(e.Row.Index).VatType
+        temp = CType(grid.DataSource, cJournalList).Item(e.Row.Index).VatType.ToString
         If temp = BRAROZO.SME.VATType.InputVAT.ToString Then
             e.Row.Cells(KEY_VAT_TYPE).Value = INPUT_VAT_DESC
         ElseIf temp = BRAROZO.SME.VATType.OutputVAT.ToString Then
@@ -993,9 +994,9 @@ Public Class JournalEntries
 
         If ValidateJournalEntries() Then
 
-            ' For an Integer, Nothing is 0, so a batch number is taken from NominalCount only once
-            ' per control. ClearJournals does not reset it, so Save and New keeps the same "J"
-            ' batch reference.
+            ' For an Integer, Nothing is 0, so a batch number is taken from NominalCount only when
+            ' none is held, and it is released if the post that took it fails. ClearJournals does
+            ' not reset it, so Save and New keeps the same "J" batch reference.
             If m_nBatchNo = Nothing Then
                 m_nBatchNo = m_AppIFin.LookupCodes.Counters.NominalCount
                 bIncBatch = True
@@ -1031,6 +1032,9 @@ Public Class JournalEntries
                 Case 0
                     MsgBox("Error saving Journals.", MsgBoxStyle.Exclamation, "Journal Entries")
             End Select
+            If Not bSaveOK And bIncBatch Then
+                m_nBatchNo = 0
+            End If
         End If
 
         Return bSaveOK
@@ -1132,12 +1136,12 @@ Public Class JournalEntries
                     End If
                 Case KEY_CREDIT
                     If IsNumeric(sTemp.Trim) = False Then
-                        LI.Debits = 0
+                        LI.Credits = 0
                         e.Cancel = True
                     End If
                 Case KEY_BASEVATAMOUNT
                     If IsNumeric(sTemp.Trim) = False Then
-                        LI.Debits = 0
+                        LI.BaseVATAmount = 0
                         e.Cancel = True
                     Else
                         ' A line with no debit is treated as a credit here, so a line with neither
@@ -1239,6 +1243,7 @@ Public Class JournalEntries
     Private m_DisableNomCodeSelectedEvent As Boolean
     Protected Sub JournalsSaveAndCloseHandler()
         bErrorReported = False
+        DataError = False
         ' Leaving edit mode commits the pending cell, which may raise grdJournals_Error and set
         ' DataError before it is checked.
         grdJournals.PerformAction(Infragistics.Win.UltraWinGrid.UltraGridAction.ExitEditMode)
@@ -1250,10 +1255,12 @@ Public Class JournalEntries
         End If
         ' Reset so that the next save attempt is judged only on errors raised by that attempt.
         DataError = False
+        m_bJournalSave = False
 
     End Sub
     Protected Sub JournalsSaveAndNewHandler()
         bErrorReported = False
+        DataError = False
         grdJournals.PerformAction(Infragistics.Win.UltraWinGrid.UltraGridAction.ExitEditMode)
         If Not DataError Then
             m_bJournalSave = True
