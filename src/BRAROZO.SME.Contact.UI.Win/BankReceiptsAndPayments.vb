@@ -686,6 +686,7 @@ Public Class BankReceiptsAndPayments
         RemoveHandler BRAROZO.SME.Financials.Win.Events.Events.OnClearReceiptEvent, AddressOf ClearReceipt
         RemoveHandler BRAROZO.SME.Financials.Win.Events.Events.OnGenericFormActivateEvent, AddressOf SetAsActiveWindow
         RemoveHandler BRAROZO.SME.Financials.Win.Events.Events.OnUndockDockEvent, AddressOf UndockDockEventHandler
+        If Not NomCodeDropDown1 Is Nothing Then NomCodeDropDown1.Dispose()
 
     End Sub
 

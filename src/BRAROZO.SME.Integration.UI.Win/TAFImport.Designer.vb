@@ -47,6 +47,7 @@ Partial Class TAFImport
             If Not (components Is Nothing) Then
                 components.Dispose()
             End If
+            If Not NomCodeDropDown1 Is Nothing Then NomCodeDropDown1.Dispose()
         End If
         MyBase.Dispose(disposing)
     End Sub

@@ -275,6 +275,7 @@ Partial Public Class ManualInvoice
         RemoveHandler BRAROZO.SME.Financials.Win.Events.Events.OnCalculateInvoiceNetEvent, AddressOf CalculateInvoiceNet
 
         RemoveHandler ContactAccounts1.ContactSelected, AddressOf Me.ContactAccounts1_OnContactSelected
+        If Not NomCodeDropDown1 Is Nothing Then NomCodeDropDown1.Dispose()
 
     End Sub
 

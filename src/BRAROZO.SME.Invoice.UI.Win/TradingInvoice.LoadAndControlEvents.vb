@@ -231,6 +231,7 @@ Partial Public Class TradingInvoice
         RemoveHandler BRAROZO.SME.Financials.Win.Events.Events.OnVATCodeSelectedEvent, AddressOf VATCodeSelectedHandler
 
         RemoveHandler Me.ContactAccounts1.ContactSelected, AddressOf Me.ContactAccounts1_OnContactSelected
+        If Not NomCodeDropDown1 Is Nothing Then NomCodeDropDown1.Dispose()
 
     End Sub
 

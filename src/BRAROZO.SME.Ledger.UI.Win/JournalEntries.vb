@@ -1199,6 +1199,7 @@ Public Class JournalEntries
         RemoveHandler BRAROZO.SME.Financials.Win.Events.Events.OnJournalSaveAndNewEvent, New BRAROZO.SME.Financials.Win.Events.Events.OnJournalSaveAndNewEventEventHandler(AddressOf JournalsSaveAndNewHandler)
         RemoveHandler BRAROZO.SME.Financials.Win.Events.Events.OnJournalsClearEvent, New BRAROZO.SME.Financials.Win.Events.Events.OnJournalsClearEventEventHandler(AddressOf ClearJournalsEventHandler)
         RemoveHandler BRAROZO.SME.Financials.Win.Events.Events.OnGenericFormActivateEvent, New BRAROZO.SME.Financials.Win.Events.Events.OnGenericFormActivateEventEventHandler(AddressOf SetAsActiveWindow)
+        If Not NomCodeDropDown1 Is Nothing Then NomCodeDropDown1.Dispose()
     End Sub
 #End Region
 

@@ -166,24 +166,24 @@ Public Class NomCodeDropDown
         Dim cFuns As New BRAROZO.SME.Functions.Functions
         Select Case ListSelection
             Case NominalListSelection.ClosingAdjustments_ClosingStock
-                ReDim GroupFilters(1)
+                ReDim GroupFilters(0)
                 GroupFilters(0) = BRAROZO.SME.Functions.Functions.GetNominalGroupLetter(NominalGroupIndex.STOCK_GROUP)
             Case NominalListSelection.ClosingAdjustments_ConsumableStock
-                ReDim GroupFilters(1)
+                ReDim GroupFilters(0)
                 GroupFilters(0) = BRAROZO.SME.Functions.Functions.GetNominalGroupLetter(NominalGroupIndex.EXPENSE_GROUP)
             Case NominalListSelection.ClosingAdjustments_AccruedExpenses
-                ReDim GroupFilters(1)
+                ReDim GroupFilters(0)
                 GroupFilters(0) = BRAROZO.SME.Functions.Functions.GetNominalGroupLetter(NominalGroupIndex.EXPENSE_GROUP)
             Case NominalListSelection.ClosingAdjustments_DeferredIncome
-                ReDim GroupFilters(1)
+                ReDim GroupFilters(0)
                 GroupFilters(0) = BRAROZO.SME.Functions.Functions.GetNominalGroupLetter(NominalGroupIndex.Income_GROUP)
             Case NominalListSelection.ClosingAdjustments_WorkInProgress
-                ReDim GroupFilters(1)
+                ReDim GroupFilters(0)
                 GroupFilters(0) = BRAROZO.SME.Functions.Functions.GetNominalGroupLetter(NominalGroupIndex.CURRENT_ASSETS_GROUP)
-                ReDim SubGroupFilters(1)
+                ReDim SubGroupFilters(0)
                 SubGroupFilters(0) = BRAROZO.SME.Functions.Functions.GetNominalSubGroupLetter(NominalSubGroupIndex.WORK_IN_PROGRESS_SUBGROUP)
             Case NominalListSelection.ClosingAdjustments_PrePaidExpenses
-                ReDim GroupFilters(1)
+                ReDim GroupFilters(0)
                 GroupFilters(0) = BRAROZO.SME.Functions.Functions.GetNominalGroupLetter(NominalGroupIndex.EXPENSE_GROUP)
         End Select
     End Sub
@@ -225,6 +225,10 @@ Public Class NomCodeDropDown
         cNomList.Populate(ConnectionString, False)
         SetFilters()
         ultraDropNom.DisplayLayout.Bands(0).Columns(KEY_NOMLIST_ANALCODE).SortIndicator = Infragistics.Win.UltraWinGrid.SortIndicator.Ascending
+    End Sub
+
+    Private Sub NomCodeDropDown_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        RemoveHandler BRAROZO.SME.Financials.Win.Events.Events.OnNominalListViewRefresh, AddressOf RefreshList
     End Sub
 
     ''' <summary>

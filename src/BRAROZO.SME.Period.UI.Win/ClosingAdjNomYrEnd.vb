@@ -520,6 +520,7 @@ Public Class ClosingAdjNomYrEnd
 
     Private Sub ClosingAdjNomYrEnd_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
         RemoveHandler Brarozo.SME.Financials.Win.Events.Events.OnNomAccountSelectedEvent, AddressOf Me.NomAccountSelectedHandler
+        If Not NomCodeDropDown1 Is Nothing Then NomCodeDropDown1.Dispose()
     End Sub
 
     Private Sub grdClosingAdj_Error(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinGrid.ErrorEventArgs) Handles grdClosingAdj.Error
