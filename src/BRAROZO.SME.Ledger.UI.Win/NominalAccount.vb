@@ -92,7 +92,9 @@ Public Class NominalAccount
                         subgroup = nomAccount.SubGroup
                         Me.cmbSubType.Text = appFinancials.GetNominalSubGroup(group, subgroup).Description
                     Else
-                        SetVATCode()
+                        If chkChangeAcc.Checked = False And Trim(VatCombo1.cmbVAT.Text).Length = 0 Then
+                            VatCombo1.cmbVAT.Text = m_Funcs.GetDefaultVATCode(nomAccount.Group, nomAccount.SubGroup)
+                        End If
                     End If
                 End If
             End If

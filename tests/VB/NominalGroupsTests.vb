@@ -138,6 +138,17 @@ Partial Public Class PeriodUIWinTests
     End Sub
 
     <Fact>
+    Public Sub NewNominalAccountOpensWithTheDefaultVATCodeOfItsType()
+        Dim engine As appEngine = NewEngine("Nominal VAT Ltd")
+        Using host As New ToolbarKeysTests.Host
+            Dim screen As NominalAccountNew = OpenNewNominalAccount(engine, host)
+            Dim account As BRAROZO.SME.Codes.cNominalAccount = screen.setNomAcc
+            Dim expected As Integer = New BRAROZO.SME.Functions.Functions().GetDefaultVATCode(account.Group, account.SubGroup)
+            Assert.Equal(CStr(expected), Find(Of Infragistics.Win.UltraWinGrid.UltraCombo)(screen, "cmbVAT").Text)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SaveAndNewStoresEachNewNominalAccountInAnIncomeSubTypeOfTheDefaultType()
         Dim engine As appEngine = NewEngine("Nominal Income Ltd")
         Using host As New ToolbarKeysTests.Host
