@@ -88,6 +88,7 @@ Public Class NominalAccountNew
 
         Dim bVatCode As Boolean
         Dim vatCode As cVATCode
+        Dim vatCodeNumber As Integer
 
         ' Without a host form there is nothing to validate against or close, so the save counts as
         ' failed.
@@ -112,9 +113,9 @@ Public Class NominalAccountNew
                 If NominalAccount1.txtDescription.Text.Trim.Length > 0 Then
                     If NominalAccount1.cmbType.Text.Trim.Length > 0 Then
                         ' The VAT lookup runs before the sub-type check so that bVatCode is ready
-                        ' for the combined test below. IsNumeric guards the Convert.ToInt32 call.
-                        If IsNumeric(NominalAccount1.VatCombo1.cmbVAT.Text) Then
-                            vatCode = appBookkeeping.GetVatCode(Convert.ToInt32(NominalAccount1.VatCombo1.cmbVAT.Text.Trim))
+                        ' for the combined test below. Integer.TryParse guards the lookup.
+                        If Integer.TryParse(NominalAccount1.VatCombo1.cmbVAT.Text.Trim, vatCodeNumber) Then
+                            vatCode = appBookkeeping.GetVatCode(vatCodeNumber)
                             If vatCode IsNot Nothing Then
                                 bVatCode = True
                             End If
