@@ -696,11 +696,18 @@ Public Class NominalActivity
     End Sub
 
     ''' <summary>
-    ''' This handler has no active-form check, so every open instance cancels its account edit when
-    ''' the event fires.
+    ''' Only the active instance that holds an account cancels its account edit when the event
+    ''' fires.
     ''' </summary>
     Protected Sub CancelSave()
-        nomAccount.CancelEdit()
+        If (Not Me.ParentForm Is Nothing) Then
+            If m_oForms Is Nothing Then
+                m_oForms = New WinManager.finWindowsManager(Me.ParentForm.ParentForm)
+            End If
+            If m_oFuncs.checkIfActive(Me.ParentForm, Me.ParentForm.ParentForm, m_oForms) AndAlso Not nomAccount Is Nothing Then
+                nomAccount.CancelEdit()
+            End If
+        End If
     End Sub
 
     Protected Sub NomAccountSelectionChanged(ByVal NomAcc As Object)
