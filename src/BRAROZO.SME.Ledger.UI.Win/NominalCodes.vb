@@ -431,9 +431,9 @@ Public Class NominalCodes
 
                 If m_ExcludeNominalCodesArray.Item(i) = incNominalCode Then
                     m_ExcludeNominalCodesArray.RemoveAt(i)
+                Else
+                    i += 1
                 End If
-
-                i += 1
 
             End While
 
@@ -495,6 +495,7 @@ Public Class NominalCodes
 
     Private Sub ucmbNominalCodes_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles ucmbNominalCodes.Leave
         If m_NominalCodes IsNot Nothing Then
+            SetDisplayMember("AnalysisCode")
             If ucmbNominalCodes.Text <> "" Then
                 If Not m_NominalCodes.Contains(ucmbNominalCodes.Text) Then
                     ' With an empty list any typed text is kept; otherwise unknown codes are
