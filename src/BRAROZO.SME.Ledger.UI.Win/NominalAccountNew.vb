@@ -208,7 +208,7 @@ Public Class NominalAccountNew
                 ' The activity form is opened for the account just saved, using its code and
                 ' AccountID. Only then does this form close.
                 m_oForms.CreateForm(nomActivity, "Nominal", "Nominal Account: " & nomAccount.AnalysisCode, _
-                    BRAROZO.SME.Financials.Win.WinManager.GenericForm.genTabs.Introduction, BRAROZO.SME.Financials.Win.WinManager.GenericForm.genTabs.AllTabs, nomAccount.AccountID, DuplicateFormTypes.NominalTypeForm)
+                    BRAROZO.SME.Financials.Win.WinManager.GenericForm.genTabs.Introduction, BRAROZO.SME.Financials.Win.WinManager.GenericForm.genTabs.AllTabs, "N" & nomAccount.AccountID, DuplicateFormTypes.NominalTypeForm)
                 ' This line is reached only if SaveData cleared errorSaving, so a failed save
                 ' leaves the form open.
                 Me.ParentForm.Close()

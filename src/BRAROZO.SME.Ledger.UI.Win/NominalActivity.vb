@@ -724,7 +724,7 @@ Public Class NominalActivity
                 ' AccountID below are resolved at run time, and a non-account argument throws.
                 NomAcc = CType(NomAcc, cNominalAccount)
                 loadNewNomAccount(NomAcc)
-                CType(Me.ParentForm, WinManager.GenericForm).GUID = NomAcc.AccountID
+                CType(Me.ParentForm, WinManager.GenericForm).GUID = "N" & NomAcc.AccountID
 
             End If
         End If

@@ -407,7 +407,7 @@ Public Class NominalListView
                             nomAccForm.WindowsManager = m_oForms
 
                             'check form is not already open
-                            If (m_oForms.OpenForm(CStr(cNomAccount.AccountID), "", DuplicateFormTypes.Duplicates_Deny) = False) Then
+                            If (m_oForms.OpenForm("N" & CStr(cNomAccount.AccountID), "", DuplicateFormTypes.Duplicates_Deny) = False) Then
                                 ' The form key is "N" plus AccountID. DeleteNominalAccount builds
                                 ' the same key to find and close this form after a delete, so both
                                 ' places must change together.
@@ -765,10 +765,11 @@ Public Class NominalListView
         genForm = CType(activeForm, GenericForm)
 
         Try
-            ' Only an active form whose GUID converts to an Integer can select a row. Any other
-            ' GUID, and any other failure here, ends in the empty Catch and leaves the selection
-            ' as it was.
-            accID = CType(genForm.GUID, Integer)
+            ' Only an active form whose GUID is "N" followed by an Integer can select a row. Any
+            ' other GUID, and any other failure here, ends in the empty Catch and leaves the
+            ' selection as it was.
+            If Mid(genForm.GUID, 1, 1) <> "N" Then Exit Try
+            accID = CType(Mid(genForm.GUID, 2), Integer)
 
             i = 0
             While found = False And i <> lvwNomCodes.Items.Count
@@ -805,7 +806,7 @@ Public Class NominalListView
         End If
 
         ' A row must be selected here, because GetSelectedItem returns Nothing when there is none.
-        genForm = m_oForms.GetFormByGuid(CStr(GetSelectedItem(False).AccountID), DuplicateFormTypes.Duplicates_Deny)
+        genForm = m_oForms.GetFormByGuid("N" & CStr(GetSelectedItem(False).AccountID), DuplicateFormTypes.Duplicates_Deny)
 
         If Not genForm Is Nothing Then
             genForm.Activate()
