@@ -132,6 +132,7 @@ Public Class NominalPasswords
         Else
             Me.Visible = True
             Me.Show()
+            Me.txtPassword.Focus()
         End If
 
     End Sub
@@ -382,6 +383,7 @@ Public Class PasswordChecker
         NomiPwds.NominalPasswords1.PasswordType = m_PasswordType
         NomiPwds.StartPosition = FormStartPosition.CenterScreen
         nResult = NomiPwds.ShowDialog(m_MDIParent)
+        NomiPwds.Dispose()
 
         If nResult = System.Windows.Forms.DialogResult.Abort Or nResult = System.Windows.Forms.DialogResult.Cancel Then
             InterimFunc = False
