@@ -206,9 +206,9 @@ Public Class NominalRates
 			Dim bTotalOK As Boolean = True
 							
 			errorSaving = False
-			' A value still being typed into a cell is discarded, not committed, before the
-			' total is summed and the list saved.
-			grdNominalRates.PerformAction(Infragistics.Win.UltraWinGrid.UltraGridAction.CancelCurrentEditMode)
+			' A value still being typed into a cell is committed before the total is summed
+			' and the list saved.
+			grdNominalRates.PerformAction(Infragistics.Win.UltraWinGrid.UltraGridAction.ExitEditMode)
 			
 			' Only partner forms need the 100% rule. For example, shares 50, 30 and 20 total
 			' 100 and save, while 50 and 30 total 80, which shows the message and sets
@@ -358,12 +358,10 @@ Public Class NominalRates
 			End If
 			If m_oFuncs.checkIfActive(Me.ParentForm, Me.ParentForm.ParentForm, m_oForms) Then
 				SaveData(False)
+				closeForm = Not errorSaving
 			End If
-			' closeForm stays False when the save failed. CloseSavedForm, raised afterwards,
+			' closeForm is set False when the save failed. CloseSavedForm, raised afterwards,
 			' closes the form only if this set it.
-			If Not errorSaving Then
-				closeForm = True
-			End If
 			' errorSaving is cleared after being read so the next save starts clean.
 			errorSaving = False
 		End If
@@ -432,6 +430,7 @@ Public Class NominalRates
 		End If
 					
 		If pOK Then
+			If grdNominalRates.ActiveRow Is Nothing Then Exit Sub
 			With CType(grdNominalRates.DataSource, cNominalRateList)
                    Dim pfrm As New FixedAssetsPartnerships
 				' ActiveRow.Index is used as the position in the bound list, so grid rows must
