@@ -55,9 +55,9 @@ Public Class QuickFigures
     Private Sub TextBox_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox1.KeyPress, TextBox2.KeyPress
         Dim digit As Boolean = Char.IsDigit(e.KeyChar)
         Dim point As Boolean = (e.KeyChar = ".")
-        point = CType(sender, TextBox).Text.IndexOf("."c) < 0 'Do not add more than one point.
+        point = point AndAlso CType(sender, TextBox).Text.IndexOf("."c) < 0 'Do not add more than one point.
 
-        If Not (digit Or point) Then e.Handled = True
+        If Not (digit Or point Or Char.IsControl(e.KeyChar)) Then e.Handled = True
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
