@@ -75,7 +75,7 @@ Partial Public Class VATCodeAnalysisGrid
                         .Columns(iColIndex).Header.Caption = "Date"
                         .Columns(iColIndex).Header.VisiblePosition = 1
                         .Columns(iColIndex).CellActivation = Activation.NoEdit
-                        .Columns(iColIndex).Format = "dd/mm/yyyy"
+                        .Columns(iColIndex).Format = "dd/MM/yyyy"
 
                     Case "INVVAT"
                         .Columns(iColIndex).Width = iWidth * 0.1
@@ -184,6 +184,7 @@ Partial Public Class VATCodeAnalysisGrid
         pInvVATColumn.DataType = GetType(System.Double)
         pVATPaidColumn.DataType = GetType(System.Double)
         pNetPaidColumn.DataType = GetType(System.Double)
+        pTransDateColumn.DataType = GetType(System.DateTime)
 
         pTable.Columns.Add(pTransDateColumn)
         pTable.Columns.Add(pInvNetColumn)
@@ -202,7 +203,7 @@ Partial Public Class VATCodeAnalysisGrid
                 ' Only transactions whose code equals VATCode are copied, and each one adds a row.
                 If aVATTrans.VATCode.Code = VATCode Then
                     aRow = pTable.NewRow
-                    aRow("TRANSDATE") = aVATTrans.TransDate.ToShortDateString
+                    aRow("TRANSDATE") = aVATTrans.TransDate
                     aRow("INVNET") = aVATTrans.InvNet
                     aRow("INVVAT") = aVATTrans.InvVAT
                     aRow("VATPAID") = aVATTrans.VATPaid
