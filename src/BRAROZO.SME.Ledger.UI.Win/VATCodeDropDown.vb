@@ -109,7 +109,7 @@ Partial Public Class VATCodeDropDown
         ' e.Row is Nothing when the selection is cleared. In that case the stored code is kept and
         ' no event fires.
         If Not (e.Row Is Nothing) Then
-            SetVATCode = CType(CType(ultraDropVAT.DataSource, cVatCodeList)(e.Row.Index), cVATCode)
+            SetVATCode = CType(CType(ultraDropVAT.DataSource, cVatCodeList)(e.Row.ListIndex), cVATCode)
             ' m_Events is Shared, so handlers hear selections made in every instance of this
             ' control.
             m_Events.FireVATCodeSelectedEvent()
