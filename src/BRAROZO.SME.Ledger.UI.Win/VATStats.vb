@@ -58,9 +58,8 @@ Public Class VATStats
         Dim MyList As New Codes.cVatCodeList
         VATTRansactions.ConnectionBroker = AppEngine.ConnectionBroker
         VATTRansactions.Populate(AppEngine.ConnectionBroker, False, True)
-        ' CType converts the string with the current culture, so this date is only read correctly
-        ' where day comes before month.
-        VATTRansactions.GetVATStats(CType("31/12/2099", System.DateTime))
+        ' The date is built from its parts, so it reads the same under every culture.
+        VATTRansactions.GetVATStats(New System.DateTime(2099, 12, 31))
         MyList.Populate(False, AppEngine.ConnectionBroker)
         VATCodesLV.Width = Panel1.Width - 20
         VATCodesLV.Height = Panel1.Height - 20
