@@ -303,9 +303,9 @@ Public Class ReportSelectOptions
             Dim row As Infragistics.Win.UltraWinGrid.UltraGridRow
             For Each row In Me.NominalSelector.NominalLedger1.grdNominal.Rows
                 If row.Cells.Item("Selected").Value = True Then
-                    ' Row.Index is used as the position in the cLedger data source, so grid
-                    ' rows must stay in data-source order.
-                    nominalID = CType(Me.NominalSelector.NominalLedger1.grdNominal.DataSource, cLedger).Item(row.Index).NominalAccount.AccountID
+                    ' Row.ListIndex is the position in the cLedger data source, whatever the
+                    ' sort order of the grid rows.
+                    nominalID = CType(Me.NominalSelector.NominalLedger1.grdNominal.DataSource, cLedger).Item(row.ListIndex).NominalAccount.AccountID
                     binColl.Add(nominalID)
                 End If
             Next

@@ -294,9 +294,9 @@ Partial Public Class nominalLedger
 
         Try
 
-            ' Looks up the ledger item by the grid row's index, so this relies on the row index
-            ' matching the item's position in the cLedger collection.
-            accNo = CType(grdNominal.DataSource, cLedger).Item(e.Row.Index).NominalAccount.AccountID
+            ' Looks up the ledger item by the grid row's list index, which is the item's position
+            ' in the cLedger collection whatever the sort order.
+            accNo = CType(grdNominal.DataSource, cLedger).Item(e.Row.ListIndex).NominalAccount.AccountID
 
             If accNo > 0 Then
                 'Then Description and nominal code
@@ -310,7 +310,7 @@ Partial Public Class nominalLedger
             End If
 
             'Set Credit/debit amounts as background color
-            dblAmount = CType(grdNominal.DataSource, cLedger).Item(e.Row.Index).BaseAmount
+            dblAmount = CType(grdNominal.DataSource, cLedger).Item(e.Row.ListIndex).BaseAmount
             If dblAmount > 0 Then
                 e.Row.Cells("Credit").Value = Format(dblAmount, "#.00").ToString
                 e.Row.Cells("Balance").Value = "(" & Format(dblAmount, "#.00").ToString & ")"
@@ -363,10 +363,10 @@ Partial Public Class nominalLedger
                 .Columns("Credit").DataType = GetType(String)
 
                 .Columns.Insert(.Columns.Count, "Balance")
-                .Columns("Credit").DataType = GetType(String)
+                .Columns("Balance").DataType = GetType(String)
 
                 .Columns.Insert(.Columns.Count, "BalanceHidden")
-                .Columns("Credit").DataType = GetType(String)
+                .Columns("BalanceHidden").DataType = GetType(String)
 
                 .Columns.Insert(.Columns.Count, "Selected")
                 .Columns("Selected").DataType = GetType(Boolean)
@@ -487,7 +487,7 @@ Partial Public Class nominalLedger
         'Move to selected account in ledger
         If Not grdNominal.ActiveRow Is Nothing Then
             Dim accNo As Integer
-            accNo = CType(grdNominal.DataSource, cLedger).Item(grdNominal.ActiveRow.Index).NominalAccount.AccountID
+            accNo = CType(grdNominal.DataSource, cLedger).Item(grdNominal.ActiveRow.ListIndex).NominalAccount.AccountID
             m_Events.FireNominalListRowChangeEvent(accNo)
         End If
 
