@@ -31,11 +31,18 @@ Partial Public Class GroupBox : Inherits Panel
         e.Graphics.DrawRectangle(p, New Rectangle(2, 6, (Width - 5), (Height - 8)))
         If Text <> "" Then
             Dim r As SizeF = e.Graphics.MeasureString(Me.Text, Me.Font)
+            Dim x As Integer = 6
+            Select Case mTextAlign
+                Case ContentAlignment.TopCenter, ContentAlignment.MiddleCenter, ContentAlignment.BottomCenter
+                    x = CInt((Width - r.Width) / 2)
+                Case ContentAlignment.TopRight, ContentAlignment.MiddleRight, ContentAlignment.BottomRight
+                    x = CInt(Width - r.Width - 6)
+            End Select
             ' Filling the caption area with BackColor erases the frame line under the text before
             ' the text is drawn.
-            e.Graphics.FillRectangle(b, New Rectangle(6, 0, CInt(r.Width), CInt(r.Height)))
+            e.Graphics.FillRectangle(b, New Rectangle(x, 0, CInt(r.Width), CInt(r.Height)))
             b.Color = ForeColor
-            e.Graphics.DrawString(Text, Font, b, 6, 0)
+            e.Graphics.DrawString(Text, Font, b, x, 0)
         End If
         p.Dispose()
         b.Dispose()
