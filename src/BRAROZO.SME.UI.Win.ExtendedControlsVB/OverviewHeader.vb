@@ -30,10 +30,11 @@ Partial Public Class OverviewHeader
         End Get
         Set(ByVal Value As Image)
             mImage = Value
+            Invalidate()
         End Set
     End Property
 
-    <DefaultValue(GetType(HeaderStyle), "HeaderStyle.Overview")> Public Property HeaderStyle() As HeaderStyle
+    <DefaultValue(GetType(HeaderStyle), "Overview")> Public Property HeaderStyle() As HeaderStyle
         Get
             Return Me.m_HeaderStyle
         End Get
