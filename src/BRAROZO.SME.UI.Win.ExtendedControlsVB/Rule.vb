@@ -70,5 +70,6 @@ Partial Public Class Rule : Inherits UserControl
         MyBase.OnResize(e)
     End Sub
     Public Sub New()
+        InitializeComponent()
     End Sub
 End Class
