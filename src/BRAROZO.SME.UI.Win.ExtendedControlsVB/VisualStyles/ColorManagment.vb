@@ -101,7 +101,7 @@ Namespace VisualStyles
 
         Public Shared ReadOnly Property TextBackColorDisabled() As Color
             Get
-                Return m_backColor(CurrentStyle)
+                Return m_textBackColorDisabled(CurrentStyle)
             End Get
         End Property
         ''' <summary>
@@ -112,7 +112,7 @@ Namespace VisualStyles
         Public Shared Function CurrentStyle() As Style
 
 #If Not DEBUG Then
-            Dim key As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\ThemeManager")
+            Using key As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\ThemeManager")
             'will be nothing if the computer is using a backup theme
 
             If (Not key Is Nothing) AndAlso (key.GetValue("ThemeActive").ToString() = "1") Then
@@ -130,6 +130,7 @@ Namespace VisualStyles
                     End Select
                 End If
             End If
+            End Using
 #End If
             'no theme loaded
             Return Style.None
