@@ -59,7 +59,11 @@ Public Class OpenFormsByCategory
     ''' </summary>
     ''' <remarks></remarks>
     Private Function CreateOpenFormsToolbar() As Object
+        If utmContextOpenForms.Toolbars.Exists("ContextMenuBar") Then
+            utmContextOpenForms.Toolbars.RemoveAt(utmContextOpenForms.Toolbars.IndexOf("ContextMenuBar"))
+        End If
         ContextMenuBar = utmContextOpenForms.Toolbars.AddToolbar("ContextMenuBar")
+        RemoveHandler utmContextOpenForms.ToolClick, AddressOf Me.ToolClick
         AddHandler utmContextOpenForms.ToolClick, AddressOf Me.ToolClick
     End Function
 

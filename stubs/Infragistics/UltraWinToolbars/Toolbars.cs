@@ -577,6 +577,20 @@ namespace Infragistics.Win.UltraWinToolbars
             return false;
         }
 
+        public int IndexOf(string key)
+        {
+            for (int i = 0; i < list.Count; i++)
+                if (string.Equals(((UltraToolbar)list[i]).Key, key, StringComparison.OrdinalIgnoreCase)) return i;
+            return -1;
+        }
+
+        public void RemoveAt(int index)
+        {
+            ((UltraToolbar)list[index]).Manager = null;
+            list.RemoveAt(index);
+            manager.Invalidate();
+        }
+
         public void Clear()
         {
             foreach (UltraToolbar toolbar in list) toolbar.Manager = null;
