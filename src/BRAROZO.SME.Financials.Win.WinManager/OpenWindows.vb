@@ -609,6 +609,7 @@ Public Class OpenWindows
             'CODE TO TILE WINDOWS 
             m_MDIParent.LayoutMdi(MdiLayout.TileHorizontal)
             'CODE TO TILE WINDOWS 
+            ResetExcForms(excForms)
 
         Else
             ' With zero or one row selected, the action applies to the row under the last mouse
@@ -700,7 +701,7 @@ Public Class OpenWindows
 
         'Add all MDI forms to collection
         If Not m_FormArray Is Nothing Then
-            Do While loopCount < m_FormArray.Length
+            Do While loopCount < m_FormArray.GetLength(0) AndAlso m_FormArray(loopCount, 0) <> "END"
                 iterForm = m_FormArray(loopCount, 1)
                 ' Forms are keyed by their handle string, so a selected form can be removed later
                 ' by the same key. A duplicate or missing key raises an error, which is skipped.
@@ -775,11 +776,11 @@ Public Class OpenWindows
     Private Function SetDimensions(ByVal eDim As DimensionsEnum)
         ' Example with the control at Left 0 and the designer Width 272: padding is 272 - (16 +
         ' 232) + 15 = 39, so the list becomes 272 - 39 = 233 wide.
-        m_owlvRightPadding = (Me.Left + Me.Width) - (lvOpenWindows.Left + m_origOWLVWidth)
+        m_owlvRightPadding = Me.Width - (lvOpenWindows.Left + m_origOWLVWidth)
         m_owlvRightPadding += 15
-        ' Same example: 272 - (8 + 248) = 16, so the group box becomes 256 wide. Both paddings
-        ' include the control's Left at the time of the call.
-        m_gbRightPadding = (Me.Left + Me.Width) - (GroupBox1.Left + m_origGBWidth)
+        ' Same example: 272 - (8 + 248) = 16, so the group box becomes 256 wide. Neither padding
+        ' depends on the control's Left.
+        m_gbRightPadding = Me.Width - (GroupBox1.Left + m_origGBWidth)
     End Function
 
     Private Function ConfigureDimensions()
