@@ -77,6 +77,7 @@ Public Class Overview
         Dim wasActive As Boolean
         Dim wasVisible As Boolean
         Dim TabWithForm As MdiTab
+        Dim shownForm As System.Windows.Forms.Form = Nothing
 
         '*********************************************************************************
         ' Description   : Sets the properties of the form and its Infragistics tab.
@@ -128,9 +129,10 @@ Public Class Overview
                             ' marks that its visibility is set again afterward.
                             If TabWithForm.Form.IsAccessible Then
                                 wasActive = True
+                                wasVisible = TabWithForm.Form.Visible
+                                shownForm = TabWithForm.Form
                                 If Not TabWithForm.Form.Visible Then
                                     ' save state and show
-                                    wasVisible = TabWithForm.Form.Visible
                                     TabWithForm.Form.Visible = True
                                 End If
                             End If
@@ -160,7 +162,7 @@ Public Class Overview
                     Me.m_TabbedMdi.TabGroups(0).TabSettings.TabAppearance.BorderAlpha = Infragistics.Win.Alpha.Transparent
 
                     'Restore visibility for the form
-                    If wasActive Then TabWithForm.Form.Visible = wasVisible
+                    If wasActive Then shownForm.Visible = wasVisible
 
                 End If
             End If
