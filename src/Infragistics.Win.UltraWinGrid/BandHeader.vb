@@ -123,7 +123,9 @@ Public NotInheritable Class BandHeader
             newWidth -= Me.RowSelectorExtent
         End If
 
-        Me.Column.SetWidth(newWidth, True, True, True, True, True)
+        If Not Me.Column Is Nothing Then
+            Me.Column.SetWidth(newWidth, True, True, True, True, True)
+        End If
     End Sub
 
 #End Region
