@@ -449,7 +449,7 @@ Public Class BandHeadersUIElement
 
             If isColumnHeader Then
                 headerRect.Y = thisRect.Top + bandHdrHeight + gridBand.GroupHeaderHeight
-                headerRect.Height = thisRect.Height - (bandHdrHeight - gridBand.GroupHeaderHeight)
+                headerRect.Height = thisRect.Height - (bandHdrHeight + gridBand.GroupHeaderHeight)
             End If
 
             headerRect.X = visHdr.Header.GetOnScreenOrigin(csr, True)
