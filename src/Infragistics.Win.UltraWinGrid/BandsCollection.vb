@@ -697,7 +697,6 @@ Public Class BandsCollection
         Dim parentColumn As UltraGridColumn = Nothing
         If Not parentBand Is Nothing AndAlso Not source.ParentColumn Is Nothing Then
             Dim parentColumnIndex As Integer = source.ParentColumn.Index
-            parentColumnIndex -= 1
 
             If parentColumnIndex >= 0 Then
                 parentColumn = parentBand.Columns(parentColumnIndex)
