@@ -654,7 +654,7 @@ Public Class CardAreaUIElement
 
 		' Variable-height columns are measured from firstVisibleRowValue, so that field must
 		' be set here. The direction is chosen by comparing Index values.
-		Dim bScrollingDown As Boolean = (targetRow.Index > Me.firstVisibleRowValue.Index)
+		Dim bScrollingDown As Boolean = (targetRow.Index >= Me.firstVisibleRowValue.Index)
 
 		Dim startRow As UltraGridRow = Nothing
 		If bScrollingDown Then
@@ -673,7 +673,7 @@ Public Class CardAreaUIElement
 
 		Dim row As UltraGridRow = startRow
 		Dim found As Boolean = False
-		While Not found
+		While Not found AndAlso (Not row Is Nothing)
 
 			Dim rowNeedingCard As UltraGridRow = Nothing
 			Dim rowStillFitsInColumn As Boolean = True
