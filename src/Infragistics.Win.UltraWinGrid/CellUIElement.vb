@@ -1304,6 +1304,10 @@ Public Class CellUIElement
                             '
                             Me.showingToolTip = True
                         End If
+
+                        If Not fontToDispose Is Nothing Then
+                            fontToDispose.Dispose()
+                        End If
                     End If
                 End If
             End If
@@ -1421,7 +1425,7 @@ Public Class CellUIElement
 
         MyBase.GetAncestor(GetType(RowColRegionIntersectionUIElement))
 
-        Dim avail As Rectangle = UIElement.GetDeskTopWorkArea(New Rectangle(cellRect.Right - 1, cellRect.Top + cellRect.Width \ 2, 1, 1))
+        Dim avail As Rectangle = UIElement.GetDeskTopWorkArea(New Rectangle(cellRect.Right - 1, cellRect.Top + cellRect.Height \ 2, 1, 1))
 
         Dim reqMinHOuter As Integer = 0
         Dim reqMaxHOuter As Integer = 0
@@ -1464,7 +1468,7 @@ Public Class CellUIElement
         If Me.SupportsUpDownAdjustmentsFromPoint(pt) Then
             range.maxDeltaUp = Math.Min(0, cellRect.Top + reqMinVOuter - cellRect.Bottom)
 
-            If reqMaxHOuter > 0 Then
+            If reqMaxVOuter > 0 Then
                 range.maxDeltaDown = Math.Max(0, Math.Max(reqMaxVOuter - cellRect.Height, avail.Bottom - cellRect.Bottom))
             Else
                 range.maxDeltaDown = Math.Max(0, avail.Bottom - cellRect.Bottom)
@@ -1511,7 +1515,7 @@ Public Class CellUIElement
         band.GetLayoutItemResizeRange(Me.Column, GetLayoutContainerSize(), reqMinHOuter, reqMaxHOuter, reqMinVOuter, _
           reqMaxVOuter)
 
-        If (0 <> reqMinHOuter) AndAlso (0 <> reqMaxHOuter) AndAlso (reqMinHOuter <> reqMaxHOuter) Then
+        If (0 <> reqMinHOuter) AndAlso (0 <> reqMaxHOuter) AndAlso (reqMinHOuter = reqMaxHOuter) Then
             Return False
         End If
 
