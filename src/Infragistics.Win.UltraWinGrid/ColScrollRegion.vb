@@ -122,7 +122,7 @@ Public NotInheritable Class ColScrollRegion
 
     Friend Function Clone() As ColScrollRegion
         ' MemberwiseClone is a shallow copy. The clone starts with this region's field values,
-        ' including the same visible headers collection reference.
+        ' and then gets a visible headers collection of its own below.
         Dim regionClone As ColScrollRegion = CType(Me.MemberwiseClone(), ColScrollRegion)
         If regionClone Is Nothing Then
             Return Nothing
@@ -131,6 +131,7 @@ Public NotInheritable Class ColScrollRegion
         ' This link back is what makes ScrollHeaders act on the clone and write its result to
         ' this region.
         regionClone.clonedFromRegion = Me
+        regionClone.visibleHeadersValue = New VisibleHeadersCollection(Me)
         If regionClone.VisibleHeaders Is Nothing Then
             Return Nothing
         End If
@@ -836,7 +837,7 @@ Public NotInheritable Class ColScrollRegion
         Dim minScrollBarValue As Integer = 0
 
         If Me.ExclusiveItems.Count < 1 Then
-            Me.Layout.GetOverallExtent(Me)
+            Me.overallWidthValue = Me.Layout.GetOverallExtent(Me)
         End If
 
         Dim scrollbarWidth As Integer = If(Me.IsLastVisibleRegion AndAlso Me.Layout.RowScrollRegions.AreScrollbarsVisible(True), SystemInformation.VerticalScrollBarWidth, 0)
@@ -1049,7 +1050,7 @@ Public NotInheritable Class ColScrollRegion
 
         Dim intersectionRect As Rectangle = Rectangle.Intersect(regionRect, activeScrollRect)
 
-        If intersectionRect.IsEmpty AndAlso Object.Equals(intersectionRect, regionRect) Then
+        If Not intersectionRect.IsEmpty AndAlso Object.Equals(intersectionRect, regionRect) Then
             Return
         End If
 
@@ -2263,7 +2264,7 @@ Public NotInheritable Class ColScrollRegion
         scrollBarValue += If(st = ScrollEventType.SmallIncrement, delta, -delta)
         ' A negative value becomes 0, then the value is kept between Minimum and Maximum - 1.
         Me.ScrollBarInfo.Value = Math.Max(Me.ScrollBarInfo.Minimum, Math.Min(Me.ScrollBarInfo.Maximum - 1, If(scrollBarValue >= 0, scrollBarValue, 0)))
-        Me.InternalScroll(st, delta)
+        Me.InternalScroll(ScrollEventType.ThumbPosition, delta)
     End Sub
 
 #Region "ColScrollRegionTypeConverter class"
