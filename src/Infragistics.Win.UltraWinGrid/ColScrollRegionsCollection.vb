@@ -301,7 +301,7 @@ Public NotInheritable Class ColScrollRegionsCollection
 		Dim csrc As New ColScrollRegionsCollection(Me.Layout)
 
 		For i As Integer = 0 To Me.Count - 1
-			Dim csr As New ColScrollRegion(Me)
+			Dim csr As New ColScrollRegion(csrc)
 			csr.InitializeFrom(Me.Item(i))
 			csrc.AddScrollRegionHelper(csr)
 		Next
