@@ -47,7 +47,9 @@ Public Class ColumnUITypeEditor
                 ' returned unchanged.
                 If TypeOf value Is ColumnsCollection Then
                     Try
-                        editorService.ShowDialog(New ColumnEditorDialog(TryCast(value, ColumnsCollection)))
+                        Using dialog As New ColumnEditorDialog(TryCast(value, ColumnsCollection))
+                            editorService.ShowDialog(dialog)
+                        End Using
                     Catch
                     End Try
                 End If
@@ -68,8 +70,9 @@ Public Class ColumnDataTypeUITypeEditor
 
     Public Overloads Overrides Function EditValue(ByVal context As ITypeDescriptorContext, ByVal provider As IServiceProvider, ByVal value As Object) As Object
         If Not context Is Nothing AndAlso Not context.Instance Is Nothing AndAlso Not provider Is Nothing Then
-            ' The service is fetched once and kept in the field, because OnListClick needs it
+            ' The service is fetched on each call and kept in the field, because OnListClick needs it
             ' to close the drop-down.
+            edSvc = Nothing
             If (edSvc Is Nothing) Then
                 edSvc = DirectCast(provider.GetService(GetType(IWindowsFormsEditorService)), IWindowsFormsEditorService)
             End If
@@ -94,7 +97,7 @@ Public Class ColumnDataTypeUITypeEditor
                 End If
 
                 Dim dataTypes As Object() = New Object() {GetType(System.String), GetType(System.Boolean), GetType(System.Int32), GetType(System.Double), GetType(System.Single), GetType(System.DateTime), GetType(System.UInt32), GetType(System.Int64), GetType(System.Int16), GetType(System.UInt64), GetType(System.UInt16), GetType(System.Decimal), GetType(System.Byte), GetType(System.SByte), GetType(System.Guid), GetType(System.Drawing.Color)}
-                Dim currentType As Object = GetType(String).GetType()
+                Dim currentType As Object = col.DataType
                 Dim listBox As New DropDownListBox(dataTypes, currentType)
                 AddHandler listBox.Click, AddressOf OnListClick
 
@@ -114,6 +117,8 @@ Public Class ColumnDataTypeUITypeEditor
                     ' the list's selection came from elsewhere.
                     value = TryCast(listBox.SelectedItem, System.Type)
                 End If
+                RemoveHandler listBox.Click, AddressOf OnListClick
+                listBox.Dispose()
             End If
         End If
         Return value
