@@ -656,7 +656,7 @@ Public NotInheritable Class ColumnHeader
 		' so it is removed before sizing the column. For example, 120 with a 20-pixel selector
 		' sets the column to 100.
 		If Me.FirstItem Then
-			newWidth -= Me.Band.RowSelectorExtent
+			newWidth -= Me.RowSelectorExtent
 		End If
 
 		If autofit Then
