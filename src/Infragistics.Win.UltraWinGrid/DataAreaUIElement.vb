@@ -212,8 +212,8 @@ Public Class DataAreaUIElement
                         ' is read once, so intersections appended during the loop are not
                         ' visited. Each pairing of a row splitter bar with a column splitter
                         ' bar gets one intersection.
-                        If i + 1 < layout.ColScrollRegions.Count Then
-                            nextCsr = layout.ColScrollRegions(i + 1)
+                        If j + 1 < layout.ColScrollRegions.Count Then
+                            nextCsr = layout.ColScrollRegions(j + 1)
                         End If
 
                         If Not nextCsr Is Nothing AndAlso nextCsr.Origin >= rc.Right Then
