@@ -195,6 +195,7 @@ Friend Class DragEffect
         ' Starting in the Valid state means the first invalid location seen by OnDragMove is a
         ' change and swaps the cursor.
         Me.CurrentCursor = CurrentCursor.Valid
+        Me.SetCursorToCurrent()
     End Sub
 
     ''' <summary>
@@ -474,8 +475,11 @@ Friend Class DragEffect
     End Sub
 
     Friend Function TerminateMove() As Boolean
-        ' activeItemRect is not cleared here. It keeps its value until the next
-        ' HideDropGuides.
+        ' activeItemRect and the scroll position are cleared here so the next drag starts
+        ' with a full hit test.
+        Me.activeItemRect = Rectangle.Empty
+        Me.lastColScrollRegionPosition = -1
+
         If Not Me.dragWnd Is Nothing Then
             Me.dragWnd.Hide()
         End If
@@ -519,7 +523,7 @@ Friend Class DragEffect
 
             ElseIf DropLocation.After = dropLocationInfo.DropLocation Then
                 Me.activeItemRect.Y = itemBounds.Bottom - (itemBounds.Height \ 2)
-                Me.activeItemRect.Height = itemBounds.Y - Me.activeItemRect.Y
+                Me.activeItemRect.Height = itemBounds.Bottom - Me.activeItemRect.Y
             End If
 
         Else
