@@ -169,7 +169,7 @@ Friend Class DragStrategyColumn
 		ElseIf (Not lastButton Is Nothing) Then
 			last = lastButton
 		Else
-			last = firstLabel
+			last = lastLabel
 		End If
 
 		' If neither the first nor the last element can be found, try the parent band
@@ -505,7 +505,6 @@ Friend Class DragStrategyColumn
 						Else
 							dropLocationInfo.DropLocation = DropLocation.After
 						End If
-						dropLocationInfo.DropLocation = DropLocation.Before
 					End If
 				End If
 			End If
