@@ -10,7 +10,7 @@ Friend class DropLocationInfo
 
 ''' <summary>
 ''' Constructors store the passed location here. The DropLocation property reads
-''' m_dropLocation, which keeps its default until set.
+''' and writes this field.
 ''' </summary>
 Protected location As DropLocation
 Protected m_level As Integer
@@ -149,10 +149,10 @@ Else
 
 Friend Property DropLocation() As DropLocation
 Get
-Return Me.m_dropLocation
+Return Me.location
 End Get
 Set(ByVal value As DropLocation)
-Me.m_dropLocation = value
+Me.location = value
 End Set
 End Property
 
