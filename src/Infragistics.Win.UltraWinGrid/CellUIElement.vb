@@ -1048,6 +1048,7 @@ Public Class CellUIElement
             ' GetCachedGraphics call is paired with a release.
             Dim textSize As Size = grObj.MeasureString(cellText, textFont, textRect.Location, textFormat).ToSize()
             DrawUtility.ReleaseCachedGraphics(grObj)
+            textFormat.Dispose()
 
             ' free the font if we created one
             If fontToDispose IsNot Nothing Then

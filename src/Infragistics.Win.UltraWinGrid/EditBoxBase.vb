@@ -280,6 +280,7 @@ Public MustInherit Class EditBoxBase
         Dim textBounds As RectangleF = regions(0).GetBounds(gr)
 
         regions(0).Dispose()
+        measureFormat.Dispose()
         DrawUtility.ReleaseCachedGraphics(gr)
 
         ' Fix truncates, so a width of 57.8 becomes 57.
