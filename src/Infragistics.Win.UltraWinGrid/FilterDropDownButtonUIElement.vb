@@ -245,7 +245,7 @@ Public Class FilterDropDownButtonUIElement
 
             drawParams.DrawImage(buttonImage,
                 bitmapRect,
-                New Rectangle(Point.Empty, bitmapRect.Size),
+                New Rectangle(Point.Empty, buttonImage.Size),
                 attr)
 
             ' Disposed right after the single DrawImage call that uses it.
