@@ -127,7 +127,7 @@ Public Class LayoutsCollection
 
         Dim layout As New UltraGridLayout()
 
-        Me.InternalAdd(layout)
+        Me.AddLayoutHelper(layout)
 
         Return layout
     End Function 'Add
@@ -290,7 +290,7 @@ Public Class LayoutsCollection
 
     Public Sub RemoveAt(ByVal index As Integer) Implements IList.RemoveAt
 
-        If index > Me.Count OrElse index < 0 Then
+        If index >= Me.Count OrElse index < 0 Then
             Throw New ArgumentException(SR.GetString("LE_ArgumentException_116"))
         End If
 
