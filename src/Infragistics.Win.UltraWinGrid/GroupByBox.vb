@@ -142,6 +142,11 @@ Public NotInheritable Class GroupByBox
                 Return
             End If
 
+            If Me.HasPromptAppearance AndAlso Me.promptAppearanceHolder.RootAppearance Is propChange.Source Then
+                Me.NotifyPropChange(PropertyIds.PromptAppearance, propChange)
+                Return
+            End If
+
             ' we shouldn't be here
             '
             Debug.Assert(False, "Unknown subobject in OnSubObjectPropChanged")
@@ -811,6 +816,12 @@ Public NotInheritable Class GroupByBox
             RemoveHandler Me.bandLabelAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             Me.bandLabelAppearanceHolder.Reset()
             Me.bandLabelAppearanceHolder = Nothing
+        End If
+
+        If Me.promptAppearanceHolder Is Nothing = False Then
+            RemoveHandler Me.promptAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
+            Me.promptAppearanceHolder.Reset()
+            Me.promptAppearanceHolder = Nothing
         End If
 
         MyBase.OnDispose()
