@@ -80,6 +80,7 @@ Public NotInheritable Class GroupByBox
 
             If Not sourceGroupByBox.bandLabelAppearanceHolder Is Nothing Then
                 Me.bandLabelAppearanceHolder = CType(sourceGroupByBox.bandLabelAppearanceHolder.Clone(), AppearanceHolder)
+                AddHandler Me.bandLabelAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             Me.BandLabelBorderStyle = sourceGroupByBox.BandLabelBorderStyle

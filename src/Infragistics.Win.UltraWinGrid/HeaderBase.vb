@@ -134,6 +134,7 @@ Public MustInherit Class HeaderBase
 
         If source.appearanceHolder IsNot Nothing Then
             Me.appearanceHolder = source.appearanceHolder.Clone()
+            AddHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
         Else
             Me.ResetAppearance()
         End If
