@@ -1452,9 +1452,9 @@ Public Class CellUIElement
             range.maxDeltaLeft = Math.Min(0, cellRect.Left + reqMinHOuter - cellRect.Right)
 
             If reqMaxHOuter > 0 Then
-                ' Growth is allowed up to the larger of the work-area edge and the maximum
+                ' Growth is allowed up to the smaller of the work-area edge and the maximum
                 ' size.
-                range.maxDeltaRight = Math.Max(0, Math.Max(avail.Right - cellRect.Right, reqMaxHOuter - cellRect.Width))
+                range.maxDeltaRight = Math.Max(0, Math.Min(avail.Right - cellRect.Right, reqMaxHOuter - cellRect.Width))
             Else
                 ' A maximum of 0 leaves only the work area as the limit.
                 range.maxDeltaRight = Math.Max(0, avail.Right - cellRect.Right)
@@ -1470,7 +1470,7 @@ Public Class CellUIElement
             range.maxDeltaUp = Math.Min(0, cellRect.Top + reqMinVOuter - cellRect.Bottom)
 
             If reqMaxVOuter > 0 Then
-                range.maxDeltaDown = Math.Max(0, Math.Max(reqMaxVOuter - cellRect.Height, avail.Bottom - cellRect.Bottom))
+                range.maxDeltaDown = Math.Max(0, Math.Min(reqMaxVOuter - cellRect.Height, avail.Bottom - cellRect.Bottom))
             Else
                 range.maxDeltaDown = Math.Max(0, avail.Bottom - cellRect.Bottom)
             End If

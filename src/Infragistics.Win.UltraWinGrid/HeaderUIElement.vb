@@ -745,7 +745,7 @@ Public Class HeaderUIElement
             ' The work area found for this 1x1 probe at the label's right edge caps how far
             ' right or down the drag may go.
             Dim absoluteDeskTopRect As Rectangle = GetDeskTopWorkArea(New Rectangle(labelRect.Right - 1, _
-                labelRect.Top + (labelRect.Width \ 2), 1, 1))
+                labelRect.Top + (labelRect.Height \ 2), 1, 1))
 
 
             Dim bottomOrRightDelta As Integer = 0
@@ -771,9 +771,9 @@ Public Class HeaderUIElement
                 range.maxDeltaLeft = Math.Min(0, labelRect.Left + delta - labelRect.Right)
 
                 If maxWidth > 0 Then
-                    ' The right limit is the larger of the room up to maxWidth and the room up
+                    ' The right limit is the smaller of the room up to maxWidth and the room up
                     ' to the desktop edge, and never negative.
-                    range.maxDeltaRight = Math.Max(0, Math.Max(maxWidth - labelRect.Width, absoluteDeskTopRect.Right - labelRect.Right))
+                    range.maxDeltaRight = Math.Max(0, Math.Min(maxWidth - labelRect.Width, absoluteDeskTopRect.Right - labelRect.Right))
                 Else
                     range.maxDeltaRight = Math.Max(0, absoluteDeskTopRect.Right - labelRect.Right)
                 End If
@@ -796,8 +796,8 @@ Public Class HeaderUIElement
                 ' Set the maxDeltaUp to the edge of the label
                 range.maxDeltaUp = Math.Min(0, labelRect.Top + bottomOrRightDelta - labelRect.Bottom)
 
-                If maxWidth > 0 Then
-                    range.maxDeltaDown = Math.Max(0, Math.Max(bottomOrRightMaxWidth - labelRect.Height, absoluteDeskTopRect.Bottom - labelRect.Bottom))
+                If bottomOrRightMaxWidth > 0 Then
+                    range.maxDeltaDown = Math.Max(0, Math.Min(bottomOrRightMaxWidth - labelRect.Height, absoluteDeskTopRect.Bottom - labelRect.Bottom))
                 Else
                     range.maxDeltaDown = Math.Max(0, absoluteDeskTopRect.Bottom - labelRect.Bottom)
                 End If
@@ -1441,10 +1441,10 @@ Public Class HeaderUIElement
         Dim rowCelArea As RowCellAreaUIElement = DirectCast(Me.GetAncestor(GetType(RowCellAreaUIElement)), RowCellAreaUIElement)
 
         If Not rowCelArea Is Nothing Then
-            rowCelArea.GetLayoutContainerSize()
+            Return rowCelArea.GetLayoutContainerSize()
         End If
 
-        ' Size.Empty is returned whenever there is no band headers ancestor.
+        ' Size.Empty is returned when there is neither a band headers nor a row cell area ancestor.
         Return System.Drawing.Size.Empty
 
     End Function
