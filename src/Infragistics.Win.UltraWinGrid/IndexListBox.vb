@@ -109,7 +109,10 @@ Partial Friend Class IndexListBox
         textRect.Y += (textRect.Height - textSize.Height) \ 2
 
         ' With empty text only the index cell is drawn, and the background is not filled.
-        If text Is Nothing OrElse text.Length = 0 Then Return
+        If text Is Nothing OrElse text.Length = 0 Then
+            format.Dispose()
+            Return
+        End If
 
         Dim bzFore As Brush = Utilities.CreateSolidBrush(e.ForeColor)
         Dim bzBack As Brush = Utilities.CreateSolidBrush(e.BackColor)
@@ -123,6 +126,7 @@ Partial Friend Class IndexListBox
 
         bzFore.Dispose()
         bzBack.Dispose()
+        format.Dispose()
 
         ' The focus rectangle covers the text area only, not the index cell.
         If (e.State And DrawItemState.Focus) = DrawItemState.Focus Then
