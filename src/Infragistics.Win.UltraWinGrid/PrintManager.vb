@@ -464,7 +464,7 @@ Partial Friend Class PrintManager
 
         ' Stops once the row pages times the page columns reach ToPage. For example, with 3
         ' page columns and ToPage 7, the third row of pages returns False.
-        Return ((Me.logicalPageDimensions.Height * Me.logicalPageDimensions.Width) <= Me._printDocument.PrinterSettings.ToPage)
+        Return ((Me.logicalPageDimensions.Height * Me.logicalPageDimensions.Width) < Me._printDocument.PrinterSettings.ToPage)
 
     End Function
 
@@ -663,7 +663,7 @@ Partial Friend Class PrintManager
 
         Dim dialog As PageSetupDialog = New PageSetupDialog()
 
-        dialog.Document = Me._printDocument
+        dialog.Document = Me.PrintDocument
 
         Return dialog.ShowDialog()
 
@@ -726,6 +726,7 @@ Partial Friend Class PrintManager
         End If
 
         ppDialog.ShowDialog()
+        ppDialog.Dispose()
 
 
     End Sub
@@ -1209,7 +1210,7 @@ Partial Friend Class PrintManager
         Me.cachedLogicalPageLayoutInfo = New LogicalPageLayoutInfo(Me.grid)
         Me.cachedPrintDocument = New PrintDocument()
 
-        Me.cachedLogicalPageLayoutInfo.FitWidthToPages = Me._defaultLayoutInfo.FitWidthToPages
+        Me.cachedLogicalPageLayoutInfo.FitWidthToPages = Me.DefaultLayoutInfo.FitWidthToPages
         Me.cachedLogicalPageLayoutInfo.PageFooter = Me._defaultLayoutInfo.PageFooter
         Me.cachedLogicalPageLayoutInfo.PageFooterBorderStyle = Me._defaultLayoutInfo.PageFooterBorderStyle
         Me.cachedLogicalPageLayoutInfo.PageFooterHeight = Me._defaultLayoutInfo.PageFooterHeight
