@@ -1152,7 +1152,7 @@ Public Class RowCellAreaUIElement
 						compressCellBorders, _
 						compressCardAreaBorders, _
 						compressCardAreaCloseBorders, _
-						isFirstItem, header.Equals(lastBandCaptionViz), _
+						isFirstItem, column.Header.Equals(lastBandCaptionViz), _
 						False)
 
 					' The flag is cleared even when AddCardCellHelper skipped the cell for not
