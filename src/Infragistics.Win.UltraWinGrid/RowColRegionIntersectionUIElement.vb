@@ -512,6 +512,8 @@ If hasOutlookGroupBy Then
 			' An expanded group-by row starts its level's strip at its own bottom
 			' edge, so the line begins under the heading. A collapsed one sets Y
 			' to -1 and is not marked open.
+			firstLevelRowRects(currNestLevel).X = rowRect.X
+			firstLevelRowRects(currNestLevel).Width = 15
 			firstLevelRowRects(currNestLevel).Y = If( expand, rowRect.Bottom, -1 )
 			firstLevelRows(currNestLevel) = visibleRow
                     End If
@@ -1652,7 +1654,7 @@ End Sub
                 Return Nothing
             End If
 
-            Return Nothing
+            Return Me
         End Function
 
         ''' <summary>
