@@ -585,7 +585,7 @@ Public Class RowLayout
                 Dim ctor As System.Reflection.ConstructorInfo = GetType(RowLayout).GetConstructor(New Type() {GetType(String)})
 
                 If Not ctor Is Nothing Then
-                    Return New System.ComponentModel.Design.Serialization.InstanceDescriptor(ctor, New Object() {rl.Key})
+                    Return New System.ComponentModel.Design.Serialization.InstanceDescriptor(ctor, New Object() {rl.Key}, False)
                 End If
             End If
 

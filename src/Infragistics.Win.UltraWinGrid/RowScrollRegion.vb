@@ -2611,7 +2611,7 @@ Public NotInheritable Class RowScrollRegion
 				If Not (ctor Is Nothing) Then
 					' Designer code recreates the region through the public Integer
 					' constructor, passing only its extent.
-					Return New InstanceDescriptor(ctor, New Object() {region.Extent})
+					Return New InstanceDescriptor(ctor, New Object() {region.Extent}, False)
 				End If
 			End If
 
