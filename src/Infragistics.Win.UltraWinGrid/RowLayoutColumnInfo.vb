@@ -1618,13 +1618,17 @@ Public Class RowLayoutColumnInfo
 		Me._allowCellSizing = source._allowCellSizing
 		Me._allowLabelSizing = source._allowLabelSizing
 		' Insets are copied only when the source's insets differ from their defaults.
-		' Otherwise this instance keeps its own insets unchanged. Reading CellInsets here
+		' Otherwise this instance's insets are reset to their defaults. Reading CellInsets here
 		' creates and hooks the target's insets when needed.
 		If source.ShouldSerializeCellInsets Then
 			Me.CellInsets.CopyFrom(source._cellInsets)
+		Else
+			Me.ResetCellInsets()
 		End If
 		If source.ShouldSerializeLabelInsets Then
 			Me.LabelInsets.CopyFrom(source._labelInsets)
+		Else
+			Me.ResetLabelInsets()
 		End If
 
 		' Change the verified version so that the resolved values are fetched again
