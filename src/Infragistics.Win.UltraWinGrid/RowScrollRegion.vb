@@ -485,7 +485,7 @@ Public NotInheritable Class RowScrollRegion
 				Return
 			End If
 
-			If value.Band.Layout IsNot Me.Layout Then
+			If value IsNot Nothing AndAlso value.Band.Layout IsNot Me.Layout Then
 				Throw New ArgumentException(Infragistics.Shared.SR.GetString("LE_ArgumentException_247"))
 			End If
 
