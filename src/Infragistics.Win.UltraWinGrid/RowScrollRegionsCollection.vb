@@ -139,7 +139,7 @@ Public NotInheritable Class RowScrollRegionsCollection
         Dim i As Integer
         For i = 0 To Me.Count - 1
 
-            Dim newRowColRegion As New RowScrollRegion(Me)
+            Dim newRowColRegion As New RowScrollRegion(newRowColRegionColl)
             newRowColRegion.InitializeFrom(Me.Item(i))
             newRowColRegionColl.AddScrollRegionHelper(newRowColRegion)
         Next i
@@ -1226,10 +1226,10 @@ Public Class RowSplitterBarUIElement
                 Dim i As Integer
                 For i = _rowScrollRegion.Index To 0 Step -1
                     If _rowScrollRegion.Layout.RowScrollRegions(i).SizingMode = SizingMode.Free Then
-                        _rowScrollRegion.Layout.RowScrollRegions.OnResize(_rowScrollRegion.Layout.RowScrollRegions(i), delta.X)
+                        _rowScrollRegion.Layout.RowScrollRegions.OnResize(_rowScrollRegion.Layout.RowScrollRegions(i), delta.Y)
                         Exit For
                     Else
-                        _rowScrollRegion.Layout.RowScrollRegions.OnResize(_rowScrollRegion.Layout.RowScrollRegions(i), delta.X)
+                        _rowScrollRegion.Layout.RowScrollRegions.OnResize(_rowScrollRegion.Layout.RowScrollRegions(i), delta.Y)
                     End If
                 Next i
             Else
@@ -1245,7 +1245,7 @@ Public Class RowSplitterBarUIElement
                     Exit Do
                 End If
 
-                _rowScrollRegion.Layout.RowScrollRegions.OnResize(_rowScrollRegion.Layout.RowScrollRegions(j), delta.X)
+                _rowScrollRegion.Layout.RowScrollRegions.OnResize(_rowScrollRegion.Layout.RowScrollRegions(j), delta.Y)
                 j += 1
             Loop
         End If
