@@ -181,7 +181,7 @@ Public Class RowSummariesButtonUIElement
             iatt.SetRemapTable(colorMap)
 
             drawParams.DrawImage(buttonImage, integratedButtonImageRect, _
-                New Rectangle(0, 0, integratedButtonImageRect.Width, integratedButtonImageRect.Height), _
+                New Rectangle(0, 0, buttonImage.Width, buttonImage.Height), _
                 iatt)
             ' Dispose of the ImageAttributes so that its GDI+ handle is released.
             If Not iatt Is Nothing Then
