@@ -121,6 +121,10 @@ Public MustInherit Class ScrollRegionBase
 			' The exit edit mode could have caused synchronous dispose of the layout
 			' and hence the region.
 			'
+			If Me.Disposed Then
+				Return
+			End If
+
 			If Not Me.Layout.ActiveCell Is Nothing AndAlso Me.Layout.ActiveCell.IsInEditMode Then
 
 				' When coming through the scroll bar click event, and we are in edit mode and
