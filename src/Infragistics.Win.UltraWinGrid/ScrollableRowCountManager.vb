@@ -427,9 +427,9 @@ Public Class ScrollableRowCountManager
 
                 While i < childCount
                     ownerObject = TryCast(childCollection.GetItem(i), IScrollableRowCountManagerOwner)
-                    childScrollManager = ownerObject.ScrollableRowCountManager
+                    childScrollManager = If(ownerObject Is Nothing, Nothing, ownerObject.ScrollableRowCountManager)
 
-                    If Not childScrollManager.Hidden AndAlso Not childScrollManager Is Nothing Then
+                    If Not childScrollManager Is Nothing AndAlso Not childScrollManager.Hidden Then
                         ' A card uses up one position, the same as it counts in
                         ' ScrollableRowCount.
                         If TypeOf ownerObject Is UltraGridRow AndAlso CType(ownerObject, UltraGridRow).IsCard Then
