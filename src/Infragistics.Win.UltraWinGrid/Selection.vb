@@ -298,7 +298,7 @@ Public MustInherit Class GridItemBase
 
 	Private ReadOnly Property ISelectableItemIsDraggable() As Boolean Implements ISelectableItem.IsDraggable
 		Get
-			Return True
+			Return Me.Draggable
 		End Get
 	End Property
 
@@ -581,7 +581,11 @@ Public MustInherit Class SpecialBoxBase
 		If Not source.appearanceHolderValue Is Nothing Then
 			' The source's appearance holder is cloned rather than shared, so later changes to
 			' one box's holder do not reach the other's.
+			If Not Me.appearanceHolderValue Is Nothing Then
+				RemoveHandler Me.appearanceHolderValue.SubObjectPropChanged, Me.SubObjectPropChangeHandler
+			End If
 			Me.appearanceHolderValue = source.appearanceHolderValue.Clone()
+			AddHandler Me.appearanceHolderValue.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 		End If
 
 		Me.Prompt = source.promptValue
