@@ -196,10 +196,10 @@ Public Class SortIndicatorUIElement
         ' Pens come from the draw cache and are not disposed here. The light outline is drawn
         ' second, so it sits on top wherever the two overlap.
         Dim drawPen As Pen = drawParams.GetPen(DrawCache.PenType.Solid, SystemColors.ControlDark)
-        drawParams.Graphics.DrawPolygon(drawPen, points)
+        drawParams.Graphics.DrawLines(drawPen, points)
 
         drawPen = drawParams.GetPen(DrawCache.PenType.Solid, SystemColors.ControlLightLight)
-        drawParams.Graphics.DrawPolygon(drawPen, altPoints)
+        drawParams.Graphics.DrawLines(drawPen, altPoints)
     End Sub
 
 #End Region
