@@ -53,8 +53,11 @@ End Property
         While i < Me.Count
             Dim index As Integer = _band.Columns.IndexOf(Me(i))
             If index < 0 Then
+                Dim countBefore As Integer = Me.Count
                 Me.RemoveAt(i)
-                i -= 1
+                If Me.Count < countBefore Then
+                    i -= 1
+                End If
             End If
             i += 1
         End While
@@ -259,11 +262,11 @@ Public Sub Insert( ByVal insertIndex As Integer, ByVal column As UltraGridColumn
 If insertIndex > 1 + Me.LastGroupByColIndex Then
 Throw New System.ArgumentOutOfRangeException(SR.GetString("LER_Exception_334"))
 End If
-If SortIndicator.Disabled = column.SortIndicator Then
-Throw New System.InvalidOperationException(SR.GetString("LER_Exception_335"))
-End If
 If column Is Nothing Then
 Throw New System.ArgumentNullException(SR.GetString("LE_ArgumentNullException_268"))
+End If
+If SortIndicator.Disabled = column.SortIndicator Then
+Throw New System.InvalidOperationException(SR.GetString("LER_Exception_335"))
 End If
 If column.Band IsNot Me._band Then
 Throw New System.ArgumentException(SR.GetString("LE_ArgumentException_262"))
@@ -438,8 +441,8 @@ End Function
 
 ''' <summary>
 ''' IList-style insert. An index inside the group-by run makes the column a group-by column
-''' and moves it there if it is already present. The removal goes through the public Remove,
-''' so it takes the sort-change path.
+''' and moves it there if it is already present. The existing entry is dropped directly,
+''' so its group-by flag and sort indicator are kept.
 ''' </summary>
 Public Sub Insert( ByVal index As Integer, ByVal value As Object )
 If value Is Nothing Then
@@ -471,7 +474,10 @@ column.SetGroupByColumnStatus( True )
 Try
 	Dim colIndex As Integer = Me.GetColumnIndex( column )
 	If colIndex >= 0 Then
-		Me.Remove( colIndex )
+		Me.InternalRemove( Me( colIndex ) )
+		If colIndex < index Then
+			index -= 1
+		End If
 	End If
 Catch
 End Try
@@ -866,8 +872,8 @@ If Me.LastGroupByColIndex >= 0 Then
 		newSortedColumns.RemoveAt(i)
 	End While
 
-	For o As Integer = Me.Count - 1 To i + 1 Step -1
-		Me.RemoveAt(o)
+	For o As Integer = newSortedColumns.Count - 1 To i + 1 Step -1
+		newSortedColumns.RemoveAt(o)
 	Next
 Else
 	newSortedColumns.Clear()
@@ -936,7 +942,7 @@ Case Else
 		' per column is more efficient.
 		'
 		If lastGroupByIndex >= 0 Then
-			Me(lastGroupByIndex).GroupByHierarchyVersion += 1
+			newSortedColumns(lastGroupByIndex).GroupByHierarchyVersion += 1
 		Else
 			Me.Band.GroupByHierarchyVersion += 1
 		End If
@@ -1019,13 +1025,15 @@ If fireEvents Then
 
 	Dim e As New BeforeSortChangeEventArgs( Me._band, newSortedColumns )
 
-	em.Grid.FireEvent( GridEventIds.BeforeSortChange, e )
+	Try
+		em.Grid.FireEvent( GridEventIds.BeforeSortChange, e )
+	Finally
+		Me.firingBeforeSortChange = False
+	End Try
 
 	If e.Cancel Then
 		cancel = True
 	End If
-
-	Me.firingBeforeSortChange = False
 End If
 
 
