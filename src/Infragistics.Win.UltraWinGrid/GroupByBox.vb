@@ -1032,10 +1032,12 @@ Public NotInheritable Class GroupByBox
 
                 Case "BandLabelAppearance"
                     Me.bandLabelAppearanceHolder = CType(Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Nothing), AppearanceHolder)
+                    If Not Me.bandLabelAppearanceHolder Is Nothing Then AddHandler Me.bandLabelAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     Exit Select
 
                 Case "PromptAppearance"
                     Me.promptAppearanceHolder = CType(Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Nothing), AppearanceHolder)
+                    If Not Me.promptAppearanceHolder Is Nothing Then AddHandler Me.promptAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     Exit Select
 
                 Case "BandLabelBorderStyle"

@@ -1647,6 +1647,7 @@ Public MustInherit Class HeaderBase
                     ' VisiblePosition, Fixed and the indicator are written to fields with no
                     ' notification, version bump or enum check.
                     Me.appearanceHolder = Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Nothing)
+                    If Not Me.appearanceHolder Is Nothing Then AddHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     Exit Select
 
                     ' Caption

@@ -941,6 +941,7 @@ Public MustInherit Class SpecialBoxBase
 				Case "BorderStyle" : Me.BorderStyle = CType(Utils.DeserializeProperty(entry, GetType(UIElementBorderStyle), Me.borderStyleValue), UIElementBorderStyle)
 
 				Case "AppearanceHolder" : Me.appearanceHolderValue = CType(Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Nothing), AppearanceHolder)
+					If Not Me.appearanceHolderValue Is Nothing Then AddHandler Me.appearanceHolderValue.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
 				Case "ButtonConnectorStyle" : Me.ButtonConnectorStyle = CType(Utils.DeserializeProperty(entry, GetType(UIElementBorderStyle), Me.buttonConnectorStyleValue), UIElementBorderStyle)
 

@@ -127,6 +127,9 @@ Public Class SummarySettings
 					' A missing appearance leaves the holder Nothing; the Appearance getter
 					' later creates and hooks one.
 					Me.m_appearanceHolder = DirectCast(Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Nothing), AppearanceHolder)
+					If Me.m_appearanceHolder IsNot Nothing Then
+						AddHandler Me.m_appearanceHolder.SubObjectPropChanged, MyBase.SubObjectPropChangeHandler
+					End If
 					Exit Select
 				Case "SummaryType"
 					Me.m_summaryType = DirectCast(Utils.DeserializeProperty(entry, GetType(SummaryType), Me.m_summaryType), SummaryType)
@@ -253,7 +256,8 @@ Public Class SummarySettings
 
 		' A live source column is written only when its band has a key and yields an id. The
 		' band index is stored alongside it.
-		If Me.SourceColumn IsNot Nothing AndAlso Me.SourceColumn.Band IsNot Nothing AndAlso Me.SourceColumn.Band.Key IsNot Nothing Then
+		If Not (Not Me.serializedSourceColumnId Is Nothing AndAlso Not Me.serializedSourceColumnBandKey Is Nothing) AndAlso _
+			Me.SourceColumn IsNot Nothing AndAlso Me.SourceColumn.Band IsNot Nothing AndAlso Me.SourceColumn.Band.Key IsNot Nothing Then
 
 			Dim id As SerializedColumnID = Me.SourceColumn.Band.GetSerializedColumnId(Me.SourceColumn)
 
@@ -635,7 +639,7 @@ Public Class SummarySettings
 	''' </summary>
 	Public Sub Refresh()
 		Me.BumpSummaryCalculationsVersion()
-		If Not Me.Band.Layout Is Nothing Then
+		If Not Me.Band Is Nothing AndAlso Not Me.Band.Layout Is Nothing Then
 			Me.Band.Layout.DirtyGridElement()
 		End If
 	End Sub
@@ -702,7 +706,7 @@ Public Class SummarySettings
 				End If
 			End If
 
-			If Me.Band Is Me.SourceColumn.Band Then
+			If Me.SourceColumn IsNot Nothing AndAlso Me.Band Is Me.SourceColumn.Band Then
 				Return Me.SourceColumn
 			End If
 

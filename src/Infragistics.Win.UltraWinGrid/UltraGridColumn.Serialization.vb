@@ -556,10 +556,16 @@ Partial Public Class UltraGridColumn
 			Select Case entryName
 				Case "CellAppearanceHolder"
 					Me.cellAppearanceHolder = CType(Utils.DeserializeProperty(thisEntry, GetType(AppearanceHolder), Nothing), AppearanceHolder)
+					If Not Me.cellAppearanceHolder Is Nothing Then
+						AddHandler Me.cellAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					End If
 					Continue For
 
 				Case "CellButtonAppearanceHolder"
 					Me.cellButtonAppearanceHolder = CType(Utils.DeserializeProperty(thisEntry, GetType(AppearanceHolder), Nothing), AppearanceHolder)
+					If Not Me.cellButtonAppearanceHolder Is Nothing Then
+						AddHandler Me.cellButtonAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					End If
 					Continue For
 
 				Case "Format"
@@ -707,6 +713,9 @@ Partial Public Class UltraGridColumn
 					Continue For
 				Case "MaskListeralsAppearanceHolder"
 					Me.maskListeralsAppearanceHolder = CType(Utils.DeserializeProperty(thisEntry, GetType(AppearanceHolder), Nothing), AppearanceHolder)
+					If Not Me.maskListeralsAppearanceHolder Is Nothing Then
+						AddHandler Me.maskListeralsAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
+					End If
 					Continue For
 				Case "MinValue"
 					_minValue = Infragistics.Shared.Serialization.Utils.DeserializeObjectProperty(thisEntry)

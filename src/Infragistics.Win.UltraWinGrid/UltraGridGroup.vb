@@ -2256,6 +2256,9 @@ Partial Public Class UltraGridGroup
 
                 Case "CellAppearanceHolder"
                     Me.cellAppearanceHolder = CType(Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Nothing), AppearanceHolder)
+                    If Not Me.cellAppearanceHolder Is Nothing Then
+                        AddHandler Me.cellAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    End If
                 Case "Width"
                     Me.widthValue = CInt(Utils.DeserializeProperty(entry, GetType(Integer), Me.widthValue))
                 Case "Hidden"

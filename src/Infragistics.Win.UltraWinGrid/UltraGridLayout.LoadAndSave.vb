@@ -781,6 +781,7 @@ Partial Public Class UltraGridLayout
                 Dim apphldr As AppearanceHolder = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Nothing), AppearanceHolder)
                 If Not apphldr Is Nothing AndAlso index >= 0 AndAlso index < Me.AppearanceHolders.Length Then
                     Me.AppearanceHolders(index) = apphldr
+                    AddHandler apphldr.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
                 End If
             Else
                 Select Case entry.Name
