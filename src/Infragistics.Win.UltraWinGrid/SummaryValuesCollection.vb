@@ -277,6 +277,10 @@ End Property
 	' Removes the specified summary value.
 	'
 	Friend Sub InternalRemoveHelper(ByVal summaryValue As SummaryValue)
+		If Not summaryValue Is Nothing Then
+			RemoveHandler summaryValue.SubObjectPropChanged, AddressOf MyBase.SubObjectPropChangeHandler
+		End If
+
 		MyBase.InternalRemove(Me.IndexOf(summaryValue))
 	End Sub
 
@@ -375,6 +379,7 @@ End Property
                Dim i As Integer = 0
                ' Count is read again on each pass because removals shrink the list.
                Do While i < l.Count
+                   Dim countBefore As Integer = l.Count
                    If TypeOf l(i) Is SummaryValue Then
                        Dim existingValue As SummaryValue = CType(l(i), SummaryValue)
                        If Not Me.DoesSummarySettingsExistFor(existingValue, sss) Then
@@ -384,7 +389,10 @@ End Property
                        ' Any entry that is not a summary value is removed.
                        Me.InternalRemoveHelper(i)
                    End If
-                   i += 1
+                   ' Advance only when nothing was removed, since a removal shifts the next entry into i.
+                   If l.Count = countBefore Then
+                       i += 1
+                   End If
                Loop
 
                ' Add summary values for any new summary settings.
