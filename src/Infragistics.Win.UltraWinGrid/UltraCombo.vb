@@ -226,7 +226,7 @@ Partial Public Class UltraCombo
 		End If
 
 		If Me.InternalEditor.CanFocus AndAlso Not Me.InternalEditor.Focused Then
-			Me.InternalEditor.ExitEditMode(True, True)
+			Me.InternalEditor.Focus()
 		End If
 
 		' The field is checked, so focus changes never create the UI element.
@@ -2506,7 +2506,9 @@ Partial Public Class UltraCombo
 				Return Me.GetSelected()
 			End If
 
-			index -= 1
+			If Not CType(MyBase.Owner, UltraCombo).SelectedRow Is Nothing Then
+				index -= 1
+			End If
 
 			Return MyBase.GetChild(index)
 		End Function
