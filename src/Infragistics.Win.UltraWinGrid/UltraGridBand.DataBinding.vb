@@ -443,6 +443,7 @@ Partial Public Class UltraGridBand
                     newRow.EnterFirstCellInEditMode()
                 End If
             End If
+            Return newRow
         Catch e As Exception
             ' log the data error and display it
             Dim ei As New DataErrorInfo(e, Nothing, Nothing, Nothing, DataErrorSource.RowAdd, Infragistics.Shared.SR.GetString("DataErrorRowAddMessage", e.Message))
@@ -1154,6 +1155,7 @@ Partial Public Class UltraGridBand
                     Me.Columns.InternalRemoveColumn(c)
 
                     affectedColumns = True
+                    Continue While
                 End If
             End If
 
