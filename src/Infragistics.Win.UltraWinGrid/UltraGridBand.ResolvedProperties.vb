@@ -191,7 +191,7 @@ Private bindingManager As BindingManagerBase
 
        ''' <summary>
        ''' Rules are applied in order. AllowAddNew of No disables the box, and so does grouping on
-       ''' this band. Beyond that, the active row decides, unless there is no runtime grid.
+       ''' a child band. Beyond that, the active row decides, unless there is no runtime grid.
        ''' </summary>
        Friend ReadOnly Property AddNewBoxButtonEnabledResolved() As Boolean
            Get
@@ -199,7 +199,7 @@ Private bindingManager As BindingManagerBase
                    Return False
                End If
 
-               If Me.HasGroupBySortColumns Then
+               If Me.HasGroupBySortColumns AndAlso Not Me.ParentBand Is Nothing Then
                    Return False
                End If
 
