@@ -1185,6 +1185,9 @@ Partial Public Class UltraGridBand
         Return minRowHeightFontBased
     End Function
 
+    ' The finished minimum row height, valid while isMinRowHeightCached is True.
+    Private cachedMinRowHeightValue As Integer
+
     ' The synchronized parameter specifies whether to take the row heights of
     ' the other bands into account.
     '
@@ -1270,16 +1273,15 @@ Partial Public Class UltraGridBand
                 End If
             End If
 
-            ' The same field that held the font-based height now holds the finished minimum
-            ' row height. The return below uses this value while isMinRowHeightCached stays
-            ' True.
-            Me.cachedRowFontHeight = minRowHeightCellSpacingBased
+            ' A separate field holds the finished minimum row height. The return below uses
+            ' this value while isMinRowHeightCached stays True.
+            Me.cachedMinRowHeightValue = minRowHeightCellSpacingBased
             Me.isMinRowHeightCached = True
 
             Return minRowHeightCellSpacingBased
         End If
 
-        Return Me.cachedRowFontHeight
+        Return Me.cachedMinRowHeightValue
     End Function
 
 #End Region 'UIElement related
