@@ -452,6 +452,11 @@ Partial Public Class UltraGridBand
 
 		If (newPos >= 0) Then
 			Dim count As Integer = Me.OrderedGroupHeaders.Count
+			If newPos >= count Then
+				newPos = count - 1
+			End If
+		Else
+			newPos = 0
 		End If
 
 		Me.orderedGroups.InternalRemove(group.Header)
