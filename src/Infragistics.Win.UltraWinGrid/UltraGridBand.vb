@@ -546,6 +546,9 @@ Partial Public Class UltraGridBand
         End If
 
         Me.lastAddedRow = row
+        If Not row Is Nothing Then
+            row.InternalSetIsAddRow(True)
+        End If
     End Sub
 
     ''' <summary>
