@@ -1171,7 +1171,7 @@ Public MustInherit Class UltraGridBase
 
     <EditorBrowsable(EditorBrowsableState.Advanced)> _
     Public Sub ResetImageList()
-        Me.imageListValue = Nothing
+        Me.ImageList = Nothing
     End Sub
 
 #End Region
@@ -2447,14 +2447,14 @@ Public MustInherit Class UltraGridBase
                 End If
             Next i_child
 
-            ' column headers and card scroll bars of the bands
+            ' column headers of the bands and band 0's card scroll bar
             For Each band As UltraGridBand In Me.gridValue.DisplayLayout.Bands
 
                 If Not band.ColHeadersAccessibilityObject Is Nothing Then
                     iCount += 1
                 End If
 
-                If Not band.CardScrollbarAccessibilityObject Is Nothing Then
+                If band Is Me.gridValue.DisplayLayout.Bands(0) AndAlso Not band.CardScrollbarAccessibilityObject Is Nothing Then
                     iCount += 1
                 End If
 
