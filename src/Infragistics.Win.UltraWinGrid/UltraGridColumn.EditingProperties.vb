@@ -495,6 +495,9 @@ Partial Public Class UltraGridColumn
     End Function
     <EditorBrowsable(System.ComponentModel.EditorBrowsableState.Advanced)> _
     Public Sub ResetValueList()
+        If TypeOf Me._valuelist Is ValueList Then
+            RemoveHandler DirectCast(Me._valuelist, ValueList).SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+        End If
         Me._valuelist = Nothing
         Me.valueListId = 0
         Me.valueListControlName = Nothing
@@ -525,7 +528,7 @@ Partial Public Class UltraGridColumn
     Public Sub ResetCellAppearance()
         If Me.HasCellAppearance Then
             Me.cellAppearanceHolder.Reset()
-            Me.NotifyPropChange(PropertyIds.Appearance)
+            Me.NotifyPropChange(PropertyIds.CellAppearance)
         End If
     End Sub
 
