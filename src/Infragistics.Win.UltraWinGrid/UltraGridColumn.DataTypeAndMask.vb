@@ -1203,7 +1203,7 @@ Partial Public Class UltraGridColumn
                     Throw New ArgumentOutOfRangeException(SR.GetString("LE_ArgumentOutOfRangeException_87"))
                 End If
 
-                If Me.Width > Value Then
+                If Value <> 0 AndAlso Me.Width > Value Then
                     ' Stored before Width is changed, so the width adjustment below already
                     ' sees the new maximum.
                     Me._maxWidth = Value
