@@ -1234,8 +1234,8 @@ Partial Public Class UltraGridColumn
 					Throw New InvalidEnumArgumentException( SR.GetString("LE_ArgumentException_104"), CInt( value ), GetType(DefaultableBoolean))
 				End If
 
-				MyBase.NotifyPropChange( PropertyIds.AllowRowFiltering, Nothing )
 				Me._allowRowFiltering = value
+				MyBase.NotifyPropChange( PropertyIds.AllowRowFiltering, Nothing )
 			End If
 		End Set
 	End Property
