@@ -711,10 +711,10 @@ Partial Public Class UltraGridColumn
             '
             Dim cellSpacing As Integer = _band.CellSpacingResolved
             Dim borderThickness As Integer = Me.Layout.GetBorderThickness(_band.BorderStyleCellResolved)
-            ' Worked example: maxColWidth 10000, spacing 2, border 1 gives 10000 - 2 + 2 =
-            ' 10000. The same spacing and border are added back after measuring, and the
+            ' Worked example: maxColWidth 10000, spacing 2, border 1 gives 10000 - 2 - 2 =
+            ' 9996. The same spacing and border are added back after measuring, and the
             ' result is capped at maxColWidth.
-            Dim maxWidth As Integer = maxColWidth - cellSpacing + 2 * borderThickness
+            Dim maxWidth As Integer = maxColWidth - cellSpacing - 2 * borderThickness
             Dim i As Integer
 
             ' A negative count means only rows currently visible in the row scroll regions are
