@@ -988,7 +988,9 @@ Partial Public Class UltraGridColumn
 			End If
 		Else
 			' For a non-chaptered column, DataType follows the bound property's type.
-			Me._dataType = Me._propertyDescriptor.PropertyType
+			If Nothing IsNot Me._propertyDescriptor Then
+				Me._dataType = Me._propertyDescriptor.PropertyType
+			End If
 		End If
 	End Sub 'InitPropertyDescriptor
 
