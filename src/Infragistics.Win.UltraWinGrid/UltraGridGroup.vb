@@ -1284,6 +1284,7 @@ Partial Public Class UltraGridGroup
             groupClone.OnDispose()
 
             groupColl.ClearClonedGroups()
+            Return
         End If
 
         ' set the width
@@ -2434,7 +2435,11 @@ Partial Public Class UltraGridGroup
             If source.HasCellAppearance Then
 
                 If Not Me.HasCellAppearance Then
+                    If Not Me.cellAppearanceHolder Is Nothing Then
+                        RemoveHandler Me.cellAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    End If
                     Me.cellAppearanceHolder = New AppearanceHolder
+                    AddHandler Me.cellAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
                 End If
 
                 Me.cellAppearanceHolder.InitializeFrom(source.cellAppearanceHolder)
