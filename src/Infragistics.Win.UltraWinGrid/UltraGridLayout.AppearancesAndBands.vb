@@ -139,7 +139,9 @@ Partial Public Class UltraGridLayout
             Dim element As Infragistics.Win.UIElement = Me.GetUIElement(False)
             ' When there is no data area element, the result is an empty rectangle instead of
             ' an exception.
-            element = element.GetDescendant(GetType(DataAreaUIElement))
+            If element IsNot Nothing Then
+                element = element.GetDescendant(GetType(DataAreaUIElement))
+            End If
 
             If element IsNot Nothing Then
                 Return element.RectInsideBorders
@@ -181,6 +183,7 @@ Partial Public Class UltraGridLayout
     ''' </summary>
     Protected Friend Function ShouldSerialize() As Boolean
         Return ((Me.ShouldSerializeAddNewBox()) _
+            OrElse (Me.ShouldSerializeGroupByBox()) _
             OrElse (Me.ShouldSerializeAppearance()) _
             OrElse (Me.ShouldSerializeAppearances()) _
             OrElse (Me.ShouldSerializeBands()) _
@@ -615,7 +618,7 @@ Partial Public Class UltraGridLayout
         ' During deserialization, we don't want to eagerly load bound grids unless some
         ' other explicit action is requesting the rows (like setting the grid's ActiveRow).
         '
-        If Me.Rows Is Nothing OrElse Me.Rows.Band Is Nothing Then
+        If Me._rows Is Nothing OrElse Me._rows.Band Is Nothing Then
             Return
         End If
 
