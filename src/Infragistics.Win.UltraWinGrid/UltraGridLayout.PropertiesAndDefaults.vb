@@ -727,9 +727,9 @@ Partial Public Class UltraGridLayout
     End Function
 
     Public Sub ResetViewStyle()
-        ' Assigns the field directly, so no validation, InitializeRow check, view-style
-        ' clearing or change notification takes place.
-        Me._viewStyle = Infragistics.Win.UltraWinGrid.ViewStyle.MultiBand
+        ' Goes through the ViewStyle setter, so the cached view style is cleared and a
+        ' change notification is raised as for any other assignment.
+        Me.ViewStyle = Infragistics.Win.UltraWinGrid.ViewStyle.MultiBand
     End Sub
 #End Region 'ViewStyle
 
