@@ -73,10 +73,10 @@ Partial Public Class UltraGridLayout
 	End Sub
 
 	''' <summary>
-	''' A dirtied count from the manager bumps only the position version, not the count version.
+	''' A dirtied count from the manager bumps both the count version and the position version.
 	''' </summary>
 	Private Sub IScrollableRowCountManagerOwner_OnRowCountDirtied() Implements IScrollableRowCountManagerOwner.OnRowCountDirtied
-		Me.BumpScrollRowPositionVersion()
+		Me.BumpScrollableRowCountVersion()
 	End Sub
 
 	Friend Function GetUIElement(ByVal verify As Boolean) As UIElement
@@ -393,7 +393,7 @@ Partial Public Class UltraGridLayout
 
 	''' <summary>
 	''' Returns 10 only when there are no bands. Otherwise it starts from band 0's minimum and
-	''' lowers it by any later band whose HiddenResolved is True. _bands must not be Nothing.
+	''' lowers it by any later band whose HiddenResolved is False. _bands must not be Nothing.
 	''' </summary>
 	Friend ReadOnly Property MinRowHeight() As Integer
 		Get
@@ -413,7 +413,7 @@ Partial Public Class UltraGridLayout
 				'
 				Do While i < bl.Count
 
-					If bl(i).HiddenResolved Then
+					If Not bl(i).HiddenResolved Then
 						minHeight = System.Math.Min(minHeight, bl(i).GetMinRowHeight())
 					End If
 
