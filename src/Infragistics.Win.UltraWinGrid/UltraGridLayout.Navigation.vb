@@ -418,6 +418,8 @@ Partial Public Class UltraGridLayout
                         belowCell = currentRow.Cells(0)
                     End If
 
+                    currentCell = belowCell
+
                     ' if the cell is not disabled and can be navigated to then we are done
                     ' 
                     If belowCell IsNot Nothing AndAlso Not belowCell.IsDisabled AndAlso
@@ -645,7 +647,7 @@ Partial Public Class UltraGridLayout
             newCell IsNot activeCell  ' but not the same cell
 
             newCell = Me.GetNextCell(first,
-                activeRow,
+                newRow,
                 newCell,
                 shiftKeyDown,
                 ctlKeyDown,
