@@ -420,7 +420,7 @@ Partial Public Class UltraGridLayout
     ''' <seealso cref="Load(String, PropertyCategories)"/>
     ''' <seealso cref="Load(UltraGridLayout, PropertyCategories)"/>
     Public Sub SaveAsXml(ByVal filename As String)
-        Dim fileStream As New FileStream(filename, IO.FileMode.OpenOrCreate, IO.FileAccess.Write)
+        Dim fileStream As New FileStream(filename, IO.FileMode.Create, IO.FileAccess.Write)
         Try
             Me.SaveAsXml(stream:=fileStream, propertyCategories:=PropertyCategories.All)
 
@@ -469,7 +469,7 @@ Partial Public Class UltraGridLayout
     ''' <seealso cref="Load(UltraGridLayout, PropertyCategories)"/>
     ''' <seealso cref="PropertyCategories"/>
     Public Sub SaveAsXml(ByVal filename As String, ByVal propertyCategories As PropertyCategories)
-        Dim fileStream As New FileStream(filename, IO.FileMode.OpenOrCreate, IO.FileAccess.Write)
+        Dim fileStream As New FileStream(filename, IO.FileMode.Create, IO.FileAccess.Write)
         Try
             Me.SaveAsXml(stream:=fileStream, propertyCategories:=propertyCategories)
 
