@@ -1227,7 +1227,7 @@ Partial Public Class UltraGridLayout
             ' and leaves the field unchanged. This setter raises no change notification.
             If value < 1 OrElse
                 value > UltraGridBand.MAX_BAND_DEPTH Then
-                Throw New ArgumentNullException(Infragistics.Shared.SR.GetString("LE_ArgumentNullException_184"),
+                Throw New ArgumentOutOfRangeException(Infragistics.Shared.SR.GetString("LE_ArgumentNullException_184"),
                     Infragistics.Shared.SR.GetString("LE_ArgumentNullException_335"))
             End If
 
