@@ -506,16 +506,16 @@ Partial Public Class UltraGridLayout
 
                 ' An image placed above or below and centred horizontally does not share a row
                 ' with the text. In this branch, when there is text, the padded text height
-                ' replaces the image height.
+                ' is added to the image height.
                 If (data.ImageVAlign = VAlign.Top OrElse data.ImageVAlign = VAlign.Bottom) AndAlso _
                  data.ImageHAlign = Win.HAlign.Center Then
                     Me._cachedCaptionHeight = imageSize.Height
                     If Not captionText Is Nothing Then
-                        Me._cachedCaptionHeight = Me.CalculateFontSize(data, captionText).Height
-                        If Me._cachedCaptionHeight <> 0 Then
+                        Dim textHeight As Integer = Me.CalculateFontSize(data, captionText).Height
+                        If textHeight <> 0 Then
                             ' Four pixels of padding are added to a non-zero text height. For
-                            ' example, text 13 high gives 17.
-                            Me._cachedCaptionHeight += 4
+                            ' example, text 13 high adds 17.
+                            Me._cachedCaptionHeight += textHeight + 4
                         End If
                     End If
                 Else
@@ -745,10 +745,10 @@ Partial Public Class UltraGridLayout
 
         If resolveBackColor Then
             appData.BackColor = preferenceBack
-            context.UnresolvedProps = context.UnresolvedProps Xor AppearancePropFlags.BackColor
+            context.UnresolvedProps = context.UnresolvedProps And Not AppearancePropFlags.BackColor
         ElseIf resolveForeColor Then
             appData.ForeColor = preferenceFore
-            context.UnresolvedProps = context.UnresolvedProps Xor AppearancePropFlags.ForeColor
+            context.UnresolvedProps = context.UnresolvedProps And Not AppearancePropFlags.ForeColor
         End If
     End Sub
 
@@ -883,6 +883,11 @@ Partial Public Class UltraGridLayout
         If Not Me._autoSizeCursor Is Nothing Then
             Me._autoSizeCursor.Dispose()
             Me._autoSizeCursor = Nothing
+        End If
+
+        If Not Me._rowAutoSizeCursor Is Nothing Then
+            Me._rowAutoSizeCursor.Dispose()
+            Me._rowAutoSizeCursor = Nothing
         End If
 
         If Not Me._lineUpCursor Is Nothing Then
