@@ -558,6 +558,7 @@ Public Class UltraGridOverride
 		Me._summaryFooterCaptionVisible = source._summaryFooterCaptionVisible
 
 		Me._rowSelectorWidth = source._rowSelectorWidth
+		Me._borderStyleRowSelector = source._borderStyleRowSelector
 
 		Me._allowRowLayoutCellSizing = source._allowRowLayoutCellSizing
 		Me._allowRowLayoutLabelSizing = source._allowRowLayoutLabelSizing
@@ -1988,7 +1989,7 @@ Public Class UltraGridOverride
 	End Function
 
 	Public Sub ResetBorderStyleCardArea()
-		Me._borderStyleCardArea = UIElementBorderStyle.Default
+		Me.BorderStyleCardArea = UIElementBorderStyle.Default
 	End Sub
 
 #End Region 'BorderStyleCard
@@ -3353,6 +3354,7 @@ Public Class UltraGridOverride
 				' more slots than this enum still loads the slots it knows.
 				If Not appearanceHolder Is Nothing AndAlso index >= 0 AndAlso index < Me.AppearanceHolders.Length Then
 					Me.AppearanceHolders(index) = appearanceHolder
+					AddHandler Me._appearanceHolders(index).SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 			Else
 				' Entry names that match no Case here are skipped, so unknown names in the
