@@ -1532,9 +1532,9 @@ Friend MustInherit Class ViewStyleBase
 			' Use the tier of the row - 1.
 			visibleRow.Tier = (context.lastRowInserted.Tier - 1)
 
-			' Uses the previous row's height, not this row's. E.g. a previous row at 200 with
-			' total height 30 puts this row at 170.
-			visibleRow.SetTop((context.lastRowInserted.GetTop() - context.lastRowInserted.GetTotalHeight()))
+			' Placed right above the previous row, using this row's height. E.g. a previous row
+			' at 200 and this row's total height 30 put this row at 170.
+			visibleRow.SetTop((context.lastRowInserted.GetTop() - visibleRow.GetTotalHeight()))
 
 			' Don't let the row overlap the headers.
 			'
@@ -1686,6 +1686,8 @@ Friend MustInherit Class ViewStyleBase
 				'
 				If deleteItem Then
 					rowScrollRegion.RemoveVisibleRow(firstVisibleRow)
+					forwardContext.lastRowInserted = Nothing
+					forwardContext.insertAfter = Nothing
 					restart = True
 					Exit Do
 				End If
