@@ -172,8 +172,8 @@ End Sub 'AdjustBandOrigin
                     interBandSpacing = Layout.InterBandSpacing
                 End If
             Else
-                If TypeOf context.lastRowInserted.Row IsNot UltraGridGroupByRow AndAlso _
-                    visibleRow.Row.ParentRow Is context.lastRowInserted.Row Then
+                If TypeOf visibleRow.Row IsNot UltraGridGroupByRow AndAlso _
+                    context.lastRowInserted.Row.ParentRow Is visibleRow.Row Then
                     interBandSpacing = Layout.InterBandSpacing
                 Else
                     interBandSpacing = 0
