@@ -904,7 +904,7 @@ Public Class VisibleHeadersCollection
 				Case DimOriginBase.OnScreen
 					' Take into account the band header's fixed header origin delta.
 					'
-					rect.X = csr.GetBandOrigin(Me.Band) - csr.Position + Me.Band.GetFixedHeaders_OriginDelta(csr)
+					rect.X = csr.GetBandOrigin(Me.Band) + csr.Origin - csr.Position + Me.Band.GetFixedHeaders_OriginDelta(csr)
 					' Header rectangles start at the header's top, while row rectangles below
 					' start at the top of the row.
 					rect.Y = Me.GetTop + Me.RowScrollRegion.Origin
