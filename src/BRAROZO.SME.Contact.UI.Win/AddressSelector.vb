@@ -62,11 +62,7 @@ Public Class AddressSelector
             'If the Contact is a new contact or has no addresses yet defined,
             'ComboBox1 should display "No Address" as its selected item,
             'otherwise we'll select the first address
-            If Not m_contact Is Nothing AndAlso m_contact.Addresses.Count = 1 Then
-                ComboBox1.SelectedIndex = 1
-            Else
-                ComboBox1.SelectedIndex = 0
-            End If
+            ComboBox1.SelectedIndex = 0
         End Set
     End Property
 
@@ -177,6 +173,7 @@ Public Class AddressSelector
                     ComboBox1.SelectedItem = m_address
                 End If
             End If
+            frmEditor.Dispose()
         Else
             If ComboBox1.SelectedItem.ToString = "No " & Me.Text Then
                 TextBox1.Text = ""
