@@ -236,9 +236,9 @@ Partial Class AllCompanyDetails
         Me.Controls.Add(Me.Panel4)
         Me.Controls.Add(Me.Panel1)
         Me.Controls.Add(Me.OverviewHeader1)
-        Me.HelpProvider1.SetHelpKeyword(Me, "true")
+        Me.HelpProvider1.SetHelpKeyword(Me, "introduction_companies.htm")
         Me.HelpProvider1.SetHelpNavigator(Me, System.Windows.Forms.HelpNavigator.Topic)
-        Me.HelpProvider1.SetHelpString(Me, "introduction_companies.htm")
+        Me.HelpProvider1.SetHelpString(Me, Nothing)
         Me.Name = "AllCompanyDetails"
         Me.HelpProvider1.SetShowHelp(Me, True)
         Me.Size = New System.Drawing.Size(1056, 704)
