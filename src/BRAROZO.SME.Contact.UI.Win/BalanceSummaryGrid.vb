@@ -72,6 +72,7 @@ Public Class BalanceSummaryGrid
   Public Sub RefreshValues()
     'Refresh Grid
     createDataSet()
+    If m_TransactionDataSet Is Nothing Then Return
     ' Binding must come before setupGridColumns, which looks up the Bands(0) columns by the
     ' names created in createDataSet.
     grdActivity.DataSource = m_TransactionDataSet
