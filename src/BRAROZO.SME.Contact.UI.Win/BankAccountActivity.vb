@@ -717,6 +717,8 @@ Public Class BankAccountActivity
 
     Private Sub BankAccountActivity_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
         RemoveHandler BRAROZO.SME.Financials.Win.Events.Events.OnGenericFormActivateEvent, AddressOf FormActivated
+        RemoveHandler BRAROZO.SME.Financials.Win.Events.Events.OnViewBankAccount, AddressOf ShowBankAccount
+        RemoveHandler BRAROZO.SME.Financials.Win.Events.Events.OnDeleteBankAccountEvent, AddressOf DeleteBankAccount
     End Sub
 
     Private Sub grdBankAccountActivity_BeforeRowFilterDropDown(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinGrid.BeforeRowFilterDropDownEventArgs) Handles grdBankAccountActivity.BeforeRowFilterDropDown, grdCashInHandActivity.BeforeRowFilterDropDown
