@@ -164,19 +164,19 @@ Public Class BankAccountDropDown
 
             ' A bank account's code and name come from its linked nominal account, not from the
             ' bank account itself.
-            propValue = CType(CType(cmb.DataSource, ArrayList).Item(e.Row.Index), cBankAccount).NominalAccount.AnalysisCode
+            propValue = CType(CType(cmb.DataSource, ArrayList).Item(e.Row.ListIndex), cBankAccount).NominalAccount.AnalysisCode
             e.Row.Cells.Item(KEY_NomCode).Value = propValue
 
-            propValue = CType(CType(cmb.DataSource, ArrayList).Item(e.Row.Index), cBankAccount).NominalAccount.Description
+            propValue = CType(CType(cmb.DataSource, ArrayList).Item(e.Row.ListIndex), cBankAccount).NominalAccount.Description
             e.Row.Cells.Item(KEY_Name).Value = propValue
         End If
 
         If e.Row.ListObject.GetType Is nomAcc.GetType Then
 
-            propValue = CType(CType(cmb.DataSource, ArrayList).Item(e.Row.Index), BRAROZO.SME.Codes.cNominalAccount).AnalysisCode
+            propValue = CType(CType(cmb.DataSource, ArrayList).Item(e.Row.ListIndex), BRAROZO.SME.Codes.cNominalAccount).AnalysisCode
             e.Row.Cells.Item(KEY_NomCode).Value = propValue
 
-            propValue = CType(CType(cmb.DataSource, ArrayList).Item(e.Row.Index), BRAROZO.SME.Codes.cNominalAccount).Description
+            propValue = CType(CType(cmb.DataSource, ArrayList).Item(e.Row.ListIndex), BRAROZO.SME.Codes.cNominalAccount).Description
             e.Row.Cells.Item(KEY_Name).Value = propValue
         End If
     End Sub
@@ -252,7 +252,7 @@ Public Class BankAccountDropDown
             End If
             ' An unmatched entry keeps the Tab keystroke and empties the text, so the invalid code
             ' is not left in the box.
-            If m_bAccFound = False Then
+            If m_bAccFound = False AndAlso UltraCombo1.Text.Trim.Length > 0 Then
                 e.Handled = True
                 UltraCombo1.ResetText()
             End If
