@@ -140,13 +140,6 @@ Partial Public Class BankRecAdjustment
 									' v1.3.0.1 18/07/2005 - CR/SUPP115
 									m_Events.FireUpdateBalanceNow()
 
-									Dim oGroups As New ExplorerGroups
-									If Not m_oForms Is Nothing Then
-										If finWindowsManager.m_CurrentCategory = oGroups.Banks Then
-											m_Events.FireRefreshContactsListView(cashbook)
-										End If
-									End If
-
                   'v1.4.0.0 04/07/2005 - CR029 - Streamlined Banks
                   Dim list As New cBankList
                   Dim nBankID As Integer = bankAccount.ContactID
@@ -158,6 +151,13 @@ Partial Public Class BankRecAdjustment
                       cashbook = list.Item(0)
                     End If
                   End If
+
+									Dim oGroups As New ExplorerGroups
+									If Not m_oForms Is Nothing Then
+										If finWindowsManager.m_CurrentCategory = oGroups.Banks Then
+											m_Events.FireRefreshContactsListView(cashbook)
+										End If
+									End If
 
 									If Not cashbook Is Nothing Then
 										m_Events.FireRefreshContactScreen(cashbook)
