@@ -257,7 +257,7 @@ Public Class BankReceiptsAndPayments
         Dim oNote As New cNote
         Dim oNarrative = New cNarrative
         grid = sender
-        oTransaction = CType(grid.DataSource, cJournalList)(e.Row.Index)
+        oTransaction = CType(grid.DataSource, cJournalList)(e.Row.ListIndex)
 
         e.Row.Cells(KEY_NomCode).Value = oTransaction.NominalAccount.AnalysisCode
         e.Row.Cells(KEY_NomDesc).Value = oTransaction.NominalAccount.Description
@@ -323,7 +323,7 @@ Public Class BankReceiptsAndPayments
         oTransaction = m_TransList(e.Cell.Row.ListIndex)
         oTransaction.BaseAmount = e.Cell.Value
         oTransaction.BaseVATAmount = oTransaction.DefaultVatAmount
-        m_TransList(e.Cell.Row.Index) = oTransaction
+        m_TransList(e.Cell.Row.ListIndex) = oTransaction
 
         UpdateTotals()
     End Sub
@@ -337,7 +337,7 @@ Public Class BankReceiptsAndPayments
         oTransaction.BaseVATAmount = e.Cell.Value: Dim BaseVATAmount As Double = oTransaction.BaseVATAmount
         Dim BaseAmount As Double = oTransaction.BaseAmount
         e.Cell.Row.Cells(KEY_Net).Value = (BaseAmount - BaseVATAmount).ToString("N")
-        m_TransList(e.Cell.Row.Index) = oTransaction
+        m_TransList(e.Cell.Row.ListIndex) = oTransaction
 
         UpdateTotals()
 
@@ -530,7 +530,7 @@ Public Class BankReceiptsAndPayments
         If Not m_TransList Is Nothing Then
             ' A line with no nominal account (AccountID 0) or a blank VAT code is an error only
             ' when its amount is not zero, so an empty trailing line does not block the save.
-            ' Scanning stops at that line.
+            ' Scanning stops at the first line in error.
             For Each oTransaction As cJournalItem In m_TransList
                 ' Lines with no date skip the posting-date check, and a failed check ends the save
                 ' with False.
@@ -544,8 +544,8 @@ Public Class BankReceiptsAndPayments
                     If oTransaction.NominalAccount.AccountID = 0 Then
                         If Not oTransaction.BaseAmount = 0 Then
                             bHasError = True
+                            Exit For
                         End If
-                        Exit For
                     End If
                 End If
 
@@ -553,8 +553,8 @@ Public Class BankReceiptsAndPayments
                     If oTransaction.VATCode.Code.Trim() = "" Then
                         If Not oTransaction.BaseAmount = 0 Then
                             bHasVATError = True
+                            Exit For
                         End If
-                        Exit For
                     End If
                 End If
 
@@ -645,11 +645,12 @@ Public Class BankReceiptsAndPayments
     End Function
 
     ''' <summary>
-    ''' This handler is shared, so the grid must have an active row when the event fires.
+    ''' This handler is shared, so it does nothing when the grid has no active row.
     ''' </summary>
     Protected Sub VATCodeSelectedHandler()
+        If Me.grdReceipts.ActiveRow Is Nothing Then Exit Sub
         m_SelectedVATCode = VATCodeDropDown1.SetVATCode
-        m_TransList(Me.grdReceipts.ActiveRow.Index).VATCode = m_SelectedVATCode
+        m_TransList(Me.grdReceipts.ActiveRow.ListIndex).VATCode = m_SelectedVATCode
         Me.grdReceipts.Rows.Refresh(RefreshRow.FireInitializeRow)
     End Sub
 
@@ -658,15 +659,16 @@ Public Class BankReceiptsAndPayments
     ''' <summary>
     ''' The flag set in BeforeCellActivate swallows exactly one selection event. Otherwise the
     ''' chosen account is stored on the active row, and its default VAT code replaces the line's VAT
-    ''' code.
+    ''' code. Like the VAT handler, it does nothing when the grid has no active row.
     ''' </summary>
     Protected Sub NomAccountSelectedHandler()
+        If Me.grdReceipts.ActiveRow Is Nothing Then Exit Sub
         If m_DisableNomCodeSelectedEvent = True Then
             m_DisableNomCodeSelectedEvent = False
         Else
             m_SelectedNomAcc = NomCodeDropDown1.SetNomAccount
-            m_TransList(Me.grdReceipts.ActiveRow.Index).NominalAccount = m_SelectedNomAcc
-            m_TransList(Me.grdReceipts.ActiveRow.Index).VatCode = m_AppIFin.GetVatCode(m_SelectedNomAcc.VATCode)
+            m_TransList(Me.grdReceipts.ActiveRow.ListIndex).NominalAccount = m_SelectedNomAcc
+            m_TransList(Me.grdReceipts.ActiveRow.ListIndex).VatCode = m_AppIFin.GetVatCode(m_SelectedNomAcc.VATCode)
             Me.grdReceipts.Rows.Refresh(RefreshRow.FireInitializeRow)
         End If
     End Sub
