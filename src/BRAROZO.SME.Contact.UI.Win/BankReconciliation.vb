@@ -476,7 +476,11 @@ Public Class BankReconciliation
         Dim dTotal As Double
 
         If txtStatementBal.Text.Trim.Length <> 0 And txtStatementBal.Text <> "-" Then
-            dTotal = CDbl(txtStatementBal.Text)
+            Try
+                dTotal = CDbl(txtStatementBal.Text)
+            Catch ex As InvalidCastException
+                Exit Sub
+            End Try
             txtDifferenceValue.Text = Format(mOpeningBalance - dTotal, "#0.00")
         End If
 
@@ -903,7 +907,7 @@ Public Class BankReconciliation
     ''' row is written, including rows hidden by the filter. For a payslip only the children are
     ''' saved, not the parent's own entry; the parent's flag is rebuilt from its children on the
     ''' next load. Entries with LedgerID 0 are skipped. The account's ReconciledBalance is then
-    ''' overwritten with mRecBalance, so BankAccount must already have been loaded by
+    ''' overwritten with mRecBalance when BankAccount has been loaded by
     ''' LoadAccountTrans.
     ''' </summary>
     Public Function SaveData(ByVal bTestExists As Boolean) As SaveReturnEnum
@@ -964,8 +968,10 @@ Public Class BankReconciliation
                 End If
             Next
 
-            BankAccount.ReconciledBalance = mRecBalance
-            BankAccount.Save()
+            If BankAccount IsNot Nothing Then
+                BankAccount.ReconciledBalance = mRecBalance
+                BankAccount.Save()
+            End If
 
         Else
             Return SaveReturnEnum.AlreadyExists
