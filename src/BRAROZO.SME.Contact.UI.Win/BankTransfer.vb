@@ -318,8 +318,8 @@ Public Class BankTransfer
                 oBankAcc.NominalAccount.AccountID = Me.cmbBankAccSource.NominalID
 
                 oBankAcc.Refresh()
+                oContactID = oBankAcc.ContactID
                 If oContactID <> 0 Then
-                    oContactID = oBankAcc.ContactID
                     oBanks.Populate(connectionString, oContactID)
                     If Not oBanks(0) Is Nothing Then
                         oBank = oBanks(0)
@@ -378,8 +378,13 @@ Public Class BankTransfer
     End Sub
 
     Protected Sub Cancel()
-        ChangesMade = False
-        Me.ParentForm.Close()
+        If Not Me.ParentForm Is Nothing Then
+            'check if the form is the active form, it might have been floated
+            If (m_oFuncs.checkIfActive(Me.ParentForm, Me.ParentForm.ParentForm, m_oForms)) Then
+                ChangesMade = False
+                Me.ParentForm.Close()
+            End If
+        End If
     End Sub
 
     ''' <summary>
@@ -596,14 +601,17 @@ Public Class BankTransfer
     End Sub
 
     Private Sub SetTransferDate()
-        ' With Option Strict Off, the length converts to Boolean, so a zero length skips the
+        ' Text too short to split, or that does not form a valid date, skips the
         ' conversion.
-        If transferDate.Length Then
+        If transferDate.Length >= 4 Then
             ' The text is split as two digits, two digits, then the rest. For example, "150324"
             ' becomes "15/03/24" and "15032024" becomes "15/03/2024".
-            transferDate = transferDate.Substring(0, 2) & "/" & transferDate.Substring(2, 2) & "/" & transferDate.Substring(4)
-            dtTransDate.Value = CDate(transferDate)
-            dtTransDate.Text = transferDate
+            Dim formattedDate As String = transferDate.Substring(0, 2) & "/" & transferDate.Substring(2, 2) & "/" & transferDate.Substring(4)
+            If IsDate(formattedDate) Then
+                transferDate = formattedDate
+                dtTransDate.Value = CDate(transferDate)
+                dtTransDate.Text = transferDate
+            End If
         End If
     End Sub
 
