@@ -112,8 +112,8 @@ Public Class CommonBankFuncs
 
         colRedirectButtons = oTool.CreateBankTransferButtons()
         Dim popupbtnColl As Collection = oTool.GetPopupButtonTools()
-        ' The bTransfer button is placed first, then every button except bReconcileSave follows in
-        ' its original order.
+        ' The bTransfer button is placed first, then every other button except bReconcileSave
+        ' follows in its original order.
         For Each popupbtn As ButtonTool In popupbtnColl
             If popupbtn.Key = BRAROZO.SME.ToolbuttonKey.bTransfer.ToString Then
                 colNewPopupButtons.Add(popupbtn)
@@ -121,7 +121,7 @@ Public Class CommonBankFuncs
             End If
         Next
         For Each popupbtn As ButtonTool In popupbtnColl
-            If popupbtn.Key <> BRAROZO.SME.ToolbuttonKey.bReconcileSave.ToString Then
+            If popupbtn.Key <> BRAROZO.SME.ToolbuttonKey.bReconcileSave.ToString AndAlso popupbtn.Key <> BRAROZO.SME.ToolbuttonKey.bTransfer.ToString Then
                 colNewPopupButtons.Add(popupbtn)
             End If
         Next
