@@ -164,6 +164,8 @@ Public Class CommonContactFuncs
             Else
                 Return True
             End If
+        Else
+            Return True
         End If
 
     End Function
