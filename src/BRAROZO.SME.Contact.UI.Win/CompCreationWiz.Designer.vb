@@ -111,9 +111,9 @@ Partial Class CompCreationWiz
         Me.BookkeepingInformationPanel.Controls.Add(Me.gbPeriodFormat)
         Me.BookkeepingInformationPanel.Controls.Add(Me.GroupBox2)
         Me.BookkeepingInformationPanel.Controls.Add(Me.GroupBox3)
-        Me.HelpProvider1.SetHelpKeyword(Me.BookkeepingInformationPanel, "true")
+        Me.HelpProvider1.SetHelpKeyword(Me.BookkeepingInformationPanel, "company_wizard_(bookkeeping_information).htm")
         Me.HelpProvider1.SetHelpNavigator(Me.BookkeepingInformationPanel, System.Windows.Forms.HelpNavigator.Topic)
-        Me.HelpProvider1.SetHelpString(Me.BookkeepingInformationPanel, "company_wizard_(bookkeeping_information).htm")
+        Me.HelpProvider1.SetHelpString(Me.BookkeepingInformationPanel, "true")
         Me.BookkeepingInformationPanel.Location = New System.Drawing.Point(0, 384)
         Me.BookkeepingInformationPanel.Name = "BookkeepingInformationPanel"
         Me.HelpProvider1.SetShowHelp(Me.BookkeepingInformationPanel, True)
@@ -399,9 +399,9 @@ Partial Class CompCreationWiz
         '
         'Label1
         '
-        Me.HelpProvider1.SetHelpKeyword(Me.Label1, "true")
+        Me.HelpProvider1.SetHelpKeyword(Me.Label1, "company_wizard_(password_details).htm")
         Me.HelpProvider1.SetHelpNavigator(Me.Label1, System.Windows.Forms.HelpNavigator.Topic)
-        Me.HelpProvider1.SetHelpString(Me.Label1, "company_wizard_(password_details).htm")
+        Me.HelpProvider1.SetHelpString(Me.Label1, "true")
         Me.Label1.Location = New System.Drawing.Point(16, 16)
         Me.Label1.Name = "Label1"
         Me.HelpProvider1.SetShowHelp(Me.Label1, True)
