@@ -992,7 +992,7 @@ Public Class CompCreationWiz
                 If m_NominalFormat = 1 Then
                     rbLimited.Checked = True
                 Else
-                    rbCashAcc.Checked = True
+                    rbPartnerSoleTrader.Checked = True
                 End If
             End With
         End If
@@ -1404,7 +1404,7 @@ Public Class CompCreationWiz
                     ' database password. The sum selects the message below; for example, a bad
                     ' path plus mismatched database passwords gives 5.
                     iErrorCode += 1
-                ElseIf Strings.Left(sFilename, InStrRev(sFilename, ".", , CompareMethod.Binary) - 1) = "" Then
+                ElseIf InStrRev(sFilename, ".", , CompareMethod.Binary) > 0 AndAlso Strings.Left(sFilename, InStrRev(sFilename, ".", , CompareMethod.Binary) - 1) = "" Then
                     iErrorCode += 1
                 End If
 
@@ -1719,10 +1719,10 @@ Public Class CompCreationWiz
             Case 12
                 days = 31
         End Select
-        ' Date.Parse reads this text in the current culture's date order, so it gives the intended
-        ' date only where the day comes first. February 2024 gives "29/2/2024" and April 2023
-        ' gives "30/4/2023". The result is also stored in m_PeriodEnd as a side effect.
-        Dim sMonthEnd As Date = Date.Parse(days & "/" & mth & "/" & yr)
+        ' The date is built from its parts, so it does not depend on the culture's date order.
+        ' February 2024 gives 29 February 2024 and April 2023 gives 30 April 2023. The result is
+        ' also stored in m_PeriodEnd as a side effect.
+        Dim sMonthEnd As Date = New Date(yr, mth, days)
         m_PeriodEnd = sMonthEnd
         Return sMonthEnd
 
@@ -1859,6 +1859,7 @@ Public Class CompCreationWiz
             oKey = Registry.LocalMachine.OpenSubKey("Software\BRAROZO Software Ltd\Financials\Settings", False)
             'Read From Registry
             sDataPath = CStr(oKey.GetValue("DataPath"))
+            oKey.Close()
 
             ' DataPath must end with a backslash, because the file name is appended directly:
             ' "C:\Data\" gives "C:\Data\if.ini".
