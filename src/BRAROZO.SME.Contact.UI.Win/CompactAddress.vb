@@ -33,7 +33,7 @@ Public Class CompactAddress
     ''' </summary>
     Private m_iCurrentAddress As Integer
     ''' <summary>
-    ''' True after New or Edit, False for Delete. It chooses the SaveAddress branch and decides
+    ''' True after New or Edit until the address is stored, False for Delete. It chooses the SaveAddress branch and decides
     ''' whether DoSave prompts.
     ''' </summary>
     Public m_SaveMode As Boolean
@@ -100,6 +100,13 @@ Public Class CompactAddress
     End Property
     Protected Sub ContactSelectionChanged(ByVal m_contact As Object)
         PopulateFields(m_contact)
+        cmbDescription.Items.Clear()
+        GetEditAddresses()
+        If cmbDescription.Items.Count > 0 Then
+            cmbDescription.SelectedIndex = 0
+        End If
+        btnEdit.Enabled = cmbDescription.Items.Count > 0
+        btnSaveDelete.Enabled = btnEdit.Enabled
     End Sub
     Public Sub PopulateControl(ByVal obj As Object)
         PopulateFields(obj)
@@ -132,6 +139,7 @@ Public Class CompactAddress
     Protected Sub HaveContactID(ByVal pContactID As Integer)
         If m_bIsBatchSave Then
             SaveBatchAddresses(pContactID)
+            m_bIsBatchSave = False
         End If
     End Sub
     ''' <summary>
@@ -230,6 +238,7 @@ Public Class CompactAddress
         ' A BusinessObject of Nothing here raises an exception, because ContactID is read late
         ' bound.
         iContactID = m_BObject.ContactID
+        oAddresses = Nothing
 
         If m_BObject.GetType Is dbCustomer.GetType Then
             dbCustomer.Addresses.Populate(m_ConnectionString, CInt(iContactID))
@@ -368,6 +377,7 @@ Public Class CompactAddress
                 UpdateDefaultAddress(oAddresses(oAddresses.Length - 1).AddressID.ToString, bOriginalDefaultAddress)
             End If
         End If
+        frmAddress.Dispose()
     End Sub
     ''' <summary>
     ''' This button deletes. False sends SaveAddress down its delete branch.
@@ -656,6 +666,11 @@ Public Class CompactAddress
                         oNewAddress = Nothing
                         oNewAddress = New cAddress(m_ConnectionString)
 
+                        ' The address is stored, so nothing is left for DoSave to prompt about.
+                        m_SaveMode = False
+                        ShowSaveMode(False)
+                        Exit Function
+
                     End If
 
                 Else
@@ -694,7 +709,7 @@ Public Class CompactAddress
 
                 ' The entry is flagged before the array is rebuilt, because the copy below keeps
                 ' only entries whose CancelDelete is not True.
-                oAddresses(m_iCurrentAddress).CancelDelete = True
+                oAddress_Cancel_Delete.CancelDelete = True
 
                 n = 0
 
@@ -717,6 +732,10 @@ Public Class CompactAddress
                         End If
 
                     Next
+
+                Else
+
+                    ReDim oTempAddresses(-1)
 
                 End If
 
@@ -823,7 +842,7 @@ Public Class CompactAddress
 
     End Function
     ''' <summary>
-    ''' Prompts only after New or Edit and when at least one address is held. Answering No leaves
+    ''' Prompts only after a New or Edit not yet stored and when at least one address is held. Answering No leaves
     ''' the changes unsaved.
     ''' </summary>
     Private Sub DoSave()
@@ -1296,12 +1315,18 @@ Public Class CompactAddress
 
             Call SaveAddress()
 
-            ' Repaints the combo from its own item copies.
+            ' Rebuilds the combo's item copies from oAddresses and repaints it.
+            Dim iSelected As Integer = m_iCurrentAddress
+            cmbDescription.Items.Clear()
+            GetEditAddresses()
+            cmbDescription.SelectedIndex = iSelected
             cmbDescription.Refresh()
 
             ShowAddress()
 
         End If
+
+        frmAddress.Dispose()
 
     End Sub
 End Class
