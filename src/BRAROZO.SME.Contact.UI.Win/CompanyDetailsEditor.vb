@@ -101,8 +101,8 @@ Public Class CompanyDetailsEditor
 
     ''' <summary>
     ''' Returns True only when every check passes. Each failed check adds its own weight to Result:
-    ''' a blank name adds 1, a rejected VAT number adds 2, and a website with no dot adds 3. The
-    ''' Select below keys off that sum. For example, a blank name plus a bad website gives 4. On any
+    ''' a blank name adds 1, a rejected VAT number adds 2, and a website with no dot adds 4. The
+    ''' Select below keys off that sum. For example, a blank name plus a bad website gives 5. On any
     ''' failure the function ends without a Return, so it gives back False.
     ''' </summary>
     Public Function ValidateData() As Boolean
@@ -116,7 +116,7 @@ Public Class CompanyDetailsEditor
         End If
         ' The only website check is for a dot. InStr returns 0 when no dot is found.
         If Not txtWebsite.Text = "" Then
-            If InStr(txtWebsite.Text, ".", CompareMethod.Text) = 0 Then Result += 3
+            If InStr(txtWebsite.Text, ".", CompareMethod.Text) = 0 Then Result += 4
         End If
 
         Select Case Result
@@ -134,21 +134,21 @@ Public Class CompanyDetailsEditor
                 MsgBox("Please ensure you have entered a valid VAT number.", MsgBoxStyle.Exclamation, "Company Details")
                 txtVatNumber.SelectAll()
                 txtVatNumber.Focus()
-            Case 3
+            Case 4
                 WebsiteWarning.Visible = True
                 CompanyNameWarning.Visible = False
                 VatNumberWarning.Visible = False
                 MsgBox("Please ensure you have entered a valid web address.", MsgBoxStyle.Exclamation, "Company Details")
                 txtWebsite.Text = ""
                 txtWebsite.Focus()
-            ' A sum of 4 to 6 means more than one field failed, so all three warnings are shown
-            ' together.
-            Case 4 To 6
-                CompanyNameWarning.Visible = True
-                VatNumberWarning.Visible = True
-                WebsiteWarning.Visible = True
+            ' A sum of 3, 5, 6 or 7 means more than one field failed, so the warning of each
+            ' failed field is shown together.
+            Case 3, 5 To 7
+                CompanyNameWarning.Visible = (Result And 1) <> 0
+                VatNumberWarning.Visible = (Result And 2) <> 0
+                WebsiteWarning.Visible = (Result And 4) <> 0
                 MsgBox("Please check the values in the highlighted fields.", MsgBoxStyle.Exclamation, "Company Details")
-                txtCompanyName.Text = ""
+                If (Result And 1) <> 0 Then txtCompanyName.Text = ""
                 txtCompanyName.Focus()
             Case Else
                 CompanyNameWarning.Visible = False
@@ -179,9 +179,9 @@ Public Class CompanyDetailsEditor
         txtWebsite.Text = Company.Web
 
         txtVatNumber.Text = Company.VATNumber
-        ECCodes.SelectedText = Company.EECCode.Code
         'safeguard
         If Company.EECCode.Code = "" Then Company.EECCode = CType(ECCodes.Items(0), cECCode)
+        ECCodes.SelectedValue = Company.EECCode.Code
         'invoice address
         txtInvoiceAddress1.Text = Company.Addresses(0).Address1.Trim
         ' Trim is called on each address field, so none of them may be Nothing. Addresses(0)
