@@ -206,7 +206,7 @@ Public Class Contact
 
     Private Sub txtEmail_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtEmail.TextChanged
         b_ChangesMade = True
-        m_BObject.Email = txtEmail.Text
+        If Not m_BObject Is Nothing Then m_BObject.Email = txtEmail.Text
         m_Events.FireContactDetailsAltered(ContactDetail.Email, txtEmail.Text)
         ' The field is set on edit, not on focus. The save routine reads it to decide whether to
         ' cycle focus.
@@ -216,7 +216,7 @@ Public Class Contact
 
     Private Sub txtTel_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtTel.TextChanged
         b_ChangesMade = True
-        m_BObject.Telephone = txtTel.Text
+        If Not m_BObject Is Nothing Then m_BObject.Telephone = txtTel.Text
         m_Events.FireContactDetailsAltered(ContactDetail.Tel, txtTel.Text)
         lastControlWithFocus = sender
         RaiseEvent TextChanged(Me, e)
@@ -224,7 +224,7 @@ Public Class Contact
 
     Private Sub txtFax_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtFax.TextChanged
         b_ChangesMade = True
-        m_BObject.Fax = txtFax.Text()
+        If Not m_BObject Is Nothing Then m_BObject.Fax = txtFax.Text()
         m_Events.FireContactDetailsAltered(ContactDetail.Fax, txtFax.Text)
         lastControlWithFocus = sender
         RaiseEvent TextChanged(Me, e)
@@ -232,7 +232,7 @@ Public Class Contact
 
     Private Sub txtName_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtName.TextChanged
         b_ChangesMade = True
-        m_BObject.Name = txtName.Text
+        If Not m_BObject Is Nothing Then m_BObject.Name = txtName.Text
         ' The warning is only hidden here, never shown.
         If txtName.Text <> "" Then
             NameWarning.Visible = False
@@ -243,7 +243,7 @@ Public Class Contact
 
     Private Sub txtPrimaryContact_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtPrimaryContact.TextChanged
         b_ChangesMade = True
-        m_BObject.PrimaryContact = txtPrimaryContact.Text
+        If Not m_BObject Is Nothing Then m_BObject.PrimaryContact = txtPrimaryContact.Text
         m_Events.FireContactDetailsAltered(ContactDetail.ADDRESS_CONTACT, txtPrimaryContact.Text)
         lastControlWithFocus = sender
         RaiseEvent TextChanged(Me, e)
@@ -251,7 +251,7 @@ Public Class Contact
 
     Private Sub txtWeb_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtWeb.TextChanged
         b_ChangesMade = True
-        m_BObject.Web = txtWeb.Text
+        If Not m_BObject Is Nothing Then m_BObject.Web = txtWeb.Text
         lastControlWithFocus = sender
         RaiseEvent TextChanged(Me, e)
     End Sub
