@@ -34,6 +34,7 @@ Public Class ContactAddress
                 cmbDescription.Items.Clear()
                 SelectedAddress = Nothing
             Else
+                cmbDescription.Items.Clear()
                 Call GetEditAddresses()
                 If cmbDescription.Items.Count > 0 Then
                     ' Selecting an item raises SelectedIndexChanged, which sets SelectedAddress
