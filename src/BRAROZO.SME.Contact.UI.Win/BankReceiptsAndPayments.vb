@@ -788,19 +788,19 @@ Public Class BankReceiptsAndPayments
         End If
     End Sub
 
-    Private Shared gToolsToInsertColl As New Collection
-    Private Shared gNewPopupButtonsColl As New Collection
+    Private gToolsToInsertColl As New Collection
+    Private gNewPopupButtonsColl As New Collection
     ''' <summary>
     ''' The first activation builds the toolbar and copies the shared collections. Later activations
-    ''' rebuild it from those collections, which are shared by all instances.
+    ''' rebuild it from those copies, which each instance keeps for itself.
     ''' </summary>
     Private Sub SetAsActiveWindow(ByVal ActiveForm As System.Windows.Forms.Form)
         Dim oCommon As New CommonBankFuncs(m_AppIFin, Me.ParentForm)
         If ActiveForm Is Me.ParentForm Then
             If bLocalToolbarCreated = False Then
                 oCommon.LoadReceiptsAndPaymentsToolbar(Me.Toolbar, Me.ToolbarManager, True, Me.Ledger)
-                gToolsToInsertColl = CommonBankFuncs.gToolsToInsertColl ' set the Shared Collection
-                gNewPopupButtonsColl = CommonBankFuncs.gNewPopupButtonsColl ' set the Shared Collection
+                gToolsToInsertColl = CommonBankFuncs.gToolsToInsertColl ' keep this window's collection
+                gNewPopupButtonsColl = CommonBankFuncs.gNewPopupButtonsColl ' keep this window's collection
                 bLocalToolbarCreated = True
             Else
                 oCommon.CreateSpecificToolbar(gToolsToInsertColl, Nothing, gNewPopupButtonsColl, Me.Toolbar, Me.ToolbarManager)

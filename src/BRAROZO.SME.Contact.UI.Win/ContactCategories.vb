@@ -37,7 +37,7 @@ Partial Public Class ContactCategories
 	Private Const KEY_CATNO As String = "CATEGORYNO"
 	Private Const KEY_CONTACT As String = "CONTACT"
 	''' <summary>
-	''' The grid code casts DataSource to ArrayList, so this list must be one.
+	''' The grid is bound to this list.
 	''' </summary>
 	Private categoryList As cCategoryList = New Codes.cCategoryList
 	''' <summary>
@@ -63,10 +63,10 @@ Partial Public Class ContactCategories
 
 #Region " Shared Variables "
 	''' <summary>
-	''' These are Shared, so all instances share the same toolbar collections.
+	''' These are per instance, so each control keeps its own toolbar collections.
 	''' </summary>
-	Private Shared gToolsToInsertColl As Collection = New Collection
-	Private Shared gNewPopupButtonsColl As Collection = New Collection
+	Private gToolsToInsertColl As Collection = New Collection
+	Private gNewPopupButtonsColl As Collection = New Collection
 
 
 #End Region
@@ -204,6 +204,7 @@ Partial Public Class ContactCategories
 	Private Sub ContactCategories_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
 		RemoveHandler BRAROZO.SME.Financials.Win.Events.Events.OnAbandonContactCategoryChangesEvent, AddressOf CancelChanges
 		RemoveHandler BRAROZO.SME.Financials.Win.Events.Events.OnSaveContactCategoriesEvent, AddressOf SaveCategories
+		RemoveHandler BRAROZO.SME.Financials.Win.Events.Events.OnSaveAndCloseContactCategoriesEvent, AddressOf SaveAndCloseCategories
 		RemoveHandler BRAROZO.SME.Financials.Win.Events.Events.OnGenericFormActivateEvent, AddressOf SetAsActiveWindow
 
 	End Sub
@@ -273,10 +274,10 @@ Partial Public Class ContactCategories
 	''' <param name="e"></param>
 	''' <remarks></remarks>
 	Private Sub grdCategories_InitializeRow(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinGrid.InitializeRowEventArgs) Handles grdCategories.InitializeRow
-		' Rows are matched to list items by row index, so grid row order must follow the order
-		' of the DataSource list. A stored category such as "s2" upper-cases to "S2" and
+		' Rows are matched to list items through the row's list object, so sorting does not
+		' affect the match. A stored category such as "s2" upper-cases to "S2" and
 		' becomes Supplier, 2. Any other value leaves both cells empty.
-		Dim currCat As String = CType(CType(Me.grdCategories.DataSource, ArrayList).Item(e.Row.Index), cCategoryCode).Category
+		Dim currCat As String = CType(e.Row.ListObject, cCategoryCode).Category
 		Dim currCat1 As String = currCat.ToUpper()
 
 
@@ -306,7 +307,7 @@ Partial Public Class ContactCategories
 		Else
 			' Saved rows lock their code. Contact and category are locked as well only when
 			' the control has no parent form.
-			If Not CType(CType(Me.grdCategories.DataSource, ArrayList).Item(e.Row.Index), cCategoryCode).IsNew Then
+			If Not CType(e.Row.ListObject, cCategoryCode).IsNew Then
 				e.Row.Cells(KEY_CODE).Activation = Activation.NoEdit
 				If (Me.ParentForm Is Nothing) Then
 					e.Row.Cells(KEY_CONTACT).Activation = Activation.NoEdit
@@ -485,7 +486,7 @@ Partial Public Class ContactCategories
 						' Duplicates are matched on code, category number and contact type,
 						' ignoring case. The same code may therefore exist once for Customer
 						' and once for Supplier.
-						If CheckForDuplicates(rRow.Cells(KEY_CODE).Text, rRow.Cells(KEY_CATNO).Text.Trim, rRow.Cells(KEY_CONTACT).Text.Trim) Then
+						If CheckForDuplicates(rRow.Cells(KEY_CODE).Text.Trim, rRow.Cells(KEY_CATNO).Text.Trim, rRow.Cells(KEY_CONTACT).Text.Trim) Then
 							bDuplicate = True
 						End If
 					Else
@@ -623,7 +624,7 @@ Partial Public Class ContactCategories
 
 			If ActiveForm Is Me.ParentForm Then
 				' The first activation builds the toolbar and keeps its tool collections in
-				' Shared fields. Later activations rebuild from those collections. Only
+				' this control's fields. Later activations rebuild from those collections. Only
 				' Customer passes True, so All and Supplier load the same toolbar.
 				If bLocalToolbarCreated = False Then
 					' creates custom toolbar for this form - used to perform intitial creation only
@@ -675,11 +676,11 @@ Partial Public Class ContactCategories
 
 	Private Sub grdCategories_BeforeRowsDeleted(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinGrid.BeforeRowsDeletedEventArgs) Handles grdCategories.BeforeRowsDeleted
 		Dim delRow As UltraGridRow
-		' The objects are captured while row indexes still map to list items. After deletion
+		' The objects are captured while the rows still hold their list items. After deletion
 		' they no longer do.
 		categoryListToDelete.Clear()
 		For Each delRow In e.Rows
-			categoryListToDelete.Add(CType(CType(Me.grdCategories.DataSource, ArrayList).Item(delRow.Index), cCategoryCode))
+			categoryListToDelete.Add(CType(delRow.ListObject, cCategoryCode))
 		Next
 	End Sub
 
@@ -794,7 +795,7 @@ Partial Public Class ContactCategories
 	Private Sub grdCategories_Error(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinGrid.ErrorEventArgs) Handles grdCategories.Error
 		' This matches the grid's exact error text. The category is reset to 1, the grid's own
 		' dialog is cancelled, and closing the form is stopped.
-		If e.ErrorText = "Unable to update the data value: Value in the editor is not valid." And grdCategories.ActiveCell.Column.Key.Trim.ToUpper = KEY_CATNO Then
+		If e.ErrorText = "Unable to update the data value: Value in the editor is not valid." AndAlso grdCategories.ActiveCell.Column.Key.Trim.ToUpper = KEY_CATNO Then
 			MessageBox.Show("The Category: '" + grdCategories.ActiveCell.Text + "' is not valid.", "Invalid Category", MessageBoxButtons.OK, MessageBoxIcon.Warning)
 			grdCategories.ActiveCell.Value = 1
 			e.Cancel = True

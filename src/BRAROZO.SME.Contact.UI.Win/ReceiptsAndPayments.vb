@@ -87,8 +87,8 @@ Public Class ReceiptsAndPayments
     Private m_oForms As finWindowsManager
     Private m_Funcs As New Functions.Functions
     ' These are the variables introduced to hold the previously created toolbar in Reviewmode
-    Private Shared gToolsToInsertColl As New Microsoft.VisualBasic.Collection
-    Private Shared gNewPopupButtonsColl As New Microsoft.VisualBasic.Collection
+    Private gToolsToInsertColl As New Microsoft.VisualBasic.Collection
+    Private gNewPopupButtonsColl As New Microsoft.VisualBasic.Collection
     Private VATCodeForUnallocated As cVATCode
     Private WithEvents m_Events As New BRAROZO.SME.Financials.Win.Events.Events
     Private bErrorReported As Boolean
@@ -1625,8 +1625,7 @@ Public Class ReceiptsAndPayments
                             newToolsColl.Add(objToolButton, Nothing, Nothing, Nothing)
                         End If
                     Next
-                    ' These collections are Shared, so the most recently activated instance
-                    ' decides what all instances rebuild from.
+                    ' Each instance keeps its own collections, so it rebuilds its own toolbar.
                     gToolsToInsertColl = newToolsColl
                 Else
                     gToolsToInsertColl = CommonBankFuncs.gToolsToInsertColl

@@ -34,11 +34,10 @@ Public Class AuditTrailGrid
 	Dim bLocalToolbarCreated As Boolean
 
 	''' <summary>
-	''' Shared caches of tool collections. bLocalToolbarCreated is per instance, so each new
-	''' instance rebuilds these on its first activation and replaces what another instance stored.
+	''' Per-instance caches of tool collections, built on the instance's first activation.
 	''' </summary>
-	Shared gToolsToInsertColl As New Microsoft.VisualBasic.Collection
-	Shared gNewPopupButtonsColl As New Microsoft.VisualBasic.Collection
+	Private gToolsToInsertColl As New Microsoft.VisualBasic.Collection
+	Private gNewPopupButtonsColl As New Microsoft.VisualBasic.Collection
 
 	Public Sub New()
 		MyBase.New()

@@ -79,8 +79,8 @@ Partial Public Class InvoiceList
     Private m_MDIParent As Form
     Private Shared WithEvents m_Events As New BRAROZO.SME.Financials.Win.Events.Events
     Private bLocalToolbarCreated As Boolean
-    Private Shared gToolsToInsertColl As New Collection
-    Private Shared gNewPopupButtonsColl As New Collection
+    Private gToolsToInsertColl As New Collection
+    Private gNewPopupButtonsColl As New Collection
 #End Region
 
 #Region " Properties "

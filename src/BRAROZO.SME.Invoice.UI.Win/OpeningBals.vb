@@ -242,10 +242,10 @@ Public Class OpeningBals
     Private m_SalesBals As ManualInvoice
     Private m_PurchaseBals As ManualInvoice
     ''' <summary>
-    ''' Shared across all instances; filled from CommonInvoiceFuncs on the first toolbar load.
+    ''' Per instance; filled from CommonInvoiceFuncs on the first toolbar load.
     ''' </summary>
-    Private Shared gToolsToInsertColl As New Collection
-    Private Shared gNewPopupButtonsColl As New Collection
+    Private gToolsToInsertColl As New Collection
+    Private gNewPopupButtonsColl As New Collection
     Private bLocalToolbarCreated As Boolean
 
 #End Region

@@ -71,6 +71,29 @@ Public Class GridScreensTests
         Assert.Equal("Wholesale trade", Scalar(engine, "SELECT Description FROM refCatCodes WHERE Code = 'WHOL'"))
     End Sub
 
+    ' A row deleted after the grid is sorted by its code column takes its own category from the company, not another.
+    <Fact>
+    Public Sub ContactCategoryDeletedFromTheSortedGridIsTheOneOnItsRow()
+        Dim engine As appEngine = NewEngine("Sorted Categories Ltd")
+        Dim categories As New ContactCategories
+        categories.setAppEngine = engine
+        categories.ReportUse = False
+        categories.setContactType = ContactCategories.ContactType.Customer
+        Dim before As Integer = CInt(Scalar(engine, "SELECT COUNT(*) FROM refCatCodes"))
+        Dim code As String
+        Dim seen As New List(Of String)
+        Using form As Form = Show(categories), answer As Timer = AnswerOK(seen)
+            Dim grid As UltraGrid = GridCompany.Grid(categories, "grdCategories")
+            grid.DisplayLayout.Bands(0).Columns("CODE").SortIndicator = SortIndicator.Descending
+            code = grid.Rows(0).Cells("CODE").Text
+            Assert.NotEqual(code, CStr(Scalar(engine, "SELECT MIN(Code) FROM refCatCodes")))
+            grid.Rows(0).Delete()
+        End Using
+        Assert.Empty(seen)
+        Assert.Equal(0, CInt(Scalar(engine, "SELECT COUNT(*) FROM refCatCodes WHERE Code = '" & code & "'")))
+        Assert.Equal(before - 1, CInt(Scalar(engine, "SELECT COUNT(*) FROM refCatCodes")))
+    End Sub
+
     <Fact>
     Public Sub JournalOpensWithItsDefaultLineRefusesAnUnbalancedJournalAndPostsABalancedOne()
         Dim engine As appEngine = NewEngine("Journal Ltd")
