@@ -90,6 +90,7 @@ Public Class ContactSearchAndSelect
             FindNow.Text = "Find First"
         Else
             searchString = LookFor.Text.Trim
+            FindNow.Text = "Find First"
         End If
     End Sub
     Private Sub LookFor_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles LookFor.Enter
@@ -115,11 +116,11 @@ Public Class ContactSearchAndSelect
         If ListContacts1.grdContactList.Rows.Count > 0 Then
             Dim R As UltraWinGrid.UltraGridRow
             R = ListContacts1.grdContactList.ActiveRow
+            ' The previous match is deselected first so that only the new match stays highlighted.
+            If Not R Is Nothing Then R.Selected = False
             ' The button caption holds the search state: "Find First" starts at the top row, "Find
             ' Next" continues from the active row.
             If FindNow.Text = "Find First" Or R Is Nothing Then R = ListContacts1.grdContactList.GetRow(UltraWinGrid.ChildRow.First)
-            ' The previous match is deselected first so that only the new match stays highlighted.
-            R.Selected = False
             Dim i As Integer = 0
             Dim bFound As Boolean
             ' In Find Next mode the active row is skipped; otherwise the previous match would be
@@ -184,7 +185,7 @@ Public Class ContactSearchAndSelect
         Dim i As Integer
         Dim bFound As Boolean
         i = 0
-        Do Until bFound Or i = ListContacts1.grdContactList.DisplayLayout.Bands(0).Columns.Count - 1
+        Do Until bFound Or i = ListContacts1.grdContactList.DisplayLayout.Bands(0).Columns.Count
             col = ListContacts1.grdContactList.DisplayLayout.Bands(0).Columns(i)
             ' Only the Code and Name columns are compared, and the key check ignores case.
             If col.Key.ToUpper = "CODE" Or col.Key.ToUpper = "NAME" Then
