@@ -249,7 +249,7 @@ Public Class CustSuppActivity
 
             transNo = CType(e.Row.Cells("TransNo").Value, Integer)
             reference = CType(e.Row.Cells("Reference2").Value, String)
-            narrative = CType(e.Row.Cells("Narrative").Value, String)
+            narrative = Convert.ToString(e.Row.Cells("Narrative").Value)
 
             For Each objLedgerItem In objLedger
 
