@@ -169,9 +169,9 @@ Public Class EditBankAccount
         m_BankAccount.CurrentBalance = mbCurrentBalance2.Value
     End Sub
     Protected Sub HaveNewNominalID(ByVal pNewNominalAccountID As Integer)
-        m_BankAccount.NominalAccount.AnalysisCode = BankNominalCode.NominalCode
         If m_AppEngine Is Nothing = False Then
             m_BankAccount.NominalAccount = m_AppEngine.GetNominalAccount(pNewNominalAccountID)
+            m_BankAccount.NominalAccount.AnalysisCode = BankNominalCode.NominalCode
         End If
     End Sub
     ''' <summary>
@@ -225,6 +225,7 @@ Public Class EditBankAccount
             'already created so just retrieve it
             popupButtons = gToolsToInsertColl
             newButtons = gNewPopupButtonsColl
+            CellToBePopulatedWith = CType(newButtons.Item(1), Infragistics.Win.UltraWinToolbars.ButtonTool)
         End If
         toolbar.CreateSpecificToolbar(popupButtons, CellToBePopulatedWith, newButtons, ToolbarMaster.m_Toolbar, ToolbarMaster.m_ToolbarManager)
         toolbar.Dispose()
@@ -256,9 +257,10 @@ Public Class EditBankAccount
                     SaveData(False, True)
                 End If
             End If
+        Else
+            m_OverrideChangesMade = True
+            SaveData(False, True)
         End If
-        m_OverrideChangesMade = True
-        SaveData(False, True)
     End Sub
     ''' <summary>
     ''' When bTestIfCanBeSaved is True nothing is saved and ReturnFalse comes back. Otherwise the
