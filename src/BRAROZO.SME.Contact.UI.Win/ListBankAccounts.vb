@@ -589,7 +589,7 @@ Public Class ListBankAccounts
                 oNominal = oDeletingAcc
                 oNominal.Delete()
             Else
-                oBankAccount = oDeletingAcc
+                oBankAcc = oDeletingAcc
 
                 If Not m_oForms Is Nothing Then
                     If Not Me.ParentForm Is Nothing Then
