@@ -246,6 +246,7 @@ Public Class ListContacts
 
         '-- Remove the eventhandlers
         If Not Me.m_ForOverviewScreen Then Me.RemoveEventHandlers()
+        If m_BObject IsNot Nothing Then Me.RemoveListHandlers()
 
     End Sub
 
@@ -757,11 +758,21 @@ Public Class ListContacts
         oBank = New cBank(m_ConnectionString)
 
         If Not oBusObj Is Nothing Then
-            If MsgBox("Are you sure you want to permanently delete this contact?", MsgBoxStyle.YesNo Or MsgBoxStyle.Critical, "Delete?") = MsgBoxResult.Yes Then
+            '-- A bank with a balance, or an invoiced customer or supplier, has activity
+            If (oBusObj.GetType Is oBank.GetType AndAlso oBusObj.BalNow <> 0) OrElse ((oBusObj.GetType Is oCustomer.GetType OrElse oBusObj.GetType Is oSupplier.GetType) AndAlso oBusObj.LastInvoiceDate <> #1/1/1899#) Then
+                MsgBox("Cannot delete contact with activity.", MsgBoxStyle.Exclamation, "Contact with Activity")
+            ElseIf MsgBox("Are you sure you want to permanently delete this contact?", MsgBoxStyle.YesNo Or MsgBoxStyle.Critical, "Delete?") = MsgBoxResult.Yes Then
 
 
                 If oBusObj.GetType Is oCustomer.GetType Or oBusObj.GetType Is oSupplier.GetType Or oBusObj.GetType Is oBank.GetType Then
                     oBusObj.Delete()
+                    If oBusObj.GetType Is oCustomer.GetType Then
+                        m_AppEngine.CustomerMasterList.RemoveAt(m_AppEngine.CustomerMasterList.IndexOf(m_AppEngine.CustomerMasterList.Item(oBusObj.Code)))
+                    ElseIf oBusObj.GetType Is oSupplier.GetType Then
+                        m_AppEngine.SupplierMasterList.RemoveAt(m_AppEngine.SupplierMasterList.IndexOf(m_AppEngine.SupplierMasterList.Item(oBusObj.Code)))
+                    Else
+                        m_AppEngine.BankMasterList.RemoveAt(m_AppEngine.BankMasterList.IndexOf(m_AppEngine.BankMasterList.Item(oBusObj.Code)))
+                    End If
                     m_Events.FireSaveContact(oBusObj)
                 End If
             End If
@@ -1590,9 +1601,9 @@ Public Class ListContacts
 
 
     ''' <summary>
-    ''' Overview mode shows only the first ten rows and makes the first row active. ListIndex is the
-    ''' position in the bound list, so rows 0 to 9 of the source stay visible whatever the sort
-    ''' indicator shows; an 11-row list hides exactly one row. HeaderClickAction Select makes a
+    ''' Overview mode shows only the first ten rows and makes the first row active. Index is the
+    ''' position in the sorted rows, so the ten rows with the highest BalNow stay visible; an
+    ''' 11-row list hides exactly one row. HeaderClickAction Select makes a
     ''' header click select the column, so clicking a header does not resort the grid.
     ''' </summary>
     Private Sub FilterRows()
@@ -1602,7 +1613,7 @@ Public Class ListContacts
         '-- Loop throught the rows and filter out al but the first 10
         Dim mGridRow As Infragistics.Win.UltraWinGrid.UltraGridRow
         For Each mGridRow In Me.grdContactList.Rows
-            If mGridRow.ListIndex > 9 Then
+            If mGridRow.Index > 9 Then
                 mGridRow.Hidden = True
             Else
                 mGridRow.Hidden = False
@@ -1963,13 +1974,17 @@ Public Class ListContacts
         ' ReportConnect runs only after OpenReport returns True.
         mReport.oReport = crReportDocument
         'ReportConnect will populate the report with the data retrieved when the report is open
-        If mReport.OpenReport() Then
-            mReport.ReportConnect()
-            CrystalReportViewer.ReportSource = crReportDocument
-        End If
+        Try
+            If mReport.OpenReport() Then
+                mReport.ReportConnect()
+                CrystalReportViewer.ReportSource = crReportDocument
 
-        'PrintToPrinter( <Number of copies to print>, <collate a multicopy print>, <start page>, <end page>) 
-        crReportDocument.PrintToPrinter(1, True, 0, 0)
+                'PrintToPrinter( <Number of copies to print>, <collate a multicopy print>, <start page>, <end page>) 
+                crReportDocument.PrintToPrinter(1, True, 0, 0)
+            End If
+        Finally
+            crReportDocument.Dispose()
+        End Try
 
     End Sub
 
@@ -2066,8 +2081,8 @@ Public Class ListContacts
     '---------------------------------------------------------------
     Private Sub FormActivated(ByVal aform As System.Windows.Forms.Form)
 
-        'Skip only when used on both the overview screen and the search screen
-        If Not Me.m_ForOverviewScreen Or Not m_ForSearchScreen Then
+        'Skip when used on the overview screen or the search screen
+        If Not Me.m_ForOverviewScreen AndAlso Not m_ForSearchScreen Then
             Dim vGenForms As Financials.Win.WinManager.GenericForm
             vGenForms = CType(aform, Financials.Win.WinManager.GenericForm)
 
