@@ -331,6 +331,7 @@ Public Class ReceiptsAndPayments
 
             'Get the invoice being updated.
             objInvoice = m_InvoiceList(e.Cell.Row.ListIndex)
+            bGoodToGo = False
 
             If CDbl(e.Cell.Value) > 0 Or m_dblRemaining >= 0 Then
 
@@ -445,6 +446,7 @@ Public Class ReceiptsAndPayments
             dblCurrentValue = CDbl(e.Cell.Value)
         Else
             e.Cell.Value = dblDiscount
+            dblCurrentValue = dblDiscount
         End If
 
         'Check that there is enough discount remaining to provide a proper allocation.

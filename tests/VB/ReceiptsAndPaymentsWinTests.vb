@@ -118,4 +118,21 @@ Public Class ReceiptsAndPaymentsWinTests
         Assert.Equal(0.0, CDbl(GridCompany.Scalar(engine, "SELECT SUM(BaseAmount) FROM tblNominalLedger")), 2)
     End Sub
 
+    ' An allocation within the cash received but above what the invoice owes is refused.
+    <Fact>
+    Public Sub AllocationAboveWhatTheInvoiceOwesIsRefused()
+        Dim engine As appEngine = PostInvoice(True)
+        Dim seen As New List(Of String)
+        Using host As New ToolbarKeysTests.Host, answer As Timer = GridCompany.AnswerOK(seen)
+            Dim screen As New ReceiptsAndPayments(engine.ConnectionBroker, ReceiptsAndPayments.enumLedgerType.Sales)
+            screen.Ledger = ReceiptsAndPayments.enumLedgerType.Sales
+            Open(host, screen, engine)
+            Pick(screen.Controls.Find("BankAccountDropDown1", True)(0))
+            Pick(screen.Controls.Find("ContactAccounts1", True)(0))
+            screen.Controls.Find("txtAmount", True)(0).Text = "150"
+            CType(screen.Controls.Find("grdReceipts", True)(0), UltraGrid).Rows(0).Cells("THISENTRY").Value = 150.0
+            Assert.Contains(seen, Function(s) s.Contains("Allocation is greater than invoice remaining amount."))
+        End Using
+    End Sub
+
 End Class
