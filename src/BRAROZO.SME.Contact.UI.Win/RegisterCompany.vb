@@ -79,7 +79,7 @@ Public Class RegisterCompany
             End If
 
             'Cannot allow user to upgrade a company again
-            If txtPathFilename.Text.Trim.Substring(txtPathFilename.Text.Trim.Length - 3).ToUpper <> "ACC" Then
+            If Not txtPathFilename.Text.Trim.ToUpper.EndsWith("ACC") Then
                 ' Only the last three characters are compared, ignoring case, so "co.acc" and
                 ' "CO.ACC" both pass.
                 MessageBox.Show("Only files with the extension .ACC can be upgraded." & vbNewLine & _
@@ -149,8 +149,10 @@ Public Class RegisterCompany
                                         End If
                                         Try
                                             sNewFileName = m_NewLocation & newfilename
-                                            File.Move(txtPathFilename.Text, sNewFileName)
-                                            fileMoved = True
+                                            If Not File.Exists(sNewFileName) Then
+                                                File.Move(txtPathFilename.Text, sNewFileName)
+                                                fileMoved = True
+                                            End If
                                         Catch ex As IO.IOException
                                             Try
                                                 If File.Exists(backupLocation) Then File.Delete(backupLocation)
@@ -199,7 +201,11 @@ Public Class RegisterCompany
                         Try
                             ' Only Register sets this True; an exception leaves it False.
                             success = False
-                            Register(m_dbFile, success)
+                            Try
+                                Register(m_dbFile, success)
+                            Catch ex As Exception
+                                MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Upgrade Company")
+                            End Try
                             ' The moved copy is deleted before the backup is copied back to
                             ' the original path, and the backup is deleted only after that
                             ' copy. On success the backup stays beside the original.
