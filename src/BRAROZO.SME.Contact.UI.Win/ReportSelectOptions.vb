@@ -123,7 +123,7 @@ Public Class ReportSelectOptions
                 RepView.startingDate = DateRangeChoices.StartingDate
                 RepView.endingDate = DateRangeChoices.EndingDate
                 If DateRangeChoices.rbCurrent.Checked Then
-                    If formType = ReportType.Cust_Ledger Or formType = ReportType.Cust_Statement Then
+                    If formType = ReportType.Cust_Ledger Or formType = ReportType.Cust_Statement Or formType = ReportType.Cust_History Then
                         RepView.startingPeriod = appBookkeeping.CurrentSalesPeriodID
                         RepView.endingPeriod = appBookkeeping.CurrentSalesPeriodID
                     Else
