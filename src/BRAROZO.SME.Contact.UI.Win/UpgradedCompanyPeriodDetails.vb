@@ -728,7 +728,6 @@ Public Class UpgradedCompanyPeriodDetails
     ''' </summary>
     Private Function GetMonthEnd(ByVal mth As Integer, ByVal yr As Integer) As Date
         Dim Days As Integer
-        Dim strDateString As String
         Dim newDate As Date
 
         Select Case mth
@@ -762,11 +761,9 @@ Public Class UpgradedCompanyPeriodDetails
                 Days = 31
         End Select
 
-        ' The string is built day first, as "29/2/2024". Date.Parse reads it with the current
-        ' culture, so the result is the month end only where that culture puts the day before the
-        ' month.
-        strDateString = CStr(Days) & "/" & CStr(mth) & "/" & CStr(yr)
-        newDate = Date.Parse(strDateString)
+        ' The date is built from its parts, so the result is the month end whatever order the
+        ' current culture uses.
+        newDate = New Date(yr, mth, Days)
         m_PeriodEnd = newDate
 
         GetMonthEnd = newDate
