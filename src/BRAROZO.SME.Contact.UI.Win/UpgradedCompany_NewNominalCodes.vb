@@ -306,12 +306,12 @@ Public Class UpgradedCompany_NewNominalCodes
             If Me.m_AppEngine.ChartType = ChartType.Summary Then
                 'if Financial, add 100
                 lngCode = Int32.Parse(strCode) + 100
-                outCode = Replace(nomCode, strCode, lngCode)
+                outCode = lngCode.ToString & nomCode.Substring(strCode.Length)
                 Return outCode.ToString
             Else
                 'If trading, add to final 1 digits
                 lngCode = Int32.Parse(strCode) + 1
-                outCode = Replace(nomCode, strCode, lngCode)
+                outCode = lngCode.ToString & nomCode.Substring(strCode.Length)
                 Return outCode.ToString
             End If
         End If
@@ -408,6 +408,13 @@ Public Class UpgradedCompany_NewNominalCodes
                         Return False
                     End If
                 End If
+                For Each prevAcc As cNominalAccount In accounts
+                    If prevAcc.AnalysisCode = acc.AnalysisCode Then
+                        MessageBox.Show("The Nominal Code '" & acc.AnalysisCode & "' is a duplicate." & vbCrLf _
+                            & "Please enter a different code.", "Duplicate Nominal Code", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        Return False
+                    End If
+                Next
                 acc.NewCode = True
                 ' New accounts go under the FixedAssetPartnerships subgroup, while the rates were
                 ' read from the FixedAssets subgroup.
