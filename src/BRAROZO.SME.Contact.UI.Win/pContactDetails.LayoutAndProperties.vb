@@ -463,7 +463,12 @@ Partial Public Class pContactDetails
         ' The controls are cleared before the parent form closes, and the toolbar is reset only
         ' after the close. ParentForm must be set, so this panel has to be hosted on a form when
         ' SaveDetails is called.
+        Dim oRemoved(Me.Controls.Count - 1) As System.Windows.Forms.Control
+        Me.Controls.CopyTo(oRemoved, 0)
         Me.Controls.Clear()
+        For Each oRemovedControl As System.Windows.Forms.Control In oRemoved
+            oRemovedControl.Dispose()
+        Next
         Me.ParentForm.Close()
         ' The toolbar is reset against the business object of the contact just closed, then its
         ' master is disposed.
