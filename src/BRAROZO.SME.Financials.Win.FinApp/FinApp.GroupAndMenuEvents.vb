@@ -82,6 +82,10 @@ Partial Public Class FinApp
                 ' Cancelling keeps the previous group selected. m_LastGroup is left unchanged, so
                 ' every later attempt to enter Nominal asks for the password again.
                 e.Cancel = True
+                m_CurrentCategory = m_LastGroup
+                If Not Me.m_oForms Is Nothing Then
+                    BRAROZO.SME.Financials.Win.WinManager.finWindowsManager.m_CurrentCategory = m_CurrentCategory
+                End If
             End If
 
         End If
@@ -199,6 +203,9 @@ Partial Public Class FinApp
             If Me.m_oForms.OpenForm(glcs.NO_GUID, "Sales Invoice List") = False Then
                 SelectGroup(ExGroups.Customers)
                 Me.m_oForms.CreateForm(l, ExGroups.Customers, "Sales Invoice List")
+            Else
+                l.Dispose()
+                l = Nothing
             End If
         End If
 
@@ -296,6 +303,9 @@ Partial Public Class FinApp
             If Me.m_oForms.OpenForm(glcs.NO_GUID, "Purchase Invoice List") = False Then
                 SelectGroup(ExGroups.Suppliers)
                 Me.m_oForms.CreateForm(l, ExGroups.Suppliers, "Purchase Invoice List")
+            Else
+                l.Dispose()
+                l = Nothing
             End If
         End If
 
@@ -594,6 +604,9 @@ Partial Public Class FinApp
             ' AllowDuplicates; dispatch uses AllowDuplicateForms.
             If Me.m_oForms.OpenForm(glcs.NO_GUID, invStockIn.Name, DuplicateFormTypes.AllowDuplicates) = False Then
                 Me.m_oForms.CreateForm(invStockIn, ExGroups.Stock, "Receive Goods", , , , DuplicateFormTypes.AllowDuplicates)
+            Else
+                invStockIn.Dispose()
+                invStockIn = Nothing
             End If
         End If
 
@@ -612,6 +625,9 @@ Partial Public Class FinApp
             ' Uses the MDI variant of multi-open, unlike loadStockReceiveForm.
             If Me.m_oForms.OpenForm(glcs.NO_GUID, invStockOut.Name, DuplicateFormTypes.AllowDuplicateForms) = False Then
                 Me.m_oForms.CreateForm(invStockOut, ExGroups.Stock, "Dispatch Goods", , , , DuplicateFormTypes.AllowDuplicateForms)
+            Else
+                invStockOut.Dispose()
+                invStockOut = Nothing
             End If
         End If
     End Sub

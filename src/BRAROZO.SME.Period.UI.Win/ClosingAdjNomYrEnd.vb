@@ -439,11 +439,11 @@ Public Class ClosingAdjNomYrEnd
                         EnterOrTabKeyDown(e, Grid, False)
                     Else    ' Else last column: move to the first cell of the next row
                         If Not Grid.ActiveRow Is Nothing Then
+                            grdClosingAdj.PerformAction(Infragistics.Win.UltraWinGrid.UltraGridAction.ExitEditMode)
                             ' If Last Row, add another default new row
                             If Grid.ActiveRow.Index = m_JournalList.Count - 1 Then
                                 AddDefaultJELine()
                             End If
-                            grdClosingAdj.PerformAction(Infragistics.Win.UltraWinGrid.UltraGridAction.ExitEditMode)
                             grdClosingAdj.PerformAction(Infragistics.Win.UltraWinGrid.UltraGridAction.BelowCell)
                             grdClosingAdj.PerformAction(Infragistics.Win.UltraWinGrid.UltraGridAction.FirstCellInRow)
                             e.Handled = True
@@ -520,6 +520,7 @@ Public Class ClosingAdjNomYrEnd
 
     Private Sub ClosingAdjNomYrEnd_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
         RemoveHandler Brarozo.SME.Financials.Win.Events.Events.OnNomAccountSelectedEvent, AddressOf Me.NomAccountSelectedHandler
+        If Not NomCodeDropDown1 Is Nothing Then NomCodeDropDown1.Dispose()
     End Sub
 
     Private Sub grdClosingAdj_Error(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinGrid.ErrorEventArgs) Handles grdClosingAdj.Error

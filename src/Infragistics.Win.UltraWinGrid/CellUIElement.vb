@@ -1048,6 +1048,7 @@ Public Class CellUIElement
             ' GetCachedGraphics call is paired with a release.
             Dim textSize As Size = grObj.MeasureString(cellText, textFont, textRect.Location, textFormat).ToSize()
             DrawUtility.ReleaseCachedGraphics(grObj)
+            textFormat.Dispose()
 
             ' free the font if we created one
             If fontToDispose IsNot Nothing Then
@@ -1304,6 +1305,10 @@ Public Class CellUIElement
                             '
                             Me.showingToolTip = True
                         End If
+
+                        If Not fontToDispose Is Nothing Then
+                            fontToDispose.Dispose()
+                        End If
                     End If
                 End If
             End If
@@ -1421,7 +1426,7 @@ Public Class CellUIElement
 
         MyBase.GetAncestor(GetType(RowColRegionIntersectionUIElement))
 
-        Dim avail As Rectangle = UIElement.GetDeskTopWorkArea(New Rectangle(cellRect.Right - 1, cellRect.Top + cellRect.Width \ 2, 1, 1))
+        Dim avail As Rectangle = UIElement.GetDeskTopWorkArea(New Rectangle(cellRect.Right - 1, cellRect.Top + cellRect.Height \ 2, 1, 1))
 
         Dim reqMinHOuter As Integer = 0
         Dim reqMaxHOuter As Integer = 0
@@ -1447,9 +1452,9 @@ Public Class CellUIElement
             range.maxDeltaLeft = Math.Min(0, cellRect.Left + reqMinHOuter - cellRect.Right)
 
             If reqMaxHOuter > 0 Then
-                ' Growth is allowed up to the larger of the work-area edge and the maximum
+                ' Growth is allowed up to the smaller of the work-area edge and the maximum
                 ' size.
-                range.maxDeltaRight = Math.Max(0, Math.Max(avail.Right - cellRect.Right, reqMaxHOuter - cellRect.Width))
+                range.maxDeltaRight = Math.Max(0, Math.Min(avail.Right - cellRect.Right, reqMaxHOuter - cellRect.Width))
             Else
                 ' A maximum of 0 leaves only the work area as the limit.
                 range.maxDeltaRight = Math.Max(0, avail.Right - cellRect.Right)
@@ -1464,8 +1469,8 @@ Public Class CellUIElement
         If Me.SupportsUpDownAdjustmentsFromPoint(pt) Then
             range.maxDeltaUp = Math.Min(0, cellRect.Top + reqMinVOuter - cellRect.Bottom)
 
-            If reqMaxHOuter > 0 Then
-                range.maxDeltaDown = Math.Max(0, Math.Max(reqMaxVOuter - cellRect.Height, avail.Bottom - cellRect.Bottom))
+            If reqMaxVOuter > 0 Then
+                range.maxDeltaDown = Math.Max(0, Math.Min(reqMaxVOuter - cellRect.Height, avail.Bottom - cellRect.Bottom))
             Else
                 range.maxDeltaDown = Math.Max(0, avail.Bottom - cellRect.Bottom)
             End If
@@ -1511,7 +1516,7 @@ Public Class CellUIElement
         band.GetLayoutItemResizeRange(Me.Column, GetLayoutContainerSize(), reqMinHOuter, reqMaxHOuter, reqMinVOuter, _
           reqMaxVOuter)
 
-        If (0 <> reqMinHOuter) AndAlso (0 <> reqMaxHOuter) AndAlso (reqMinHOuter <> reqMaxHOuter) Then
+        If (0 <> reqMinHOuter) AndAlso (0 <> reqMaxHOuter) AndAlso (reqMinHOuter = reqMaxHOuter) Then
             Return False
         End If
 

@@ -80,6 +80,7 @@ Public NotInheritable Class GroupByBox
 
             If Not sourceGroupByBox.bandLabelAppearanceHolder Is Nothing Then
                 Me.bandLabelAppearanceHolder = CType(sourceGroupByBox.bandLabelAppearanceHolder.Clone(), AppearanceHolder)
+                AddHandler Me.bandLabelAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             Me.BandLabelBorderStyle = sourceGroupByBox.BandLabelBorderStyle
@@ -139,6 +140,11 @@ Public NotInheritable Class GroupByBox
             ' a GroupByBox change.
             If Me.HasBandLabelAppearance AndAlso Me.bandLabelAppearanceHolder.RootAppearance Is propChange.Source Then
                 Me.NotifyPropChange(PropertyIds.BandLabelAppearance, propChange)
+                Return
+            End If
+
+            If Me.HasPromptAppearance AndAlso Me.promptAppearanceHolder.RootAppearance Is propChange.Source Then
+                Me.NotifyPropChange(PropertyIds.PromptAppearance, propChange)
                 Return
             End If
 
@@ -813,6 +819,12 @@ Public NotInheritable Class GroupByBox
             Me.bandLabelAppearanceHolder = Nothing
         End If
 
+        If Me.promptAppearanceHolder Is Nothing = False Then
+            RemoveHandler Me.promptAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
+            Me.promptAppearanceHolder.Reset()
+            Me.promptAppearanceHolder = Nothing
+        End If
+
         MyBase.OnDispose()
     End Sub
 
@@ -1020,10 +1032,12 @@ Public NotInheritable Class GroupByBox
 
                 Case "BandLabelAppearance"
                     Me.bandLabelAppearanceHolder = CType(Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Nothing), AppearanceHolder)
+                    If Not Me.bandLabelAppearanceHolder Is Nothing Then AddHandler Me.bandLabelAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     Exit Select
 
                 Case "PromptAppearance"
                     Me.promptAppearanceHolder = CType(Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Nothing), AppearanceHolder)
+                    If Not Me.promptAppearanceHolder Is Nothing Then AddHandler Me.promptAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     Exit Select
 
                 Case "BandLabelBorderStyle"

@@ -134,6 +134,7 @@ Public MustInherit Class HeaderBase
 
         If source.appearanceHolder IsNot Nothing Then
             Me.appearanceHolder = source.appearanceHolder.Clone()
+            AddHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
         Else
             Me.ResetAppearance()
         End If
@@ -1646,6 +1647,7 @@ Public MustInherit Class HeaderBase
                     ' VisiblePosition, Fixed and the indicator are written to fields with no
                     ' notification, version bump or enum check.
                     Me.appearanceHolder = Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Nothing)
+                    If Not Me.appearanceHolder Is Nothing Then AddHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     Exit Select
 
                     ' Caption

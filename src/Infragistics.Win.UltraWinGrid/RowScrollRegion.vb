@@ -485,7 +485,7 @@ Public NotInheritable Class RowScrollRegion
 				Return
 			End If
 
-			If value.Band.Layout IsNot Me.Layout Then
+			If value IsNot Nothing AndAlso value.Band.Layout IsNot Me.Layout Then
 				Throw New ArgumentException(Infragistics.Shared.SR.GetString("LE_ArgumentException_247"))
 			End If
 
@@ -2611,7 +2611,7 @@ Public NotInheritable Class RowScrollRegion
 				If Not (ctor Is Nothing) Then
 					' Designer code recreates the region through the public Integer
 					' constructor, passing only its extent.
-					Return New InstanceDescriptor(ctor, New Object() {region.Extent})
+					Return New InstanceDescriptor(ctor, New Object() {region.Extent}, False)
 				End If
 			End If
 

@@ -420,7 +420,7 @@ Partial Public Class UltraGridLayout
     ''' <seealso cref="Load(String, PropertyCategories)"/>
     ''' <seealso cref="Load(UltraGridLayout, PropertyCategories)"/>
     Public Sub SaveAsXml(ByVal filename As String)
-        Dim fileStream As New FileStream(filename, IO.FileMode.OpenOrCreate, IO.FileAccess.Write)
+        Dim fileStream As New FileStream(filename, IO.FileMode.Create, IO.FileAccess.Write)
         Try
             Me.SaveAsXml(stream:=fileStream, propertyCategories:=PropertyCategories.All)
 
@@ -469,7 +469,7 @@ Partial Public Class UltraGridLayout
     ''' <seealso cref="Load(UltraGridLayout, PropertyCategories)"/>
     ''' <seealso cref="PropertyCategories"/>
     Public Sub SaveAsXml(ByVal filename As String, ByVal propertyCategories As PropertyCategories)
-        Dim fileStream As New FileStream(filename, IO.FileMode.OpenOrCreate, IO.FileAccess.Write)
+        Dim fileStream As New FileStream(filename, IO.FileMode.Create, IO.FileAccess.Write)
         Try
             Me.SaveAsXml(stream:=fileStream, propertyCategories:=propertyCategories)
 
@@ -781,6 +781,7 @@ Partial Public Class UltraGridLayout
                 Dim apphldr As AppearanceHolder = CType(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Nothing), AppearanceHolder)
                 If Not apphldr Is Nothing AndAlso index >= 0 AndAlso index < Me.AppearanceHolders.Length Then
                     Me.AppearanceHolders(index) = apphldr
+                    AddHandler apphldr.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
                 End If
             Else
                 Select Case entry.Name
