@@ -524,7 +524,6 @@ Public Class StockMovements
 
     Protected Sub StockItemSelectedHandler()
         Dim stock As New cStock
-        Dim unit As New Codes.cStockUnit(connectionString)
 
         ' We need to write some code in here to check if we are
         ' active.
@@ -541,25 +540,30 @@ Public Class StockMovements
                 stock = CType(StockListDropDown1.setStockBO, cStock)
 
                 grdStockMoves.ActiveRow.Cells("Stock ID").Value = stock
-                grdStockMoves.ActiveRow.Cells("Description").Value = stock.Description
-
-                ' Unit we have direct access to. DP we don't
-                unit = appBookkeeping.GetStockUnit(stock.UnitCode.Code)
-                ' check if unit is nothing
-
-                If Not unit Is Nothing Then
-                    grdStockMoves.ActiveRow.Cells("Unit").Value = unit.Unit
-                Else
-                    ' A stock item without a known unit shows a blank unit rather than failing.
-                    grdStockMoves.ActiveRow.Cells("Unit").Value = ""
-                End If
-
-                grdStockMoves.ActiveRow.Cells("DP").Value = stock.DPQuantity
-
-                populateBinList(stock)
+                FillRowFromStock(stock)
                 ChangesMade = True
             End If
         End If
+    End Sub
+
+    ' Fills the active row's description, unit, decimal places and bins from the stock item.
+    Private Sub FillRowFromStock(ByVal stock As cStock)
+        grdStockMoves.ActiveRow.Cells("Description").Value = stock.Description
+
+        ' Unit we have direct access to. DP we don't
+        Dim unit As Codes.cStockUnit = appBookkeeping.GetStockUnit(stock.UnitCode.Code)
+        ' check if unit is nothing
+
+        If Not unit Is Nothing Then
+            grdStockMoves.ActiveRow.Cells("Unit").Value = unit.Unit
+        Else
+            ' A stock item without a known unit shows a blank unit rather than failing.
+            grdStockMoves.ActiveRow.Cells("Unit").Value = ""
+        End If
+
+        grdStockMoves.ActiveRow.Cells("DP").Value = stock.DPQuantity
+
+        populateBinList(stock)
     End Sub
 
     Protected Sub StockBinSelectedHandler()
@@ -595,7 +599,6 @@ Public Class StockMovements
         ' the SalePrice
 
         Dim stock As New cStock
-        Dim unit As Codes.cStockUnit
 
 
         If Not Me.ParentForm Is Nothing Then
@@ -608,12 +611,7 @@ Public Class StockMovements
                 If grdStockMoves.ActiveRow.Cells("Stock ID").Value IsNot DBNull.Value Then
                     stock = CType(grdStockMoves.ActiveRow.Cells("Stock ID").Value, cStock)
                     stock.Refresh()
-
-                    grdStockMoves.ActiveRow.Cells("Description").Value = stock.Description
-                    unit = appBookkeeping.GetStockUnit(stock.UnitCode.Code)
-                    grdStockMoves.ActiveRow.Cells("Unit").Value = If(unit Is Nothing, "", unit.Unit)
-                    grdStockMoves.ActiveRow.Cells("DP").Value = stock.DPQuantity
-                    populateBinList(stock)
+                    FillRowFromStock(stock)
                 End If
             End If
         End If
