@@ -555,9 +555,9 @@ namespace Infragistics.Win.UltraWinToolbars
         {
             get
             {
-                foreach (UltraToolbar toolbar in list)
-                    if (string.Equals(toolbar.Key, key, StringComparison.OrdinalIgnoreCase)) return toolbar;
-                throw new ArgumentException("Key not found: " + key);
+                int index = IndexOf(key);
+                if (index < 0) throw new ArgumentException("Key not found: " + key);
+                return (UltraToolbar)list[index];
             }
         }
 
@@ -570,12 +570,7 @@ namespace Infragistics.Win.UltraWinToolbars
             return toolbar;
         }
 
-        public bool Exists(string key)
-        {
-            foreach (UltraToolbar toolbar in list)
-                if (string.Equals(toolbar.Key, key, StringComparison.OrdinalIgnoreCase)) return true;
-            return false;
-        }
+        public bool Exists(string key) => IndexOf(key) >= 0;
 
         public int IndexOf(string key)
         {
