@@ -175,8 +175,8 @@ Partial Public Class pContactDetails
                     Me.tcContactInfo.Controls.Add(Me.tabActivity)
                 End If
 
-                ' contactAcc is set only when the control is first created. Later calls only
-                ' refresh it and keep that first object.
+                ' The control is created on the first call. Later calls give it the current
+                ' object and refresh it.
                 If CustSuppActivity1 Is Nothing Then
                     CustSuppActivity1 = New CustSuppActivity
                     CustSuppActivity1.BackColor = MyBase.BackColor
@@ -190,6 +190,7 @@ Partial Public Class pContactDetails
                     Me.tabActivity.Controls.Add(CustSuppActivity1)
                 Else
                     'RefreshData added 22/10/2008
+                    CustSuppActivity1.contactAcc = m_BObject
                     CustSuppActivity1.RefreshData()
                 End If
                 Me.tabActivity.DockPadding.All = 7
@@ -503,27 +504,21 @@ Partial Public Class pContactDetails
 
     Private Sub ucmbCat1_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ucmbCat1.TextChanged
         If Not m_BObject Is Nothing Then
-            ' The category is stored only when the EEC code is set, not Cat1.
-            If Not m_BObject.EECCode Is Nothing Then
-                Dim oCategory As New BRAROZO.SME.Codes.cCategoryCode(m_ConnectionString)
-                If Not m_AppEngine Is Nothing Then
-                    oCategory = m_AppEngine.GetCategoryCode(Me.ucmbCat1.Text.Trim)
-                End If
-                m_BObject.Cat1 = oCategory
+            Dim oCategory As New BRAROZO.SME.Codes.cCategoryCode(m_ConnectionString)
+            If Not m_AppEngine Is Nothing Then
+                oCategory = m_AppEngine.GetCategoryCode(Me.ucmbCat1.Text.Trim)
             End If
+            m_BObject.Cat1 = oCategory
         End If
     End Sub
 
     Private Sub ucmbCat2_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ucmbCat2.TextChanged
         If Not m_BObject Is Nothing Then
-            ' The same EEC code condition as for Cat1 applies here.
-            If Not m_BObject.EECCode Is Nothing Then
-                Dim oCategory As New BRAROZO.SME.Codes.cCategoryCode(m_ConnectionString)
-                If Not m_AppEngine Is Nothing Then
-                    oCategory = m_AppEngine.GetCategoryCode(Me.ucmbCat2.Text.Trim)
-                End If
-                m_BObject.Cat2 = oCategory
+            Dim oCategory As New BRAROZO.SME.Codes.cCategoryCode(m_ConnectionString)
+            If Not m_AppEngine Is Nothing Then
+                oCategory = m_AppEngine.GetCategoryCode(Me.ucmbCat2.Text.Trim)
             End If
+            m_BObject.Cat2 = oCategory
         End If
     End Sub
 

@@ -9,7 +9,8 @@ Imports BRAROZO.SME.Financials.Win.WinManager
 ''' <summary>
 ''' BRAROZO.SME.Contact.UI.Win ContactsListView: the customer list on a company file made by appEngine.NewCompany with the
 ''' standard chart, after a customer is saved; LoadedCompanyDetails on a company made with the wizard's numbers;
-''' the new-customer screen saving a customer with the EC code a fresh company's defaults give;
+''' the new-customer screen saving a customer with the EC code a fresh company's defaults give, and with the categories
+''' chosen after its EC code was cleared;
 ''' the bank screen saving a bank with one account on a chart bank nominal, and the Banks list.
 ''' </summary>
 Public Class ContactUIWinTests
@@ -110,6 +111,56 @@ Public Class ContactUIWinTests
             End Try
         End Using
     End Sub
+
+    <Fact>
+    Public Sub NewCustomerWithNoEcCodeKeepsTheCategoriesChosenAfterATypo()
+        Dim connect As String = FreshCompany()
+        Dim category As New BRAROZO.SME.Codes.cCategoryCode(connect) With {.Code = "RET", .Description = "Retail", .Category = "C1"}
+        category.Save()
+        Dim customer As cCustomer = SavedNewCustomer(connect, Sub(screen)
+                                                                  screen.ucmbEECCode.Text = ""
+                                                                  For Each combo As Infragistics.Win.UltraWinGrid.UltraCombo In {screen.ucmbCat1, screen.ucmbCat2}
+                                                                      combo.Text = "RTE"
+                                                                      combo.Text = "RET"
+                                                                  Next
+                                                              End Sub)
+        Assert.Equal("RET/RET", customer.Cat1.Code & "/" & customer.Cat2.Code)
+    End Sub
+
+    ''' <summary>A company file made by appEngine.NewCompany with the standard chart; its connection string.</summary>
+    Private Shared Function FreshCompany() As String
+        Dim file As String = Path.Combine(Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName, "Books.mdb")
+        appEngine.NewCompany(New cCompany With {.Name = "Fresh Test Ltd"}, file, "", "", True, ChartType.Standard, NominalFormat.Limited, Nothing)
+        Dim connect As String = GLOBALS.DBProvider & file & ";"
+        appEngine.ImportCharts(connect)
+        Return connect
+    End Function
+
+    ''' <summary>The new-customer screen on the company, given the edit, saved as ACME; the customer read back.</summary>
+    Private Shared Function SavedNewCustomer(ByVal connect As String, ByVal edit As Action(Of pContactDetails)) As cCustomer
+        Using main As New Form With {.IsMdiContainer = True}
+            main.Show()
+            OneWindowsManager.StartAfresh()
+            Dim manager As New finWindowsManager(main)
+            ToolbarMaster.m_ToolbarManager = New Infragistics.Win.UltraWinToolbars.UltraToolbarsManager
+            ToolbarMaster.m_ToolbarManager.DockWithinContainer = main
+            ToolbarMaster.m_Toolbar = ToolbarMaster.m_ToolbarManager.Toolbars.AddToolbar("Toolbar")
+            Try
+                Dim screen As New pContactDetails With {.WindowsManager = manager, .AppEngine = New appEngine(connect, True), .NewContact = True}
+                screen.BusinessObject = New cCustomer(connect)
+                manager.CreateForm(screen, "Customers", "Customer", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.None)
+                edit(screen)
+                screen.Controls.Find("GroupBox1", True)(0).Controls.OfType(Of TextBox)().Single(Function(t) t.MaxLength = 10).Text = "ACME"
+                screen.Contact1.txtName.Text = "Acme Ltd"
+                Assert.Equal(SaveReturnEnum.Succeeded, screen.SaveData(False))
+            Finally
+                manager.Dispose()
+            End Try
+        End Using
+        Dim saved As New cCustomerList
+        saved.Populate(connect, "ACME")
+        Return CType(Assert.Single(saved), cCustomer)
+    End Function
 
     <Fact>
     Public Sub BankScreenSavesABankWithAChartBankNominalAndTheBanksListShowsIt()
