@@ -364,7 +364,7 @@ Partial Public Class pContactDetails
     End Sub
 
     Protected Sub SaveContactOnly()
-        If m_oForms.ActiveGenericForm Is Me.ParentForm Then
+        If Not m_oForms Is Nothing AndAlso m_oForms.ActiveGenericForm Is Me.ParentForm Then
             ' The follow-up only runs when the save really succeeded. It also runs when SaveData
             ' returned Succeeded without saving because the form was not active, which this outer
             ' check guards against.
@@ -555,6 +555,7 @@ Partial Public Class pContactDetails
                 If Not ContactSummary Is Nothing Then
                     'remove panel for new customer/supplier selected
                     Me.TabPage2.Controls.Remove(Me.ContactSummary)
+                    ContactSummary.Dispose()
                     ContactSummary = Nothing
                 End If
 
@@ -564,8 +565,10 @@ Partial Public Class pContactDetails
                     If Not tabActivity Is Nothing Then
                         tabActivity.Controls.Remove(CustSuppActivity1)
                         If Not CustSuppActivity1 Is Nothing Then
+                            CustSuppActivity1.Dispose()
                             CustSuppActivity1 = Nothing
                         End If
+                        tabActivity.Dispose()
                         tabActivity = Nothing
                     End If
                 End If
