@@ -75,6 +75,7 @@ Partial Public Class pContactDetails
                 If Not Me.m_AppEngine Is Nothing Then
                     sDefaultValue = Me.m_AppEngine.GetDefault(Type, BRAROZO.SME.DefaultsSubType.DefaultEECCode).DefaultValue
                     oECCode = m_AppEngine.GetEuroCode(sDefaultValue.Trim)
+                    If oECCode Is Nothing Then oECCode = New BRAROZO.SME.Codes.cECCode(Me.m_ConnectionString)
                 End If
                 ' Unlike the category codes, the EC code is assigned whether or not a default
                 ' was looked up. With no m_AppEngine, the blank code created above is kept and

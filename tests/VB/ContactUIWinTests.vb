@@ -10,7 +10,7 @@ Imports BRAROZO.SME.Financials.Win.WinManager
 ''' BRAROZO.SME.Contact.UI.Win ContactsListView: the customer list on a company file made by appEngine.NewCompany with the
 ''' standard chart, after a customer is saved; LoadedCompanyDetails on a company made with the wizard's numbers;
 ''' the new-customer screen saving a customer with the EC code a fresh company's defaults give, and with the categories
-''' chosen after its EC code was cleared;
+''' chosen after its EC code was cleared, and opened on a company whose default EC code is blank;
 ''' the bank screen saving a bank with one account on a chart bank nominal, and the Banks list.
 ''' </summary>
 Public Class ContactUIWinTests
@@ -125,6 +125,16 @@ Public Class ContactUIWinTests
                                                                   Next
                                                               End Sub)
         Assert.Equal("RET/RET", customer.Cat1.Code & "/" & customer.Cat2.Code)
+    End Sub
+
+    <Fact>
+    Public Sub NewCustomerScreenOpensAndSavesWhenTheDefaultEcCodeIsBlank()
+        Dim connect As String = FreshCompany()
+        Using conn As New System.Data.OleDb.OleDbConnection(connect)
+            conn.Open()
+            Call New System.Data.OleDb.OleDbCommand("UPDATE tblDefaults SET [Value] = '' WHERE Type = 1 AND SubType = 9", conn).ExecuteNonQuery()
+        End Using
+        Assert.Equal("", SavedNewCustomer(connect, Sub(screen) Assert.Equal("", screen.ucmbEECCode.Text)).EECCode.Code)
     End Sub
 
     ''' <summary>A company file made by appEngine.NewCompany with the standard chart; its connection string.</summary>
