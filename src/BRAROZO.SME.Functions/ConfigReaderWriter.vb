@@ -183,6 +183,8 @@ Public Class ConfigReaderWriter
 
             Do While WriteValue = False
 
+                If elemList.Item(i) Is Nothing OrElse (elemList.Item(i).ChildNodes.Count <> 1 AndAlso elemList.Item(0).ChildNodes.Count < 2) Then Exit Do
+
                 ' A parent with exactly one child is checked through its only child, moving to the
                 ' next parent element with i.
                 If elemList.Item(i).ChildNodes.Count = 1 Then
@@ -550,6 +552,7 @@ Public Class ConfigReaderWriter
 
         Catch ex As Exception
             Console.WriteLine("ex.Message: " + ex.Message)
+            Throw
         End Try
     End Function
 

@@ -29,6 +29,25 @@ Public Class FunctionsTests
     End Sub
 
     <Fact>
+    Public Sub WritingATagTheSettingsFileLacksReturnsFalse()
+        Dim oldHome As String = Environment.GetEnvironmentVariable("XDG_DATA_HOME")
+        Environment.SetEnvironmentVariable("XDG_DATA_HOME", Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()))
+        Try
+            Dim config As New ConfigReaderWriter
+            Dim file As String = config.GetXMLFilename(ConfigReaderWriter.ConfigFileType.User)
+            config.CreateFinancialsXML(file, False, "")
+            IO.File.WriteAllText(file, "<FinancialsPrefs><UserPreferences/><LastCompanySelected><Other/></LastCompanySelected></FinancialsPrefs>")
+            Assert.False(config.WriteXMLData("LastCompanySelected", "LastSelection", ConfigReaderWriter.ConfigFileType.User, "x"))
+            ' An empty parent element: the write must end.
+            Dim write As Threading.Tasks.Task(Of Boolean) = Threading.Tasks.Task.Run(Function() config.WriteXMLData("UserPreferences", "AutoUpdate", ConfigReaderWriter.ConfigFileType.User, "N"))
+            Assert.True(write.Wait(10000))
+            Assert.False(write.Result)
+        Finally
+            Environment.SetEnvironmentVariable("XDG_DATA_HOME", oldHome)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub VatRegistrationMustMatchTheCountryFormatAndLength()
         Dim funcs As New BRAROZO.SME.Functions.Functions
         Assert.True(funcs.ValidateVATCode("123456789", "GB"))
