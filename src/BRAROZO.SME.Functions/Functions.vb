@@ -256,7 +256,7 @@ Close_Connection:
 
             tmpfilename = FileName.Substring(startPosn, FileName.Length - startPosn)
 
-            extension = tmpfilename.Length - tmpfilename.LastIndexOf(".") + 1
+            extension = tmpfilename.LastIndexOf(".")
 
             If extension > 0 Then
                 MyFile = FileName.Substring(startPosn, extension)
@@ -272,9 +272,6 @@ Close_Connection:
             If pwdEntered = pwdConfirmDB Then
                 Return PwdContstant.MATCH
             ElseIf (ConvertToV1Password(pwdEntered.ToUpper()) = pwdConfirmDB) Then
-                Return PwdContstant.MATCH
-            ElseIf pwdEntered = GenerateTempPassword(MyFile, m_CompanyName, Date.Now.Hour) Then
-                'Perform same check as used in v1 to generate a temporary password.
                 Return PwdContstant.MATCH
             Else
                 Return PwdContstant.DONT_MATCH
@@ -857,12 +854,13 @@ Close_Connection:
             Case ExpressionToValidate.SortCode
                 ExpressionString = "^[0-9]{2}-[0-9]{2}-[0-9]{2}$"
             Case ExpressionToValidate.rollNumber, ExpressionToValidate.NotNullable
-                ExpressionString = "\S"
+                ' Anything but blanks: the pattern is matched against the whole string.
+                ExpressionString = ".*\S.*"
         End Select
 
         Dim expressionRegex As New Regex(ExpressionString)
 
-        Return Regex.IsMatch(sString, ExpressionString)
+        Return Regex.IsMatch(sString, "^(?:" & ExpressionString & ")$")
     End Function
 
     Public Function ValidateVATCode(ByVal sString As String, ByVal sCountryCode As String) As Boolean
@@ -985,7 +983,8 @@ Close_Connection:
                 nCharCount = 12
                 nCharCount1 = 9
             Case Else
-                ExpressionString = "[1234567890a-zA-Z]{5,15}"
+                ' Other countries' numbers keep their own separators: a run of 5 letters or digits is enough.
+                ExpressionString = ".*[1234567890a-zA-Z]{5,15}.*"
                 nCharCount = 0
                 nCharCount1 = 0
                 nCharCount2 = 0
@@ -997,18 +996,18 @@ Close_Connection:
 
         If bContinueOnCharCount Then
             vatRegex = New Regex(ExpressionString)
-            bResult = Regex.IsMatch(sString, ExpressionString)
+            bResult = Regex.IsMatch(sString, "^(?:" & ExpressionString & ")$")
 
             If bResult = False And ExpressionString1 <> "" Then
-                bResult = Regex.IsMatch(sString, ExpressionString1)
+                bResult = Regex.IsMatch(sString, "^(?:" & ExpressionString1 & ")$")
             End If
 
             If bResult = False And ExpressionString2 <> "" Then
-                bResult = Regex.IsMatch(sString, ExpressionString2)
+                bResult = Regex.IsMatch(sString, "^(?:" & ExpressionString2 & ")$")
             End If
 
             If bResult = False And ExpressionString3 <> "" Then
-                bResult = Regex.IsMatch(sString, ExpressionString3)
+                bResult = Regex.IsMatch(sString, "^(?:" & ExpressionString3 & ")$")
             End If
 
         End If
@@ -1226,12 +1225,12 @@ Close_Connection:
         If dataPathType = DefaultFilePaths.COMPANY_CREATION Then
             ' Read Prev Company Path from File
             folderPath = Reg.ReadXMLData("LastCompanySelected", "LastSelection", ConfigReaderWriter.ConfigFileType.FinancialsUserPreferences)
-            folderPath = CStr(GetFilename(folderPath))
+            folderPath = CStr(GetPath(folderPath))
         End If
 
         If folderPath <> "" Then
             ' Check Path Still Exists, So that an invalid stored path can be caught
-            If System.IO.File.Exists(folderPath) = False Then
+            If System.IO.Directory.Exists(folderPath) = False Then
                 useGeneralLocations = True
             End If
 
@@ -1256,8 +1255,8 @@ Close_Connection:
 
                 If System.IO.Directory.Exists(folderLocation) = False Then
                     System.IO.Directory.CreateDirectory(folderLocation)
-                    folderPath = folderLocation
                 End If
+                folderPath = folderLocation
             End If
 
             If dataPathType = DefaultFilePaths.COMPANY_CREATION Then
@@ -1343,15 +1342,8 @@ Close_Connection:
 
 
     Public Sub getStartEndOfCurrentMonth(ByVal runDate As Date, ByRef beginTM As Date, ByRef endTM As Date)
-        beginTM = "01/" & DateAndTime.Month(runDate).ToString & "/" & DateAndTime.Year(runDate).ToString
-
-        If DateAndTime.Month(runDate) < 12 Then
-            ' set the last day of the month out of this year
-            endTM = System.DateTime.DaysInMonth(runDate.Year, runDate.Month).ToString & "/" & runDate.Month.ToString & "/" & DateAndTime.Year(runDate).ToString
-        Else
-            ' set the last day of the month out of the next year
-            endTM = System.DateTime.DaysInMonth(runDate.Year, runDate.Month).ToString & "/01/" & (DateAndTime.Year(runDate) + 1).ToString
-        End If
+        beginTM = New Date(runDate.Year, runDate.Month, 1)
+        endTM = New Date(runDate.Year, runDate.Month, System.DateTime.DaysInMonth(runDate.Year, runDate.Month))
     End Sub
 
     Public Shared Function ValidatePostingDate(ByVal dtDateToValidate As Date, ByVal sMsgTitle As String) As Boolean

@@ -48,10 +48,20 @@ Public Class FunctionsTests
     End Sub
 
     <Fact>
+    Public Sub TheCurrentMonthOfADecemberRunDateEndsOnTheThirtyFirstOfDecember()
+        Dim first, last As Date
+        Call New BRAROZO.SME.Functions.Functions().getStartEndOfCurrentMonth(#12/15/2024#, first, last)
+        Assert.Equal(#12/1/2024#, first)
+        Assert.Equal(#12/31/2024#, last)
+    End Sub
+
+    <Fact>
     Public Sub VatRegistrationMustMatchTheCountryFormatAndLength()
         Dim funcs As New BRAROZO.SME.Functions.Functions
         Assert.True(funcs.ValidateVATCode("123456789", "GB"))
         Assert.False(funcs.ValidateVATCode("1234567890", "GB"))
+        Assert.False(funcs.ValidateVATCode("123456789ABC", "GB"))
+        Assert.True(funcs.ValidateVATCode("123456789 MVA", "XX"))
     End Sub
 
     <Fact>
