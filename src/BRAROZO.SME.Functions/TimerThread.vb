@@ -16,6 +16,8 @@ Public Class TimerThread
     Private m_TimeStopped As DateTime
     Private m_Control As Object
     Private m_LocalListView As ListView
+    Private ReadOnly m_Lock As New Object
+    Private m_StopRequested As Boolean
 
     Delegate Sub PerformSingleClick()
 
@@ -33,6 +35,9 @@ Public Class TimerThread
     End Property
 
     Private Sub StartTimer()
+        SyncLock m_Lock
+        If m_StopRequested Then Return
+        If (m_Timer IsNot Nothing) Then m_Timer.Dispose()
         m_Timer = New Timers.Timer()
 
         'work out whether we are just timing to see if this is a single or a double click
@@ -46,16 +51,23 @@ Public Class TimerThread
         m_Timer.AutoReset = False ' only once
         m_Timer.Enabled = True
         m_Timer.Start()
+        End SyncLock
     End Sub
 
     Public Function StopTimer()
+        SyncLock m_Lock
+        m_StopRequested = True
         If (m_Timer IsNot Nothing) Then
             m_Timer.Stop()
             m_TimeStopped = DateTime.Now()
         End If
+        End SyncLock
     End Function
 
     Public Sub SpinUp()
+        SyncLock m_Lock
+            m_StopRequested = False
+        End SyncLock
 
         Dim Ts As New ThreadStart(AddressOf StartTimer)
         _thread = New Thread(Ts)
@@ -75,9 +87,10 @@ Public Class TimerThread
 
     Private Sub m_Timer_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles m_Timer.Elapsed
         m_Timer.Stop()
+        Dim stoppedAfterSignal As Boolean = (e.SignalTime <= m_TimeStopped)
         m_TimeStopped = DateTime.Now()
 
-        If (e.SignalTime <= m_TimeStopped) Then
+        If (Not stoppedAfterSignal) Then
             m_Timer.Dispose()
             Dim PerformActionMethod As New MethodInvoker(AddressOf PerformAction)
             ' Elapsed runs on a thread-pool thread, so the action is marshalled to the control's
