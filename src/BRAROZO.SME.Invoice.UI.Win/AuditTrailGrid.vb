@@ -48,8 +48,8 @@ Public Class AuditTrailGrid
 
 		'Add any initialization after the InitializeComponent() call
 		AddHandler BRAROZO.SME.Financials.Win.Events.Events.OnViewAuditTrailsReport, AddressOf ViewAuditTrailsReport
-		' These are shared events, so every open instance receives each one. ExportToExcel checks
-		' that its own form is active; the report handlers do not.
+		' These are shared events, so every open instance receives each one. ExportToExcel, the
+		' close handler and the print handler check that their own form is active; the view handler does not.
 		AddHandler BRAROZO.SME.Financials.Win.Events.Events.OnCloseAuditTrailsGrid, AddressOf CloseAuditTrailsGrid
 		AddHandler BRAROZO.SME.Financials.Win.Events.Events.OnCloseAuditTrailsReport, AddressOf CloseAuditTrailsReport
 		AddHandler BRAROZO.SME.Financials.Win.Events.Events.OnPrintAuditTrailsReport, AddressOf PrintAuditTrailsReport
@@ -518,23 +518,23 @@ Public Class AuditTrailGrid
         myRow(1) = oAuditTrail.BatchRef
         myRow(2) = oAuditTrail.Description
         myRow(3) = oAuditTrail.DiscountAmount
-        myRow(3) = oAuditTrail.NetAmount
-        myRow(4) = oAuditTrail.NominalCode
-        myRow(5) = oAuditTrail.CASVAT
-        myRow(6) = oAuditTrail.RecordCode
-        myRow(7) = oAuditTrail.RecordType
-        myRow(8) = oAuditTrail.Reference
-        myRow(9) = oAuditTrail.TaxAmount
+        myRow(4) = oAuditTrail.NetAmount
+        myRow(5) = oAuditTrail.NominalCode
+        myRow(6) = oAuditTrail.CASVAT
+        myRow(7) = oAuditTrail.RecordCode
+        myRow(8) = oAuditTrail.RecordType
+        myRow(9) = oAuditTrail.Reference
+        myRow(10) = oAuditTrail.TaxAmount
         ' Unlike the grid rows, this total uses no record-type branches: net plus CASVAT when
         ' CASVAT is non-zero, otherwise net plus tax.
         If Not oAuditTrail.CASVAT = 0 Then
-            myRow(10) = oAuditTrail.NetAmount + oAuditTrail.CASVAT
+            myRow(11) = oAuditTrail.NetAmount + oAuditTrail.CASVAT
         Else
-            myRow(10) = oAuditTrail.NetAmount + oAuditTrail.TaxAmount
+            myRow(11) = oAuditTrail.NetAmount + oAuditTrail.TaxAmount
         End If
-        myRow(11) = oAuditTrail.TaxCode
-        myRow(12) = oAuditTrail.TransactionDate
-        myRow(13) = oFunctions.getTransTypeString(oAuditTrail.RecordType)
+        myRow(12) = oAuditTrail.TaxCode
+        myRow(13) = oAuditTrail.TransactionDate
+        myRow(14) = oFunctions.getTransTypeString(oAuditTrail.RecordType)
         myTable.Rows.Add(myRow)
 
     End Function
@@ -676,7 +676,7 @@ ByVal e As Infragistics.Win.UltraWinGrid.FilterRowEventArgs) _
     ''' The parent form is closed before the toolbar reset runs.
     ''' </summary>
     Protected Sub CloseAuditTrailsGrid()
-        If Me.ParentForm Is Nothing = False Then
+        If Me.ParentForm Is Nothing = False AndAlso Not m_oForms Is Nothing AndAlso Me.ParentForm Is m_oForms.ActiveGenericForm Then
             Me.ParentForm.Close()
             ResetToolbar()
         End If
@@ -691,9 +691,16 @@ ByVal e As Infragistics.Win.UltraWinGrid.FilterRowEventArgs) _
 
         Dim strAppPath As String = Application.StartupPath
 
-        rptDoc = New ReportDocument
+        If Me.ParentForm Is Nothing OrElse m_oForms Is Nothing OrElse Not Me.ParentForm Is m_oForms.ActiveGenericForm Then Return
 
-        strReportPath = strAppPath & "\\AuditTrailReport.rpt"
+        rptDoc = New ReportDocument
+        Try
+
+        If AppEngine.CashAccounting Then
+            strReportPath = strAppPath & "\\CASAuditTrailReport.rpt"
+        Else
+            strReportPath = strAppPath & "\\AuditTrailReport.rpt"
+        End If
 
         rptDoc.Load(strReportPath)
 
@@ -705,6 +712,10 @@ ByVal e As Infragistics.Win.UltraWinGrid.FilterRowEventArgs) _
 
         ' One copy, collated; start and end page 0 print every page.
         rptDoc.PrintToPrinter(1, True, 0, 0)
+        Finally
+            rptDoc.Close()
+            rptDoc.Dispose()
+        End Try
 
     End Sub
 
@@ -849,12 +860,13 @@ ByVal e As Infragistics.Win.UltraWinGrid.FilterRowEventArgs) _
                         ' A cancelled dialog leaves FileName empty, so nothing is written.
                         If Not saveasDialog.FileName = "" Then
                             ' FileLimitBehaviour is ThrowException, so an export past the sheet
-                            ' limits throws. The catch below swallows it without any message.
+                            ' limits throws. The catch below shows its message to the user.
                             ExcelExport.Export(grdAuditTrail, saveasDialog.FileName)
                         End If
 
                     Catch exp As Exception
-                        ' nothing to be done
+                        ' tell the user the export did not complete
+                        MessageBox.Show(exp.Message)
                     End Try
                 End If
             End If

@@ -54,6 +54,12 @@ namespace CrystalDecisions.CrystalReports.Engine
 			ReadLayout(filePath);
 		}
 
+		/// <summary>Closes the loaded report: forgets it as Load's Clear does.</summary>
+		public void Close()
+		{
+			Clear();
+		}
+
 		/// <summary>The lines of the report ("" in the placeholder) and of each subreport, by name.</summary>
 		internal void ReadLayout(string path)
 		{

@@ -343,6 +343,11 @@ Public Class ReportViewerTests
         Dim audit As New Invoice.UI.Win.AuditTrailGrid
         audit.AppEngine = engine
         Using form As Form = GridCompany.Show(audit)
+            ' The rows the screen writes out carry each value under its own column.
+            Dim written As New DataSet
+            written.ReadXml(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), Application.CompanyName, "AuditTrails.xml"))
+            Assert.Equal(GridCompany.Grid(audit, "grdAuditTrail").Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow)().Select(Function(r) CStr(r.Cells("NominalCode").Value)),
+                         written.Tables(0).Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("NominalCode"))))
             Dim shown As Func(Of Date, Date, Integer) =
                 Function(fromDate, toDate)
                     CType(audit.Controls.Find("rbDateRange", True)(0), RadioButton).Checked = True
