@@ -152,6 +152,7 @@ Public Class CommonBankFuncs
         m_Toolbar = oTools.CreateMyToolbar(pButtonToolColl, pNewButtonTool, colNewButtons, pToolbar, pToolbarManager)
 
         m_ToolbarManager = pToolbarManager
+        Return m_Toolbar
     End Function
 
     ''' <summary>

@@ -252,6 +252,7 @@ Public Class ToolbarMaster
         m_Toolbar = oTools.CreateMyToolbar(pButtonToolColl, pNewButtonTool, _
                                                    pNewPopupButtonToolColl, pToolbar, pToolbarManager)
         m_ToolbarManager = pToolbarManager
+        Return m_Toolbar
 
     End Function
 

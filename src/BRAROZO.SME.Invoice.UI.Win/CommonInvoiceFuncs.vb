@@ -351,7 +351,6 @@ Public Class CommonInvoiceFuncs
         gToolsToInsertColl = pButtonToolColl
         gNewPopupButtonsColl = pNewPopupButtonToolColl
 
-        Dim ltoolbar As UltraToolbar
         Dim MyTool As New Tools.Tools(m_AppEngine)
 
         ' The result goes into the shared field and replaces any toolbar stored by an earlier
@@ -362,7 +361,7 @@ Public Class CommonInvoiceFuncs
         ' toolbar.
         m_ToolbarManager = pToolbarManager
 
-        Return ltoolbar
+        Return m_Toolbar
 
     End Function
 
