@@ -569,7 +569,7 @@ Partial Public Class InvoiceList
         Dim nLastID As Integer
 
         If Not m_InvoiceList Is Nothing Then
-            If m_InvoiceList.count > 0 Then
+            If m_InvoiceList.count > 0 AndAlso Not Me.grdInvoiceList.ActiveRow Is Nothing Then
 
                 If m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).Status = BRAROZO.SME.InvoiceStatus.InvoiceCancelled Then
                     MsgBox("This invoice has already been cancelled.", MsgBoxStyle.Exclamation, "Cancel Invoice")
@@ -1177,6 +1177,7 @@ Partial Public Class InvoiceList
                                 Me.ExcelExport.Export(Me.grdInvoiceList, dlg.FileName)
                             End If
                         Catch ex As Exception
+                            MsgBox("Unable to export the invoice list." & vbCr & vbCr & ex.Message, MsgBoxStyle.Exclamation, "Export Invoice List")
                         End Try
                     Else
                         bReset = MsgBox("Invoice list cannot be exported while rows are grouped." & vbCr & vbCr & "Would you like the row groupings to be reset?", MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2, "Export Invoice List")
@@ -1291,8 +1292,13 @@ Partial Public Class InvoiceList
                 End If
                 oInvoiceReport = New InvoiceReports.InvoiceReport(Me.ConnectString, oReportDocument, nInvoiceID, ColumnValue, nInvoiceType, g_AppIFin.CompanyLogoInv, True, Not g_AppIFin.PrePrintedInvoices, nAddressID, g_AppIFin.InvoiceMarginLeft, g_AppIFin.InvoiceMarginTop, g_AppIFin.AddressPositionInvoice)
 
-                ' The sub type is read from the active row's list index.
-                objSubtype = m_InvoiceList(Me.grdInvoiceList.ActiveRow.ListIndex).SubType
+                ' The sub type is read from the active row's list index, or from the first
+                ' child row of a batch group row.
+                If Not aGroupedRow Is Nothing Then
+                    objSubtype = m_InvoiceList(aGroupedRow.Rows(0).ListIndex).SubType
+                Else
+                    objSubtype = m_InvoiceList(Me.grdInvoiceList.ActiveRow.ListIndex).SubType
+                End If
                 ' pfDocument sets the document title on the report: "Credit Note" for credits,
                 ' "Quotation" for quotes, "Invoice" for every other sub type.
                 If objSubtype = BRAROZO.SME.InvoiceSubType.Credit Then
@@ -1318,13 +1324,13 @@ Partial Public Class InvoiceList
     End Sub
 
     ''' <summary>
-    ''' Returns True when there is no active row or when its sub type is anything other than
-    ''' ongoing, quote or recurring.
+    ''' Returns True when there is no active row, when it is a group-by row, or when its sub
+    ''' type is anything other than ongoing, quote or recurring.
     ''' </summary>
     Private Function CanInvoiceBeBatchPrinted() As Boolean
         'Allow Batch Print only if the Invoice is not on-going, quote or recurring
         Dim bCanBePrinted As Boolean = True
-        If Not Me.grdInvoiceList.ActiveRow Is Nothing Then
+        If Not Me.grdInvoiceList.ActiveRow Is Nothing AndAlso Me.grdInvoiceList.ActiveRow.ListIndex <> -1 Then
             Select Case m_InvoiceList(Me.grdInvoiceList.ActiveRow.ListIndex).SubType
                 Case BRAROZO.SME.InvoiceSubType.Ongoing
                     bCanBePrinted = False
@@ -1391,13 +1397,19 @@ Partial Public Class InvoiceList
 
         RptType.ReportDataSet = GetDataSet(Me.grdInvoiceList)
         RptType.oReport = oReportDocument
-        If RptType.OpenReport() = True Then
-            RptType.ReportConnect()
-            Me.CrystalReportViewer.ReportSource = oReportDocument
-        End If
-        ' One copy, collated, with start and end page 0, which Crystal treats as all pages.
-        ' This runs after the OpenReport test whatever its result.
-        oReportDocument.PrintToPrinter(1, True, 0, 0)
+        Try
+            If RptType.OpenReport() = True Then
+                RptType.ReportConnect()
+                Me.CrystalReportViewer.ReportSource = oReportDocument
+                ' One copy, collated, with start and end page 0, which Crystal treats as all pages.
+                ' This runs only when the report opened.
+                oReportDocument.PrintToPrinter(1, True, 0, 0)
+            End If
+        Finally
+            Me.CrystalReportViewer.ReportSource = Nothing
+            oReportDocument.Close()
+            oReportDocument.Dispose()
+        End Try
 
     End Sub
 

@@ -120,4 +120,17 @@ Public Class SalesInvoiceListTests
         Assert.Equal(0.0, TradingInvoiceTests.Scalar(connect, "SELECT SUM(InvVat) FROM tblVATTrans"), 2)
     End Sub
 
+    <Fact>
+    Public Sub CancelWithNoInvoiceChosenCancelsNothing()
+        Dim connect As String = PostedInvoice("No Row Ltd")
+        Using host As New ToolbarKeysTests.Host
+            FromList(host, connect,
+                Sub(ev)
+                    CType(Opened(Of InvoiceList)().Controls.Find("grdInvoiceList", True)(0), UltraGrid).ActiveRow = Nothing
+                    ev.FireCancelOnInvoiceList()
+                End Sub)
+        End Using
+        Assert.Equal(120.0, TradingInvoiceTests.Scalar(connect, "SELECT BalNow FROM tblBalances"), 2)
+    End Sub
+
 End Class
