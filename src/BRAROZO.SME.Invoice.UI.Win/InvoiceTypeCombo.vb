@@ -150,6 +150,9 @@ Public Class InvoiceTypeCombo
             ' InvoicePosted or Recurring.
             If manualInv Or InvoicePosted Or Recurring Then
                 RowFilters()
+            Else
+                cmbInvType.DisplayLayout.Bands(0).ColumnFilters.ClearAllFilters()
+                cmbInvType.DisplayLayout.RefreshFilters()
             End If
 
         End If
