@@ -330,6 +330,7 @@ Module Invoicing
 
         StockList = New cStockList
         StockList.Populate(g_AppIFin.ConnectionBroker)
+        StockDropDown.DataSource = StockList
 
         ugrdStockList = StockDropDown.DisplayLayout.Bands(0)
         iCount = ugrdStockList.Columns.Count
