@@ -330,7 +330,7 @@ Partial Public Class ManualInvoice
             Exit Sub
         End If
 
-        If m_Invoice.BaseInvoiceTotal > 0 Or m_OriginalInvoiceSubType = (InvoiceSubType.CREDIT_NOTE Or InvoiceSubType.JOURNAL_CREDIT_NOTE) Then
+        If m_Invoice.BaseInvoiceTotal > 0 Or m_OriginalInvoiceSubType = InvoiceSubType.CREDIT_NOTE Or m_OriginalInvoiceSubType = InvoiceSubType.JOURNAL_CREDIT_NOTE Then
 
             If m_Invoice.Contact.ContactID > 0 Then
 
