@@ -362,7 +362,7 @@ Partial Public Class ManualInvoice
                                         ' down, once the invoice has an ID.
                                         bNewBatchNo = True
                                     End If
-                                Else
+                                ElseIf m_OriginalInvoice.InvoiceID = Me.InvoiceID Then
                                     'Get the batch number of the original invoice
                                     sRef = g_AppIFin.GetInvoiceBatchRef(m_OriginalInvoice.InvoiceID)
                                     m_nBatchNo = GetBatchNoFromRef(sRef)

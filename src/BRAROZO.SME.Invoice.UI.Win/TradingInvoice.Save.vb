@@ -121,9 +121,11 @@ Partial Public Class TradingInvoice
                                                         ' The reversal and the replacement share the
                                                         ' original invoice's batch number, so m_nBatchNo
                                                         ' must be set before ReverseOutOriginalInvoice runs.
-                                                        sInvBatch = g_AppIFin.GetInvoiceBatchRef(m_OriginalInvoice.InvoiceID)
-                                                        m_nBatchNo = Invoicing.GetBatchNoFromRef(sInvBatch)
-                                                        Call ReverseOutOriginalInvoice()
+                                                        If m_OriginalInvoice.InvoiceID = Me.InvoiceID Then
+                                                            sInvBatch = g_AppIFin.GetInvoiceBatchRef(m_OriginalInvoice.InvoiceID)
+                                                            m_nBatchNo = Invoicing.GetBatchNoFromRef(sInvBatch)
+                                                            Call ReverseOutOriginalInvoice()
+                                                        End If
                                                         ' Clearing the ID makes the replacement post as a
                                                         ' new invoice instead of overwriting the original.
                                                         m_Invoice.InvoiceID = 0

@@ -44,4 +44,27 @@ Public Class SalesManualInvoiceTests
         Assert.Equal(0L, CLng(Scalar(engine, "SELECT COUNT(*) FROM tblInvoice")))
     End Sub
 
+    <Fact>
+    Public Sub AmendRetriedAfterAClosedPeriodReversesTheInvoiceOnce()
+        Dim engine As appEngine = InvoiceGridTests.Enter("Amend Ltd", True,
+            Sub(screen, grid)
+                InvoiceGridTests.Type(grid, grid.Rows(0).Cells("BASENET"), "100")
+                screen.SaveData(False)
+                ' The invoice opened to amend, saved first with a date in no open period, then with today's.
+                Dim amend As New ManualInvoice(screen.ConnectString, eInvoiceLedger.invoiceSales) With {
+                    .ConnectString = screen.ConnectString, .WindowsManager = screen.WindowsManager, .Toolbar = screen.Toolbar,
+                    .ToolbarManager = screen.ToolbarManager, .Editable = True, .Mode = eMode.Mode_Modify, .InvoiceID = 1}
+                screen.WindowsManager.CreateForm(amend, "Customers", "Manual Invoice: 1", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.NoDuplicates)
+                Dim dated As Infragistics.Win.UltraWinEditors.UltraDateTimeEditor = CType(amend.Controls.Find("dtpInvDate", True)(0), Infragistics.Win.UltraWinEditors.UltraDateTimeEditor)
+                dated.DateTime = #1/15/2020#
+                Using answer As Timer = AnswerOK(New List(Of String))
+                    Assert.Equal(SaveReturnEnum.SaveFail, amend.SaveData(False))
+                End Using
+                dated.DateTime = Date.Today
+                Assert.NotEqual(SaveReturnEnum.SaveFail, amend.SaveData(False))
+            End Sub)
+        Assert.Equal(120.0, CDbl(Scalar(engine, "SELECT BalNow FROM tblBalances")))
+        Assert.Equal(1L, CLng(Scalar(engine, "SELECT COUNT(*) FROM tblInvoice WHERE SubType = 4")))
+    End Sub
+
 End Class
