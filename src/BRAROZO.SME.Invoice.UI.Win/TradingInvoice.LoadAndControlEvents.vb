@@ -202,6 +202,7 @@ Partial Public Class TradingInvoice
                     sii.StartInvoiceNumber.Text = "1"
                     sii.ShowDialog(Me)
                     Me.txtInvoiceNo.Text = sii.StartingInvNumber
+                    sii.Dispose()
                     txtInvoiceNo.Focus()
                 Else
                     txtInvoiceNo.Enabled = False
@@ -313,11 +314,9 @@ Partial Public Class TradingInvoice
         If Not IsNumeric(Me.txtInvoiceNo.Text) Then
             MsgBox("Invalid Invoice No.", MsgBoxStyle.Exclamation, "Invoice No")
             e.Cancel = True
-        End If
-
-        ' m_nInvoiceNo is set in TextChanged, so text that is not an integer arrives here as 0 and
-        ' is rejected too.
-        If Me.m_nInvoiceNo <= 0 Then
+        ElseIf Me.m_nInvoiceNo <= 0 Then
+            ' m_nInvoiceNo is set in TextChanged, so numeric text that is not an integer, such as
+            ' "1.5", arrives here as 0 and is rejected.
             MsgBox("Invalid Invoice No.", MsgBoxStyle.Exclamation, "Invoice No")
             e.Cancel = True
         End If
