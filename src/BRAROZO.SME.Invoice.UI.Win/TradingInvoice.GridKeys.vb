@@ -64,7 +64,7 @@ Partial Public Class TradingInvoice
         ElseIf e.KeyCode = Keys.F8 Then
             ' the user wishes to toggle the view in the dropdown
             ' between stock codes, and descriptions
-            sColName = ctlGrid.ActiveCell.Column.Key
+            If ctlGrid.ActiveCell IsNot Nothing Then sColName = ctlGrid.ActiveCell.Column.Key
             If sColName = KEY_NOMCODE Then
                 ' Any display member other than ANALYSISCODE switches back to ANALYSISCODE.
                 If NomCodeDropDown1.ultraDropNom.DisplayMember = "ANALYSISCODE" Then
