@@ -125,8 +125,8 @@ Public Class AgedContact
         Get
             Dim ContactXml As New StringBuilder("<AgedContact>")
             ContactXml.Append("<Id>" & CStr(Id) & "</Id>")
-            ContactXml.Append("<Code>" & Code & "</Code>")
-            ContactXml.Append("<Name>" & Name & "</Name>")
+            ContactXml.Append("<Code>" & System.Security.SecurityElement.Escape(Code) & "</Code>")
+            ContactXml.Append("<Name>" & System.Security.SecurityElement.Escape(Name) & "</Name>")
             ContactXml.Append("<ContactType>" & ContactType.ToString & "</ContactType>")
 
             ContactXml.Append("<CurrentBalance>" & Current.ToString & "</CurrentBalance>")
@@ -135,8 +135,8 @@ Public Class AgedContact
             ContactXml.Append("<MonthTwo>" & MonthTwo.ToString & "</MonthTwo>")
             ContactXml.Append("<MonthThreePlus>" & MonthThreePlus.ToString & "</MonthThreePlus>")
 
-            ContactXml.Append("<Cat1>" & CategoryOne & "</Cat1>")
-            ContactXml.Append("<Cat2>" & CategoryTwo & "</Cat2>")
+            ContactXml.Append("<Cat1>" & System.Security.SecurityElement.Escape(CategoryOne) & "</Cat1>")
+            ContactXml.Append("<Cat2>" & System.Security.SecurityElement.Escape(CategoryTwo) & "</Cat2>")
             ContactXml.Append("</AgedContact>")
             Return ContactXml.ToString
         End Get
@@ -370,6 +370,7 @@ Public Class AgedContactCollection
         Dim command As New Data.OleDb.OleDbCommand(sqlText, New Data.OleDb.OleDbConnection(connectionString))
         command.CommandType = CommandType.Text
         command.Connection.Open()
+        Try
 
         Dim reader As Data.OleDb.OleDbDataReader = command.ExecuteReader
 
@@ -411,7 +412,7 @@ Public Class AgedContactCollection
                                   " GROUP BY tblContact.ContactID, tblContact.Code, tblContact.Name, tblInvoice.InvoiceID, tblInvoice.TransDate, tblInvoice.BaseTotalGross, tblInvoice.BasePaid, tblInvoice.Status, IIf(tblInvoice!SalesTrans>0,'Debtor','Creditor'), tblBusinessRules.Cat1, tblBusinessRules.Cat2"
         ' Migrated invoices have no payment rows. BasePaid comes back as ReceiptAmount with a null
         ' ReceiptDate, and AddInvoice subtracts it with no run-date check. Rows from this query
-        ' are added for every contact type. Closing this reader also closes the connection.
+        ' are filtered by contact type as above. Closing this reader also closes the connection.
         reader = command.ExecuteReader(CommandBehavior.CloseConnection)
 
         If reader.HasRows = True Then
@@ -421,14 +422,18 @@ Public Class AgedContactCollection
 
                 ' Only include invoices that have an InvoiceDate before the RunDate
                 If CDate(values(InvoiceRow.InvoiceDate)) <= RunDate Then
-                    AddInvoice(values)
+                    If contactType = AgedContactType.Both OrElse values(InvoiceRow.ContactType).ToString = contactType.ToString Then
+                        AddInvoice(values)
+                    End If
                 End If
             End While
         End If
 
         reader.Close()
 
-        command.Connection.Close()
+        Finally
+            command.Connection.Close()
+        End Try
     End Sub
 
     Public Sub Remove(ByVal contact As AgedContact)
