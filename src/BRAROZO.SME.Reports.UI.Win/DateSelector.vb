@@ -137,9 +137,9 @@ Public Class DateSelector
         End Get
         Set(ByVal Value As Boolean)
             m_UsingHideTransactions = Value
-            ' Any assignment, True or False, makes the check box visible. Only the stored flag
+            ' The assigned value decides whether the check box is visible. Only the stored flag
             ' decides whether the option buttons change it.
-            chkHidePaid.Visible = True
+            chkHidePaid.Visible = Value
         End Set
     End Property
 
@@ -150,9 +150,9 @@ Public Class DateSelector
         End Get
         Set(ByVal Value As Boolean)
             m_UsingBalanceBroughtForward = Value
-            ' Any assignment makes the check box visible. The stored flag alone controls whether
+            ' The assigned value decides whether the check box is visible. The stored flag alone controls whether
             ' the option buttons enable or set it.
-            chkShowBalanceBroughtForward.Visible = True
+            chkShowBalanceBroughtForward.Visible = Value
         End Set
     End Property
 
