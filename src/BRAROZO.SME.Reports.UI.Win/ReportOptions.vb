@@ -296,7 +296,7 @@ Public Class ReportOptions
                     reportFromStr = period.GetCurrentPeriodID( _
                         PeriodEndLedger.SalesInvoiceAndCashBook).ToString
                 Case ReportType.PurchaseDayBook, ReportType.PaymentsDayBook
-                    reportToStr = period.GetCurrentPeriodID( _
+                    reportFromStr = period.GetCurrentPeriodID( _
                         PeriodEndLedger.SalesInvoiceAndCashBook).ToString
             End Select
         ElseIf PeriodRange.Checked Then
@@ -357,7 +357,7 @@ Public Class ReportOptions
         If Not IncludeBankReceiptsAndPayments.Checked Then
             ' When the box is clear, rows with TransType '8' or '9' are left out. TransType is
             ' compared as text.
-            AppendFormulaText("TransType NOT IN ('8', '9')")
+            AppendFormulaText("NOT ({Command.TransType} IN ['8', '9'])")
         End If
         'Check for bank accounts filter
         If PrintSelectedBanks.Checked Or Not SelectAllBanks.Checked Then
@@ -368,9 +368,9 @@ Public Class ReportOptions
                     If formulaText.Length = 0 Then
                         ' The Tag holds the nominal AccountID for both cash-in-hand nominals and
                         ' bank accounts.
-                        formulaText.Append("NominalId = " + item.Tag.ToString)
+                        formulaText.Append("{Command.NominalId} = " + item.Tag.ToString)
                     Else
-                        formulaText.Append(" OR NominalId = " + item.Tag.ToString)
+                        formulaText.Append(" OR {Command.NominalId} = " + item.Tag.ToString)
                     End If
                 End If
             Next
@@ -400,9 +400,9 @@ Public Class ReportOptions
         ElseIf DateRange.Checked Then
             Dim fromDate As Date = DateFrom.Value
             Dim toDate As Date = DateTo.Value
-            ' The dates are written with ToLongDateString, so the text follows the current
-            ' culture's long date pattern.
-            AppendFormulaText("{Command.TransDate} >= cdate(#" + fromDate.ToLongDateString() + "#) AND {Command.TransDate} <= cdate(#" + toDate.ToLongDateString() + "#)")
+            ' The dates are written as year, month and day numbers, so the text does not depend
+            ' on the current culture.
+            AppendFormulaText("{Command.TransDate} >= cdate(" + fromDate.Year.ToString + ", " + fromDate.Month.ToString + ", " + fromDate.Day.ToString + ") AND {Command.TransDate} <= cdate(" + toDate.Year.ToString + ", " + toDate.Month.ToString + ", " + toDate.Day.ToString + ")")
         ElseIf PeriodRange.Checked Then
             AppendFormulaText("(({Command.PeriodId} >= " + PeriodFrom.SelectedPeriod.PeriodId.ToString + " ) AND ({Command.PeriodId} <= " + PeriodTo.SelectedPeriod.PeriodId.ToString + "))")
         End If
@@ -450,15 +450,14 @@ Public Class ReportOptions
 #Region " Option and control events "
 
     Private Sub OK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK.Click
-        ' Visible is true only when the date panel and all its parents are shown. This check
-        ' therefore applies only while the Transactions page is on screen with Date range chosen.
-        If DateFrom.Visible Then
+        ' The range checks follow the chosen Transactions option, whichever page is on screen.
+        If DateRange.Checked Then
             If DateFrom.Value > DateTo.Value Then
                 MessageBox.Show("To date should not be less than from date.", "Invalid date range", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Else
                 DisplayReport()
             End If
-        ElseIf PeriodFrom.Visible Then
+        ElseIf PeriodRange.Checked Then
             If PeriodFrom.SelectedPeriod.PeriodNo > PeriodTo.SelectedPeriod.PeriodNo Then
                 MessageBox.Show("To period should not be less than from period.", "Invalid period range", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Else

@@ -984,8 +984,8 @@ Public Class ReportViewer
                                 " AND {tblInvoice.PeriodID} <= " & endPeriod.ToString & ")"
                 ElseIf Not reportParams(4) = "All Transactions" Then
                     strRecSel = "(" & strRecSel & ") AND " & _
-                                "({tblInvoice.TransDate} >= cdate(#" & startDate.ToLongDateString & _
-                                "#) AND {tblInvoice.TransDate} <= cdate(#" & endDate.ToLongDateString & "#))"
+                                "({tblInvoice.TransDate} >= " & CrystalDate(startDate) & _
+                                " AND {tblInvoice.TransDate} <= " & CrystalDate(endDate) & ")"
                 End If
 
                 coll = reportParams(2)
@@ -1617,13 +1617,19 @@ Public Class ReportViewer
     End Sub
 
     ''' <summary>
-    ''' Keeps rows dated from startingDate to endingDate and never after RunDate, with dates
-    ''' written in the machine's long date format.
+    ''' A date as a Crystal cdate(year, month, day), whatever the culture.
+    ''' </summary>
+    Private Shared Function CrystalDate(ByVal value As Date) As String
+        Return "cdate(" & value.Year & ", " & value.Month & ", " & value.Day & ")"
+    End Function
+
+    ''' <summary>
+    ''' Keeps rows dated from startingDate to endingDate and never after RunDate.
     ''' </summary>
     Private Sub selectRecsLedgerDate(ByRef recordSelection As String, ByVal query As String)
-        recordSelection = "(({" & query & ".TransDate} >= cdate(#" & startDate.ToLongDateString & _
-                            "#)) AND ({" & query & ".TransDate} <= cdate(#" & endDate.ToLongDateString & _
-                            "#)) AND {" & query & ".TransDate} <= cdate(#" & appFinancials.RunDate.ToLongDateString & "#))"
+        recordSelection = "(({" & query & ".TransDate} >= " & CrystalDate(startDate) & _
+                            ") AND ({" & query & ".TransDate} <= " & CrystalDate(endDate) & _
+                            ") AND {" & query & ".TransDate} <= " & CrystalDate(appFinancials.RunDate) & ")"
     End Sub
 
     ''' <summary>
@@ -1631,19 +1637,19 @@ Public Class ReportViewer
     ''' </summary>
     Private Sub selectRecsLedgerPeriod(ByRef recordSelection As String, ByVal query As String)
         recordSelection = "((({" & query & ".PeriodID} >= " & startPeriod.ToString & ") AND ({" & query & ".PeriodID} <= " & endPeriod.ToString & _
-                            ")) AND {" & query & ".TransDate} <= cdate(#" & appFinancials.RunDate.ToLongDateString & "#))"
+                            ")) AND {" & query & ".TransDate} <= " & CrystalDate(appFinancials.RunDate) & ")"
     End Sub
 
     Private Sub selectRecsStatementDate(ByRef recordSelection As String, ByVal query As String, ByVal table As String)
-        recordSelection = "((({" & query & ".TransDate} >= cdate(#" & startDate.ToLongDateString & _
-                            "#)) AND ({" & query & ".TransDate} <= cdate(#" & endDate.ToLongDateString & _
-                            "#))) AND {" & query & ".TransDate} <= cdate(#" & appFinancials.RunDate.ToLongDateString & "#) OR ((({" & query & ".BaseTotalGross} - {" & query & _
-                            ".BasePaid}) <> 0) OR ({" & table & ".TransDate} >= cdate(" & """" & "01/01/1900" & """" & ") AND {" & table & ".TransDate} <= cdate(#" & _
-                            endDate.ToLongDateString & "#))))"
+        recordSelection = "((({" & query & ".TransDate} >= " & CrystalDate(startDate) & _
+                            ") AND ({" & query & ".TransDate} <= " & CrystalDate(endDate) & _
+                            ")) AND {" & query & ".TransDate} <= " & CrystalDate(appFinancials.RunDate) & " OR ((({" & query & ".BaseTotalGross} - {" & query & _
+                            ".BasePaid}) <> 0) OR ({" & table & ".TransDate} >= cdate(" & """" & "01/01/1900" & """" & ") AND {" & table & ".TransDate} <= " & _
+                            CrystalDate(endDate) & ")))"
     End Sub
 
     Private Sub selectRecsStatementPeriod(ByRef recordSelection As String, ByVal query As String, ByVal table As String)
-        recordSelection = "((({" & query & ".PeriodID} >= " & startPeriod.ToString & ") AND ({" & query & ".PeriodID} <= " & endPeriod.ToString & ")) AND {" & query & ".TransDate} <= cdate(#" & appFinancials.RunDate.ToLongDateString & "#) OR ((({" & query & ".BaseTotalGross} - {" & query & _
+        recordSelection = "((({" & query & ".PeriodID} >= " & startPeriod.ToString & ") AND ({" & query & ".PeriodID} <= " & endPeriod.ToString & ")) AND {" & query & ".TransDate} <= " & CrystalDate(appFinancials.RunDate) & " OR ((({" & query & ".BaseTotalGross} - {" & query & _
                             ".BasePaid}) <> 0) OR ({" & table & ".PeriodID} >= 1 AND {" & table & ".PeriodID} <= " & endPeriod.ToString & ")))"
     End Sub
 
@@ -1658,11 +1664,10 @@ Public Class ReportViewer
             recordSelection = recordSelection + query & ".Period} >= " & reportParams(7) & " AND " & query & ".Period} <= " & reportParams(8)
         Else
             Dim dateStart, dateEnd As New Date
-            ' In date mode reportParams(7) and (8) must convert to Date. They are written in
-            ' the machine's long date format.
+            ' In date mode reportParams(7) and (8) must convert to Date.
             dateStart = reportParams(7)
             dateEnd = reportParams(8)
-            recordSelection = recordSelection & query & ".TransDate} >= cdate(#" & dateStart.ToLongDateString & "#) AND " & query & ".TransDate} <= cdate(#" & dateEnd.ToLongDateString & "#)"
+            recordSelection = recordSelection & query & ".TransDate} >= " & CrystalDate(dateStart) & " AND " & query & ".TransDate} <= " & CrystalDate(dateEnd)
         End If
 
     End Sub

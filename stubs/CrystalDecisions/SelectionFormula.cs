@@ -1,9 +1,11 @@
 // Stand-in for the record selection of CrystalDecisions.CrystalReports.Engine (Crystal Reports runtime):
 // a selection formula in the forms the program and the placeholder layouts write: a field
-// ({table.column}) or parameter ({?name}) compared (=, <>, <, <=, >, >=) with a field, a parameter, a
-// number, 'text' or "text", True or False, or a date (cdate(#...#), cdate("...")), joined by AND, OR,
-// NOT and brackets. A comparison with an empty (null) value selects nothing.
+// ({table.column}) or parameter ({?name}) compared (=, <>, <, <=, >, >=) with, or looked for IN a list
+// ([a, b]) of, a field, a parameter, a number, 'text' or "text", True or False, or a date (cdate(#...#),
+// cdate("..."), cdate(year, month, day)), joined by AND, OR, NOT and brackets. A comparison with an empty
+// (null) value selects nothing.
 using System;
+using System.Collections.Generic;
 using System.Globalization;
 
 namespace CrystalDecisions.CrystalReports.Engine
@@ -67,6 +69,18 @@ namespace CrystalDecisions.CrystalReports.Engine
 		private Part Comparison()
 		{
 			Part left = Value();
+			if (Word("IN"))
+			{
+				Expect('[');
+				List<Part> items = new List<Part> { Value() };
+				for (Skip(); at < text.Length && text[at] == ','; Skip())
+				{
+					at++;
+					items.Add(Value());
+				}
+				Expect(']');
+				return f => items.Exists(item => Compares(left(f), "=", item(f)));
+			}
 			Skip();
 			string op = null;
 			foreach (string candidate in new[] { "<>", "<=", ">=", "=", "<", ">" })
@@ -137,8 +151,17 @@ namespace CrystalDecisions.CrystalReports.Engine
 			{
 				Expect('(');
 				Skip();
-				string written = at < text.Length && text[at] == '#' ? Between('#', '#') : Quoted();
-				DateTime date = DateTime.Parse(written, CultureInfo.CurrentCulture);
+				DateTime date;
+				if (at < text.Length && char.IsDigit(text[at]))
+				{
+					int year = Convert.ToInt32(Value()(null));
+					Expect(',');
+					int month = Convert.ToInt32(Value()(null));
+					Expect(',');
+					date = new DateTime(year, month, Convert.ToInt32(Value()(null)));
+				}
+				else
+					date = DateTime.Parse(at < text.Length && text[at] == '#' ? Between('#', '#') : Quoted(), CultureInfo.CurrentCulture);
 				Expect(')');
 				return f => date;
 			}

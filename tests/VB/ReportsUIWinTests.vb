@@ -123,4 +123,20 @@ Public Class ReportsUIWinTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub PurchaseDayBookOfTheCurrentPeriodNamesThatPeriodAsItsStart()
+        Using host As New ToolbarKeysTests.Host
+            Dim options As New ReportOptions(Reports.UI.Win.ReportType.PurchaseDayBook, host.Manager, ToolbarKeysTests.NewEngine())
+            options.Show()
+            CType(options.Controls.Find("CurrentPeriod", True)(0), RadioButton).Checked = True
+            CType(options.Controls.Find("OK", True)(0), Button).PerformClick()
+
+            Dim shown As New Dictionary(Of String, String)
+            For Each item As ListViewItem In Find(Of ListView)(Find(Of ReportViewerControl)(host.Main)).Items
+                shown(item.SubItems(1).Text) = item.SubItems(2).Text
+            Next
+            Assert.Equal("({Command.PeriodId} = " & shown("pfFilterFrom") & ")", shown("Record selection"))
+        End Using
+    End Sub
+
 End Class
