@@ -1214,7 +1214,7 @@ Public Class ReportViewer
                 dataTab.Rows.Add(New Object() {"Work in Progress", reportParameters(2), "CurrentAssets"})
                 dataTab.Rows.Add(New Object() {"Debtors Control", -GroupBalance(NominalSubGroupIndex.Debtors_Control), "CurrentAssets"})
                 dataTab.Rows.Add(New Object() {"Prepayments", -GroupBalance(NominalSubGroupIndex.Prepayments), "CurrentAssets"})
-                startRow = 9
+                startRow = 10
 
                 ' value keeps the VAT balance until the liability block. A balance of zero or
                 ' more is written as VAT Receivable here, and a negative one as VAT Payable
@@ -1237,7 +1237,7 @@ Public Class ReportViewer
                 dataTab.Rows.Add(New Object() {"Other Current Assets", -GroupBalance(NominalSubGroupIndex.Other_Current_Assets), "CurrentAssets"})
                 dataTab.Rows.Add(New Object() {"Current Assets", DataRowTotal(dataTab, 6, startRow), "CurrentAssetsTotal"})
 
-                row = startRow + 3
+                row = startRow + 2
                 startRow += 7
 
                 If value < 0 Then
@@ -1266,9 +1266,9 @@ Public Class ReportViewer
 
 
                 description = "Net Current Assets"
-                ' The caption becomes "Net Current Liabilities" when rows 6 to startRow sum
+                ' The caption becomes "Net Current Liabilities" when the net figure sums
                 ' below zero, and the same text goes to pfAssetOrLiability.
-                If DataRowTotal(dataTab, 6, startRow) < 0 Then
+                If DataRowTotal(dataTab, row - 1, startRow) < 0 Then
                     description = "Net Current Liabilities"
                 End If
                 dataTab.Rows.Add(New Object() {description, DataRowTotal(dataTab, row - 1, startRow), "NetCurrentAssets"})

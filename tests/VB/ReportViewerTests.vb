@@ -282,6 +282,24 @@ Public Class ReportViewerTests
     End Sub
 
     <Fact>
+    Public Sub QuickFiguresNameNetCurrentLiabilitiesWhenLiabilitiesExceedTheAssets()
+        Dim connect As String = NewCompany().ConnectionBroker
+        ' A second supplier's invoice of 200 net: creditors 288 against current assets of 238.
+        Dim supplier As New cSupplier(connect)
+        supplier.Code = "OMEGA"
+        supplier.Name = "Omega Tools"
+        supplier.Addresses.Add(New cAddress(connect))
+        supplier.Save()
+        Dim engine As New appEngine(connect, True)
+        Assert.Equal(-1, Post(engine, supplier, False, 200))
+        Dim arguments As New Collection
+        arguments.Add("90.00")
+        arguments.Add("0.00")
+        Check(Viewer(engine, ReportViewer.eReportType.QuickFigures, arguments),
+              Sub(viewer) Assert.Equal(-50.0, CDbl(Shown(viewer, "QuickFigures").Select("Description = 'Net Current Liabilities'").Single()("Value")), 2))
+    End Sub
+
+    <Fact>
     Public Sub StockCodeTablesShowTheUnits()
         Dim engine As appEngine = NewCompany()
         ' As BRAROZO.SME.Stock.UI.Win's options pass them: categories, bins and units included.
