@@ -244,6 +244,7 @@ Public Class ChartsList
                 i += 1
             Next
             dataLayer.BatchOleExecute(sdbConnect, myCmds)
+            bSuccess = True
         End If
         If Not RS Is Nothing Then
             If RS.HasRows Then
@@ -275,6 +276,7 @@ Public Class ChartsList
         Dim sVatCode As String
 
 
+        Try
         If Not drNomCodes Is Nothing Then
             ' Each row is saved to the new database as it is read and is also added to the
             ' returned list. A blank or non-numeric "Nominal Set" or "Control Account" value
@@ -300,11 +302,13 @@ Public Class ChartsList
             Loop
         End If
 
+        Finally
         If Not drNomCodes Is Nothing Then
             If Not drNomCodes.IsClosed Then
                 drNomCodes.Close()
             End If
         End If
+        End Try
         Return dtblNominalCodes
     End Function
 
@@ -325,6 +329,7 @@ Public Class ChartsList
         Dim bFound As Boolean
         Dim dRate As Double
         Dim i, ua, nNominalID As Integer
+        Try
         If Not drNomRates Is Nothing Then
             Do While drNomRates.Read
                 sCode = drNomRates("Code").ToString
@@ -335,6 +340,7 @@ Public Class ChartsList
                 nChartCode = (CInt(drNomRates("Setup Code").ToString))
                 sDescription = drNomRates("RateDescription").ToString
                 bFound = False
+                nNominalID = 0
                 i = 0
                 If oNominalList.Count > 0 Then
                     ' Linear search by analysis code. The loop stops at the first match or once
@@ -353,16 +359,20 @@ Public Class ChartsList
                     Loop
                 End If
                 ' One rate is inserted per template row, linked to the account by its nominal ID.
-                SaveNominalRate(sNewConnectionstring, nNominalID, dRate, sDescription)
+                If nNominalID <> 0 Then
+                    SaveNominalRate(sNewConnectionstring, nNominalID, dRate, sDescription)
+                End If
             Loop
 
         End If
 
+        Finally
         If Not drNomRates Is Nothing Then
             If Not drNomRates.IsClosed Then
                 drNomRates.Close()
             End If
         End If
+        End Try
         Return dtblNominalRates
     End Function
 
