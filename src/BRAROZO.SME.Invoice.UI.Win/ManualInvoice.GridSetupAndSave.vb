@@ -330,7 +330,7 @@ Partial Public Class ManualInvoice
             Exit Sub
         End If
 
-        If m_Invoice.BaseInvoiceTotal > 0 Or m_OriginalInvoiceSubType = (InvoiceSubType.CREDIT_NOTE Or InvoiceSubType.JOURNAL_CREDIT_NOTE) Then
+        If m_Invoice.BaseInvoiceTotal > 0 Or m_OriginalInvoiceSubType = InvoiceSubType.CREDIT_NOTE Or m_OriginalInvoiceSubType = InvoiceSubType.JOURNAL_CREDIT_NOTE Then
 
             If m_Invoice.Contact.ContactID > 0 Then
 
@@ -362,7 +362,7 @@ Partial Public Class ManualInvoice
                                         ' down, once the invoice has an ID.
                                         bNewBatchNo = True
                                     End If
-                                Else
+                                ElseIf m_OriginalInvoice.InvoiceID = Me.InvoiceID Then
                                     'Get the batch number of the original invoice
                                     sRef = g_AppIFin.GetInvoiceBatchRef(m_OriginalInvoice.InvoiceID)
                                     m_nBatchNo = GetBatchNoFromRef(sRef)

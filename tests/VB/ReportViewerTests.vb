@@ -282,6 +282,24 @@ Public Class ReportViewerTests
     End Sub
 
     <Fact>
+    Public Sub QuickFiguresNameNetCurrentLiabilitiesWhenLiabilitiesExceedTheAssets()
+        Dim connect As String = NewCompany().ConnectionBroker
+        ' A second supplier's invoice of 200 net: creditors 288 against current assets of 238.
+        Dim supplier As New cSupplier(connect)
+        supplier.Code = "OMEGA"
+        supplier.Name = "Omega Tools"
+        supplier.Addresses.Add(New cAddress(connect))
+        supplier.Save()
+        Dim engine As New appEngine(connect, True)
+        Assert.Equal(-1, Post(engine, supplier, False, 200))
+        Dim arguments As New Collection
+        arguments.Add("90.00")
+        arguments.Add("0.00")
+        Check(Viewer(engine, ReportViewer.eReportType.QuickFigures, arguments),
+              Sub(viewer) Assert.Equal(-50.0, CDbl(Shown(viewer, "QuickFigures").Select("Description = 'Net Current Liabilities'").Single()("Value")), 2))
+    End Sub
+
+    <Fact>
     Public Sub StockCodeTablesShowTheUnits()
         Dim engine As appEngine = NewCompany()
         ' As BRAROZO.SME.Stock.UI.Win's options pass them: categories, bins and units included.
@@ -343,6 +361,11 @@ Public Class ReportViewerTests
         Dim audit As New Invoice.UI.Win.AuditTrailGrid
         audit.AppEngine = engine
         Using form As Form = GridCompany.Show(audit)
+            ' The rows the screen writes out carry each value under its own column.
+            Dim written As New DataSet
+            written.ReadXml(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), Application.CompanyName, "AuditTrails.xml"))
+            Assert.Equal(GridCompany.Grid(audit, "grdAuditTrail").Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow)().Select(Function(r) CStr(r.Cells("NominalCode").Value)),
+                         written.Tables(0).Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("NominalCode"))))
             Dim shown As Func(Of Date, Date, Integer) =
                 Function(fromDate, toDate)
                     CType(audit.Controls.Find("rbDateRange", True)(0), RadioButton).Checked = True
