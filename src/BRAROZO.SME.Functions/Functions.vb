@@ -245,29 +245,6 @@ Close_Connection:
     End Function
 
     Public Function PasswordsMatch(ByVal pwdEntered As String, ByVal pwdConfirmDB As String) As PwdContstant
-        Dim MyFile As String
-
-        If FileName <> "" Then
-            Dim tmpfilename As String
-            Dim startPosn As Integer
-            Dim extension As Integer
-
-            startPosn = FileName.LastIndexOf("\") + 1
-
-            tmpfilename = FileName.Substring(startPosn, FileName.Length - startPosn)
-
-            extension = tmpfilename.LastIndexOf(".")
-
-            If extension > 0 Then
-                MyFile = FileName.Substring(startPosn, extension)
-            Else
-                MyFile = ""
-            End If
-        Else
-            FileName = ""
-            CompanyName = ""
-        End If
-
         If pwdConfirmDB <> "" Then
             If pwdEntered = pwdConfirmDB Then
                 Return PwdContstant.MATCH
@@ -296,83 +273,6 @@ Close_Connection:
         Next
 
         Return strResult
-    End Function
-    Private Function GenerateTempPassword(ByVal strFile As String, ByVal strCompanyName As String, ByVal lngHour As Long) As String
-        Dim strCode As String
-        Dim lngChar1 As Integer
-        Dim lngChar2 As Integer
-        Dim lngChar As Long
-        Dim strCompany As String
-
-        strCompany = UCase(Trim(strFile))
-        strCode = ""
-        lngChar1 = 0
-        Do Until Len(Trim(strCode)) = 5 Or Len(Trim(strCode)) = Len(strCompany)
-            lngChar1 = lngChar1 + 1
-            lngChar = Asc(Mid(strCompany, lngChar1, 1))
-            If lngChar >= 48 And lngChar <= 57 Then
-                'Number
-                lngChar = lngChar + 60
-            ElseIf lngChar >= 65 And lngChar <= 90 Then
-                'Capital Letter
-                If lngChar >= 81 And lngChar <= 86 Then
-                    lngChar = lngChar + 30
-                Else
-                    lngChar = lngChar + 10
-                End If
-            ElseIf lngChar >= 97 And lngChar <= 122 Then
-                'Lower Case Letter
-                If lngChar >= 101 And lngChar <= 106 Then
-                    lngChar = lngChar - 20
-                Else
-                    lngChar = lngChar - 10
-                End If
-            Else
-                lngChar = 102
-            End If
-            strCode = strCode & Chr(lngChar)
-        Loop
-        If Len(strCode) < 5 Then
-            strCompany = UCase(Trim(strCompanyName))
-            lngChar2 = Len(strCode)
-            lngChar1 = 0
-            Do Until Len(Trim(strCode)) = 5 Or Len(Trim(strCode)) - lngChar2 = Len(strCompany)
-                lngChar1 = lngChar1 + 1
-                lngChar = Asc(Mid(strCompany, lngChar1, 1))
-                If lngChar >= 48 And lngChar <= 57 Then
-                    'Number
-                    lngChar = lngChar + 60
-                ElseIf lngChar >= 65 And lngChar <= 90 Then
-                    'Capital Letter
-                    If lngChar >= 81 And lngChar <= 86 Then
-                        lngChar = lngChar + 30
-                    Else
-                        lngChar = lngChar + 10
-                    End If
-                ElseIf lngChar >= 97 And lngChar <= 122 Then
-                    'Lower Case Letter
-                    If lngChar >= 101 And lngChar <= 106 Then
-                        lngChar = lngChar - 20
-                    Else
-                        lngChar = lngChar - 10
-                    End If
-                Else
-                    lngChar = 102
-                End If
-                strCode = strCode & Chr(lngChar)
-            Loop
-            If Len(strCode) = 2 Then
-                strCode = strCode & "SFB"
-            ElseIf Len(strCode) = 3 Then
-                strCode = strCode & "SF"
-            ElseIf Len(strCode) = 4 Then
-                strCode = strCode & "S"
-            End If
-        End If
-        If Not lngHour = 0 Then strCode = strCode & Chr(lngHour + 100)
-
-
-        Return strCode.ToUpper
     End Function
 
     Public Shared Function GetChartTypeDescription(ByVal nChartType As Integer) As Object
