@@ -402,7 +402,7 @@ Public Class ReportOptions
             Dim toDate As Date = DateTo.Value
             ' The dates are written as year, month and day numbers, so the text does not depend
             ' on the current culture.
-            AppendFormulaText("{Command.TransDate} >= cdate(" + fromDate.Year.ToString + ", " + fromDate.Month.ToString + ", " + fromDate.Day.ToString + ") AND {Command.TransDate} <= cdate(" + toDate.Year.ToString + ", " + toDate.Month.ToString + ", " + toDate.Day.ToString + ")")
+            AppendFormulaText("{Command.TransDate} >= " + ReportViewer.CrystalDate(fromDate) + " AND {Command.TransDate} <= " + ReportViewer.CrystalDate(toDate))
         ElseIf PeriodRange.Checked Then
             AppendFormulaText("(({Command.PeriodId} >= " + PeriodFrom.SelectedPeriod.PeriodId.ToString + " ) AND ({Command.PeriodId} <= " + PeriodTo.SelectedPeriod.PeriodId.ToString + "))")
         End If

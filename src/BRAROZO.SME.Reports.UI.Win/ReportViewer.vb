@@ -1619,7 +1619,7 @@ Public Class ReportViewer
     ''' <summary>
     ''' A date as a Crystal cdate(year, month, day), whatever the culture.
     ''' </summary>
-    Private Shared Function CrystalDate(ByVal value As Date) As String
+    Friend Shared Function CrystalDate(ByVal value As Date) As String
         Return "cdate(" & value.Year & ", " & value.Month & ", " & value.Day & ")"
     End Function
 
