@@ -651,11 +651,7 @@ ByVal e As Infragistics.Win.UltraWinGrid.FilterRowEventArgs) _
             Dim strAppPath As String = Application.StartupPath
 
             rptDoc = New ReportDocument
-            If AppEngine.CashAccounting Then
-                strReportPath = strAppPath & "\\CASAuditTrailReport.rpt"
-            Else
-                strReportPath = strAppPath & "\\AuditTrailReport.rpt"
-            End If
+            strReportPath = ReportPath(strAppPath)
 
             rptDoc.Load(strReportPath)
 
@@ -671,6 +667,16 @@ ByVal e As Infragistics.Win.UltraWinGrid.FilterRowEventArgs) _
 
 
     End Sub
+
+    ''' <summary>
+    ''' The audit trail report in the program's folder: the cash accounting one for a cash accounting company.
+    ''' </summary>
+    Private Function ReportPath(ByVal strAppPath As String) As String
+        If AppEngine.CashAccounting Then
+            Return strAppPath & "\\CASAuditTrailReport.rpt"
+        End If
+        Return strAppPath & "\\AuditTrailReport.rpt"
+    End Function
 
     ''' <summary>
     ''' The parent form is closed before the toolbar reset runs.
@@ -696,11 +702,7 @@ ByVal e As Infragistics.Win.UltraWinGrid.FilterRowEventArgs) _
         rptDoc = New ReportDocument
         Try
 
-        If AppEngine.CashAccounting Then
-            strReportPath = strAppPath & "\\CASAuditTrailReport.rpt"
-        Else
-            strReportPath = strAppPath & "\\AuditTrailReport.rpt"
-        End If
+        strReportPath = ReportPath(strAppPath)
 
         rptDoc.Load(strReportPath)
 
