@@ -114,7 +114,7 @@ Public Class ContactUIWinTests
 
     <Fact>
     Public Sub NewCustomerWithNoEcCodeKeepsTheCategoriesChosenAfterATypo()
-        Dim connect As String = FreshCompany()
+        Dim connect As String = GridCompany.NewEngine("Fresh Test Ltd").ConnectionBroker
         Dim category As New BRAROZO.SME.Codes.cCategoryCode(connect) With {.Code = "RET", .Description = "Retail", .Category = "C1"}
         category.Save()
         Dim customer As cCustomer = SavedNewCustomer(connect, Sub(screen)
@@ -129,22 +129,13 @@ Public Class ContactUIWinTests
 
     <Fact>
     Public Sub NewCustomerScreenOpensAndSavesWhenTheDefaultEcCodeIsBlank()
-        Dim connect As String = FreshCompany()
+        Dim connect As String = GridCompany.NewEngine("Fresh Test Ltd").ConnectionBroker
         Using conn As New System.Data.OleDb.OleDbConnection(connect)
             conn.Open()
             Call New System.Data.OleDb.OleDbCommand("UPDATE tblDefaults SET [Value] = '' WHERE Type = 1 AND SubType = 9", conn).ExecuteNonQuery()
         End Using
         Assert.Equal("", SavedNewCustomer(connect, Sub(screen) Assert.Equal("", screen.ucmbEECCode.Text)).EECCode.Code)
     End Sub
-
-    ''' <summary>A company file made by appEngine.NewCompany with the standard chart; its connection string.</summary>
-    Private Shared Function FreshCompany() As String
-        Dim file As String = Path.Combine(Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName, "Books.mdb")
-        appEngine.NewCompany(New cCompany With {.Name = "Fresh Test Ltd"}, file, "", "", True, ChartType.Standard, NominalFormat.Limited, Nothing)
-        Dim connect As String = GLOBALS.DBProvider & file & ";"
-        appEngine.ImportCharts(connect)
-        Return connect
-    End Function
 
     ''' <summary>The new-customer screen on the company, given the edit, saved as ACME; the customer read back.</summary>
     Private Shared Function SavedNewCustomer(ByVal connect As String, ByVal edit As Action(Of pContactDetails)) As cCustomer
