@@ -842,18 +842,18 @@ namespace BRAROZO.Core.DataAccess
             // Shared files go under the common application data folder and the user file under
             // local application data, each within a company-name folder, e.g.
             // <CommonAppData>\<Company>\Defaults.XML.
-            string mfp = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData); 
-            string mup = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData);  
-            mfp = mfp.Insert(mfp.Length,"\\");
-            mfp = mfp.Insert(mfp.Length, Application.CompanyName);
-            mfp = mfp.Insert(mfp.Length,"\\");
+            string machineFolder = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData); 
+            string userFolder = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData);  
+            machineFolder = machineFolder.Insert(machineFolder.Length,"\\");
+            machineFolder = machineFolder.Insert(machineFolder.Length, Application.CompanyName);
+            machineFolder = machineFolder.Insert(machineFolder.Length,"\\");
             
-            mup = mup.Insert(mup.Length,"\\");
-            mup = mup.Insert(mup.Length, Application.CompanyName);
-            mup = mup.Insert(mup.Length,"\\");
-            pDefaultsPath = mfp.Insert(mfp.Length,kDefaults);
-            pMachineConfigurationPath = mfp.Insert(mfp.Length,fCommon);
-            pUserConfigurationPath = mup.Insert(mup.Length,fsFinancial);
+            userFolder = userFolder.Insert(userFolder.Length,"\\");
+            userFolder = userFolder.Insert(userFolder.Length, Application.CompanyName);
+            userFolder = userFolder.Insert(userFolder.Length,"\\");
+            pDefaultsPath = machineFolder.Insert(machineFolder.Length,kDefaults);
+            pMachineConfigurationPath = machineFolder.Insert(machineFolder.Length,fCommon);
+            pUserConfigurationPath = userFolder.Insert(userFolder.Length,fsFinancial);
             #endregion SET_PATHS
 		}
 
