@@ -271,7 +271,6 @@ Public Class ChartsList
         ' new company connection.
         Dim drNomCodes As OleDbDataReader = SetupNominalCodes(sOldConnectionString, pChartType, pNominalFormat)
         Dim nominalAccount As New cNominalAccount(sNewConnectionstring)
-        Dim ua As Integer
 
         Dim sVatCode As String
 
@@ -328,7 +327,7 @@ Public Class ChartsList
         Dim nChartCode As Integer
         Dim bFound As Boolean
         Dim dRate As Double
-        Dim i, ua, nNominalID As Integer
+        Dim i, nNominalID As Integer
         Try
         If Not drNomRates Is Nothing Then
             Do While drNomRates.Read
