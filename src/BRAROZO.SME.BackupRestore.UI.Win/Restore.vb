@@ -153,12 +153,12 @@ Public Class Restore
     End Function
 
     Private Sub btnRestore_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRestore.Click
-        Dim ConfigReaderWrider As New ConfigReaderWriter
+        Dim config As New ConfigReaderWriter
         Dim bRestore As Boolean = False
 
         ' The folder is checked before the file so that a bad folder and a missing file get
         ' different messages.
-        Dim path As String = ConfigReaderWrider.GetPath(Me.txtLocation.Text)
+        Dim path As String = config.GetPath(Me.txtLocation.Text)
 
         If Not Directory.Exists(path) Then
             MsgBox("The path you have specified does not exist. Please enter path where you would like restore your backup from.", MsgBoxStyle.Exclamation, _
