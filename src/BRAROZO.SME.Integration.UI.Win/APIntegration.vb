@@ -382,22 +382,22 @@ Public Class APIntegration
             Dim lvi As New ValueListItem
             lvi.DisplayText = "All"
             ' Like "*" matches every value, so "All" removes the filter.
-            Dim fc1 As New FilterCondition(e.Column, FilterComparisionOperator.[Like], "*")
-            lvi.DataValue = fc1
+            Dim allCondition As New FilterCondition(e.Column, FilterComparisionOperator.[Like], "*")
+            lvi.DataValue = allCondition
             e.ValueList.ValueListItems.Add(lvi)
 
             lvi = New ValueListItem
             lvi.DisplayText = "Yes"
             ' These values must match the exact "Yes"/"No" strings written by the table builders.
-            Dim fc2 As New FilterCondition(e.Column, FilterComparisionOperator.Equals, "Yes")
+            Dim yesCondition As New FilterCondition(e.Column, FilterComparisionOperator.Equals, "Yes")
 
-            lvi.DataValue = fc2
+            lvi.DataValue = yesCondition
             e.ValueList.ValueListItems.Add(lvi)
 
             lvi = New ValueListItem
             lvi.DisplayText = "No"
-            Dim fc3 As New FilterCondition(e.Column, FilterComparisionOperator.Equals, "No")
-            lvi.DataValue = fc3
+            Dim noCondition As New FilterCondition(e.Column, FilterComparisionOperator.Equals, "No")
+            lvi.DataValue = noCondition
             e.ValueList.ValueListItems.Add(lvi)
         End If
     End Sub
