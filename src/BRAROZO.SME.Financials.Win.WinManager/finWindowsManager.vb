@@ -417,11 +417,11 @@ Public Class finWindowsManager
             On Error Resume Next
 
             If FormArray Is Nothing = False Then
-                Dim Matchdex As Integer
+                Dim matchIndex As Integer
                 ' IndexOf returns -1 when the form is not listed. RemoveAt(-1) then throws,
                 ' and Resume Next skips it.
-                Matchdex = FormArray.IndexOf(MyForm)
-                FormArray.RemoveAt(Matchdex)
+                matchIndex = FormArray.IndexOf(MyForm)
+                FormArray.RemoveAt(matchIndex)
             End If
             ' Reapplies the last category filter after the list changed.
             Me.ShowOrHideForm(m_CurrentCategory, m_Filter)
