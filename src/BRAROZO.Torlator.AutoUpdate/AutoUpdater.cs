@@ -79,14 +79,13 @@ namespace BRAROZO.Torlator.AutoUpdate
 		{
 			VersionState state = VersionState.Null;
 
-			System.Version version = currentversion;
 			System.Version xversion=new System.Version("0.0.0.0");
 
 			if (IsInternetConnected)
 			{
 			    xversion = GetUpgradeVersion(url);
 
-				if (xversion > version)
+				if (xversion > currentversion)
 					state = VersionState.NotLatest;
 				else
 					state = VersionState.Latest;
@@ -113,7 +112,7 @@ namespace BRAROZO.Torlator.AutoUpdate
 			// Placeholders are filled only after the switch has chosen a template. A template
 			// without a token is left unchanged.
 			_UpgradeMessage = _UpgradeMessage.Replace("<CurrentVersion>",
-				GetShortVersionString(version));
+				GetShortVersionString(currentversion));
 			_UpgradeMessage = _UpgradeMessage.Replace("<UpgradeVersion>",
 				GetShortVersionString(xversion));
 		
