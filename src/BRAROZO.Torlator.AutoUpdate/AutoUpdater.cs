@@ -79,13 +79,13 @@ namespace BRAROZO.Torlator.AutoUpdate
 		{
 			VersionState state = VersionState.Null;
 
-			System.Version xversion=new System.Version("0.0.0.0");
+			System.Version upgradeVersion=new System.Version("0.0.0.0");
 
 			if (IsInternetConnected)
 			{
-			    xversion = GetUpgradeVersion(url);
+			    upgradeVersion = GetUpgradeVersion(url);
 
-				if (xversion > currentversion)
+				if (upgradeVersion > currentversion)
 					state = VersionState.NotLatest;
 				else
 					state = VersionState.Latest;
@@ -114,7 +114,7 @@ namespace BRAROZO.Torlator.AutoUpdate
 			_UpgradeMessage = _UpgradeMessage.Replace("<CurrentVersion>",
 				GetShortVersionString(currentversion));
 			_UpgradeMessage = _UpgradeMessage.Replace("<UpgradeVersion>",
-				GetShortVersionString(xversion));
+				GetShortVersionString(upgradeVersion));
 		
 			return state;
 		}
