@@ -332,11 +332,11 @@ namespace BRAROZO.Torlator.Diagnostics
                     FileInfo file = new FileInfo(TraceLogFilePath);
 
                     // check if the file hasn't grown past the maximum size of its length
-                    long diff = TraceLogFileMaxSize * 1024;
+                    long maxBytes = TraceLogFileMaxSize * 1024;
 
-                    if (file.Length > diff)
+                    if (file.Length > maxBytes)
                     {
-                        long seekOffset = file.Length - diff;
+                        long seekOffset = file.Length - maxBytes;
 
                         // The buffer is as large as the whole file, but only the tail is read into
                         // it. The zero bytes left unfilled at the end are dropped by the loop
