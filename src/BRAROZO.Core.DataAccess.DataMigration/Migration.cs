@@ -48,7 +48,7 @@ namespace BRAROZO.Core.DataAccess.DataMigration
 
 		#region Properties
 		public string Connection { get {return connectString; } set {connectString = value; } }
-		public static void MakeDatabase(string connectString ) {ADODBToolset.DBToolSetClass s = new ADODBToolset.DBToolSetClass ();  s.CreateDatabase(connectString);}
+		public static void MakeDatabase(string connectString ) {ADODBToolset.DBToolSetClass toolSet = new ADODBToolset.DBToolSetClass ();  toolSet.CreateDatabase(connectString);}
 		public string MakeTableSource
 			{
 			get { return makeTableSourceDir; }
@@ -233,7 +233,7 @@ namespace BRAROZO.Core.DataAccess.DataMigration
 			
 			try
 				{
-				ADODBToolset.DBToolSetClass t = new ADODBToolset.DBToolSetClass ();
+				ADODBToolset.DBToolSetClass toolSet = new ADODBToolset.DBToolSetClass ();
   
 				foreach (string nm in queryDefFileNames)
 					{
@@ -252,9 +252,9 @@ namespace BRAROZO.Core.DataAccess.DataMigration
 						if (sql.IndexOf ("pn") > sql.IndexOf ("WHERE") || 
 							sql.IndexOf ("ps") > sql.IndexOf ("WHERE") || 
 							sql.IndexOf ("pdt")> sql.IndexOf ("WHERE"))
-							t.CreateParameterQuery(connectString, nm.Substring (queryDefSourceDir.Length +1, nm.Length -(queryDefSourceDir.Length + queryFileExtension.Length)), sql); 
+							toolSet.CreateParameterQuery(connectString, nm.Substring (queryDefSourceDir.Length +1, nm.Length -(queryDefSourceDir.Length + queryFileExtension.Length)), sql); 
 						else
-							t.CreateQuery(connectString, nm.Substring (queryDefSourceDir.Length +1, nm.Length -(queryDefSourceDir.Length + queryFileExtension.Length)), sql); 
+							toolSet.CreateQuery(connectString, nm.Substring (queryDefSourceDir.Length +1, nm.Length -(queryDefSourceDir.Length + queryFileExtension.Length)), sql); 
 						
 						if (handler != null)
 							handler(nm.Substring (queryDefSourceDir.Length +1, nm.Length -(queryDefSourceDir.Length +queryFileExtension.Length)), new EventArgs() ); 
