@@ -22,10 +22,10 @@ Partial Public Class Tools
 
 
         ' Marks the first tool added in each loop so that it can begin a group.
-        Dim nFirstTime = True
+        Dim bFirstTime = True
 
         ' Starts False and is set at most once, so only one Company group break is made.
-        Dim nNewGroup As Boolean
+        Dim bNewGroup As Boolean
         'Add common tools
         For Each lTool As Infragistics.Win.UltraWinToolbars.ButtonTool In m_SuperCollection
             If lTool.SharedProps.Category = Category.Generic Then
@@ -39,27 +39,27 @@ Partial Public Class Tools
                 pToolbar.Tools.AddTool(lTool.Key)
 
                 ' The first Company-tagged common tool starts a new visual group, and only
-                ' that one, because nNewGroup is then set. Nothing earlier starts a group
+                ' that one, because bNewGroup is then set. Nothing earlier starts a group
                 ' except the very first tool. Example: common tools A, B(Company), C(Company)
                 ' give groups [A] [B C].
-                If lTool.Tag = "Company" And nNewGroup = False And nFirstTime = False Then
+                If lTool.Tag = "Company" And bNewGroup = False And bFirstTime = False Then
                     pToolbar.Tools(lTool.Key).InstanceProps.IsFirstInGroup = True
-                    nNewGroup = True
+                    bNewGroup = True
                 End If
 
                 ' This test runs after the Company test, so the very first tool never sets
-                ' nNewGroup. If it is itself tagged Company, the next Company tool still opens
+                ' bNewGroup. If it is itself tagged Company, the next Company tool still opens
                 ' a group: A(Company), B(Company) give [A] [B].
-                If nFirstTime Then
+                If bFirstTime Then
                     pToolbar.Tools(lTool.Key).InstanceProps.IsFirstInGroup = True
-                    nFirstTime = False
+                    bFirstTime = False
                 End If
             End If
         Next lTool
 
         'Add Company specific tools
-        nFirstTime = True
-        ' nFirstTime was reset above so that the first category tool starts its own group,
+        bFirstTime = True
+        ' bFirstTime was reset above so that the first category tool starts its own group,
         ' which separates the section tools from the common tools.
         For Each lTool As Infragistics.Win.UltraWinToolbars.ButtonTool In m_SuperCollection
             ' Only an exact category match is added. A category with no tools leaves just the
@@ -67,9 +67,9 @@ Partial Public Class Tools
             If lTool.SharedProps.Category = pCategory Then
                 pToolbarManager.Tools.Add(lTool)
                 pToolbar.Tools.AddTool(lTool.Key)
-                If nFirstTime Then
+                If bFirstTime Then
                     pToolbar.Tools(lTool.Key).InstanceProps.IsFirstInGroup = True
-                    nFirstTime = False
+                    bFirstTime = False
                 End If
             End If
         Next lTool
