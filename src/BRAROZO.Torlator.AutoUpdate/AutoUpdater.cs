@@ -79,14 +79,13 @@ namespace BRAROZO.Torlator.AutoUpdate
 		{
 			VersionState state = VersionState.Null;
 
-			System.Version version = currentversion;
-			System.Version xversion=new System.Version("0.0.0.0");
+			System.Version upgradeVersion=new System.Version("0.0.0.0");
 
 			if (IsInternetConnected)
 			{
-			    xversion = GetUpgradeVersion(url);
+			    upgradeVersion = GetUpgradeVersion(url);
 
-				if (xversion > version)
+				if (upgradeVersion > currentversion)
 					state = VersionState.NotLatest;
 				else
 					state = VersionState.Latest;
@@ -113,9 +112,9 @@ namespace BRAROZO.Torlator.AutoUpdate
 			// Placeholders are filled only after the switch has chosen a template. A template
 			// without a token is left unchanged.
 			_UpgradeMessage = _UpgradeMessage.Replace("<CurrentVersion>",
-				GetShortVersionString(version));
+				GetShortVersionString(currentversion));
 			_UpgradeMessage = _UpgradeMessage.Replace("<UpgradeVersion>",
-				GetShortVersionString(xversion));
+				GetShortVersionString(upgradeVersion));
 		
 			return state;
 		}
