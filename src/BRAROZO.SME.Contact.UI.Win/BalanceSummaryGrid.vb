@@ -234,8 +234,8 @@ Public Class BalanceSummaryGrid
     Else
       Dim mList As New cCustomerList()
       Dim mContact As New cCustomer()
-      Dim sList As New cSupplier()
-      Dim sList2 As New cSupplierList
+      Dim mSupplier As New cSupplier()
+      Dim mSupplierList As New cSupplierList
       ' Totals start at zero, so an empty list shows 0.00 in every row.
       Dim mThisMonth As Double = 0
       Dim mOne As Double = 0
@@ -250,21 +250,21 @@ Public Class BalanceSummaryGrid
       If Not BusinessObject Is Nothing Then
         ' A cSupplier sums all suppliers; any other object, including a cCustomer, sums all
         ' customers.
-        If BusinessObject.GetType() Is sList.GetType() Then
-          sList2.Populate(AppEngine.ConnectionBroker)
+        If BusinessObject.GetType() Is mSupplier.GetType() Then
+          mSupplierList.Populate(AppEngine.ConnectionBroker)
 
-          ' The loop reuses sList, so the type test above must stay before it.
-          For Each sList In sList2
-            mThisMonth += sList.BalTM
-            mOne += sList.BalM1
-            mTwo += sList.BalM2
-            mMTP += sList.BalM3
-            mCurrent += sList.BalNow
+          ' The loop reuses mSupplier, so the type test above must stay before it.
+          For Each mSupplier In mSupplierList
+            mThisMonth += mSupplier.BalTM
+            mOne += mSupplier.BalM1
+            mTwo += mSupplier.BalM2
+            mMTP += mSupplier.BalM3
+            mCurrent += mSupplier.BalNow
 
-            mTP += sList.ToTM
-            mYTD += sList.ToYTD
-            mLY += sList.ToLY
-            mAT += sList.ToAT
+            mTP += mSupplier.ToTM
+            mYTD += mSupplier.ToYTD
+            mLY += mSupplier.ToLY
+            mAT += mSupplier.ToAT
           Next
 
         Else
