@@ -401,7 +401,7 @@ Public Class BankReceiptsAndPayments
                 e.Handled = True
                 If Not grid.ActiveCell Is Nothing Then
                     currentRow = grid.ActiveCell.Row
-                    colcells = CType(grid.ActiveCell, UltraGridCell)
+                    colcells = grid.ActiveCell
                     ' F6 copies the same column's value from the row above. The first row has no
                     ' row above, so nothing happens there.
                     If currentRow.Index >= 1 Then

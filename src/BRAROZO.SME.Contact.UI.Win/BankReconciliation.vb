@@ -839,7 +839,7 @@ Public Class BankReconciliation
                 ' not as numbers.
                 report = New cContactReports.BankReconcileReport(path, appBookkeeping.ConnectionBroker, _
                             nomID, _
-                            CType(appBookkeeping.CurrentCompany, cContact).Name, _
+                            appBookkeeping.CurrentCompany.Name, _
                             appBookkeeping.RunDate, bankAccountName, dMinDate.ToShortDateString(), _
                             txtStatementBal.Text, txtNominalBalValue.Text).Report
 

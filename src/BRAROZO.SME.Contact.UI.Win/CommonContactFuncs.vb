@@ -98,7 +98,7 @@ Public Class CommonContactFuncs
         Else
             ' GetType Is compares exact runtime types, so a derived class of cCustomer does not
             ' match.
-            If PBObject.GetType Is (CType(oCustomer, Object).GetType) Then
+            If PBObject.GetType Is oCustomer.GetType Then
                 oContactdetails.BusinessObject = oCustomer
                 m_oForms.CreateForm(oContactdetails, _
                                         "Customers", _
@@ -108,7 +108,7 @@ Public Class CommonContactFuncs
                                         "NO GUID", _
                                         BRAROZO.SME.DuplicateFormTypes.None)
             End If
-            If PBObject.GetType Is (CType(oSupplier, Object).GetType) Then
+            If PBObject.GetType Is oSupplier.GetType Then
                 oContactdetails.BusinessObject = oSupplier
                 m_oForms.CreateForm(oContactdetails, _
                                         "Suppliers", _
@@ -118,7 +118,7 @@ Public Class CommonContactFuncs
                                         "NO GUID", _
                                         BRAROZO.SME.DuplicateFormTypes.None)
             End If
-            If PBObject.GetType Is CType(oBank, Object).GetType Then
+            If PBObject.GetType Is oBank.GetType Then
                 oContactdetails.BusinessObject = oBank
                 m_oForms.CreateForm(oContactdetails, _
                                      "Banks", _

@@ -241,7 +241,7 @@ Public Class CompactAddress
         oAddresses = Nothing
 
         If m_BObject.GetType Is dbCustomer.GetType Then
-            dbCustomer.Addresses.Populate(m_ConnectionString, CInt(iContactID))
+            dbCustomer.Addresses.Populate(m_ConnectionString, iContactID)
             If dbCustomer.Addresses.Count > 0 Then
                 ' ReDim Preserve sizes the array to exactly the loaded count, and the loop
                 ' overwrites it from index 0. Only one type block can match, so n starts at 0 in
@@ -266,7 +266,7 @@ Public Class CompactAddress
         End If
 
         If m_BObject.GetType Is dbCompany.GetType Then
-            dbCompany.Addresses.Populate(m_ConnectionString, CInt(iContactID))
+            dbCompany.Addresses.Populate(m_ConnectionString, iContactID)
             If dbCompany.Addresses.Count > 0 Then
                 ReDim Preserve oAddresses(dbCompany.Addresses.Count - 1)
                 Do While n < dbCompany.Addresses.Count
@@ -277,7 +277,7 @@ Public Class CompactAddress
         End If
 
         If m_BObject.GetType Is dbSupplier.GetType Then
-            dbSupplier.Addresses.Populate(m_ConnectionString, CInt(iContactID))
+            dbSupplier.Addresses.Populate(m_ConnectionString, iContactID)
             If dbSupplier.Addresses.Count > 0 Then
                 ReDim Preserve oAddresses(dbSupplier.Addresses.Count - 1)
 
@@ -290,7 +290,7 @@ Public Class CompactAddress
 
 
         If m_BObject.GetType Is dbBank.GetType Then
-            dbBank.Addresses.Populate(m_ConnectionString, CInt(iContactID))
+            dbBank.Addresses.Populate(m_ConnectionString, iContactID)
             If dbBank.Addresses.Count > 0 Then
                 ReDim Preserve oAddresses(dbBank.Addresses.Count - 1)
                 While n < dbBank.Addresses.Count

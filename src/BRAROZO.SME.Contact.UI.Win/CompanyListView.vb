@@ -308,7 +308,7 @@ Public Class CompanyListView
                     ' The current company is matched by name, not by stamp, so two companies with
                     ' the same name both count as current. AppEngine.CurrentCompany must be set
                     ' whenever an engine exists.
-                    If CType(AppEngine.CurrentCompany, cContact).Name = oCompany.CompanyName Then
+                    If AppEngine.CurrentCompany.Name = oCompany.CompanyName Then
                         m_Events.LoadToolBarEvent("Companies", "")
                     Else
                         m_Events.LoadToolBarEvent("Companies", "OpenCompany")

@@ -1761,7 +1761,7 @@ Public Class ListContacts
 
                 ' The manager's Toolbars collection was just cleared, so a new toolbar is added
                 ' under the old key and replaces the field.
-                uToolbar = uToolbarManager.Toolbars.AddToolbar(CType(uToolbar.Key, String))
+                uToolbar = uToolbarManager.Toolbars.AddToolbar(uToolbar.Key)
 
                 ' The manager is docked to this control to host the popup, and the toolbar itself
                 ' is kept hidden so only the popup menu appears.
@@ -1779,7 +1779,7 @@ Public Class ListContacts
                 uToolbarManager.Tools.Add(uContextMenu)
 
                 'Add the Context Menu tool to the Toolbar.
-                uToolbar.Tools.AddTool(CType(uContextMenu.Key, String))
+                uToolbar.Tools.AddTool(uContextMenu.Key)
 
                 '-- Get the mouse location
                 Dim mContact As New cContact(m_ConnectionString)
@@ -1876,7 +1876,7 @@ Public Class ListContacts
                     ' manager already holds.
                     If Not oButton Is Nothing Then
                         uToolbarManager.Tools.Add(oButton)
-                        uContextMenu.Tools.AddTool(CType(oButton.Key, String))
+                        uContextMenu.Tools.AddTool(oButton.Key)
                     End If
                 Next
 

@@ -788,8 +788,8 @@ Public Class ReceiptsAndPayments
 
         ' The events are shared, so only the control that is active on its own parent form saves.
         ' The grid row is committed first so a pending cell edit is allocated before validation.
-        If Not CType(Me.ParentForm, System.Windows.Forms.ContainerControl).ActiveControl Is Nothing Then
-            If CType(Me.ParentForm, System.Windows.Forms.ContainerControl).ActiveControl Is Me Then
+        If Not Me.ParentForm.ActiveControl Is Nothing Then
+            If Me.ParentForm.ActiveControl Is Me Then
                 grdReceipts.PerformAction(Infragistics.Win.UltraWinGrid.UltraGridAction.CommitRow)
                 'Check date field first
                 bGoodToContinue = ValidateDateField()
@@ -853,8 +853,8 @@ Public Class ReceiptsAndPayments
         Dim bGoodToPost As Boolean
         Dim bGoodToContinue As Boolean
 
-        If Not CType(Me.ParentForm, System.Windows.Forms.ContainerControl).ActiveControl Is Nothing Then
-            If CType(Me.ParentForm, System.Windows.Forms.ContainerControl).ActiveControl Is Me Then
+        If Not Me.ParentForm.ActiveControl Is Nothing Then
+            If Me.ParentForm.ActiveControl Is Me Then
                 'Check date field first
                 bGoodToContinue = ValidateDateField()
                 ' Save-and-new checks the date before committing the grid row, the opposite order
@@ -884,8 +884,8 @@ Public Class ReceiptsAndPayments
 
         Dim iResult As MsgBoxResult
 
-        If Not CType(Me.ParentForm, System.Windows.Forms.ContainerControl).ActiveControl Is Nothing Then
-            If CType(Me.ParentForm, System.Windows.Forms.ContainerControl).ActiveControl Is Me Then
+        If Not Me.ParentForm.ActiveControl Is Nothing Then
+            If Me.ParentForm.ActiveControl Is Me Then
 
                 iResult = MsgBox("Are you sure you wish to abandon?", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, "Payments & Receipts")
                 If iResult = MsgBoxResult.Yes Then
@@ -1418,9 +1418,9 @@ Public Class ReceiptsAndPayments
         Else
 
             If Me.Ledger = enumLedgerType.Sales Then
-                dblTotal = CType(CType(CType(CType(Grid.DataSource, cSalesInvoiceList).Item(e.Row.ListIndex), cSalesInvoice), cTransaction).BaseInvoiceTotal, Double)
+                dblTotal = CType(CType(Grid.DataSource, cSalesInvoiceList).Item(e.Row.ListIndex), cSalesInvoice).BaseInvoiceTotal
             Else
-                dblTotal = CType(CType(CType(CType(Grid.DataSource, cPurchaseInvoiceList).Item(e.Row.ListIndex), cPurchaseInvoice), cTransaction).BaseInvoiceTotal, Double)
+                dblTotal = CType(CType(Grid.DataSource, cPurchaseInvoiceList).Item(e.Row.ListIndex), cPurchaseInvoice).BaseInvoiceTotal
             End If
 
             ' m_VATCodes and m_InvoicePaid must already be sized and filled for this list, or the
@@ -2014,8 +2014,8 @@ Public Class ReceiptsAndPayments
         If Not m_DoNotSave Then
             If Not Me.ParentForm Is Nothing Then
 
-                If Not CType(Me.ParentForm, System.Windows.Forms.ContainerControl).ActiveControl Is Nothing Then
-                    If CType(Me.ParentForm, System.Windows.Forms.ContainerControl).ActiveControl Is Me Then
+                If Not Me.ParentForm.ActiveControl Is Nothing Then
+                    If Me.ParentForm.ActiveControl Is Me Then
                         iResult = MsgBox("Do you wish to save data?", MsgBoxStyle.Question Or MsgBoxStyle.YesNoCancel, "Save data")
                         If iResult = MsgBoxResult.Yes Then
 

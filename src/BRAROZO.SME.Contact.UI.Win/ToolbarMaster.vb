@@ -265,11 +265,11 @@ Public Class ToolbarMaster
         Dim oSupplier As New cSupplier(m_ConnectionString)
         Dim oBank As New cBank(m_ConnectionString)
 
-        If pBObject.GetType Is (CType(oCustomer, Object).GetType) Then
+        If pBObject.GetType Is oCustomer.GetType Then
             Me.LoadCustomerToolbar(m_Toolbar, m_ToolbarManager)
-        ElseIf pBObject.GetType Is (CType(oSupplier, Object).GetType) Then
+        ElseIf pBObject.GetType Is oSupplier.GetType Then
             Me.LoadSupplierToolbar(m_Toolbar, m_ToolbarManager)
-        ElseIf pBObject.GetType Is (CType(oBank, Object).GetType) Then
+        ElseIf pBObject.GetType Is oBank.GetType Then
             Me.LoadBanksToolbar(m_Toolbar, m_ToolbarManager)
         End If
     End Function

@@ -203,12 +203,12 @@ Public Class UpgradedCompany_NewNominalCodes
         subs = BRAROZO.SME.Functions.Functions.GetNominalSubGroupLetter(NominalSubGroupIndex.FixedAssets)
         NominalRates.Populate(Me.m_ConnectionString, Me.m_Group, subs)
 
-        For Each rate In CType(NominalRates, ArrayList)
+        For Each rate In NominalRates
             row = tableNomSet.NewRow
-            row.Item(KEY_ID) = CType(rate, cNominalAccount).AccountID
-            row.Item(KEY_NOMSET) = CType(rate, cNominalAccount).NominalSet
+            row.Item(KEY_ID) = rate.AccountID
+            row.Item(KEY_NOMSET) = rate.NominalSet
             row(KEY_ASSET_RATE) = rate.NomRate
-            desc = CType(rate, cNominalAccount).Description
+            desc = rate.Description
             ' Strips the suffix, for example "Motor Vehicles - Deprec'n" becomes "Motor Vehicles".
             ' The charge-for-year description is built from the stripped name.
             desc = desc.Replace(" - Deprec'n", "")
@@ -218,7 +218,7 @@ Public Class UpgradedCompany_NewNominalCodes
         'Get the Fixed Asset accounts of the Fixed Asset subgroup.
         'This will be used in the creating of the dataset in the drill down
         accountList.Populate(Me.m_ConnectionString, Me.m_Group, subs, False)
-        For Each fixedAsset In CType(accountList, ArrayList)
+        For Each fixedAsset In accountList
             fixedAsset.Refresh()
             nomSetId = fixedAsset.NominalSet
             ' Accounts with no nominal set (0) get no drill-down row, so their asset shows no new
@@ -228,7 +228,7 @@ Public Class UpgradedCompany_NewNominalCodes
                 row(KEY_NOMSET) = nomSetId
                 ' The description is left empty here and filled by grdFixedAssets_InitializeRow
                 ' from the parent name.
-                row(KEY_NOMCODE) = Me.getDefaultNomCode(CType(fixedAsset, cNominalAccount).AnalysisCode)
+                row(KEY_NOMCODE) = Me.getDefaultNomCode(fixedAsset.AnalysisCode)
                 tableDrillDown.Rows.Add(row)
             End If
         Next
@@ -400,7 +400,7 @@ Public Class UpgradedCompany_NewNominalCodes
                 Dim tempAcc As New cNominalAccount(Me.m_ConnectionString)
                 ' An existing account under the entered code with a different ID rejects the whole
                 ' save.
-                tempAcc = CType(Me.m_AppEngine.GetNominalAccount(acc.AnalysisCode), cNominalAccount)
+                tempAcc = Me.m_AppEngine.GetNominalAccount(acc.AnalysisCode)
                 If Not tempAcc Is Nothing Then
                     If tempAcc.AccountID <> acc.AccountID Then
                         MessageBox.Show("The Nominal Code '" & acc.AnalysisCode & "' is a duplicate." & vbCrLf _
