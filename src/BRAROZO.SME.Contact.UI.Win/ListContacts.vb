@@ -2130,9 +2130,9 @@ Public Class ListContacts
         Public Overrides Function MeetsCriteria(ByVal row As Infragistics.Win.UltraWinGrid.UltraGridRow) As Boolean
             ' The cell values are converted to text by late binding and parsed as Double. A value
             ' that cannot be parsed makes the call throw.
-            Dim mBAl As Double = Double.Parse(row.Cells("BalNow").Value)
+            Dim mBalance As Double = Double.Parse(row.Cells("BalNow").Value)
             Dim mCreditLimit As Double = Double.Parse(row.Cells("CreditLimit").Value)
-            If mBAl > mCreditLimit Then
+            If mBalance > mCreditLimit Then
                 Return True
             Else
                 Return False
@@ -2157,8 +2157,8 @@ Public Class ListContacts
         End Sub
 
         Public Overrides Function MeetsCriteria(ByVal row As Infragistics.Win.UltraWinGrid.UltraGridRow) As Boolean
-            Dim mBAl As Double = Double.Parse(row.Cells("BalNow").Value)
-            If mBAl > 0 Then
+            Dim mBalance As Double = Double.Parse(row.Cells("BalNow").Value)
+            If mBalance > 0 Then
                 Return True
             Else
                 Return False
@@ -2181,8 +2181,8 @@ Public Class ListContacts
         End Sub
 
         Public Overrides Function MeetsCriteria(ByVal row As Infragistics.Win.UltraWinGrid.UltraGridRow) As Boolean
-            Dim mBAl As Double = Double.Parse(row.Cells("BalNow").Value)
-            If mBAl < 0 Then
+            Dim mBalance As Double = Double.Parse(row.Cells("BalNow").Value)
+            If mBalance < 0 Then
                 Return True
             Else
                 Return False
