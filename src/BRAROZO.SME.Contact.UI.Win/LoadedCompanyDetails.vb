@@ -57,7 +57,7 @@ Public Class LoadedCompanyDetails
         Email.Text = Company.Email
 
         'Get address Details
-        Dim sa As cAddress
+        Dim defaultAddress As cAddress
         Dim Dft As New cDefaults(Connect)
         Dft.Type = 5
         Dft.SubType = 17
@@ -70,8 +70,8 @@ Public Class LoadedCompanyDetails
             ' match, the last one wins.
             For Each ca As cAddress In Company.Addresses
                 If CType(dftAdd, Double) = ca.AddressID Then
-                    sa = ca
-                    sa.IsDefault = True
+                    defaultAddress = ca
+                    defaultAddress.IsDefault = True
 
                     txtInvoiceAddress1.Text = ca.Address1
                     txtInvoiceAddress2.Text = ca.Address2

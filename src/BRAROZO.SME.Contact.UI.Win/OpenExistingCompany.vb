@@ -234,7 +234,7 @@ Public Class OpenExistingCompany
         Dim objConnection As OleDbConnection
         Try
             Dim objCommand As OleDbCommand
-            Dim sExistingCompnayName As String
+            Dim sExistingCompanyName As String
             Dim sConn As String
             sConn = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source="
             sConn = sConn.Insert(sConn.Length, CentralDBPath)
@@ -245,7 +245,7 @@ Public Class OpenExistingCompany
             objCommand = New OleDbCommand
             objCommand.Connection = objConnection
             objCommand.CommandType = CommandType.Text
-            Dim leg As OleDbDataReader
+            Dim reader As OleDbDataReader
             Dim filename As String
             filename = System.IO.Path.GetFileName(path)
             ' LIKE with % on both sides matches any stored FilePath that contains the file name,
@@ -253,22 +253,22 @@ Public Class OpenExistingCompany
             objCommand.CommandText = "Select * from CompanyDetails where FilePath like ?"
             objCommand.Parameters.AddWithValue("@FilePath", "%" & filename & "%")
             objConnection.Open()
-            leg = objCommand.ExecuteReader()
+            reader = objCommand.ExecuteReader()
             ' When several rows match, the CompanyName of the last row read is the one updated.
-            While leg.Read()
-                sExistingCompnayName = Convert.ToString(leg("CompanyName"))
+            While reader.Read()
+                sExistingCompanyName = Convert.ToString(reader("CompanyName"))
             End While
 
             objConnection.Close()
             ' VB treats Nothing as equal to vbNullString, so when no row matched, nothing is
             ' written.
-            If sExistingCompnayName <> vbNullString Then
+            If sExistingCompanyName <> vbNullString Then
                 objConnection.Open()
 
                 objCommand.Parameters.Clear()
                 objCommand.CommandText = "Update CompanyDetails set FilePath=? where CompanyName=?"
                 objCommand.Parameters.AddWithValue("@FilePath", path)
-                objCommand.Parameters.AddWithValue("@CompanyName", sExistingCompnayName)
+                objCommand.Parameters.AddWithValue("@CompanyName", sExistingCompanyName)
                 Dim rowseffected As Integer
                 rowseffected = objCommand.ExecuteNonQuery()
                 objConnection.Close()

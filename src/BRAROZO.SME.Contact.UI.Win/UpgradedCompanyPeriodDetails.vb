@@ -581,7 +581,7 @@ Public Class UpgradedCompanyPeriodDetails
 
         index = 0
 
-        Dim icp As Integer
+        Dim iCurrentPeriod As Integer
 
         ' Periods are renumbered from 1 in list order. Every period numbered below the chosen
         ' current period is marked as ended for all four ledgers. For example, choosing period 4
@@ -593,11 +593,11 @@ Public Class UpgradedCompanyPeriodDetails
             objPeriod.PeriodNo = index
             objPeriod.IsNew = True
             If Me.cmbPeriods.Text.Trim.Length > 0 Then
-                icp = CInt(Me.cmbPeriods.Text)
+                iCurrentPeriod = CInt(Me.cmbPeriods.Text)
             Else
-                icp = 1
+                iCurrentPeriod = 1
             End If
-            If objPeriod.PeriodNo < icp Then
+            If objPeriod.PeriodNo < iCurrentPeriod Then
                 objPeriod.SalesPeriodEnd = True
                 objPeriod.PurchasePeriodEnd = True
                 objPeriod.NominalPeriodEnd = True
