@@ -107,7 +107,6 @@ Partial Public Class BankRecAdjustment
 		Dim cashbook As New cBank(connectionString)
 
 		If Not vatCode Is Nothing Then
-			'v1.1.0.2 22/04/2005 - SR SUPP108
 			If vatCode.Code.Trim.Length > 0 Then
 				' A VAT code of "0" is rejected as not valid, the same as a blank code.
 				If vatCode.Code.Trim <> "0" Then
@@ -135,12 +134,9 @@ Partial Public Class BankRecAdjustment
 								Else
 									m_Events.FireBankRecRefreshList()
 									m_Events.FireNominalListViewRefresh()
-									'v1.4.0.1 26/04/2006 - Bug W0044
 									m_Events.FireNomTransGridUpdateEvent()
-									' v1.3.0.1 18/07/2005 - CR/SUPP115
 									m_Events.FireUpdateBalanceNow()
 
-                  'v1.4.0.0 04/07/2005 - CR029 - Streamlined Banks
                   Dim list As New cBankList
                   Dim nBankID As Integer = bankAccount.ContactID
                   list.Populate(connectionString, nBankID)

@@ -283,7 +283,7 @@ Public Class CompCreationWiz
         Me.ParentForm.AcceptButton = btnNextFinish
         Me.ParentForm.CancelButton = btnCancel
 
-        'IRISBK-680: 14/10/2009: Passwords limited to 8 characters
+        'Passwords limited to 8 characters
         txtNomPassword.MaxLength = 8
         txtDBPassword.MaxLength = 8
         txtNomPasswordConfirm.MaxLength = 8
@@ -1370,7 +1370,6 @@ Public Class CompCreationWiz
             ' Step 2 needs a company type, a period schedule and a non-empty end date. On failure
             ' it shows one message, moves focus to the first missing group and returns False.
             Case (m_StepCounter = 2)
-                'IRISBK-957: BK:Company Creation:'Next' button enabled even if the mandatory fields are left blank
                 If (rbLimited.Checked = True Or rbPartnerSoleTrader.Checked = True) And _
                 (rbQuarterly.Checked = True Or rbLunarMonthly.Checked = True Or rbAnnually.Checked = True Or rbMonthly.Checked = True) And _
                 (Not dtpPeriodEnd.Text = "") Then
@@ -1572,7 +1571,6 @@ Public Class CompCreationWiz
         cbMonth.Items.Add("November")
         cbMonth.Items.Add("December")
 
-        'IRISBK-1093: BK:Company Wizard: Change in System date is not reflected in cbMonth and cbYear 
         RemoveHandler cbMonth.TextChanged, AddressOf Me.cbMonth_TextChanged
         ' Handlers are off while the current month is preselected, so no period end or period list
         ' is computed before Load finishes.
@@ -1654,7 +1652,6 @@ Public Class CompCreationWiz
             cbYear.Items.Add(CStr(i))
         Next
 
-        'IRISBK-1093: BK:Company Wizard: Change in System date is not reflected in cbMonth and cbYear 
         RemoveHandler cbYear.SelectedIndexChanged, AddressOf Me.cbYear_SelectedIndexChanged
         RemoveHandler cbYear.TextChanged, AddressOf Me.cbYear_TextChanged
         cbYear.SelectedIndex = cbYear.Items.IndexOf(CStr(Date.Now.Year))
@@ -1830,7 +1827,6 @@ Public Class CompCreationWiz
     End Sub
 
     Private Sub dtpPeriodEnd_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles dtpPeriodEnd.KeyDown
-        'IRISBK-897: BK:Company Creation:If blank data is entered in Company Period Duration,focus should go to Monthly radiobutton
         'On tab key, dtpPeriodEnd should be blank and focus should go to Monthly radiobutton
         If e.KeyCode.Equals(Keys.Tab) = True Then
             ' Tab with an unreadable date shows a message and returns focus to the picker.

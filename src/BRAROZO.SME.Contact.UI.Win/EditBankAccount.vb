@@ -103,7 +103,6 @@ Public Class EditBankAccount
         BankNominalCode.Name = "BankNominalCode"
         BankNominalCode.TabIndex = 9
         BankNominalCode.AppEngine = m_AppEngine
-        '25/07/06 General Ledger enhancement GL003
         BankNominalCode.ShowOnlyBanks = True
         BankNominalCode.AvoidNominalCodeDuplication = True
         BankNominalCode.ExcludeNominalCodesArray = m_NominalIDArray
@@ -115,7 +114,7 @@ Public Class EditBankAccount
         BankNominalCode.Initialise()
 
         PopulateDetails()
-        '16/07/06 Added to resolve problems with opening balances GL038
+        '16/07/06 Added to resolve problems with opening balances
         If m_BankAccount Is Nothing = False Then
             ' Records the nominal account as it was on opening, before the picker can replace it
             ' through HaveNewNominalID.
