@@ -132,7 +132,7 @@ Public Class ReportSelectOptions
                     End If
                     success = True
                     ' Ledgers get a leading flag before the period flag. For the current period
-                    ' that flag is always False; for other choices it follows rbAll (see 259).
+                    ' that flag is always False; for other choices it follows rbAll (below).
                     ' History reports get no such flag, so their items start one place earlier.
                     If formType = ReportType.Cust_Ledger Or formType = ReportType.Supp_Ledger Then DatesColl.Add((False), Nothing, Nothing, Nothing)
                 Else
@@ -264,8 +264,8 @@ Public Class ReportSelectOptions
                 If dtblFromDates.Rows.Count > 0 Then
                     RepView = New ReportViewer
                     DatesColl.Add((dtblFromDates))
-                    ' This list was filtered in step with the table (see 777), so both hold the
-                    ' same remittances in the same order.
+                    ' CreateRemittanceDataTable filtered this list in step with the table, so both
+                    ' hold the same remittances in the same order.
                     DatesColl.Add((suppRemittances))
                 Else
                     noneToReport = True
@@ -412,7 +412,7 @@ Public Class ReportSelectOptions
                     End If
                     m_oForms.CreateForm(RepView, "Generic", sListTitle, CType(1, Financials.Win.WinManager.GenericForm.genTabs), CType(999, Financials.Win.WinManager.GenericForm.genTabs), "NO GUID", CType(0, SME.DuplicateFormTypes))
                 Case ReportType.Sales_Turnover, ReportType.Purchase_Turnover
-                    ' Collections are 1-based. Item 5 is the period label added at 434-456, after
+                    ' Collections are 1-based. Item 5 is the period label added in the turnover case, after
                     ' the contact type, minimum value, sort key and category list. "Date Range"
                     ' and "Period Range" both end in "Range" and pick the range report. Keep those
                     ' labels and that order in step.
@@ -541,7 +541,8 @@ Public Class ReportSelectOptions
 
     ''' <summary>
     ''' Adds the contact IDs ticked in the grid. Nothing is added when Print All is chosen; the
-    ''' filters at 767 and 846 treat an empty collection as all contacts.
+    ''' filters in CreateRemittanceDataTable and CreateStatementDataSet treat an empty collection
+    ''' as all contacts.
     ''' </summary>
     Private Sub CreateContactCollection(ByRef ContactColl As Collection)
         Dim gridRow As Infragistics.Win.UltraWinGrid.UltraGridRow
@@ -789,8 +790,8 @@ Public Class ReportSelectOptions
         Dim delInvoice As Boolean
 
         i = 0
-        ' As at 763, i advances only when an invoice is kept, because RemoveAt shifts the next one
-        ' into position i.
+        ' As in CreateRemittanceDataTable, i advances only when an invoice is kept, because
+        ' RemoveAt shifts the next one into position i.
         Do Until i = invoiceList.Count
 
             scInvoice = CType(invoiceList.Item(i), BRAROZO.SME.Invoice.cSalesInvoice)
