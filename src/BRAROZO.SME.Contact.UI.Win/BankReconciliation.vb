@@ -847,8 +847,8 @@ Public Class BankReconciliation
 
                 'display the screen
                 m_oForms.CreateForm(viewerControl, "Generic", _
-                    "Bank Reconcile Report", CType(1, BRAROZO.SME.Financials.Win.WinManager.GenericForm.genTabs), CType(999, BRAROZO.SME.Financials.Win.WinManager.GenericForm.genTabs), _
-                    "NO GUID", CType(0, BRAROZO.SME.DuplicateFormTypes))
+                    "Bank Reconcile Report", BRAROZO.SME.Financials.Win.WinManager.GenericForm.genTabs.Advanced, BRAROZO.SME.Financials.Win.WinManager.GenericForm.genTabs.ShowAllTabs, _
+                    "NO GUID", BRAROZO.SME.DuplicateFormTypes.None)
 
             End If
 

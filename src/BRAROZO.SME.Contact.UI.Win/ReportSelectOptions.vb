@@ -376,30 +376,30 @@ Public Class ReportSelectOptions
             Select Case formType
                 Case ReportType.Cust_Ledger
                     RepView.nReportType = ReportViewer.eReportType.Customer_Ledger
-                    m_oForms.CreateForm(RepView, "Generic", "Sales Ledger", CType(1, Financials.Win.WinManager.GenericForm.genTabs), CType(999, Financials.Win.WinManager.GenericForm.genTabs), "NO GUID", CType(0, SME.DuplicateFormTypes))
+                    m_oForms.CreateForm(RepView, "Generic", "Sales Ledger", Financials.Win.WinManager.GenericForm.genTabs.Advanced, Financials.Win.WinManager.GenericForm.genTabs.ShowAllTabs, "NO GUID", SME.DuplicateFormTypes.None)
                 Case ReportType.Supp_Ledger
                     RepView.nReportType = ReportViewer.eReportType.Supplier_Ledger
-                    m_oForms.CreateForm(RepView, "Generic", "Purchase Ledger", CType(1, Financials.Win.WinManager.GenericForm.genTabs), CType(999, Financials.Win.WinManager.GenericForm.genTabs), "NO GUID", CType(0, SME.DuplicateFormTypes))
+                    m_oForms.CreateForm(RepView, "Generic", "Purchase Ledger", Financials.Win.WinManager.GenericForm.genTabs.Advanced, Financials.Win.WinManager.GenericForm.genTabs.ShowAllTabs, "NO GUID", SME.DuplicateFormTypes.None)
                 Case ReportType.Cust_Statement
                     RepView.nReportType = ReportViewer.eReportType.Customer_Statements
-                    m_oForms.CreateForm(RepView, "Generic", "Sales Statement", CType(1, Financials.Win.WinManager.GenericForm.genTabs), CType(999, Financials.Win.WinManager.GenericForm.genTabs), "NO GUID", CType(0, SME.DuplicateFormTypes))
+                    m_oForms.CreateForm(RepView, "Generic", "Sales Statement", Financials.Win.WinManager.GenericForm.genTabs.Advanced, Financials.Win.WinManager.GenericForm.genTabs.ShowAllTabs, "NO GUID", SME.DuplicateFormTypes.None)
                 Case ReportType.Supp_Remiitance
                     RepView.nReportType = ReportViewer.eReportType.Supplier_Remittances
-                    m_oForms.CreateForm(RepView, "Generic", "Purchase Remittance", CType(1, Financials.Win.WinManager.GenericForm.genTabs), CType(999, Financials.Win.WinManager.GenericForm.genTabs), "NO GUID", CType(0, SME.DuplicateFormTypes))
+                    m_oForms.CreateForm(RepView, "Generic", "Purchase Remittance", Financials.Win.WinManager.GenericForm.genTabs.Advanced, Financials.Win.WinManager.GenericForm.genTabs.ShowAllTabs, "NO GUID", SME.DuplicateFormTypes.None)
                 Case ReportType.Cust_History
                     RepView.nReportType = ReportViewer.eReportType.Customer_History
-                    m_oForms.CreateForm(RepView, "Generic", "Customer History", CType(1, Financials.Win.WinManager.GenericForm.genTabs), CType(999, Financials.Win.WinManager.GenericForm.genTabs), "NO GUID", CType(0, SME.DuplicateFormTypes))
+                    m_oForms.CreateForm(RepView, "Generic", "Customer History", Financials.Win.WinManager.GenericForm.genTabs.Advanced, Financials.Win.WinManager.GenericForm.genTabs.ShowAllTabs, "NO GUID", SME.DuplicateFormTypes.None)
 
                 Case ReportType.Supp_History
                     RepView.nReportType = ReportViewer.eReportType.Supplier_History
-                    m_oForms.CreateForm(RepView, "Generic", "Supplier History", CType(1, Financials.Win.WinManager.GenericForm.genTabs), CType(999, Financials.Win.WinManager.GenericForm.genTabs), "NO GUID", CType(0, SME.DuplicateFormTypes))
+                    m_oForms.CreateForm(RepView, "Generic", "Supplier History", Financials.Win.WinManager.GenericForm.genTabs.Advanced, Financials.Win.WinManager.GenericForm.genTabs.ShowAllTabs, "NO GUID", SME.DuplicateFormTypes.None)
                 Case ReportType.Cust_List
                     RepView.nReportType = ReportViewer.eReportType.Customer_List
-                    m_oForms.CreateForm(RepView, "Generic", "Customer List", CType(1, Financials.Win.WinManager.GenericForm.genTabs), CType(999, Financials.Win.WinManager.GenericForm.genTabs), "NO GUID", CType(0, SME.DuplicateFormTypes))
+                    m_oForms.CreateForm(RepView, "Generic", "Customer List", Financials.Win.WinManager.GenericForm.genTabs.Advanced, Financials.Win.WinManager.GenericForm.genTabs.ShowAllTabs, "NO GUID", SME.DuplicateFormTypes.None)
 
                 Case ReportType.Supp_List
                     RepView.nReportType = ReportViewer.eReportType.Supplier_List
-                    m_oForms.CreateForm(RepView, "Generic", "Supplier List", CType(1, Financials.Win.WinManager.GenericForm.genTabs), CType(999, Financials.Win.WinManager.GenericForm.genTabs), "NO GUID", CType(0, SME.DuplicateFormTypes))
+                    m_oForms.CreateForm(RepView, "Generic", "Supplier List", Financials.Win.WinManager.GenericForm.genTabs.Advanced, Financials.Win.WinManager.GenericForm.genTabs.ShowAllTabs, "NO GUID", SME.DuplicateFormTypes.None)
 
 
                 Case ReportType.Cust_List_Detailed, ReportType.Supp_List_Detailed
@@ -410,7 +410,7 @@ Public Class ReportSelectOptions
                     Else
                         RepView.nReportType = ReportViewer.eReportType.SupplierListDetailed
                     End If
-                    m_oForms.CreateForm(RepView, "Generic", sListTitle, CType(1, Financials.Win.WinManager.GenericForm.genTabs), CType(999, Financials.Win.WinManager.GenericForm.genTabs), "NO GUID", CType(0, SME.DuplicateFormTypes))
+                    m_oForms.CreateForm(RepView, "Generic", sListTitle, Financials.Win.WinManager.GenericForm.genTabs.Advanced, Financials.Win.WinManager.GenericForm.genTabs.ShowAllTabs, "NO GUID", SME.DuplicateFormTypes.None)
                 Case ReportType.Sales_Turnover, ReportType.Purchase_Turnover
                     ' Collections are 1-based. Item 5 is the period label added in the turnover case, after
                     ' the contact type, minimum value, sort key and category list. "Date Range"
@@ -421,13 +421,13 @@ Public Class ReportSelectOptions
                     Else
                         RepView.nReportType = ReportViewer.eReportType.Turnover
                     End If
-                    m_oForms.CreateForm(RepView, "Generic", "Turnover", CType(1, Financials.Win.WinManager.GenericForm.genTabs), CType(999, Financials.Win.WinManager.GenericForm.genTabs), "NO GUID", CType(0, SME.DuplicateFormTypes))
+                    m_oForms.CreateForm(RepView, "Generic", "Turnover", Financials.Win.WinManager.GenericForm.genTabs.Advanced, Financials.Win.WinManager.GenericForm.genTabs.ShowAllTabs, "NO GUID", SME.DuplicateFormTypes.None)
                 Case ReportType.Aged_Debtors, ReportType.Aged_Creditors
                     RepView.nReportType = ReportViewer.eReportType.AgedDebtorsCreditors
                     ' Both aged reports use the AgedDebtorsCreditors report type. Debtor or creditor is
                     ' told apart only by item 1 ("Debtor" or "Creditor"), which also gives the
                     ' title, e.g. "Aged Creditor".
-                    m_oForms.CreateForm(RepView, "Generic", "Aged " & CStr(DatesColl.Item(1)), CType(1, Financials.Win.WinManager.GenericForm.genTabs), CType(999, Financials.Win.WinManager.GenericForm.genTabs), "NO GUID", CType(0, SME.DuplicateFormTypes))
+                    m_oForms.CreateForm(RepView, "Generic", "Aged " & CStr(DatesColl.Item(1)), Financials.Win.WinManager.GenericForm.genTabs.Advanced, Financials.Win.WinManager.GenericForm.genTabs.ShowAllTabs, "NO GUID", SME.DuplicateFormTypes.None)
             End Select
         Else
             ' Only statements and remittances can set noneToReport, so these are the only titles
