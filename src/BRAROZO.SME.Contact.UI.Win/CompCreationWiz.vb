@@ -1870,39 +1870,39 @@ Public Class CompCreationWiz
                     ' One cDefaults object is reused, with Type, IsNew and SubType set before
                     ' every Save. Type is 1 for customers, 2 for suppliers, 3 for stock and 4 for
                     ' invoices; SubType picks the setting.
-                    oDefaults.Type = 1
+                    oDefaults.Type = BRAROZO.SME.DefaultsType.Customer
                     oDefaults.IsNew = False
-                    oDefaults.SubType = 5
+                    oDefaults.SubType = BRAROZO.SME.DefaultsSubType.DefaultCat1
                     oDefaults.DefaultValue = GetValueFromIniFile(sSection, "Cat 1", sDataPath)
                     oDefaults.Save()
 
-                    oDefaults.Type = 1
+                    oDefaults.Type = BRAROZO.SME.DefaultsType.Customer
                     oDefaults.IsNew = False
-                    oDefaults.SubType = 6
+                    oDefaults.SubType = BRAROZO.SME.DefaultsSubType.DefaultCat2
                     oDefaults.DefaultValue = GetValueFromIniFile(sSection, "Cat 2", sDataPath)
                     oDefaults.Save()
 
-                    oDefaults.Type = 1
+                    oDefaults.Type = BRAROZO.SME.DefaultsType.Customer
                     oDefaults.IsNew = False
-                    oDefaults.SubType = 8
+                    oDefaults.SubType = BRAROZO.SME.DefaultsSubType.DefaultPSDisc
                     oDefaults.DefaultValue = GetValueFromIniFile(sSection, "PS Disc", sDataPath)
                     oDefaults.Save()
 
-                    oDefaults.Type = 1
+                    oDefaults.Type = BRAROZO.SME.DefaultsType.Customer
                     oDefaults.IsNew = False
-                    oDefaults.SubType = 9
+                    oDefaults.SubType = BRAROZO.SME.DefaultsSubType.DefaultEECCode
                     oDefaults.DefaultValue = GetValueFromIniFile(sSection, "EC Code", sDataPath)
                     oDefaults.Save()
 
-                    oDefaults.Type = 1
+                    oDefaults.Type = BRAROZO.SME.DefaultsType.Customer
                     oDefaults.IsNew = False
-                    oDefaults.SubType = 2
+                    oDefaults.SubType = BRAROZO.SME.DefaultsSubType.DefaultNominal
                     oDefaults.DefaultValue = GetValueFromIniFile(sSection, "Nom Code", sDataPath)
                     oDefaults.Save()
 
-                    oDefaults.Type = 1
+                    oDefaults.Type = BRAROZO.SME.DefaultsType.Customer
                     oDefaults.IsNew = False
-                    oDefaults.SubType = 10
+                    oDefaults.SubType = BRAROZO.SME.DefaultsSubType.DefaultCreditLimit
                     oDefaults.DefaultValue = GetValueFromIniFile(sSection, "Credit Limit", sDataPath)
                     oDefaults.Save()
 
@@ -1911,33 +1911,33 @@ Public Class CompCreationWiz
                 'Loading the supplier defaults...
                 sSection = "Supplier Defaults " & CompanyNumber.ToString
                 If CheckSectionExistsInIniFile(sSection, sDataPath) Then
-                    oDefaults.Type = 2
+                    oDefaults.Type = BRAROZO.SME.DefaultsType.Supplier
                     oDefaults.IsNew = False
-                    oDefaults.SubType = 5
+                    oDefaults.SubType = BRAROZO.SME.DefaultsSubType.DefaultCat1
                     oDefaults.DefaultValue = GetValueFromIniFile(sSection, "Cat 1", sDataPath)
                     oDefaults.Save()
 
-                    oDefaults.Type = 2
+                    oDefaults.Type = BRAROZO.SME.DefaultsType.Supplier
                     oDefaults.IsNew = False
-                    oDefaults.SubType = 6
+                    oDefaults.SubType = BRAROZO.SME.DefaultsSubType.DefaultCat2
                     oDefaults.DefaultValue = GetValueFromIniFile(sSection, "Cat 2", sDataPath)
                     oDefaults.Save()
 
-                    oDefaults.Type = 2
+                    oDefaults.Type = BRAROZO.SME.DefaultsType.Supplier
                     oDefaults.IsNew = False
-                    oDefaults.SubType = 9
+                    oDefaults.SubType = BRAROZO.SME.DefaultsSubType.DefaultEECCode
                     oDefaults.DefaultValue = GetValueFromIniFile(sSection, "EC Code", sDataPath)
                     oDefaults.Save()
 
-                    oDefaults.Type = 2
+                    oDefaults.Type = BRAROZO.SME.DefaultsType.Supplier
                     oDefaults.IsNew = False
-                    oDefaults.SubType = 2
+                    oDefaults.SubType = BRAROZO.SME.DefaultsSubType.DefaultNominal
                     oDefaults.DefaultValue = GetValueFromIniFile(sSection, "Nom Code", sDataPath)
                     oDefaults.Save()
 
-                    oDefaults.Type = 2
+                    oDefaults.Type = BRAROZO.SME.DefaultsType.Supplier
                     oDefaults.IsNew = False
-                    oDefaults.SubType = 10
+                    oDefaults.SubType = BRAROZO.SME.DefaultsSubType.DefaultCreditLimit
                     oDefaults.DefaultValue = GetValueFromIniFile(sSection, "Credit Limit", sDataPath)
                     oDefaults.Save()
 
@@ -1947,27 +1947,27 @@ Public Class CompCreationWiz
                 sSection = "Stock Defaults " & CompanyNumber.ToString
                 If CheckSectionExistsInIniFile(sSection, sDataPath) Then
 
-                    oDefaults.Type = 3
+                    oDefaults.Type = BRAROZO.SME.DefaultsType.STK
                     oDefaults.IsNew = False
-                    oDefaults.SubType = 7
+                    oDefaults.SubType = BRAROZO.SME.DefaultsSubType.STKCAT
                     oDefaults.DefaultValue = GetValueFromIniFile(sSection, "Category", sDataPath)
                     oDefaults.Save()
 
-                    oDefaults.Type = 3
+                    oDefaults.Type = BRAROZO.SME.DefaultsType.STK
                     oDefaults.IsNew = False
-                    oDefaults.SubType = 2
+                    oDefaults.SubType = BRAROZO.SME.DefaultsSubType.STKACCT
                     oDefaults.DefaultValue = GetValueFromIniFile(sSection, "Nominal Code", sDataPath)
                     oDefaults.Save()
 
-                    oDefaults.Type = 3
+                    oDefaults.Type = BRAROZO.SME.DefaultsType.STK
                     oDefaults.IsNew = False
-                    oDefaults.SubType = 11
+                    oDefaults.SubType = BRAROZO.SME.DefaultsSubType.STKQTYDP
                     oDefaults.DefaultValue = GetValueFromIniFile(sSection, "DP Quantity", sDataPath)
                     oDefaults.Save()
 
-                    oDefaults.Type = 3
+                    oDefaults.Type = BRAROZO.SME.DefaultsType.STK
                     oDefaults.IsNew = False
-                    oDefaults.SubType = 12
+                    oDefaults.SubType = BRAROZO.SME.DefaultsSubType.STKVALDP
                     oDefaults.DefaultValue = GetValueFromIniFile(sSection, "DP Prices", sDataPath)
                     oDefaults.Save()
                 End If
@@ -1977,15 +1977,15 @@ Public Class CompCreationWiz
 
 
                 If CheckSectionExistsInIniFile(sSection, sDataPath) Then
-                    oDefaults.Type = 4
+                    oDefaults.Type = BRAROZO.SME.DefaultsType.Invoice
                     oDefaults.IsNew = False
-                    oDefaults.SubType = 15
+                    oDefaults.SubType = BRAROZO.SME.DefaultsSubType.Invoice_Trading_Narrative
                     oDefaults.DefaultValue = GetValueFromIniFile(sSection, "Narrative", sDataPath)
                     oDefaults.Save()
 
-                    oDefaults.Type = 4
+                    oDefaults.Type = BRAROZO.SME.DefaultsType.Invoice
                     oDefaults.IsNew = False
-                    oDefaults.SubType = 16
+                    oDefaults.SubType = BRAROZO.SME.DefaultsSubType.Invoice_Trading_Type
                     oDefaults.DefaultValue = GetValueFromIniFile(sSection, "Invoice Type", sDataPath)
                     oDefaults.Save()
 
