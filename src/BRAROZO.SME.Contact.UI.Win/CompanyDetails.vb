@@ -141,7 +141,7 @@ Partial Public Class CompanyDetails
             ' checked only when txtVatRegNo is validated, not when the EC code changes. An empty
             ' VAT number is always accepted.
             If objFunctions.ValidateVATCode(sVatRegNo, ucmbEECCodes.Text) = False Then
-                MsgBox("The VAT number you entered is not valid for the country selected", 64, "Invalid VAT Number")
+                MsgBox("The VAT number you entered is not valid for the country selected", MsgBoxStyle.Information, "Invalid VAT Number")
                 txtVatRegNo.Focus()
                 StopProcesses()
             Else
@@ -502,7 +502,7 @@ Partial Public Class CompanyDetails
             ' The warning icon is shown only while the modal message box is open. A name made only
             ' of spaces passes this check.
             Me.CompanyNameWarning.Visible = True
-            MsgBox("Company name must not be blank.  Please enter a valid company name.", 64, "Company Name Required")
+            MsgBox("Company name must not be blank.  Please enter a valid company name.", MsgBoxStyle.Information, "Company Name Required")
             Me.CompanyNameWarning.Visible = False
             txtCompanyName.Focus()
             Exit Sub
