@@ -635,8 +635,8 @@ Partial Public Class BankAccounts
 
             ' Post a bank booking associated with this bank account.
             If AppEngine.PostJournalEntries(oJournalList, False) = 1 Then
-                MessageBox.Show("An Opening Balance cannot be posted to a closed period." & Chr(13) & _
-                                Chr(10) & "Please change the Transaction Date.", _
+                MessageBox.Show("An Opening Balance cannot be posted to a closed period." & vbCrLf & _
+                                "Please change the Transaction Date.", _
                                 "Closed Period", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Else
                 AppEngine.LookupCodes.Counters.BankCount = AppEngine.LookupCodes.Counters.BankCount + 1
@@ -1318,7 +1318,7 @@ Partial Public Class BankAccounts
                             ' account is refused.
                             If oNominalAccount.AnalysisCode.Trim = Me.NominalCodes.ucmbNominalCodes.Text.Trim Then
                                 If oNominalAccount.Assigned = True Then
-                                    MessageBox.Show("This Nominal Account is already in use." & Chr(13) & Chr(10) & _
+                                    MessageBox.Show("This Nominal Account is already in use." & vbCrLf & _
                                                    "Please enter another Nominal Account.", _
                                                    "Nominal Account In Use", MessageBoxButtons.OK, _
                                                    MessageBoxIcon.Warning)
@@ -1348,7 +1348,7 @@ Partial Public Class BankAccounts
                             oAccount.IsNew = True
 
                             If Me.checkForDuplicates(oAccount) Then
-                                MessageBox.Show("This is a duplicate Nominal Account Code." & Chr(13) & Chr(10) & _
+                                MessageBox.Show("This is a duplicate Nominal Account Code." & vbCrLf & _
                                                "Please enter another code.", _
                                                "Duplicate Nominal Account", MessageBoxButtons.OK, MessageBoxIcon.Warning)
 

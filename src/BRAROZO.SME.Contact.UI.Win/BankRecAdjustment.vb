@@ -128,7 +128,7 @@ Partial Public Class BankRecAdjustment
 								' is refreshed, and the dialog stays open with the date focused so
 								' it can be changed.
 								If nReversed = 1 Then
-									MessageBox.Show("An Adjustment cannot be posted to a closed period." & ChrW(13) & ChrW(10) & "Please change the Transaction Date.", "Closed Period", MessageBoxButtons.OK, MessageBoxIcon.Error)
+									MessageBox.Show("An Adjustment cannot be posted to a closed period." & vbCrLf & "Please change the Transaction Date.", "Closed Period", MessageBoxButtons.OK, MessageBoxIcon.Error)
 									dtpAdjustmentDate.Focus()
 									Exit Sub
 								Else
