@@ -488,7 +488,7 @@ Partial Public Class pContactDetails
         Dim m_custCon As cCustomer
         Dim m_suppCon As cSupplier
         Dim oCusCon As cCustomer
-        Dim m_ECCode As cECCode
+        Dim oECCode As cECCode
 
         If m_oForms Is Nothing Then
             Exit Function
@@ -541,14 +541,14 @@ Partial Public Class pContactDetails
             If Not m_BObject.EECCode Is Nothing Then
                 ' Without an appEngine the object gets a freshly constructed cECCode instead of a
                 ' lookup of the combo text.
-                m_ECCode = New cECCode(m_ConnectionString)
+                oECCode = New cECCode(m_ConnectionString)
                 If Not m_AppEngine Is Nothing Then
                     ' The combo text is trimmed so surrounding spaces do not change which code is
                     ' looked up.
-                    m_ECCode = m_AppEngine.GetEuroCode(ucmbEECCode.Text.Trim)
+                    oECCode = m_AppEngine.GetEuroCode(ucmbEECCode.Text.Trim)
                 End If
 
-                m_BObject.EECCode = m_ECCode
+                m_BObject.EECCode = oECCode
 
             End If
         End If
