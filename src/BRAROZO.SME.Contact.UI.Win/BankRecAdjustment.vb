@@ -107,7 +107,6 @@ Partial Public Class BankRecAdjustment
 		Dim cashbook As New cBank(connectionString)
 
 		If Not vatCode Is Nothing Then
-			'v1.1.0.2 22/04/2005 - SR SUPP108
 			If vatCode.Code.Trim.Length > 0 Then
 				' A VAT code of "0" is rejected as not valid, the same as a blank code.
 				If vatCode.Code.Trim <> "0" Then
@@ -129,18 +128,15 @@ Partial Public Class BankRecAdjustment
 								' is refreshed, and the dialog stays open with the date focused so
 								' it can be changed.
 								If nReversed = 1 Then
-									MessageBox.Show("An Adjustment cannot be posted to a closed period." & ChrW(13) & ChrW(10) & "Please change the Transaction Date.", "Closed Period", MessageBoxButtons.OK, MessageBoxIcon.Error)
+									MessageBox.Show("An Adjustment cannot be posted to a closed period." & vbCrLf & "Please change the Transaction Date.", "Closed Period", MessageBoxButtons.OK, MessageBoxIcon.Error)
 									dtpAdjustmentDate.Focus()
 									Exit Sub
 								Else
 									m_Events.FireBankRecRefreshList()
 									m_Events.FireNominalListViewRefresh()
-									'v1.4.0.1 26/04/2006 - Bug W0044
 									m_Events.FireNomTransGridUpdateEvent()
-									' v1.3.0.1 18/07/2005 - CR/SUPP115
 									m_Events.FireUpdateBalanceNow()
 
-                  'v1.4.0.0 04/07/2005 - CR029 - Streamlined Banks
                   Dim list As New cBankList
                   Dim nBankID As Integer = bankAccount.ContactID
                   list.Populate(connectionString, nBankID)

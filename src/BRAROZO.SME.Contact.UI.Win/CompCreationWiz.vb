@@ -283,7 +283,7 @@ Public Class CompCreationWiz
         Me.ParentForm.AcceptButton = btnNextFinish
         Me.ParentForm.CancelButton = btnCancel
 
-        'IRISBK-680: 14/10/2009: Passwords limited to 8 characters
+        'Passwords limited to 8 characters
         txtNomPassword.MaxLength = 8
         txtDBPassword.MaxLength = 8
         txtNomPasswordConfirm.MaxLength = 8
@@ -1370,7 +1370,6 @@ Public Class CompCreationWiz
             ' Step 2 needs a company type, a period schedule and a non-empty end date. On failure
             ' it shows one message, moves focus to the first missing group and returns False.
             Case (m_StepCounter = 2)
-                'IRISBK-957: BK:Company Creation:'Next' button enabled even if the mandatory fields are left blank
                 If (rbLimited.Checked = True Or rbPartnerSoleTrader.Checked = True) And _
                 (rbQuarterly.Checked = True Or rbLunarMonthly.Checked = True Or rbAnnually.Checked = True Or rbMonthly.Checked = True) And _
                 (Not dtpPeriodEnd.Text = "") Then
@@ -1572,7 +1571,6 @@ Public Class CompCreationWiz
         cbMonth.Items.Add("November")
         cbMonth.Items.Add("December")
 
-        'IRISBK-1093: BK:Company Wizard: Change in System date is not reflected in cbMonth and cbYear 
         RemoveHandler cbMonth.TextChanged, AddressOf Me.cbMonth_TextChanged
         ' Handlers are off while the current month is preselected, so no period end or period list
         ' is computed before Load finishes.
@@ -1654,7 +1652,6 @@ Public Class CompCreationWiz
             cbYear.Items.Add(CStr(i))
         Next
 
-        'IRISBK-1093: BK:Company Wizard: Change in System date is not reflected in cbMonth and cbYear 
         RemoveHandler cbYear.SelectedIndexChanged, AddressOf Me.cbYear_SelectedIndexChanged
         RemoveHandler cbYear.TextChanged, AddressOf Me.cbYear_TextChanged
         cbYear.SelectedIndex = cbYear.Items.IndexOf(CStr(Date.Now.Year))
@@ -1830,7 +1827,6 @@ Public Class CompCreationWiz
     End Sub
 
     Private Sub dtpPeriodEnd_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles dtpPeriodEnd.KeyDown
-        'IRISBK-897: BK:Company Creation:If blank data is entered in Company Period Duration,focus should go to Monthly radiobutton
         'On tab key, dtpPeriodEnd should be blank and focus should go to Monthly radiobutton
         If e.KeyCode.Equals(Keys.Tab) = True Then
             ' Tab with an unreadable date shows a message and returns focus to the picker.
@@ -1874,39 +1870,39 @@ Public Class CompCreationWiz
                     ' One cDefaults object is reused, with Type, IsNew and SubType set before
                     ' every Save. Type is 1 for customers, 2 for suppliers, 3 for stock and 4 for
                     ' invoices; SubType picks the setting.
-                    oDefaults.Type = 1
+                    oDefaults.Type = BRAROZO.SME.DefaultsType.Customer
                     oDefaults.IsNew = False
-                    oDefaults.SubType = 5
+                    oDefaults.SubType = BRAROZO.SME.DefaultsSubType.DefaultCat1
                     oDefaults.DefaultValue = GetValueFromIniFile(sSection, "Cat 1", sDataPath)
                     oDefaults.Save()
 
-                    oDefaults.Type = 1
+                    oDefaults.Type = BRAROZO.SME.DefaultsType.Customer
                     oDefaults.IsNew = False
-                    oDefaults.SubType = 6
+                    oDefaults.SubType = BRAROZO.SME.DefaultsSubType.DefaultCat2
                     oDefaults.DefaultValue = GetValueFromIniFile(sSection, "Cat 2", sDataPath)
                     oDefaults.Save()
 
-                    oDefaults.Type = 1
+                    oDefaults.Type = BRAROZO.SME.DefaultsType.Customer
                     oDefaults.IsNew = False
-                    oDefaults.SubType = 8
+                    oDefaults.SubType = BRAROZO.SME.DefaultsSubType.DefaultPSDisc
                     oDefaults.DefaultValue = GetValueFromIniFile(sSection, "PS Disc", sDataPath)
                     oDefaults.Save()
 
-                    oDefaults.Type = 1
+                    oDefaults.Type = BRAROZO.SME.DefaultsType.Customer
                     oDefaults.IsNew = False
-                    oDefaults.SubType = 9
+                    oDefaults.SubType = BRAROZO.SME.DefaultsSubType.DefaultEECCode
                     oDefaults.DefaultValue = GetValueFromIniFile(sSection, "EC Code", sDataPath)
                     oDefaults.Save()
 
-                    oDefaults.Type = 1
+                    oDefaults.Type = BRAROZO.SME.DefaultsType.Customer
                     oDefaults.IsNew = False
-                    oDefaults.SubType = 2
+                    oDefaults.SubType = BRAROZO.SME.DefaultsSubType.DefaultNominal
                     oDefaults.DefaultValue = GetValueFromIniFile(sSection, "Nom Code", sDataPath)
                     oDefaults.Save()
 
-                    oDefaults.Type = 1
+                    oDefaults.Type = BRAROZO.SME.DefaultsType.Customer
                     oDefaults.IsNew = False
-                    oDefaults.SubType = 10
+                    oDefaults.SubType = BRAROZO.SME.DefaultsSubType.DefaultCreditLimit
                     oDefaults.DefaultValue = GetValueFromIniFile(sSection, "Credit Limit", sDataPath)
                     oDefaults.Save()
 
@@ -1915,33 +1911,33 @@ Public Class CompCreationWiz
                 'Loading the supplier defaults...
                 sSection = "Supplier Defaults " & CompanyNumber.ToString
                 If CheckSectionExistsInIniFile(sSection, sDataPath) Then
-                    oDefaults.Type = 2
+                    oDefaults.Type = BRAROZO.SME.DefaultsType.Supplier
                     oDefaults.IsNew = False
-                    oDefaults.SubType = 5
+                    oDefaults.SubType = BRAROZO.SME.DefaultsSubType.DefaultCat1
                     oDefaults.DefaultValue = GetValueFromIniFile(sSection, "Cat 1", sDataPath)
                     oDefaults.Save()
 
-                    oDefaults.Type = 2
+                    oDefaults.Type = BRAROZO.SME.DefaultsType.Supplier
                     oDefaults.IsNew = False
-                    oDefaults.SubType = 6
+                    oDefaults.SubType = BRAROZO.SME.DefaultsSubType.DefaultCat2
                     oDefaults.DefaultValue = GetValueFromIniFile(sSection, "Cat 2", sDataPath)
                     oDefaults.Save()
 
-                    oDefaults.Type = 2
+                    oDefaults.Type = BRAROZO.SME.DefaultsType.Supplier
                     oDefaults.IsNew = False
-                    oDefaults.SubType = 9
+                    oDefaults.SubType = BRAROZO.SME.DefaultsSubType.DefaultEECCode
                     oDefaults.DefaultValue = GetValueFromIniFile(sSection, "EC Code", sDataPath)
                     oDefaults.Save()
 
-                    oDefaults.Type = 2
+                    oDefaults.Type = BRAROZO.SME.DefaultsType.Supplier
                     oDefaults.IsNew = False
-                    oDefaults.SubType = 2
+                    oDefaults.SubType = BRAROZO.SME.DefaultsSubType.DefaultNominal
                     oDefaults.DefaultValue = GetValueFromIniFile(sSection, "Nom Code", sDataPath)
                     oDefaults.Save()
 
-                    oDefaults.Type = 2
+                    oDefaults.Type = BRAROZO.SME.DefaultsType.Supplier
                     oDefaults.IsNew = False
-                    oDefaults.SubType = 10
+                    oDefaults.SubType = BRAROZO.SME.DefaultsSubType.DefaultCreditLimit
                     oDefaults.DefaultValue = GetValueFromIniFile(sSection, "Credit Limit", sDataPath)
                     oDefaults.Save()
 
@@ -1951,27 +1947,27 @@ Public Class CompCreationWiz
                 sSection = "Stock Defaults " & CompanyNumber.ToString
                 If CheckSectionExistsInIniFile(sSection, sDataPath) Then
 
-                    oDefaults.Type = 3
+                    oDefaults.Type = BRAROZO.SME.DefaultsType.STK
                     oDefaults.IsNew = False
-                    oDefaults.SubType = 7
+                    oDefaults.SubType = BRAROZO.SME.DefaultsSubType.STKCAT
                     oDefaults.DefaultValue = GetValueFromIniFile(sSection, "Category", sDataPath)
                     oDefaults.Save()
 
-                    oDefaults.Type = 3
+                    oDefaults.Type = BRAROZO.SME.DefaultsType.STK
                     oDefaults.IsNew = False
-                    oDefaults.SubType = 2
+                    oDefaults.SubType = BRAROZO.SME.DefaultsSubType.STKACCT
                     oDefaults.DefaultValue = GetValueFromIniFile(sSection, "Nominal Code", sDataPath)
                     oDefaults.Save()
 
-                    oDefaults.Type = 3
+                    oDefaults.Type = BRAROZO.SME.DefaultsType.STK
                     oDefaults.IsNew = False
-                    oDefaults.SubType = 11
+                    oDefaults.SubType = BRAROZO.SME.DefaultsSubType.STKQTYDP
                     oDefaults.DefaultValue = GetValueFromIniFile(sSection, "DP Quantity", sDataPath)
                     oDefaults.Save()
 
-                    oDefaults.Type = 3
+                    oDefaults.Type = BRAROZO.SME.DefaultsType.STK
                     oDefaults.IsNew = False
-                    oDefaults.SubType = 12
+                    oDefaults.SubType = BRAROZO.SME.DefaultsSubType.STKVALDP
                     oDefaults.DefaultValue = GetValueFromIniFile(sSection, "DP Prices", sDataPath)
                     oDefaults.Save()
                 End If
@@ -1981,15 +1977,15 @@ Public Class CompCreationWiz
 
 
                 If CheckSectionExistsInIniFile(sSection, sDataPath) Then
-                    oDefaults.Type = 4
+                    oDefaults.Type = BRAROZO.SME.DefaultsType.Invoice
                     oDefaults.IsNew = False
-                    oDefaults.SubType = 15
+                    oDefaults.SubType = BRAROZO.SME.DefaultsSubType.Invoice_Trading_Narrative
                     oDefaults.DefaultValue = GetValueFromIniFile(sSection, "Narrative", sDataPath)
                     oDefaults.Save()
 
-                    oDefaults.Type = 4
+                    oDefaults.Type = BRAROZO.SME.DefaultsType.Invoice
                     oDefaults.IsNew = False
-                    oDefaults.SubType = 16
+                    oDefaults.SubType = BRAROZO.SME.DefaultsSubType.Invoice_Trading_Type
                     oDefaults.DefaultValue = GetValueFromIniFile(sSection, "Invoice Type", sDataPath)
                     oDefaults.Save()
 

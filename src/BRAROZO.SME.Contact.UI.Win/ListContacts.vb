@@ -1761,7 +1761,7 @@ Public Class ListContacts
 
                 ' The manager's Toolbars collection was just cleared, so a new toolbar is added
                 ' under the old key and replaces the field.
-                uToolbar = uToolbarManager.Toolbars.AddToolbar(CType(uToolbar.Key, String))
+                uToolbar = uToolbarManager.Toolbars.AddToolbar(uToolbar.Key)
 
                 ' The manager is docked to this control to host the popup, and the toolbar itself
                 ' is kept hidden so only the popup menu appears.
@@ -1779,7 +1779,7 @@ Public Class ListContacts
                 uToolbarManager.Tools.Add(uContextMenu)
 
                 'Add the Context Menu tool to the Toolbar.
-                uToolbar.Tools.AddTool(CType(uContextMenu.Key, String))
+                uToolbar.Tools.AddTool(uContextMenu.Key)
 
                 '-- Get the mouse location
                 Dim mContact As New cContact(m_ConnectionString)
@@ -1876,7 +1876,7 @@ Public Class ListContacts
                     ' manager already holds.
                     If Not oButton Is Nothing Then
                         uToolbarManager.Tools.Add(oButton)
-                        uContextMenu.Tools.AddTool(CType(oButton.Key, String))
+                        uContextMenu.Tools.AddTool(oButton.Key)
                     End If
                 Next
 
@@ -2130,9 +2130,9 @@ Public Class ListContacts
         Public Overrides Function MeetsCriteria(ByVal row As Infragistics.Win.UltraWinGrid.UltraGridRow) As Boolean
             ' The cell values are converted to text by late binding and parsed as Double. A value
             ' that cannot be parsed makes the call throw.
-            Dim mBAl As Double = Double.Parse(row.Cells("BalNow").Value)
+            Dim mBalance As Double = Double.Parse(row.Cells("BalNow").Value)
             Dim mCreditLimit As Double = Double.Parse(row.Cells("CreditLimit").Value)
-            If mBAl > mCreditLimit Then
+            If mBalance > mCreditLimit Then
                 Return True
             Else
                 Return False
@@ -2157,8 +2157,8 @@ Public Class ListContacts
         End Sub
 
         Public Overrides Function MeetsCriteria(ByVal row As Infragistics.Win.UltraWinGrid.UltraGridRow) As Boolean
-            Dim mBAl As Double = Double.Parse(row.Cells("BalNow").Value)
-            If mBAl > 0 Then
+            Dim mBalance As Double = Double.Parse(row.Cells("BalNow").Value)
+            If mBalance > 0 Then
                 Return True
             Else
                 Return False
@@ -2181,8 +2181,8 @@ Public Class ListContacts
         End Sub
 
         Public Overrides Function MeetsCriteria(ByVal row As Infragistics.Win.UltraWinGrid.UltraGridRow) As Boolean
-            Dim mBAl As Double = Double.Parse(row.Cells("BalNow").Value)
-            If mBAl < 0 Then
+            Dim mBalance As Double = Double.Parse(row.Cells("BalNow").Value)
+            If mBalance < 0 Then
                 Return True
             Else
                 Return False
