@@ -27,14 +27,14 @@ namespace BRAROZO.SME.Stock
 			OleDbDataReader dataReader;
 
 			// create a command object
-			OleDbCommand czyCommand = new OleDbCommand();
+			OleDbCommand command = new OleDbCommand();
 
 			// set command type
-			czyCommand.CommandType = CommandType.Text;
+			command.CommandType = CommandType.Text;
 
 			// set command string
-			czyCommand.CommandText = Resource.SelectStockAll;
-			dataReader   =  dataLayer.ExecuteOLEReader(connectBroker,czyCommand);
+			command.CommandText = Resource.SelectStockAll;
+			dataReader   =  dataLayer.ExecuteOLEReader(connectBroker,command);
 			if (dataReader == null){return null;}
 			// A FieldCount of 0 means the command produced no result set. The reader is closed
 			// here so it does not hold the connection, and null is returned.
@@ -61,15 +61,15 @@ namespace BRAROZO.SME.Stock
 			OleDbDataReader dataReader;
 
 			// create a command object
-			OleDbCommand czyCommand = new OleDbCommand();
+			OleDbCommand command = new OleDbCommand();
 
 			// set command type
-			czyCommand.CommandType = CommandType.Text;
+			command.CommandType = CommandType.Text;
 
 			// set command string
-			czyCommand.CommandText = Resource.SelectStockByMainSupplier;
-			czyCommand.Parameters.Add(Resource.paramContactID, nMainSupplierID.ToString());
-			dataReader   =  dataLayer.ExecuteOLEReader(connectBroker, czyCommand);
+			command.CommandText = Resource.SelectStockByMainSupplier;
+			command.Parameters.Add(Resource.paramContactID, nMainSupplierID.ToString());
+			dataReader   =  dataLayer.ExecuteOLEReader(connectBroker, command);
 			if (dataReader == null){return null;}
 			if (dataReader.FieldCount <= 0)
 			{
@@ -94,15 +94,15 @@ namespace BRAROZO.SME.Stock
 			OleDbDataReader dataReader;
 
 			// create a command object
-			OleDbCommand czyCommand = new OleDbCommand();
+			OleDbCommand command = new OleDbCommand();
 
 			// set command type
-			czyCommand.CommandType = CommandType.Text;
+			command.CommandType = CommandType.Text;
 
 			// set command string
-			czyCommand.CommandText = Resource.SelectStockByAltSupplier;
-			czyCommand.Parameters.Add(Resource.paramContactID, nAltSupplierID.ToString());
-			dataReader   =  dataLayer.ExecuteOLEReader(connectBroker, czyCommand);
+			command.CommandText = Resource.SelectStockByAltSupplier;
+			command.Parameters.Add(Resource.paramContactID, nAltSupplierID.ToString());
+			dataReader   =  dataLayer.ExecuteOLEReader(connectBroker, command);
 			if (dataReader == null){return null;}
 			if (dataReader.FieldCount <= 0)
 			{
@@ -127,15 +127,15 @@ namespace BRAROZO.SME.Stock
 			OleDbDataReader dataReader;
 
 			// create a command object
-			OleDbCommand czyCommand = new OleDbCommand();
+			OleDbCommand command = new OleDbCommand();
 
 			// set command type
-			czyCommand.CommandType = CommandType.Text;
+			command.CommandType = CommandType.Text;
 
 			// set command string
-			czyCommand.CommandText = Resource.SelectStockByType;
-			czyCommand.Parameters.Add(Resource.paramNominalID, nNominalID.ToString());
-			dataReader   =  dataLayer.ExecuteOLEReader(connectBroker, czyCommand);
+			command.CommandText = Resource.SelectStockByType;
+			command.Parameters.Add(Resource.paramNominalID, nNominalID.ToString());
+			dataReader   =  dataLayer.ExecuteOLEReader(connectBroker, command);
 			if (dataReader == null){return null;}
 			if (dataReader.FieldCount <= 0)
 			{
@@ -161,15 +161,15 @@ namespace BRAROZO.SME.Stock
 			OleDbDataReader dataReader;
 
 			// create a command object
-			OleDbCommand czyCommand = new OleDbCommand();
+			OleDbCommand command = new OleDbCommand();
 
 			// set command type
-			czyCommand.CommandType = CommandType.Text;
+			command.CommandType = CommandType.Text;
 
 			// set command string
-			czyCommand.CommandText = Resource.SelectStockItem;
-			czyCommand.Parameters.Add(Resource.paramStockID, nStockID.ToString());
-			dataReader   =  dataLayer.ExecuteOLEReader(connectBroker, czyCommand);
+			command.CommandText = Resource.SelectStockItem;
+			command.Parameters.Add(Resource.paramStockID, nStockID.ToString());
+			dataReader   =  dataLayer.ExecuteOLEReader(connectBroker, command);
 			if (dataReader == null){return null;}
 			if (dataReader.FieldCount <= 0)
 			{
@@ -193,14 +193,14 @@ namespace BRAROZO.SME.Stock
 			OleDbDataReader dataReader;
 
 			// create a command object
-			OleDbCommand czyCommand = new OleDbCommand();
+			OleDbCommand command = new OleDbCommand();
 
 			// set command type
-			czyCommand.CommandType = CommandType.Text;
+			command.CommandType = CommandType.Text;
 
 			// set command string
-			czyCommand.CommandText = Resource.SelectBinAll;
-			dataReader   =  dataLayer.ExecuteOLEReader(connectBroker,czyCommand);
+			command.CommandText = Resource.SelectBinAll;
+			dataReader   =  dataLayer.ExecuteOLEReader(connectBroker,command);
 			if (dataReader == null){return null;}
 			if (dataReader.FieldCount <= 0)
 			{
@@ -226,15 +226,15 @@ namespace BRAROZO.SME.Stock
 			OleDbDataReader dataReader;
 
 			// create a command object
-			OleDbCommand czyCommand = new OleDbCommand();
+			OleDbCommand command = new OleDbCommand();
 
 			// set command type
-			czyCommand.CommandType = CommandType.Text;
+			command.CommandType = CommandType.Text;
 
 			// set command string
-			czyCommand.CommandText = Resource.SelectBin;
-			czyCommand.Parameters.Add(Resource.paramBinID, nBinID.ToString());
-			dataReader   =  dataLayer.ExecuteOLEReader(connectBroker,czyCommand);
+			command.CommandText = Resource.SelectBin;
+			command.Parameters.Add(Resource.paramBinID, nBinID.ToString());
+			dataReader   =  dataLayer.ExecuteOLEReader(connectBroker,command);
 			if (dataReader == null){return null;}
 			if (dataReader.FieldCount <= 0)
 			{
@@ -260,16 +260,16 @@ namespace BRAROZO.SME.Stock
 			OleDbDataReader dataReader;
 
 			// create a command object
-			OleDbCommand czyCommand = new OleDbCommand();
+			OleDbCommand command = new OleDbCommand();
 
 			// set command type
-			czyCommand.CommandType = CommandType.Text;
+			command.CommandType = CommandType.Text;
 
 			// set command string
-			czyCommand.CommandText = Resource.SelectBinByWarehouse;
+			command.CommandText = Resource.SelectBinByWarehouse;
 			// This ID is added as an int, while most other selects here send their IDs as strings.
-			czyCommand.Parameters.Add(Resource.paramWarehouseID, nWarehouseID);
-			dataReader   =  dataLayer.ExecuteOLEReader(connectBroker,czyCommand);
+			command.Parameters.Add(Resource.paramWarehouseID, nWarehouseID);
+			dataReader   =  dataLayer.ExecuteOLEReader(connectBroker,command);
 			if (dataReader == null){return null;}
 			if (dataReader.FieldCount <= 0)
 			{
@@ -293,14 +293,14 @@ namespace BRAROZO.SME.Stock
 			OleDbDataReader dataReader;
 
 			// create a command object
-			OleDbCommand czyCommand = new OleDbCommand();
+			OleDbCommand command = new OleDbCommand();
 
 			// set command type
-			czyCommand.CommandType = CommandType.Text;
+			command.CommandType = CommandType.Text;
 
 			// set command string
-			czyCommand.CommandText = Resource.SelectWarehouseAll;
-			dataReader   =  dataLayer.ExecuteOLEReader(connectBroker,czyCommand);
+			command.CommandText = Resource.SelectWarehouseAll;
+			dataReader   =  dataLayer.ExecuteOLEReader(connectBroker,command);
 			if (dataReader == null){return null;}
 			if (dataReader.FieldCount <= 0)
 			{
@@ -325,15 +325,15 @@ namespace BRAROZO.SME.Stock
 			OleDbDataReader dataReader;
 
 			// create a command object
-			OleDbCommand czyCommand = new OleDbCommand();
+			OleDbCommand command = new OleDbCommand();
 
 			// set command type
-			czyCommand.CommandType = CommandType.Text;
+			command.CommandType = CommandType.Text;
 
 			// set command string
-			czyCommand.CommandText = Resource.SelectWarehouse;
-			czyCommand.Parameters.Add(Resource.paramWarehouseID, nWarehouseID.ToString());
-			dataReader   =  dataLayer.ExecuteOLEReader(connectBroker, czyCommand);
+			command.CommandText = Resource.SelectWarehouse;
+			command.Parameters.Add(Resource.paramWarehouseID, nWarehouseID.ToString());
+			dataReader   =  dataLayer.ExecuteOLEReader(connectBroker, command);
 			if (dataReader == null){return null;}
 			if (dataReader.FieldCount <= 0)
 			{
@@ -358,15 +358,15 @@ namespace BRAROZO.SME.Stock
 			OleDbDataReader dataReader;
 
 			// create a command object
-			OleDbCommand czyCommand = new OleDbCommand();
+			OleDbCommand command = new OleDbCommand();
 
 			// set command type
-			czyCommand.CommandType = CommandType.Text;
+			command.CommandType = CommandType.Text;
 
 			// set command string
-			czyCommand.CommandText = Resource.SelectStockItemPresenceByBinID;
-			czyCommand.Parameters.Add(Resource.paramBinID, nBinID.ToString());
-			dataReader   =  dataLayer.ExecuteOLEReader(connectBroker, czyCommand);
+			command.CommandText = Resource.SelectStockItemPresenceByBinID;
+			command.Parameters.Add(Resource.paramBinID, nBinID.ToString());
+			dataReader   =  dataLayer.ExecuteOLEReader(connectBroker, command);
 			if (dataReader == null){return null;}
 			if (dataReader.FieldCount <= 0)
 			{
@@ -391,15 +391,15 @@ namespace BRAROZO.SME.Stock
 			OleDbDataReader dataReader;
 
 			// create a command object
-			OleDbCommand czyCommand = new OleDbCommand();
+			OleDbCommand command = new OleDbCommand();
 
 			// set command type
-			czyCommand.CommandType = CommandType.Text;
+			command.CommandType = CommandType.Text;
 
 			// set command string
-			czyCommand.CommandText = Resource.SelectStockLevelsByBin;
-			czyCommand.Parameters.Add(Resource.paramBinID, nBinID.ToString());
-			dataReader   =  dataLayer.ExecuteOLEReader(connectBroker, czyCommand);
+			command.CommandText = Resource.SelectStockLevelsByBin;
+			command.Parameters.Add(Resource.paramBinID, nBinID.ToString());
+			dataReader   =  dataLayer.ExecuteOLEReader(connectBroker, command);
 			if (dataReader == null){return null;}
 			if (dataReader.FieldCount <= 0)
 			{
@@ -424,17 +424,17 @@ namespace BRAROZO.SME.Stock
 			OleDbDataReader dataReader;
 
 			// create a command object
-			OleDbCommand czyCommand = new OleDbCommand();
+			OleDbCommand command = new OleDbCommand();
 
 			// set command type
-			czyCommand.CommandType = CommandType.Text;
+			command.CommandType = CommandType.Text;
 
 			// set command string
-			czyCommand.CommandText = Resource.SelectStockLevelsByStock;
+			command.CommandText = Resource.SelectStockLevelsByStock;
 			// This stock ID is sent as an int, unlike the string IDs used by most neighbouring
 			// selects.
-			czyCommand.Parameters.Add(Resource.paramStockID, nStockID);
-			dataReader   =  dataLayer.ExecuteOLEReader(connectBroker, czyCommand);
+			command.Parameters.Add(Resource.paramStockID, nStockID);
+			dataReader   =  dataLayer.ExecuteOLEReader(connectBroker, command);
 			if (dataReader == null){return null;}
 			if (dataReader.FieldCount <= 0)
 			{
@@ -475,28 +475,28 @@ namespace BRAROZO.SME.Stock
 			OleDbDataReader dataReader;
 
 			// create a command object
-			OleDbCommand czyCommand = new OleDbCommand();
+			OleDbCommand command = new OleDbCommand();
 
 			// set command type
-			czyCommand.CommandType = CommandType.Text;
+			command.CommandType = CommandType.Text;
 
 			// set command string
-			czyCommand.CommandText = Resource.SelectStockLevels;
+			command.CommandText = Resource.SelectStockLevels;
 
-			czyCommand.Connection = oleConnection;
-			czyCommand.Transaction = oleTransaction;
+			command.Connection = oleConnection;
+			command.Transaction = oleTransaction;
 
 			// OleDb binds parameters by position, not by name, so this order (stock, then bin) has
 			// to match the placeholders in Resource.SelectStockLevels.
-			czyCommand.Parameters.Add(Resource.paramStockID, nStockID.ToString());
-			czyCommand.Parameters.Add(Resource.paramBinID, nBinID.ToString());
+			command.Parameters.Add(Resource.paramStockID, nStockID.ToString());
+			command.Parameters.Add(Resource.paramBinID, nBinID.ToString());
 
 			// With a caller's connection the command runs on it and inside the caller's
 			// transaction. Otherwise the reader opens its own connection from connectBroker.
-			if (czyCommand.Connection != null)
-				dataReader = dataLayer.ExecuteOLEReader(czyCommand);
+			if (command.Connection != null)
+				dataReader = dataLayer.ExecuteOLEReader(command);
 			else
-				dataReader = dataLayer.ExecuteOLEReader(connectBroker,czyCommand);
+				dataReader = dataLayer.ExecuteOLEReader(connectBroker,command);
 
 			if (dataReader == null){return null;}
 			if (dataReader.FieldCount <= 0)
@@ -537,49 +537,49 @@ namespace BRAROZO.SME.Stock
 		public static OleDbDataReader SaveStockLevels(string connectBroker, bool newRecord, int nBinID, int nStockID, double nCurrentLevel, double nMinLevel, double nMaxLevel, double nReorderLevel, int nLeadTime, double dQtyTP, double dQtyTY, double dQtyLY, double dQtyAT, double dToTP, double dToTY, double dToLY, double dToAT, int nPhysicalLevel)
 		{
 			OleDbDataReader dataReader;
-			OleDbCommand czyCommand = new OleDbCommand();
-			czyCommand.CommandType = CommandType.Text;
+			OleDbCommand command = new OleDbCommand();
+			command.CommandType = CommandType.Text;
 			// OleDb binds by position. For an insert the bin and stock IDs come before the level
 			// values; for an update they are added after them (see below). Each order has to match
 			// its own SQL text.
 			if (newRecord)
 			{
-				czyCommand.CommandText = Resource.InsertBinStock;
-				czyCommand.Parameters.Add(Resource.paramBinID, nBinID.ToString());
-				czyCommand.Parameters.Add(Resource.paramStockID, nStockID.ToString());
+				command.CommandText = Resource.InsertBinStock;
+				command.Parameters.Add(Resource.paramBinID, nBinID.ToString());
+				command.Parameters.Add(Resource.paramStockID, nStockID.ToString());
 			}
 
 			try
 			{
 				// Each number is sent as text formatted with the current culture. For example, 2.5
 				// becomes "2,5" under a culture that uses a decimal comma.
-				czyCommand.Parameters.Add(Resource.paramCurrentLevel, nCurrentLevel.ToString());
-				czyCommand.Parameters.Add(Resource.paramMinLevel, nMinLevel.ToString());
-				czyCommand.Parameters.Add(Resource.paramMaxLevel, nMaxLevel.ToString());
-				czyCommand.Parameters.Add(Resource.paramPhysicalLevel, nPhysicalLevel.ToString());
-				czyCommand.Parameters.Add(Resource.paramReorderLevel, nReorderLevel.ToString());
-				czyCommand.Parameters.Add(Resource.paramLeadTime, nLeadTime.ToString());
-				czyCommand.Parameters.Add(Resource.paramQtyTP, dQtyTP.ToString());
-				czyCommand.Parameters.Add(Resource.paramQtyTY, dQtyTY.ToString());
-				czyCommand.Parameters.Add(Resource.paramQtyLY, dQtyLY.ToString());
-				czyCommand.Parameters.Add(Resource.paramQtyAT, dQtyAT.ToString());
-				czyCommand.Parameters.Add(Resource.paramToTP, dToTP.ToString());
-				czyCommand.Parameters.Add(Resource.paramToTY, dToTY.ToString());
-				czyCommand.Parameters.Add(Resource.paramToLY, dToLY.ToString());
-				czyCommand.Parameters.Add(Resource.paramToAT, dToAT.ToString());
+				command.Parameters.Add(Resource.paramCurrentLevel, nCurrentLevel.ToString());
+				command.Parameters.Add(Resource.paramMinLevel, nMinLevel.ToString());
+				command.Parameters.Add(Resource.paramMaxLevel, nMaxLevel.ToString());
+				command.Parameters.Add(Resource.paramPhysicalLevel, nPhysicalLevel.ToString());
+				command.Parameters.Add(Resource.paramReorderLevel, nReorderLevel.ToString());
+				command.Parameters.Add(Resource.paramLeadTime, nLeadTime.ToString());
+				command.Parameters.Add(Resource.paramQtyTP, dQtyTP.ToString());
+				command.Parameters.Add(Resource.paramQtyTY, dQtyTY.ToString());
+				command.Parameters.Add(Resource.paramQtyLY, dQtyLY.ToString());
+				command.Parameters.Add(Resource.paramQtyAT, dQtyAT.ToString());
+				command.Parameters.Add(Resource.paramToTP, dToTP.ToString());
+				command.Parameters.Add(Resource.paramToTY, dToTY.ToString());
+				command.Parameters.Add(Resource.paramToLY, dToLY.ToString());
+				command.Parameters.Add(Resource.paramToAT, dToAT.ToString());
 
 				// For an update the bin and stock IDs are appended last, so they line up with
 				// trailing key placeholders in Resource.UpdateBinStock.
 				if (!newRecord)
 				{
-					czyCommand.CommandText = Resource.UpdateBinStock;
-					czyCommand.Parameters.Add(Resource.paramBinID, nBinID.ToString());
-					czyCommand.Parameters.Add(Resource.paramStockID, nStockID.ToString());
+					command.CommandText = Resource.UpdateBinStock;
+					command.Parameters.Add(Resource.paramBinID, nBinID.ToString());
+					command.Parameters.Add(Resource.paramStockID, nStockID.ToString());
 				}
 
 				// The statement returns no rows, so the reader is closed at once. The returned
 				// reference is either null or already closed, never open.
-				dataReader = dataLayer.ExecuteOLEReader(connectBroker, czyCommand);
+				dataReader = dataLayer.ExecuteOLEReader(connectBroker, command);
 				if ((dataReader != null) && (!dataReader.IsClosed))
 					dataReader.Close();
 			}
@@ -619,47 +619,47 @@ namespace BRAROZO.SME.Stock
 		public static OleDbDataReader SaveStockLevels(System.Data.OleDb.OleDbConnection oleConnection, System.Data.OleDb.OleDbTransaction oleTransaction, bool newRecord, int nBinID, int nStockID, double nCurrentLevel, double nMinLevel, double nMaxLevel, double nReorderLevel, int nLeadTime, double dQtyTP, double dQtyTY, double dQtyLY, double dQtyAT, double dToTP, double dToTY, double dToLY, double dToAT, int nPhysicalLevel)
 		{
 			OleDbDataReader dataReader;
-			OleDbCommand czyCommand = new OleDbCommand();
-			czyCommand.Connection = oleConnection;
-			czyCommand.Transaction = oleTransaction;
+			OleDbCommand command = new OleDbCommand();
+			command.Connection = oleConnection;
+			command.Transaction = oleTransaction;
 
-			czyCommand.CommandType = CommandType.Text;
+			command.CommandType = CommandType.Text;
 			// Same positional rule as the connection-string overload: insert puts the keys first,
 			// update puts them last.
 			if (newRecord)
 			{
-				czyCommand.CommandText = Resource.InsertBinStock;
-				czyCommand.Parameters.Add(Resource.paramBinID, nBinID.ToString());
-				czyCommand.Parameters.Add(Resource.paramStockID, nStockID.ToString());
+				command.CommandText = Resource.InsertBinStock;
+				command.Parameters.Add(Resource.paramBinID, nBinID.ToString());
+				command.Parameters.Add(Resource.paramStockID, nStockID.ToString());
 			}
 
 			try
 			{
-				czyCommand.Parameters.Add(Resource.paramCurrentLevel, nCurrentLevel.ToString());
-				czyCommand.Parameters.Add(Resource.paramMinLevel, nMinLevel.ToString());
-				czyCommand.Parameters.Add(Resource.paramMaxLevel, nMaxLevel.ToString());
-				czyCommand.Parameters.Add(Resource.paramPhysicalLevel, nPhysicalLevel.ToString());
-				czyCommand.Parameters.Add(Resource.paramReorderLevel, nReorderLevel.ToString());
-				czyCommand.Parameters.Add(Resource.paramLeadTime, nLeadTime.ToString());
-				czyCommand.Parameters.Add(Resource.paramQtyTP, dQtyTP.ToString());
-				czyCommand.Parameters.Add(Resource.paramQtyTY, dQtyTY.ToString());
-				czyCommand.Parameters.Add(Resource.paramQtyLY, dQtyLY.ToString());
-				czyCommand.Parameters.Add(Resource.paramQtyAT, dQtyAT.ToString());
-				czyCommand.Parameters.Add(Resource.paramToTP, dToTP.ToString());
-				czyCommand.Parameters.Add(Resource.paramToTY, dToTY.ToString());
-				czyCommand.Parameters.Add(Resource.paramToLY, dToLY.ToString());
-				czyCommand.Parameters.Add(Resource.paramToAT, dToAT.ToString());
+				command.Parameters.Add(Resource.paramCurrentLevel, nCurrentLevel.ToString());
+				command.Parameters.Add(Resource.paramMinLevel, nMinLevel.ToString());
+				command.Parameters.Add(Resource.paramMaxLevel, nMaxLevel.ToString());
+				command.Parameters.Add(Resource.paramPhysicalLevel, nPhysicalLevel.ToString());
+				command.Parameters.Add(Resource.paramReorderLevel, nReorderLevel.ToString());
+				command.Parameters.Add(Resource.paramLeadTime, nLeadTime.ToString());
+				command.Parameters.Add(Resource.paramQtyTP, dQtyTP.ToString());
+				command.Parameters.Add(Resource.paramQtyTY, dQtyTY.ToString());
+				command.Parameters.Add(Resource.paramQtyLY, dQtyLY.ToString());
+				command.Parameters.Add(Resource.paramQtyAT, dQtyAT.ToString());
+				command.Parameters.Add(Resource.paramToTP, dToTP.ToString());
+				command.Parameters.Add(Resource.paramToTY, dToTY.ToString());
+				command.Parameters.Add(Resource.paramToLY, dToLY.ToString());
+				command.Parameters.Add(Resource.paramToAT, dToAT.ToString());
 
 				if (!newRecord)
 				{
-					czyCommand.CommandText = Resource.UpdateBinStock;
-					czyCommand.Parameters.Add(Resource.paramBinID, nBinID.ToString());
-					czyCommand.Parameters.Add(Resource.paramStockID, nStockID.ToString());
+					command.CommandText = Resource.UpdateBinStock;
+					command.Parameters.Add(Resource.paramBinID, nBinID.ToString());
+					command.Parameters.Add(Resource.paramStockID, nStockID.ToString());
 				}
 
 				// Runs on the caller's connection and transaction, so nothing is committed here.
 				// The caller decides whether to commit.
-				dataReader = dataLayer.ExecuteOLEReader(czyCommand);
+				dataReader = dataLayer.ExecuteOLEReader(command);
 				if ((dataReader != null) && (!dataReader.IsClosed))
 					dataReader.Close();
 			}
@@ -692,29 +692,29 @@ namespace BRAROZO.SME.Stock
 		public static int SaveStockTrans(string connectBroker, DateTime TransDate, string Reference, int BinID, int StockID, string Code, string Description, string BatchRef, string Type, double Quantity, int nPeriodID)
 		{
 
-			OleDbCommand czyCommand = new OleDbCommand();
-			czyCommand.CommandType = CommandType.Text;
+			OleDbCommand command = new OleDbCommand();
+			command.CommandType = CommandType.Text;
 			// The date is sent as the current culture's long date string, so any time of day in
 			// TransDate is dropped.
-			czyCommand.Parameters.Add(Resource.paramTransDate, TransDate.ToLongDateString());
-			czyCommand.Parameters.Add(Resource.paramTransRef, Reference);
-			czyCommand.Parameters.Add(Resource.paramBinID, BinID);
-			czyCommand.Parameters.Add(Resource.paramStockID, StockID);
-			czyCommand.Parameters.Add(Resource.paramTransCode, Code);
-			czyCommand.Parameters.Add(Resource.paramTransDesc, Description);
-			czyCommand.Parameters.Add(Resource.paramTransBatchRef, BatchRef);
-			czyCommand.Parameters.Add(Resource.paramTransType, Type);
+			command.Parameters.Add(Resource.paramTransDate, TransDate.ToLongDateString());
+			command.Parameters.Add(Resource.paramTransRef, Reference);
+			command.Parameters.Add(Resource.paramBinID, BinID);
+			command.Parameters.Add(Resource.paramStockID, StockID);
+			command.Parameters.Add(Resource.paramTransCode, Code);
+			command.Parameters.Add(Resource.paramTransDesc, Description);
+			command.Parameters.Add(Resource.paramTransBatchRef, BatchRef);
+			command.Parameters.Add(Resource.paramTransType, Type);
 			// Parameters are positional, so this sequence must follow the column order in
 			// Resource.InsertIntoStock.
-			czyCommand.Parameters.Add(Resource.paramTransQuantity, Quantity);
-			czyCommand.Parameters.Add(Resource.paramTransPeriodID, nPeriodID);
+			command.Parameters.Add(Resource.paramTransQuantity, Quantity);
+			command.Parameters.Add(Resource.paramTransPeriodID, nPeriodID);
 			// The last-change stamp is taken from the local clock at save time, not from
 			// TransDate.
-			czyCommand.Parameters.Add(Resource.paramTransLastChange, DateTime.Now.ToString());
+			command.Parameters.Add(Resource.paramTransLastChange, DateTime.Now.ToString());
 
-			czyCommand.CommandText = Resource.InsertIntoStock;
+			command.CommandText = Resource.InsertIntoStock;
 
-			OleDbDataReader dataReader = dataLayer.ExecuteOLEReader(connectBroker, czyCommand);
+			OleDbDataReader dataReader = dataLayer.ExecuteOLEReader(connectBroker, command);
 			if ((dataReader != null) && (!dataReader.IsClosed))
 				dataReader.Close();
 
@@ -740,29 +740,29 @@ namespace BRAROZO.SME.Stock
 		public static int SaveStockTrans(System.Data.OleDb.OleDbConnection oleConnection, System.Data.OleDb.OleDbTransaction oleTransaction, DateTime TransDate, string Reference, int BinID, int StockID, string Code, string Description, string BatchRef, string Type, double Quantity, int nPeriodID)
 		{
 
-			OleDbCommand czyCommand = new OleDbCommand();
+			OleDbCommand command = new OleDbCommand();
 
 			// Joins the caller's connection and transaction, so this insert commits or rolls back
 			// with the rest of the caller's work.
-			czyCommand.Connection = oleConnection;
-			czyCommand.Transaction = oleTransaction;
+			command.Connection = oleConnection;
+			command.Transaction = oleTransaction;
 
-			czyCommand.CommandType = CommandType.Text;
-			czyCommand.Parameters.Add(Resource.paramTransDate, TransDate.ToLongDateString());
-			czyCommand.Parameters.Add(Resource.paramTransRef, Reference);
-			czyCommand.Parameters.Add(Resource.paramBinID, BinID);
-			czyCommand.Parameters.Add(Resource.paramStockID, StockID);
-			czyCommand.Parameters.Add(Resource.paramTransCode, Code);
-			czyCommand.Parameters.Add(Resource.paramTransDesc, Description);
-			czyCommand.Parameters.Add(Resource.paramTransBatchRef, BatchRef);
-			czyCommand.Parameters.Add(Resource.paramTransType, Type);
-			czyCommand.Parameters.Add(Resource.paramTransQuantity, Quantity);
-			czyCommand.Parameters.Add(Resource.paramTransPeriodID, nPeriodID);
-			czyCommand.Parameters.Add(Resource.paramTransLastChange, DateTime.Now.ToString());
+			command.CommandType = CommandType.Text;
+			command.Parameters.Add(Resource.paramTransDate, TransDate.ToLongDateString());
+			command.Parameters.Add(Resource.paramTransRef, Reference);
+			command.Parameters.Add(Resource.paramBinID, BinID);
+			command.Parameters.Add(Resource.paramStockID, StockID);
+			command.Parameters.Add(Resource.paramTransCode, Code);
+			command.Parameters.Add(Resource.paramTransDesc, Description);
+			command.Parameters.Add(Resource.paramTransBatchRef, BatchRef);
+			command.Parameters.Add(Resource.paramTransType, Type);
+			command.Parameters.Add(Resource.paramTransQuantity, Quantity);
+			command.Parameters.Add(Resource.paramTransPeriodID, nPeriodID);
+			command.Parameters.Add(Resource.paramTransLastChange, DateTime.Now.ToString());
 
-			czyCommand.CommandText = Resource.InsertIntoStock;
+			command.CommandText = Resource.InsertIntoStock;
 
-			OleDbDataReader dataReader = dataLayer.ExecuteOLEReader(czyCommand);
+			OleDbDataReader dataReader = dataLayer.ExecuteOLEReader(command);
 			if ((dataReader != null) && (!dataReader.IsClosed))
 				dataReader.Close();
 
@@ -777,15 +777,15 @@ namespace BRAROZO.SME.Stock
 		public static int AgeStockTurnoverFigures(string connectBroker, bool bYrEnd)
 		{
 
-			OleDbCommand czyCommand = new OleDbCommand();
-			czyCommand.CommandType = CommandType.Text;
+			OleDbCommand command = new OleDbCommand();
+			command.CommandType = CommandType.Text;
 			// A single boolean is passed. The year-end choice is made inside the
 			// Resource.StockPeriodEnd SQL, not here.
-			czyCommand.Parameters.Add(Resource.paramStockYearEnd, bYrEnd);
+			command.Parameters.Add(Resource.paramStockYearEnd, bYrEnd);
 
-			czyCommand.CommandText = Resource.StockPeriodEnd;
+			command.CommandText = Resource.StockPeriodEnd;
 
-			OleDbDataReader dataReader = dataLayer.ExecuteOLEReader(connectBroker, czyCommand);
+			OleDbDataReader dataReader = dataLayer.ExecuteOLEReader(connectBroker, command);
 			if ((dataReader != null) && (!dataReader.IsClosed))
 				dataReader.Close();
 
@@ -802,14 +802,14 @@ namespace BRAROZO.SME.Stock
 			OleDbDataReader dataReader;
 
 			// create a command object
-			OleDbCommand czyCommand = new OleDbCommand();
+			OleDbCommand command = new OleDbCommand();
 
 			// set command type
-			czyCommand.CommandType = CommandType.Text;
+			command.CommandType = CommandType.Text;
 
 			// set command string
-			czyCommand.CommandText = Resource.SelectStockTransAll;
-			dataReader   =  dataLayer.ExecuteOLEReader(connectBroker,czyCommand);
+			command.CommandText = Resource.SelectStockTransAll;
+			dataReader   =  dataLayer.ExecuteOLEReader(connectBroker,command);
 			if (dataReader == null){return null;}
 			if (dataReader.FieldCount <= 0)
 			{
@@ -838,40 +838,40 @@ namespace BRAROZO.SME.Stock
 									, int nMainSuppID, int nAltSuppID, int nDPPrices, int nDPQuantity )
 		{
 
-			OleDbCommand czyCommand = new OleDbCommand();
+			OleDbCommand command = new OleDbCommand();
 
 			#region assign params
-			czyCommand.CommandType = CommandType.Text;
+			command.CommandType = CommandType.Text;
 			// Positional binding: these must follow the placeholder order of Resource.InsertStock,
 			// and for an update the stock ID added further down must be the final placeholder.
-			czyCommand.Parameters.Add(Resource.paramStockCode, sStockCode);
-			czyCommand.Parameters.Add(Resource.paramDescription, sDesc);
-			czyCommand.Parameters.Add(Resource.paramCost, dCost.ToString());
-			czyCommand.Parameters.Add(Resource.paramSalePrice, dSalePrice.ToString());
-			czyCommand.Parameters.Add(Resource.paramNominalID, nNominalID.ToString());
-			czyCommand.Parameters.Add(Resource.paramVATCode, nVATCode.ToString());
-			czyCommand.Parameters.Add(Resource.paramLocation, sLocation);
-			czyCommand.Parameters.Add(Resource.paramCategory, sCategory);
-			czyCommand.Parameters.Add(Resource.paramUnitCode, nUnitCode);
-			czyCommand.Parameters.Add(Resource.paramMainSupplier, nMainSuppID.ToString());
-			czyCommand.Parameters.Add(Resource.paramAltSupplier, nAltSuppID.ToString());
-			czyCommand.Parameters.Add(Resource.paramDPPrices, nDPPrices.ToString());
-			czyCommand.Parameters.Add(Resource.paramDPQuantity, nDPQuantity.ToString());
+			command.Parameters.Add(Resource.paramStockCode, sStockCode);
+			command.Parameters.Add(Resource.paramDescription, sDesc);
+			command.Parameters.Add(Resource.paramCost, dCost.ToString());
+			command.Parameters.Add(Resource.paramSalePrice, dSalePrice.ToString());
+			command.Parameters.Add(Resource.paramNominalID, nNominalID.ToString());
+			command.Parameters.Add(Resource.paramVATCode, nVATCode.ToString());
+			command.Parameters.Add(Resource.paramLocation, sLocation);
+			command.Parameters.Add(Resource.paramCategory, sCategory);
+			command.Parameters.Add(Resource.paramUnitCode, nUnitCode);
+			command.Parameters.Add(Resource.paramMainSupplier, nMainSuppID.ToString());
+			command.Parameters.Add(Resource.paramAltSupplier, nAltSuppID.ToString());
+			command.Parameters.Add(Resource.paramDPPrices, nDPPrices.ToString());
+			command.Parameters.Add(Resource.paramDPQuantity, nDPQuantity.ToString());
 			#endregion
 
 			if (nStockID == 0)
 			{
-				czyCommand.CommandText = Resource.InsertStock;
+				command.CommandText = Resource.InsertStock;
 			}
 			else
 			{
 				// The key is appended after all the field values, matching a trailing key
 				// placeholder in Resource.UpdateStock.
-				czyCommand.Parameters.Add(Resource.paramStockID, nStockID);
-				czyCommand.CommandText = Resource.UpdateStock;
+				command.Parameters.Add(Resource.paramStockID, nStockID);
+				command.CommandText = Resource.UpdateStock;
 			}
 
-			OleDbDataReader dataReader = dataLayer.ExecuteOLEReader(connectBroker, czyCommand);
+			OleDbDataReader dataReader = dataLayer.ExecuteOLEReader(connectBroker, command);
 			if ((dataReader != null) && (!dataReader.IsClosed))
 				dataReader.Close();
 
@@ -879,8 +879,8 @@ namespace BRAROZO.SME.Stock
 			{
 				// The same command object is reused, so every parameter added above is still
 				// attached when the max-ID query runs.
-				czyCommand.CommandText = Resource.SelectMaxStock;
-				dataReader  = dataLayer.ExecuteOLEReader(connectBroker, czyCommand);
+				command.CommandText = Resource.SelectMaxStock;
+				dataReader  = dataLayer.ExecuteOLEReader(connectBroker, command);
 				if (dataReader != null)
 				{
 					// No row means the highest ID could not be read, so 0 is returned to signal
@@ -915,36 +915,36 @@ namespace BRAROZO.SME.Stock
 		public static int SaveBinStock(string connectBroker, bool newItem, int nStockID, int nBinID, int nCurrentLevel, int nMinLevel, int nMaxLevel, int nReorderLevel, int nLeadTime, int nQtyTP, int nQtyTY, int nQtyLY, int nQtyAT, int nToTP, int nToTY, int nToLY, int nToAT, int nPhysicalLevel)
 		{
 			OleDbDataReader dataReader;
-			OleDbCommand czyCommand = new OleDbCommand();
-			czyCommand.CommandType = CommandType.Text;
+			OleDbCommand command = new OleDbCommand();
+			command.CommandType = CommandType.Text;
 
-			czyCommand.Parameters.Add(Resource.paramStockID, nStockID.ToString());
-			czyCommand.Parameters.Add(Resource.paramBinID, nBinID.ToString());
-			czyCommand.Parameters.Add(Resource.paramCurrentLevel, nCurrentLevel.ToString());
-			czyCommand.Parameters.Add(Resource.paramMinLevel, nMinLevel.ToString());
-			czyCommand.Parameters.Add(Resource.paramMaxLevel, nMaxLevel.ToString());
-			czyCommand.Parameters.Add(Resource.paramReorderLevel, nReorderLevel.ToString());
-			czyCommand.Parameters.Add(Resource.paramLeadTime, nLeadTime.ToString());
-			czyCommand.Parameters.Add(Resource.paramQtyTP, nQtyTP.ToString());
-			czyCommand.Parameters.Add(Resource.paramQtyTY, nQtyTY.ToString());
-			czyCommand.Parameters.Add(Resource.paramQtyLY, nQtyLY.ToString());
+			command.Parameters.Add(Resource.paramStockID, nStockID.ToString());
+			command.Parameters.Add(Resource.paramBinID, nBinID.ToString());
+			command.Parameters.Add(Resource.paramCurrentLevel, nCurrentLevel.ToString());
+			command.Parameters.Add(Resource.paramMinLevel, nMinLevel.ToString());
+			command.Parameters.Add(Resource.paramMaxLevel, nMaxLevel.ToString());
+			command.Parameters.Add(Resource.paramReorderLevel, nReorderLevel.ToString());
+			command.Parameters.Add(Resource.paramLeadTime, nLeadTime.ToString());
+			command.Parameters.Add(Resource.paramQtyTP, nQtyTP.ToString());
+			command.Parameters.Add(Resource.paramQtyTY, nQtyTY.ToString());
+			command.Parameters.Add(Resource.paramQtyLY, nQtyLY.ToString());
 			// This one value is added as an int rather than a string. Every other value here is
 			// sent as text.
-			czyCommand.Parameters.Add(Resource.paramQtyAT, nQtyAT);
-			czyCommand.Parameters.Add(Resource.paramToTP, nToTP.ToString());
-			czyCommand.Parameters.Add(Resource.paramToTY, nToTY.ToString());
-			czyCommand.Parameters.Add(Resource.paramToLY, nToLY.ToString());
-			czyCommand.Parameters.Add(Resource.paramToAT, nToAT.ToString());
-			czyCommand.Parameters.Add(Resource.paramPhysicalLevel, nPhysicalLevel.ToString());
+			command.Parameters.Add(Resource.paramQtyAT, nQtyAT);
+			command.Parameters.Add(Resource.paramToTP, nToTP.ToString());
+			command.Parameters.Add(Resource.paramToTY, nToTY.ToString());
+			command.Parameters.Add(Resource.paramToLY, nToLY.ToString());
+			command.Parameters.Add(Resource.paramToAT, nToAT.ToString());
+			command.Parameters.Add(Resource.paramPhysicalLevel, nPhysicalLevel.ToString());
 
 			if (newItem)
-				czyCommand.CommandText = Resource.InsertBinStock;
+				command.CommandText = Resource.InsertBinStock;
 			else
-				czyCommand.CommandText = Resource.UpdateBinStock;
+				command.CommandText = Resource.UpdateBinStock;
 
 			// Returns -1 when the call produced a result set and 0 when it did not or the reader
 			// was null. Either way the reader is closed before returning.
-			dataReader   =  dataLayer.ExecuteOLEReader(connectBroker,czyCommand);
+			dataReader   =  dataLayer.ExecuteOLEReader(connectBroker,command);
 			if (dataReader == null){return 0;}
 			if (dataReader.FieldCount <= 0)
 			{
@@ -969,31 +969,31 @@ namespace BRAROZO.SME.Stock
 		public static int SaveBin(string connectBroker, int nBinID, string sDesc, int nWarehouseID)
 		{
 			OleDbDataReader dataReader;
-			OleDbCommand czyCommand = new OleDbCommand();
-			czyCommand.CommandType = CommandType.Text;
+			OleDbCommand command = new OleDbCommand();
+			command.CommandType = CommandType.Text;
 
-			czyCommand.Parameters.Add(Resource.paramDescription, sDesc);
-			czyCommand.Parameters.Add(Resource.paramWarehouseID, nWarehouseID);
+			command.Parameters.Add(Resource.paramDescription, sDesc);
+			command.Parameters.Add(Resource.paramWarehouseID, nWarehouseID);
 
 			if (nBinID == 0)
 			{
-				czyCommand.CommandText = Resource.InsertIntoBin;
+				command.CommandText = Resource.InsertIntoBin;
 			}
 			else
 			{
 				// The bin ID is appended after the description and warehouse, matching the
 				// placeholder order in Resource.UpdateBin.
-				czyCommand.Parameters.Add(Resource.paramBinID, nBinID);
-				czyCommand.CommandText = Resource.UpdateBin;
+				command.Parameters.Add(Resource.paramBinID, nBinID);
+				command.CommandText = Resource.UpdateBin;
 			}
 
-			dataReader = dataLayer.ExecuteOLEReader(connectBroker, czyCommand);
+			dataReader = dataLayer.ExecuteOLEReader(connectBroker, command);
 			if (nBinID == 0)
 			{
 				// The command still carries the description and warehouse parameters from the
 				// insert when the max-ID query runs.
-				czyCommand.CommandText = Resource.SelectMaxBin;
-				dataReader  = dataLayer.ExecuteOLEReader(connectBroker, czyCommand);
+				command.CommandText = Resource.SelectMaxBin;
+				dataReader  = dataLayer.ExecuteOLEReader(connectBroker, command);
 				if (dataReader != null)
 				{
 					if (!dataReader.Read())
@@ -1025,28 +1025,28 @@ namespace BRAROZO.SME.Stock
 		/// </summary>
 		public static int SaveWarehouse(string connectBroker, int nWarehouseID, string sDesc)
 		{
-			OleDbCommand czyCommand = new OleDbCommand();
-			czyCommand.CommandType = CommandType.Text;
+			OleDbCommand command = new OleDbCommand();
+			command.CommandType = CommandType.Text;
 
-			czyCommand.Parameters.Add(Resource.paramDescription, sDesc);
+			command.Parameters.Add(Resource.paramDescription, sDesc);
 
 			if (nWarehouseID == 0)
 			{
-				czyCommand.CommandText = Resource.InsertIntoWarehouse;
+				command.CommandText = Resource.InsertIntoWarehouse;
 			}
 			else
 			{
 				// The key is added after the description, matching the placeholder order of
 				// Resource.UpdateWarehouse.
-				czyCommand.Parameters.Add(Resource.paramWarehouseID, nWarehouseID.ToString());
-				czyCommand.CommandText = Resource.UpdateWarehouse;
+				command.Parameters.Add(Resource.paramWarehouseID, nWarehouseID.ToString());
+				command.CommandText = Resource.UpdateWarehouse;
 			}
 
-			OleDbDataReader dataReader = dataLayer.ExecuteOLEReader(connectBroker, czyCommand);
+			OleDbDataReader dataReader = dataLayer.ExecuteOLEReader(connectBroker, command);
 			if (nWarehouseID == 0)
 			{
-				czyCommand.CommandText = Resource.SelectMaxWarehouse;
-				dataReader  = dataLayer.ExecuteOLEReader(connectBroker, czyCommand);
+				command.CommandText = Resource.SelectMaxWarehouse;
+				dataReader  = dataLayer.ExecuteOLEReader(connectBroker, command);
 				if (dataReader != null)
 				{
 					
@@ -1087,11 +1087,11 @@ namespace BRAROZO.SME.Stock
 		public static int DeleteStock(string connectBroker, int StockID)
 		{
 			OleDbDataReader dataReader;
-			OleDbCommand czyCommand = new OleDbCommand();
-			czyCommand.CommandType = CommandType.Text;
-			czyCommand.CommandText = Resource.DeleteStockRecord;
-			czyCommand.Parameters.Add(Resource.paramStockID, StockID);
-			dataReader = dataLayer.ExecuteOLEReader(connectBroker, czyCommand);
+			OleDbCommand command = new OleDbCommand();
+			command.CommandType = CommandType.Text;
+			command.CommandText = Resource.DeleteStockRecord;
+			command.Parameters.Add(Resource.paramStockID, StockID);
+			dataReader = dataLayer.ExecuteOLEReader(connectBroker, command);
 			if ((dataReader != null) && (!dataReader.IsClosed))
 				dataReader.Close();
 
@@ -1102,11 +1102,11 @@ namespace BRAROZO.SME.Stock
 		{
 
 			OleDbDataReader dataReader;
-			OleDbCommand czyCommand = new OleDbCommand();
-			czyCommand.CommandType = CommandType.Text;
-			czyCommand.CommandText = Resource.DeleteBin;
-			czyCommand.Parameters.Add(Resource.paramBinID, BinID);
-			dataReader = dataLayer.ExecuteOLEReader(connectBroker, czyCommand);
+			OleDbCommand command = new OleDbCommand();
+			command.CommandType = CommandType.Text;
+			command.CommandText = Resource.DeleteBin;
+			command.Parameters.Add(Resource.paramBinID, BinID);
+			dataReader = dataLayer.ExecuteOLEReader(connectBroker, command);
 			if ((dataReader != null) && (!dataReader.IsClosed))
 				dataReader.Close();
 
@@ -1117,11 +1117,11 @@ namespace BRAROZO.SME.Stock
 		public static int DeleteWarehouse(string connectBroker, int WarehouseID)
 		{
 
-			OleDbCommand czyCommand = new OleDbCommand();
-			czyCommand.CommandType = CommandType.Text;
-			czyCommand.CommandText = Resource.DeleteWarehouse;
-			czyCommand.Parameters.Add(Resource.paramWarehouseID, WarehouseID);
-			OleDbDataReader dataReader = dataLayer.ExecuteOLEReader(connectBroker, czyCommand);
+			OleDbCommand command = new OleDbCommand();
+			command.CommandType = CommandType.Text;
+			command.CommandText = Resource.DeleteWarehouse;
+			command.Parameters.Add(Resource.paramWarehouseID, WarehouseID);
+			OleDbDataReader dataReader = dataLayer.ExecuteOLEReader(connectBroker, command);
 			if ((dataReader != null) && (!dataReader.IsClosed))
 				dataReader.Close();
 
@@ -1137,14 +1137,14 @@ namespace BRAROZO.SME.Stock
 		public static int DeleteStockLevel(string connectBroker, int BinID, int StockID)
 		{
 			OleDbDataReader dataReader;
-			OleDbCommand czyCommand = new OleDbCommand();
-			czyCommand.CommandType = CommandType.Text;
-			czyCommand.CommandText = Resource.DeleteStockLevel;
+			OleDbCommand command = new OleDbCommand();
+			command.CommandType = CommandType.Text;
+			command.CommandText = Resource.DeleteStockLevel;
 			// Stock ID first, then bin ID, to match the positional placeholders in
 			// Resource.DeleteStockLevel.
-			czyCommand.Parameters.Add(Resource.paramStockID, StockID);
-			czyCommand.Parameters.Add(Resource.paramBinID, BinID);
-			dataReader = dataLayer.ExecuteOLEReader(connectBroker, czyCommand);
+			command.Parameters.Add(Resource.paramStockID, StockID);
+			command.Parameters.Add(Resource.paramBinID, BinID);
+			dataReader = dataLayer.ExecuteOLEReader(connectBroker, command);
 			if ((dataReader != null) && (!dataReader.IsClosed))
 				dataReader.Close();
 
@@ -1162,19 +1162,19 @@ namespace BRAROZO.SME.Stock
 		{
 
 			OleDbDataReader dataReader;
-			OleDbCommand czyCommand = new OleDbCommand();
-			czyCommand.CommandType = CommandType.Text;
+			OleDbCommand command = new OleDbCommand();
+			command.CommandType = CommandType.Text;
 			// Literal parameter names; OleDb still binds them by position, so this order must
 			// match Resource.InsertNarrative.
-			czyCommand.Parameters.Add("psTitle", narrTitle.ToString());
-			czyCommand.Parameters.Add("psBody", narrBody.ToString());
-			czyCommand.Parameters.Add("pnStockID", StockID.ToString());
+			command.Parameters.Add("psTitle", narrTitle.ToString());
+			command.Parameters.Add("psBody", narrBody.ToString());
+			command.Parameters.Add("pnStockID", StockID.ToString());
 			// The stamp is the local long date plus long time as one culture-formatted string. For
 			// example, with an English culture it looks like "Monday, 3 March 2025 14:05:09".
-			czyCommand.Parameters.Add("pdtDateStamp", System.DateTime.Now.ToLongDateString() + " " + System.DateTime.Now.ToLongTimeString());
+			command.Parameters.Add("pdtDateStamp", System.DateTime.Now.ToLongDateString() + " " + System.DateTime.Now.ToLongTimeString());
 			
-			czyCommand.CommandText = Resource.InsertNarrative;
-			dataReader = dataLayer.ExecuteOLEReader(connectString, czyCommand);
+			command.CommandText = Resource.InsertNarrative;
+			dataReader = dataLayer.ExecuteOLEReader(connectString, command);
 			if ((dataReader!=null) && (!dataReader.IsClosed))
 				dataReader.Close();
 			return -1;
@@ -1190,16 +1190,16 @@ namespace BRAROZO.SME.Stock
 			OleDbDataReader dataReader;
 
 			// create a command object
-			OleDbCommand czyCommand = new OleDbCommand();
+			OleDbCommand command = new OleDbCommand();
 
 			// set command type
-			czyCommand.CommandType = CommandType.Text;
+			command.CommandType = CommandType.Text;
 
 			// set command string
-			czyCommand.CommandText = Resource.SelectNarrative;
-			czyCommand.Parameters.Add("pnStockID", StockID.ToString());
+			command.CommandText = Resource.SelectNarrative;
+			command.Parameters.Add("pnStockID", StockID.ToString());
 
-			dataReader   =  dataLayer.ExecuteOLEReader(connectString,czyCommand);
+			dataReader   =  dataLayer.ExecuteOLEReader(connectString,command);
 
 			// return the reader if there are any entries
 			if (dataReader != null)
@@ -1231,21 +1231,21 @@ namespace BRAROZO.SME.Stock
 		public static int SaveStockAudit(string connectBroker, DateTime TransDate, string Reference, string Bin, string Code, string Description, string BatchRef, string Type, double Quantity)
 		{
 
-			OleDbCommand czyCommand = new OleDbCommand();
-			czyCommand.CommandType = CommandType.Text;
+			OleDbCommand command = new OleDbCommand();
+			command.CommandType = CommandType.Text;
 			// Only the long date part of TransDate is stored.
-			czyCommand.Parameters.Add(Resource.paramTransDate, TransDate.ToLongDateString());
-			czyCommand.Parameters.Add(Resource.paramAuditRef, Reference);
-			czyCommand.Parameters.Add(Resource.paramAuditBin, Bin);
-			czyCommand.Parameters.Add(Resource.paramAuditCode, Code);
-			czyCommand.Parameters.Add(Resource.paramAuditDesc, Description);
-			czyCommand.Parameters.Add(Resource.paramAuditBatchRef, BatchRef);
-			czyCommand.Parameters.Add(Resource.paramAuditType, Type);
+			command.Parameters.Add(Resource.paramTransDate, TransDate.ToLongDateString());
+			command.Parameters.Add(Resource.paramAuditRef, Reference);
+			command.Parameters.Add(Resource.paramAuditBin, Bin);
+			command.Parameters.Add(Resource.paramAuditCode, Code);
+			command.Parameters.Add(Resource.paramAuditDesc, Description);
+			command.Parameters.Add(Resource.paramAuditBatchRef, BatchRef);
+			command.Parameters.Add(Resource.paramAuditType, Type);
 			// Positional binding: this order must match the placeholders in Resource.AuditStock.
-			czyCommand.Parameters.Add(Resource.paramAuditQuantity, Quantity);
+			command.Parameters.Add(Resource.paramAuditQuantity, Quantity);
 
-			czyCommand.CommandText = Resource.AuditStock;
-			OleDbDataReader dataReader = dataLayer.ExecuteOLEReader(connectBroker, czyCommand);
+			command.CommandText = Resource.AuditStock;
+			OleDbDataReader dataReader = dataLayer.ExecuteOLEReader(connectBroker, command);
 			if ((dataReader != null) && (!dataReader.IsClosed))
 				dataReader.Close();
 
@@ -1260,21 +1260,21 @@ namespace BRAROZO.SME.Stock
 		public static int SaveStockAudit(System.Data.OleDb.OleDbConnection oleConnection, System.Data.OleDb.OleDbTransaction oleTransaction, DateTime TransDate, string Reference, string Bin, string Code, string Description, string BatchRef, string Type, double Quantity)
 		{
 
-			OleDbCommand czyCommand = new OleDbCommand();
-			czyCommand.Connection = oleConnection;
-			czyCommand.Transaction = oleTransaction;
-			czyCommand.CommandType = CommandType.Text;
-			czyCommand.Parameters.Add(Resource.paramTransDate, TransDate.ToLongDateString());
-			czyCommand.Parameters.Add(Resource.paramAuditRef, Reference);
-			czyCommand.Parameters.Add(Resource.paramAuditBin, Bin);
-			czyCommand.Parameters.Add(Resource.paramAuditCode, Code);
-			czyCommand.Parameters.Add(Resource.paramAuditDesc, Description);
-			czyCommand.Parameters.Add(Resource.paramAuditBatchRef, BatchRef);
-			czyCommand.Parameters.Add(Resource.paramAuditType, Type);
-			czyCommand.Parameters.Add(Resource.paramAuditQuantity, Quantity);
+			OleDbCommand command = new OleDbCommand();
+			command.Connection = oleConnection;
+			command.Transaction = oleTransaction;
+			command.CommandType = CommandType.Text;
+			command.Parameters.Add(Resource.paramTransDate, TransDate.ToLongDateString());
+			command.Parameters.Add(Resource.paramAuditRef, Reference);
+			command.Parameters.Add(Resource.paramAuditBin, Bin);
+			command.Parameters.Add(Resource.paramAuditCode, Code);
+			command.Parameters.Add(Resource.paramAuditDesc, Description);
+			command.Parameters.Add(Resource.paramAuditBatchRef, BatchRef);
+			command.Parameters.Add(Resource.paramAuditType, Type);
+			command.Parameters.Add(Resource.paramAuditQuantity, Quantity);
 
-			czyCommand.CommandText = Resource.AuditStock;
-			OleDbDataReader dataReader = dataLayer.ExecuteOLEReader(czyCommand);
+			command.CommandText = Resource.AuditStock;
+			OleDbDataReader dataReader = dataLayer.ExecuteOLEReader(command);
 			if ((dataReader != null) && (!dataReader.IsClosed))
 				dataReader.Close();
 
