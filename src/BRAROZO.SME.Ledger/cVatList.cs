@@ -245,22 +245,18 @@ namespace BRAROZO.SME.Ledger
 		#region VAT Stats Methods
 		public bool GetVATStats()
 		{
-			bool bRes;
 			// new DateTime throws ArgumentOutOfRangeException if these parts do not form a real
 			// date.
 			DateTime dtMinDate	= new DateTime(vatTransPeriod.MinYear, vatTransPeriod.MinMonth, vatTransPeriod.MinDay);
 			DateTime dtMaxDate	= new DateTime(vatTransPeriod.MaxYear, vatTransPeriod.MaxMonth, vatTransPeriod.MaxDay);
 
-			bRes = GenerateVATStats(dtMinDate, dtMaxDate, false);
-			
-			return bRes;
+			return GenerateVATStats(dtMinDate, dtMaxDate, false);
 		}
 		
 		public bool GetVATStats(DateTime StartDate, DateTime EndDate, bool bUsePeriodDate)
 		{
 			// Call generate function
-			bool bRes = GenerateVATStats(StartDate, EndDate, bUsePeriodDate);	
-			return bRes;
+			return GenerateVATStats(StartDate, EndDate, bUsePeriodDate);
 		}
 
 		/// <summary>
@@ -270,8 +266,7 @@ namespace BRAROZO.SME.Ledger
 		public bool GetVATStats(DateTime PeriodEndDate)
 		{
 			// Call generate function
-			bool bRes = GenerateVATStats(PeriodEndDate, PeriodEndDate, true);	
-			return bRes;
+			return GenerateVATStats(PeriodEndDate, PeriodEndDate, true);
 		}
 
 		/// <summary>
