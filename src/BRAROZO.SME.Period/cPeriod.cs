@@ -199,7 +199,7 @@ namespace BRAROZO.SME.Period
             // Subtracting Day minus 1 days moves to the 1st while keeping the time of day. The
             // 20th goes back 19 days.
             int nDateStart = PeriodStartDate.Day - 1;
-            PeriodStartDate = PeriodStartDate.AddDays((double)(-nDateStart));
+            PeriodStartDate = PeriodStartDate.AddDays(-nDateStart);
         }
         public void SetEndToLastDayOfMonth()
         {
