@@ -464,7 +464,7 @@ Partial Public Class PeriodEnd
         TableOperations.DropTable(Me.ConnectString, "tblDraftLedger")
         m_AppIfin.CreateDraftNominalLedgerTable()
 
-        Dim r As Object
+        Dim bsReport As Object
         Dim caSchedule As YearEndReports.CapitalAccountsSchedule
         Dim plReport As Object
         ' -1 requests the current year; any other value is a single period ID.
@@ -484,7 +484,7 @@ Partial Public Class PeriodEnd
         End If
 
         plReport = New ManagementReport(ConnectString, m_AppIfin.CurrentCompany.Name, m_AppIfin.NominalFormat, ReportMode.Draft, nPeriod)
-        r = New BalanceSheetReport(ConnectString, m_AppIfin.CurrentCompany.Name, ReportMode.Draft, m_AppIfin.RunDate.ToShortDateString(), m_AppIfin.NominalFormat, nPeriod)
+        bsReport = New BalanceSheetReport(ConnectString, m_AppIfin.CurrentCompany.Name, ReportMode.Draft, m_AppIfin.RunDate.ToShortDateString(), m_AppIfin.NominalFormat, nPeriod)
         ' The capital accounts schedule is built only when NominalFormat is 2. Otherwise
         ' caSchedule stays Nothing and is skipped below.
         If m_AppIfin.NominalFormat = NominalFormat.Partnership Then
@@ -497,8 +497,8 @@ Partial Public Class PeriodEnd
             m_oForms.CreateForm(reportControl, "Generic", "Management Accounts Report", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", DuplicateFormTypes.None)
         End If
 
-        If r IsNot Nothing Then
-            reportControl = New ReportViewerControl(r.Report)
+        If bsReport IsNot Nothing Then
+            reportControl = New ReportViewerControl(bsReport.Report)
             m_oForms.CreateForm(reportControl, "Generic", "Balance Sheet Report", GenericForm.genTabs.Introduction, GenericForm.genTabs.AllTabs, "NO GUID", DuplicateFormTypes.None)
         End If
 
