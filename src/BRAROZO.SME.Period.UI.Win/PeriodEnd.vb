@@ -426,7 +426,7 @@ Partial Public Class PeriodEnd
         ''Assuming all is set and dandy (i.e. button will be disabled if NOT fixed assets checkbox not selected.... PERHAPS)
         Dim oNominalRates As New NominalRates()
 
-        oNominalRates.nomGroup = BRAROZO.SME.Functions.Functions.GetNominalGroupLetter(3)
+        oNominalRates.nomGroup = BRAROZO.SME.Functions.Functions.GetNominalGroupLetter(NominalGroupIndex.Fixed_Assets)
         oNominalRates.nomSubGroup = BRAROZO.SME.Functions.Functions.GetNominalSubGroupLetter(19)
         oNominalRates.setAppEngine = m_AppIfin
         oNominalRates.WindowsManager = m_oForms
