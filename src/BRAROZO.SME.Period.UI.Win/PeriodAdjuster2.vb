@@ -46,7 +46,7 @@ Public Class PeriodAdjuster2
         Dim count As Integer = 0
 
         Dim lvItem As ListViewItem
-        Dim sngDays As Long
+        Dim days As Long
         If Not Periods Is Nothing Then
             For Each thePeriod As cPeriod In Periods
                 lvItem = New ListViewItem()
@@ -64,11 +64,11 @@ Public Class PeriodAdjuster2
 
                 If count = 0 And m_setFirstStartDate Then
                     ' Day counts include both ends, so 1 Jan to 31 Jan gives 30 + 1 = 31.
-                    sngDays = DateDiff(DateInterval.Day, m_FirstStartDate, thePeriod.PeriodEndDate) + 1
-                    lvItem.SubItems.Add(sngDays.ToString)
+                    days = DateDiff(DateInterval.Day, m_FirstStartDate, thePeriod.PeriodEndDate) + 1
+                    lvItem.SubItems.Add(days.ToString)
                 Else
-                    sngDays = DateDiff(DateInterval.Day, thePeriod.PeriodStartDate, thePeriod.PeriodEndDate) + 1
-                    lvItem.SubItems.Add(sngDays.ToString)
+                    days = DateDiff(DateInterval.Day, thePeriod.PeriodStartDate, thePeriod.PeriodEndDate) + 1
+                    lvItem.SubItems.Add(days.ToString)
                 End If
                 ListView1.Items.Add(lvItem)
                 count = count + 1
@@ -90,22 +90,22 @@ Public Class PeriodAdjuster2
 
     Private Sub DateTimePicker1_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles DateTimePicker1.Validated
         Dim selectedDate As Date = DateTimePicker1.Value
-        Dim periodNoDate As Date = CDate(lvItem.SubItems(2).Text)
-        Dim nextPeriodNoDate As Date = CDate((ListView1.Items.Item(ListView1.Items.Count - 1)).SubItems(3).Text)
+        Dim periodStartDate As Date = CDate(lvItem.SubItems(2).Text)
+        Dim lastPeriodEndDate As Date = CDate((ListView1.Items.Item(ListView1.Items.Count - 1)).SubItems(3).Text)
         Dim errorMessage As String
         ' The number of rows after the one being edited.
-        Dim sngNoOfItemstoAdjust As Integer = (ListView1.Items.Count - lvItem.Index - 1)
-        Dim sngDaysDifference As Long = DateDiff(DateInterval.Day, selectedDate, nextPeriodNoDate)
+        Dim noOfItemsToAdjust As Integer = (ListView1.Items.Count - lvItem.Index - 1)
+        Dim daysDifference As Long = DateDiff(DateInterval.Day, selectedDate, lastPeriodEndDate)
         If lvItem.SubItems(3).Text = selectedDate.ToShortDateString Then 'if no change made to existing end date
             DateTimePicker1.Visible = False
             Exit Sub
         End If
         ' A CompareTo result below 1 means the date is the same as or before the start date.
-        If selectedDate.CompareTo(periodNoDate) < 1 Then  'if selected date is same or earlier then warn user
+        If selectedDate.CompareTo(periodStartDate) < 1 Then  'if selected date is same or earlier then warn user
             errorMessage = "The period end date must be after the period start date."
-        ElseIf selectedDate.CompareTo(nextPeriodNoDate) > 0 Then  'if selected date is later than total number of periods displayed then warn user.
+        ElseIf selectedDate.CompareTo(lastPeriodEndDate) > 0 Then  'if selected date is later than total number of periods displayed then warn user.
             errorMessage = "The period end date cannot be after the last period date."
-        ElseIf sngNoOfItemstoAdjust > sngDaysDifference Then  'if selected date results in period of 0 days then warn user.
+        ElseIf noOfItemsToAdjust > daysDifference Then  'if selected date results in period of 0 days then warn user.
             errorMessage = "The period end date must allow each subsequent period to contain one day or more."
         End If
 
@@ -114,7 +114,7 @@ Public Class PeriodAdjuster2
         Else
             lvItem.SubItems(3).Text = DateTimePicker1.Value.ToShortDateString
 
-            lvItem.SubItems(4).Text = (DateDiff(DateInterval.Day, periodNoDate, selectedDate) + 1).ToString
+            lvItem.SubItems(4).Text = (DateDiff(DateInterval.Day, periodStartDate, selectedDate) + 1).ToString
 
             Dim dtplCalculator As New CalculatePeriodEndDates
             Dim intPeriodNo As Integer = -1
