@@ -358,18 +358,18 @@ Public Class ClosingAdjNomYrEnd
 
         ' Every new line gets these defaults and the current nominal period. This needs m_appIfin
         ' and m_JournalList.
-        Dim objJourneyItem As New Brarozo.SME.Ledger.cJournalItem()
-        objJourneyItem.TransDate = m_appIfin.RunDate
-        objJourneyItem.LedgerRef = "APA"
-        objJourneyItem.BatchRef = "J?"
-        objJourneyItem.ConversionRate = 1.0
+        Dim objJournalItem As New Brarozo.SME.Ledger.cJournalItem()
+        objJournalItem.TransDate = m_appIfin.RunDate
+        objJournalItem.LedgerRef = "APA"
+        objJournalItem.BatchRef = "J?"
+        objJournalItem.ConversionRate = 1.0
 
-        objJourneyItem.CurrencyCode = m_appIfin.GetCurrencyCode("GBP")
-        objJourneyItem.TransactionType = BRAROZO.SME.TransactionType.APAdjustment
-        objJourneyItem.PeriodID = m_PeriodID
+        objJournalItem.CurrencyCode = m_appIfin.GetCurrencyCode("GBP")
+        objJournalItem.TransactionType = BRAROZO.SME.TransactionType.APAdjustment
+        objJournalItem.PeriodID = m_PeriodID
 
         ' Add To the List - This should refresh automatically the grid
-        m_JournalList.Add(objJourneyItem)
+        m_JournalList.Add(objJournalItem)
         ' ... and refresh the grid with the new data
         grdClosingAdj.Rows.Refresh(Infragistics.Win.UltraWinGrid.RefreshRow.ReloadData)
 
@@ -379,11 +379,11 @@ Public Class ClosingAdjNomYrEnd
 #Region "Grid Events"
 
     Private Sub grdClosingAdj_InitializeLayout(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinGrid.InitializeLayoutEventArgs) Handles grdClosingAdj.InitializeLayout
-        Dim grgrdClosingAdj As Infragistics.Win.UltraWinGrid.UltraGrid
+        Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid
 
-        grgrdClosingAdj = CType(sender, Infragistics.Win.UltraWinGrid.UltraGrid)
+        grid = CType(sender, Infragistics.Win.UltraWinGrid.UltraGrid)
         With e.Layout
-            With grgrdClosingAdj.DisplayLayout.Bands(0)
+            With grid.DisplayLayout.Bands(0)
                 ' The three unbound columns are appended after the bound ones.
                 ' ConfigureJournalEntryGrid then hides every other column.
                 .Columns.Insert(.Columns.Count, KEY_NOMCODE)
@@ -491,7 +491,7 @@ Public Class ClosingAdjNomYrEnd
 
         Dim oNarrative As New Brarozo.SME.cNarrative
         Dim grd As Infragistics.Win.UltraWinGrid.UltraGrid
-        Dim sUC As String
+        Dim cellText As String
 
         grd = CType(sender, Infragistics.Win.UltraWinGrid.UltraGrid)
 
@@ -500,16 +500,16 @@ Public Class ClosingAdjNomYrEnd
         ' account would be looked up again and the amount sign rewritten.
         grd.EventManager.SetEnabled(Infragistics.Win.UltraWinGrid.GridEventIds.BeforeCellUpdate, False)
         grd.EventManager.SetEnabled(Infragistics.Win.UltraWinGrid.GridEventIds.AfterCellUpdate, False)
-        sUC = CType(grd.DataSource, Brarozo.SME.Ledger.cJournalList)(e.Row.Index).NominalAccount.AnalysisCode
-        e.Row.Cells(KEY_NOMCODE).Value = sUC
+        cellText = CType(grd.DataSource, Brarozo.SME.Ledger.cJournalList)(e.Row.Index).NominalAccount.AnalysisCode
+        e.Row.Cells(KEY_NOMCODE).Value = cellText
 
-        sUC = CType(grd.DataSource, Brarozo.SME.Ledger.cJournalList)(e.Row.Index).NominalAccount.Description
-        e.Row.Cells(KEY_NOMDESC).Value = sUC
+        cellText = CType(grd.DataSource, Brarozo.SME.Ledger.cJournalList)(e.Row.Index).NominalAccount.Description
+        e.Row.Cells(KEY_NOMDESC).Value = cellText
 
         ' The grid always shows the amount's magnitude, and UpdateAmountColumn reapplies the sign.
         ' For example, a BaseAmount of -1234.5 displays as "1,234.50 ".
-        sUC = Format(Math.Abs(CType(grd.DataSource, Brarozo.SME.Ledger.cJournalList)(e.Row.Index).BaseAmount), VALUE_FORMAT)
-        e.Row.Cells(KEY_DEBIT).Value = sUC
+        cellText = Format(Math.Abs(CType(grd.DataSource, Brarozo.SME.Ledger.cJournalList)(e.Row.Index).BaseAmount), VALUE_FORMAT)
+        e.Row.Cells(KEY_DEBIT).Value = cellText
 
 
         grd.EventManager.SetEnabled(Infragistics.Win.UltraWinGrid.GridEventIds.BeforeCellUpdate, True)
