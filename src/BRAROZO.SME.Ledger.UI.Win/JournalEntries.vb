@@ -1175,15 +1175,15 @@ Public Class JournalEntries
     ''' shared tool collections. Later activations rebuild the toolbar from those kept references.
     ''' </summary>
     Private Sub SetAsActiveWindow(ByVal ActiveForm As System.Windows.Forms.Form)
-        Dim testIt As CommonLedgerFuncs = New CommonLedgerFuncs(m_AppIFin, Me.ParentForm)
+        Dim oCommonLedgerFuncs As CommonLedgerFuncs = New CommonLedgerFuncs(m_AppIFin, Me.ParentForm)
         If ActiveForm Is Me.ParentForm Then
             If Not bLocalToolbarCreated Then
-                testIt.LoadJournalEntryToolbar(Me.Toolbar, Me.ToolbarManager)
+                oCommonLedgerFuncs.LoadJournalEntryToolbar(Me.Toolbar, Me.ToolbarManager)
                 Me.gToolsToInsertColl = CommonLedgerFuncs.gToolsToInsertColl
                 Me.gNewPopupButtonsColl = CommonLedgerFuncs.gNewPopupButtonsColl
                 bLocalToolbarCreated = True
             Else
-                testIt.CreateSpecificToolbar(Me.gToolsToInsertColl, Nothing, Me.gNewPopupButtonsColl, Me.Toolbar, Me.ToolbarManager)
+                oCommonLedgerFuncs.CreateSpecificToolbar(Me.gToolsToInsertColl, Nothing, Me.gNewPopupButtonsColl, Me.Toolbar, Me.ToolbarManager)
             End If
         End If
     End Sub
