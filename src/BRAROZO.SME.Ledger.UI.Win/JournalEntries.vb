@@ -625,7 +625,7 @@ Public Class JournalEntries
                                     ' check.
                                     NomCodeDropDown1.SetDisplayMember("ANALYSISCODE")
                                     If Not NomCodeDropDown1.ultraDropNom.SelectedRow Is Nothing Then
-                                        nomText = CStr(Me.grdJournals.ActiveCell.Text)
+                                        nomText = Me.grdJournals.ActiveCell.Text
                                         Me.grdJournals.ActiveCell.Value = NomCodeDropDown1.ultraDropNom.SelectedRow.Cells("ANALYSISCODE").Value
                                         If Not (nomText.Equals(Me.grdJournals.ActiveCell.Value)) Then
                                             Me.grdJournals.ActiveCell.Value = nomText
