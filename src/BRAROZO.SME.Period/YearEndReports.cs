@@ -2351,11 +2351,11 @@ namespace BRAROZO.SME.Period
 					string sTmpSubGroup = BRAROZO.SME.Functions.Functions.GetNominalSubGroupLetter(NominalSubGroupIndex.ProfitandLossBalanceBroughtForward);
 					oTmpPAndL.Populate(ConnectionString, sTmpGroup, sTmpSubGroup);
 					BRAROZO.SME.Codes.cNominalSubGroups oTmpPAndL2 = new BRAROZO.SME.Codes.cNominalSubGroups();
-					string sTL2;
-					sTL2 = BRAROZO.SME.Functions.Functions.GetNominalGroupLetter(NominalGroupIndex.MiscellaneousCharges);
-					string sTL2B;
-					sTL2B = BRAROZO.SME.Functions.Functions.GetNominalSubGroupLetter(NominalSubGroupIndex.TradingBalanceBroughtForward);			
-					oTmpPAndL2.Populate(ConnectionString, sTL2, sTL2B);
+					string sTmpGroup2;
+					sTmpGroup2 = BRAROZO.SME.Functions.Functions.GetNominalGroupLetter(NominalGroupIndex.MiscellaneousCharges);
+					string sTmpSubGroup2;
+					sTmpSubGroup2 = BRAROZO.SME.Functions.Functions.GetNominalSubGroupLetter(NominalSubGroupIndex.TradingBalanceBroughtForward);			
+					oTmpPAndL2.Populate(ConnectionString, sTmpGroup2, sTmpSubGroup2);
 
 					double dblPnlTotal;
 					// The total uses the P&L for the year with year end journals, plus the P&L
@@ -2363,7 +2363,7 @@ namespace BRAROZO.SME.Period
 					// brought forward with balances brought forward.
 					dblPnlTotal = YearEndReports.SharedFunctions.GetPAndLForYear(ConnectionString, nPeriodYearID, PeriodID, DraftFormat, false);
 					dblPnlTotal += oTmpPAndL.GetBalance(sTmpGroup, sTmpSubGroup, nPeriodYearID, PeriodID, DraftFormat, false, false);
-					dblPnlTotal += oTmpPAndL2.GetBalance(sTL2, sTL2B, nPeriodYearID, PeriodID, DraftFormat, true, false);
+					dblPnlTotal += oTmpPAndL2.GetBalance(sTmpGroup2, sTmpSubGroup2, nPeriodYearID, PeriodID, DraftFormat, true, false);
 					double dblPnlBalance = 0;
 					// NomRate is a percentage share. For example, a rate of 25 with a total of
 					// 8000 gives 2000 added to the partner's own share of profits balance.
@@ -2373,7 +2373,7 @@ namespace BRAROZO.SME.Period
 
 					dblPnlTotal = YearEndReports.SharedFunctions.GetPAndLForYear(ConnectionString, nPeriodYearID - 1, PeriodID - 1, DraftFormat, false, false);
 					dblPnlTotal += oTmpPAndL.GetBalance(sTmpGroup, sTmpSubGroup, nPeriodYearID - 1, PeriodID - 1, DraftFormat, false, false);
-					dblPnlTotal += oTmpPAndL2.GetBalance(sTL2, sTL2B, nPeriodYearID - 1, PeriodID - 1, DraftFormat, true, false);
+					dblPnlTotal += oTmpPAndL2.GetBalance(sTmpGroup2, sTmpSubGroup2, nPeriodYearID - 1, PeriodID - 1, DraftFormat, true, false);
 					dblPnlBalance = dblPnlTotal * (oPartner.NomRate / 100f);
 					double dblTotalBalanceLY = 0;
 					dblTotalBalanceLY = objNominalAccountLY3.NomBalance + dblPnlBalance;
