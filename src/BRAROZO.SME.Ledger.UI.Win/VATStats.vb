@@ -58,8 +58,7 @@ Public Class VATStats
         Dim MyList As New Codes.cVatCodeList
         VATTRansactions.ConnectionBroker = AppEngine.ConnectionBroker
         VATTRansactions.Populate(AppEngine.ConnectionBroker, False, True)
-        ' The date is built from its parts, so it reads the same under every culture.
-        VATTRansactions.GetVATStats(New System.DateTime(2099, 12, 31))
+        VATTRansactions.GetVATStats(vatTransPeriod.DefaultPeriodMaxDate)
         MyList.Populate(False, AppEngine.ConnectionBroker)
         VATCodesLV.Width = Panel1.Width - 20
         VATCodesLV.Height = Panel1.Height - 20
