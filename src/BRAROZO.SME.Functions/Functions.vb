@@ -135,7 +135,7 @@ Public Class Functions
         Return "SELECT * FROM tblContact;"
     End Function
 
-    Public Shared Function GetDatabaseStats(ByVal conectionStrinng As String, ByRef CustomerCount As Integer, ByRef SupplierCount As Integer, ByRef StockCount As Integer, _
+    Public Shared Function GetDatabaseStats(ByVal connectionString As String, ByRef CustomerCount As Integer, ByRef SupplierCount As Integer, ByRef StockCount As Integer, _
                                     ByRef CustomerBal As Double, ByRef SupplierBal As Double, ByRef StockVal As Double) As Boolean
 
         Dim _DiversCmd As OleDb.OleDbCommand = New OleDb.OleDbCommand("SELECT Sum(Customer_Count) AS CustomerCount, Sum(Supplier_Count) AS SupplierCount, Sum(Stock_Count) AS StockCount, " & _
@@ -158,7 +158,7 @@ Public Class Functions
                                                                           "UNION SELECT 0 AS Customer_Count, 0 AS Supplier_Count, 0 AS Stock_Count, " & _
                                                                           "0 As Customer_Bal, 0 AS SupplierBal,Sum(tblStock.SalePrice * tblBinStock.CurrentLevel) " & _
                                                                           "FROM tblStock INNER JOIN tblBinStock ON tblStock.StockID = tblBinStock.StockID]. AS [%$##@_Alias]; ", _
-                                                                          New OleDb.OleDbConnection(conectionStrinng))
+                                                                          New OleDb.OleDbConnection(connectionString))
         Dim _DiversRdr As OleDb.OleDbDataReader
         Dim bResult As Boolean
 
