@@ -138,7 +138,7 @@ Public Class Functions
     Public Shared Function GetDatabaseStats(ByVal connectionString As String, ByRef CustomerCount As Integer, ByRef SupplierCount As Integer, ByRef StockCount As Integer, _
                                     ByRef CustomerBal As Double, ByRef SupplierBal As Double, ByRef StockVal As Double) As Boolean
 
-        Dim _DiversCmd As OleDb.OleDbCommand = New OleDb.OleDbCommand("SELECT Sum(Customer_Count) AS CustomerCount, Sum(Supplier_Count) AS SupplierCount, Sum(Stock_Count) AS StockCount, " & _
+        Dim statsCmd As OleDb.OleDbCommand = New OleDb.OleDbCommand("SELECT Sum(Customer_Count) AS CustomerCount, Sum(Supplier_Count) AS SupplierCount, Sum(Stock_Count) AS StockCount, " & _
                                                                           "Sum(Customer_Bal) AS CustomerBal, Sum(Supplier_Bal) AS SupplierBal, Sum(Stock_Val) AS StockVal " & _
                                                                           "FROM [SELECT Count(tblContact.ContactID) AS Customer_Count, 0 AS Supplier_Count, " & _
                                                                           "0 AS Stock_Count, 0 AS Customer_Bal, 0 AS Supplier_Bal, 0 AS Stock_Val FROM tblContact INNER JOIN tblBusinessRules ON tblContact.ContactID=tblBusinessRules.ContactID " & _
@@ -159,26 +159,26 @@ Public Class Functions
                                                                           "0 As Customer_Bal, 0 AS SupplierBal,Sum(tblStock.SalePrice * tblBinStock.CurrentLevel) " & _
                                                                           "FROM tblStock INNER JOIN tblBinStock ON tblStock.StockID = tblBinStock.StockID]. AS [%$##@_Alias]; ", _
                                                                           New OleDb.OleDbConnection(connectionString))
-        Dim _DiversRdr As OleDb.OleDbDataReader
+        Dim statsRdr As OleDb.OleDbDataReader
         Dim bResult As Boolean
 
-        _DiversCmd.CommandType = CommandType.Text
+        statsCmd.CommandType = CommandType.Text
 
         Try
-            _DiversCmd.Connection.Open()
-            _DiversRdr = _DiversCmd.ExecuteReader
+            statsCmd.Connection.Open()
+            statsRdr = statsCmd.ExecuteReader
 
-            If _DiversRdr IsNot Nothing Then
-                _DiversRdr.Read()
-                CustomerCount = CInt(_DiversRdr.Item("CustomerCount"))
-                SupplierCount = CInt(_DiversRdr.Item("SupplierCount"))
-                StockCount = CInt(_DiversRdr.Item("StockCount"))
+            If statsRdr IsNot Nothing Then
+                statsRdr.Read()
+                CustomerCount = CInt(statsRdr.Item("CustomerCount"))
+                SupplierCount = CInt(statsRdr.Item("SupplierCount"))
+                StockCount = CInt(statsRdr.Item("StockCount"))
 
-                CustomerBal = CDbl(_DiversRdr.Item("CustomerBal"))
-                SupplierBal = CDbl(_DiversRdr.Item("SupplierBal"))
-                StockVal = CDbl(_DiversRdr.Item("StockVal"))
+                CustomerBal = CDbl(statsRdr.Item("CustomerBal"))
+                SupplierBal = CDbl(statsRdr.Item("SupplierBal"))
+                StockVal = CDbl(statsRdr.Item("StockVal"))
 
-                _DiversRdr.Close()
+                statsRdr.Close()
                 bResult = True
                 GoTo Close_Connection
             End If
@@ -190,8 +190,8 @@ Public Class Functions
 
 Close_Connection:
         ' Always make sure that the connection is closed
-        If _DiversCmd.Connection.State = ConnectionState.Open Then
-            _DiversCmd.Connection.Close()
+        If statsCmd.Connection.State = ConnectionState.Open Then
+            statsCmd.Connection.Close()
         End If
 
         Return bResult
