@@ -1093,8 +1093,8 @@ Close_Connection:
     End Function
 
     Public Function GetFilename(ByVal sFullFilename As String)
-        Dim sSeparator As Integer = Math.Max(InStrRev(sFullFilename, "\"), InStrRev(sFullFilename, "/"))
-        Dim sFilename As String = Mid(sFullFilename, sSeparator + 1, Len(sFullFilename) - sSeparator)
+        Dim nSeparator As Integer = Math.Max(InStrRev(sFullFilename, "\"), InStrRev(sFullFilename, "/"))
+        Dim sFilename As String = Mid(sFullFilename, nSeparator + 1, Len(sFullFilename) - nSeparator)
 
         Return sFilename
 
