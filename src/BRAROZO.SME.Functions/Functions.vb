@@ -1125,7 +1125,7 @@ Close_Connection:
         If dataPathType = DefaultFilePaths.COMPANY_CREATION Then
             ' Read Prev Company Path from File
             folderPath = Reg.ReadXMLData("LastCompanySelected", "LastSelection", ConfigReaderWriter.ConfigFileType.FinancialsUserPreferences)
-            folderPath = CStr(GetPath(folderPath))
+            folderPath = GetPath(folderPath)
         End If
 
         If folderPath <> "" Then
