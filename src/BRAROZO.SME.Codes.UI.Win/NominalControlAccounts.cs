@@ -152,7 +152,7 @@ namespace BRAROZO.SME.Codes.UI.Win
 			{
 				// Parameters are looked up by index: 0 is company name and 1 is print date. These
 				// must match the parameter order in the .rpt file.
-				return ((CrystalDecisions.CrystalReports.Engine.ReportDocument)this).DataDefinition.ParameterFields[0];
+				return this.DataDefinition.ParameterFields[0];
 			}
 		}
 
@@ -162,7 +162,7 @@ namespace BRAROZO.SME.Codes.UI.Win
 		{
 			get
 			{
-				return ((CrystalDecisions.CrystalReports.Engine.ReportDocument)this).DataDefinition.ParameterFields[1];
+				return this.DataDefinition.ParameterFields[1];
 			}
 		}
 	}
