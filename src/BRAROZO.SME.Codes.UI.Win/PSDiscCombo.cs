@@ -53,11 +53,11 @@ namespace BRAROZO.SME.Codes.UI.Win
 			}
 		}
 
-		string desc;
+		string percent;
 		public string PSDiscPercent
 		{
-			get{return desc;}
-			set{desc = value;}
+			get{return percent;}
+			set{percent = value;}
 		}
 
 		#endregion
@@ -175,9 +175,9 @@ namespace BRAROZO.SME.Codes.UI.Win
 			// PSDiscPercent takes the PERCENTAGE text of the chosen row, or an empty string when
 			// the selection is cleared.
 			if(e.Row != null)
-				desc = e.Row.Cells[KEY_PSDISCLIST_PERCENT].Text;
+				percent = e.Row.Cells[KEY_PSDISCLIST_PERCENT].Text;
 			else
-				desc = "";
+				percent = "";
 			m_Events.FirePSDiscSelectedEvent();
 		}
 
