@@ -1179,7 +1179,7 @@ Public Class ReportViewer
                 ' optional VAT and bank rows so the later ranges follow them.
                 Dim dataTab As New DataTable("QuickFigures")
                 Dim NCL As Double
-                Dim netAssets As Double
+                Dim bankAndCash As Double
                 Dim row As Integer
                 Dim startRow As Integer
                 Dim description As String
@@ -1227,10 +1227,10 @@ Public Class ReportViewer
 
                 ' The bank and petty cash total is split the same way: zero or above is an
                 ' asset, below zero a liability, never both.
-                netAssets = -GroupBalance(NominalSubGroupIndex.Cash_at_Bank)
-                netAssets -= GroupBalance(NominalSubGroupIndex.Petty_Cash)
-                If netAssets >= 0 Then
-                    dataTab.Rows.Add(New Object() {"Bank and Cash in Hand", netAssets, "CurrentAssets"})
+                bankAndCash = -GroupBalance(NominalSubGroupIndex.Cash_at_Bank)
+                bankAndCash -= GroupBalance(NominalSubGroupIndex.Petty_Cash)
+                If bankAndCash >= 0 Then
+                    dataTab.Rows.Add(New Object() {"Bank and Cash in Hand", bankAndCash, "CurrentAssets"})
                     startRow += 1
                 End If
 
@@ -1245,8 +1245,8 @@ Public Class ReportViewer
                     startRow += 1
                 End If
 
-                If netAssets < 0 Then
-                    dataTab.Rows.Add(New Object() {"Bank and Cash in Hand", netAssets, "CurrentLiabilities"})
+                If bankAndCash < 0 Then
+                    dataTab.Rows.Add(New Object() {"Bank and Cash in Hand", bankAndCash, "CurrentLiabilities"})
                     startRow += 1
                 End If
 
