@@ -685,24 +685,24 @@ Public Class ReportViewer
                         ' dated after RunDate.
                         selectRecsLedgerPeriod(strRecSel, "qrySelectSalesInvoiceAll")
                     Else 'Use Tran Dates
-                        Dim tpD, tpD1 As New Date
+                        Dim beginTM, endTM As New Date
                         ' The month bounds for pfBeginTM and pfEndTM come from RunDate, not
                         ' from startingDate and endingDate.
-                        m_Functions.getStartEndOfCurrentMonth(appFinancials.RunDate, tpD, tpD1)
+                        m_Functions.getStartEndOfCurrentMonth(appFinancials.RunDate, beginTM, endTM)
                         oReport.SetParameterValue("pfBeginTP", 0)
                         oReport.SetParameterValue("pfEndTP", 0)
-                        oReport.SetParameterValue("pfBeginTM", tpD)
-                        oReport.SetParameterValue("pfEndTM", tpD1)
+                        oReport.SetParameterValue("pfBeginTM", beginTM)
+                        oReport.SetParameterValue("pfEndTM", endTM)
                         oReport.SetParameterValue("pfUsePeriods", False)
                         selectRecsLedgerDate(strRecSel, "qrySelectSalesInvoiceAll")
                     End If
                 Else
-                    Dim tpD, tpD1 As New Date
-                    m_Functions.getStartEndOfCurrentMonth(appFinancials.RunDate, tpD, tpD1)
+                    Dim beginTM, endTM As New Date
+                    m_Functions.getStartEndOfCurrentMonth(appFinancials.RunDate, beginTM, endTM)
                     oReport.SetParameterValue("pfBeginTP", 0)
                     oReport.SetParameterValue("pfEndTP", 0)
-                    oReport.SetParameterValue("pfBeginTM", tpD)
-                    oReport.SetParameterValue("pfEndTM", tpD1)
+                    oReport.SetParameterValue("pfBeginTM", beginTM)
+                    oReport.SetParameterValue("pfEndTM", endTM)
                     oReport.SetParameterValue("pfUsePeriods", False)
                 End If
 
@@ -751,22 +751,22 @@ Public Class ReportViewer
                         oReport.SetParameterValue("pfUsePeriods", True)
                         selectRecsLedgerPeriod(strRecSel, "qrySelectPurchaseInvoicesReport")
                     Else 'Use Tran Dates
-                        Dim tpD, tpD1 As New Date
-                        m_Functions.getStartEndOfCurrentMonth(appFinancials.RunDate, tpD, tpD1)
+                        Dim beginTM, endTM As New Date
+                        m_Functions.getStartEndOfCurrentMonth(appFinancials.RunDate, beginTM, endTM)
                         oReport.SetParameterValue("pfBeginTP", 0)
                         oReport.SetParameterValue("pfEndTP", 0)
-                        oReport.SetParameterValue("pfBeginTM", tpD)
-                        oReport.SetParameterValue("pfEndTM", tpD1)
+                        oReport.SetParameterValue("pfBeginTM", beginTM)
+                        oReport.SetParameterValue("pfEndTM", endTM)
                         oReport.SetParameterValue("pfUsePeriods", False)
                         selectRecsLedgerDate(strRecSel, "qrySelectPurchaseInvoicesReport")
                     End If
                 Else
-                    Dim tpD, tpD1 As New Date
-                    m_Functions.getStartEndOfCurrentMonth(appFinancials.RunDate, tpD, tpD1)
+                    Dim beginTM, endTM As New Date
+                    m_Functions.getStartEndOfCurrentMonth(appFinancials.RunDate, beginTM, endTM)
                     oReport.SetParameterValue("pfBeginTP", 0)
                     oReport.SetParameterValue("pfEndTP", 0)
-                    oReport.SetParameterValue("pfBeginTM", tpD)
-                    oReport.SetParameterValue("pfEndTM", tpD1)
+                    oReport.SetParameterValue("pfBeginTM", beginTM)
+                    oReport.SetParameterValue("pfEndTM", endTM)
                     oReport.SetParameterValue("pfUsePeriods", False)
                 End If
 
