@@ -416,7 +416,7 @@ Public Class ReportViewer
         Select Case reportType
             Case eReportType.StockCodesList, eReportType.StockValuation,
                     eReportType.StockReorderList, eReportType.StockPriceList
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
                 ' Only the price list replaces a missing filter with "None"; the other stock
                 ' lists pass reportParams(3) as it is. Both operands of And are always
@@ -439,7 +439,7 @@ Public Class ReportViewer
                 End If
 
             Case eReportType.StockAuditTrails
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
 
             Case eReportType.TrialBalanceActive
@@ -465,18 +465,18 @@ Public Class ReportViewer
                 Else
                     oReport = (New Ledger.cLedgerReports.TrialBalanceReport(connectionString, reportFolder, 0, 0)).Report
                 End If
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
                 oReport.SetParameterValue("pfRangeType", reportParams(1))
                 oReport.SetParameterValue("pfRangeStart", reportParams(2))
                 oReport.SetParameterValue("pfRangeEnd", reportParams(3))
 
             Case eReportType.TrialBalanceAll
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
 
             Case eReportType.StockTurnover
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
                 oReport.SetParameterValue("pfReportTitle", "Turnover Report")
                 ' The "Filtered By: " prefix is stripped so the layout shows only the filter
@@ -532,7 +532,7 @@ Public Class ReportViewer
                 oReport.SetParameterValue("pfPrintCaptions", True)
 
             Case eReportType.BankReconciliation
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
                 oReport.SetParameterValue("pfReportTitle", "Bank Reconciliation Report - " & accName)
                 oReport.SetParameterValue("pfStatementDate", reportParams(1))
@@ -546,7 +546,7 @@ Public Class ReportViewer
                 oSubReport2.RecordSelectionFormula = "({qrySelectBankRecsRemittances.NominalID} = " & nomID & ")"
 
             Case eReportType.AuditTrails
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
                 ' ReportDataSet must be set beforehand, with the data in table 0.
                 oReport.SetDataSource(ReportDataSet.Tables.Item(0))
@@ -571,13 +571,13 @@ Public Class ReportViewer
                 CrystalReportViewer.ShowGroupTreeButton = False
 
             Case eReportType.NominalCodesList
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
                 oReport.SetParameterValue("pfTitle", "Nominal Code List")
 
             Case eReportType.Nominal_Ledger
                 Dim dataTab As New DataTable
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
                 oReport.SetParameterValue("pfReportTitle", "Nominal Ledger Report")
                 oReport.SetParameterValue("pfbooNarratives", reportParams(2))
@@ -666,7 +666,7 @@ Public Class ReportViewer
             Case eReportType.Customer_Ledger
                 Dim coll As New Collection
                 Dim i As Integer
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
                 oReport.SetParameterValue("pfReportTitle", "Customer Ledger Report")
                 oReport.SetParameterValue("pfAddress", reportParams(4))
@@ -734,7 +734,7 @@ Public Class ReportViewer
             Case eReportType.Supplier_Ledger
                 Dim coll As New Collection
                 Dim i As Integer
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
                 oReport.SetParameterValue("pfReportTitle", "Supplier Ledger Report")
                 oReport.SetParameterValue("pfAddress", reportParams(4))
@@ -811,7 +811,7 @@ Public Class ReportViewer
                 oReport.SetParameterValue("pfMsgM3", appFinancials.ThreeMonthMessage)
                 oReport.SetParameterValue("pfHidePaid", reportParams(4))
                 oReport.SetParameterValue("pfAddressPositionRight", appFinancials.AddressPositionStatements)
-                oReport.SetParameterValue("pfAddressID", CType(appFinancials.CurrentCompany, CContact).ContactID)
+                oReport.SetParameterValue("pfAddressID", appFinancials.CurrentCompany.ContactID)
 
 
                 ' reportParams(2) True means all transactions; otherwise reportParams(3) True
@@ -899,10 +899,10 @@ Public Class ReportViewer
                 ' company contact. Otherwise the AddressID is written unquoted, so it must be
                 ' numeric text.
                 If appFinancials.CurrentCompany.addressId Is Nothing OrElse appFinancials.CurrentCompany.addressId = "0" OrElse appFinancials.CurrentCompany.addressId.Trim.Length = 0 Then
-                    oSubReport1.RecordSelectionFormula = "{qrySelectActiveAddresses.ContactID} = " & CType(appFinancials.CurrentCompany, CContact).ContactID.ToString
+                    oSubReport1.RecordSelectionFormula = "{qrySelectActiveAddresses.ContactID} = " & appFinancials.CurrentCompany.ContactID.ToString
 
                 Else
-                    oSubReport1.RecordSelectionFormula = "{qrySelectActiveAddresses.ContactID} = " & CType(appFinancials.CurrentCompany, CContact).ContactID.ToString & " AND {qrySelectActiveAddresses.AddressID} = " & appFinancials.CurrentCompany.addressId.ToString
+                    oSubReport1.RecordSelectionFormula = "{qrySelectActiveAddresses.ContactID} = " & appFinancials.CurrentCompany.ContactID.ToString & " AND {qrySelectActiveAddresses.AddressID} = " & appFinancials.CurrentCompany.addressId.ToString
                 End If
 
                 oSubReport2 = oReport.OpenSubreport("ContactContactDetails.rpt")
@@ -920,7 +920,7 @@ Public Class ReportViewer
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
 
                 oReport.SetParameterValue("pfAddressPositionRight", appFinancials.AddressPositionStatements)
-                oReport.SetParameterValue("pfAddressID", CType(appFinancials.CurrentCompany, CContact).ContactID)
+                oReport.SetParameterValue("pfAddressID", appFinancials.CurrentCompany.ContactID)
 
                 ' reportParams(1) is the remittance data table. reportParams(2) is the list
                 ' kept for the printed prompt when the control is disposed.
@@ -953,17 +953,17 @@ Public Class ReportViewer
                 End If
 
                 If appFinancials.CurrentCompany.addressId Is Nothing OrElse appFinancials.CurrentCompany.addressId = "0" OrElse appFinancials.CurrentCompany.addressId.Trim.Length = 0 Then
-                    oSubReport1.RecordSelectionFormula = "{qrySelectActiveAddresses.ContactID} = " & CType(appFinancials.CurrentCompany, CContact).ContactID.ToString
+                    oSubReport1.RecordSelectionFormula = "{qrySelectActiveAddresses.ContactID} = " & appFinancials.CurrentCompany.ContactID.ToString
 
                 Else
-                    oSubReport1.RecordSelectionFormula = "{qrySelectActiveAddresses.ContactID} = " & CType(appFinancials.CurrentCompany, CContact).ContactID.ToString & " AND {qrySelectActiveAddresses.AddressID} = " & appFinancials.CurrentCompany.addressId.ToString
+                    oSubReport1.RecordSelectionFormula = "{qrySelectActiveAddresses.ContactID} = " & appFinancials.CurrentCompany.ContactID.ToString & " AND {qrySelectActiveAddresses.AddressID} = " & appFinancials.CurrentCompany.addressId.ToString
                 End If
                 oSubReport2 = oReport.OpenSubreport("ContactContactDetails.rpt")
 
             Case eReportType.Customer_History, eReportType.Supplier_History
                 Dim coll As New Collection
                 Dim i As Integer
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
                 oReport.SetParameterValue("pfRangeType", reportParams(3))
                 oReport.SetParameterValue("pfRangeStart", reportParams(4))
@@ -1005,7 +1005,7 @@ Public Class ReportViewer
                 oReport.RecordSelectionFormula = strRecSel
 
             Case eReportType.Customer_List, eReportType.Supplier_List
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
                 oReport.SetParameterValue("pfContact", IIf(reportType = eReportType.Customer_List, "Customer", "Supplier"))
                 oReport.SetParameterValue("pfOrder", reportParams(1))
@@ -1050,7 +1050,7 @@ Public Class ReportViewer
                     ' lands on that new document.
                     oReport = (New cContactReports.TurnoverReport(appFinancials.ConnectionBroker, reportFolder, sEnd, sStart, iSPrd, iEPrd)).Report()
                 End If
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
                 oReport.SetParameterValue("pfReportTitle", reportParams(1) & " Turnover Report")
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
                 ' Only the exact text "AccountCode" shows as "Account Code"; any other value
@@ -1094,7 +1094,7 @@ Public Class ReportViewer
                 End If
 
             Case eReportType.AgedDebtorsCreditors
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
                 oReport.SetParameterValue("pfReportType", reportParams(1))
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
                 oReport.SetParameterValue("pfOrder", reportParams(2))
@@ -1171,7 +1171,7 @@ Public Class ReportViewer
 
                 oReport.SetDataSource(dataTab)
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
 
             Case eReportType.QuickFigures 'Not Required in 1.3
                 ' DataRowTotal addresses rows by position. Adding, removing or reordering any
@@ -1274,13 +1274,13 @@ Public Class ReportViewer
                 dataTab.Rows.Add(New Object() {description, DataRowTotal(dataTab, row - 1, startRow), "NetCurrentAssets"})
 
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
                 oReport.SetParameterValue("pfAssetOrLiability", description)
                 oReport.SetDataSource(dataTab)
 
             Case eReportType.StockCodeTables
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
 
                 oReport.SetParameterValue("pfCategories", reportParams(1))
                 oReport.SetParameterValue("pfBins", reportParams(2))
@@ -1313,12 +1313,12 @@ Public Class ReportViewer
                 Next
 
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
                 oReport.SetDataSource(dataTab)
 
             Case eReportType.CustomerListDetailed, eReportType.SupplierListDetailed, _
             eReportType.InvoiceListDetailed
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
                 ' ReportDataSet must be set beforehand, with the data in table 0.
                 oReport.SetDataSource(ReportDataSet.Tables.Item(0))
