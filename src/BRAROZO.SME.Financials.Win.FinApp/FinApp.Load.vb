@@ -656,7 +656,7 @@ Partial Public Class FinApp : Inherits System.Windows.Forms.Form
         If Not appFinancials Is Nothing Then
             m_Events.FireSetOpeningBalanceMode(appFinancials.OpeningBalancesMode)
             ' CurrentCompany must be a cContact, or this cast throws.
-            m_Events.FireSetClientSyncMode(CType(appFinancials.CurrentCompany, cContact).CurrentMode)
+            m_Events.FireSetClientSyncMode(appFinancials.CurrentCompany.CurrentMode)
             If appFinancials.OpeningBalancesMode Then
                 m_Events.FireUpdateStatusBar("Company in Opening Balance Mode", StatusBarPanels.DateTalk)
             Else
@@ -680,14 +680,14 @@ Partial Public Class FinApp : Inherits System.Windows.Forms.Form
     ''' </summary>
     Private Sub RefreshMode()
         If Not appFinancials Is Nothing Then
-            Dim modestr As String = GetMode(CType(appFinancials.CurrentCompany, cContact).CurrentMode)
+            Dim modestr As String = GetMode(appFinancials.CurrentCompany.CurrentMode)
             Me.UpdateStatusBar(modestr, StatusBarPanels.ClientSync)
-            If CType(appFinancials.CurrentCompany, cContact).CurrentMode = EditingMode.Normal Or _
-                CType(appFinancials.CurrentCompany, cContact).CurrentMode = EditingMode.FromClient Then
+            If appFinancials.CurrentCompany.CurrentMode = EditingMode.Normal Or _
+                appFinancials.CurrentCompany.CurrentMode = EditingMode.FromClient Then
                 ToolsMenuClientSyncExport.SharedProps.Caption = "Client Synchronisation : &Export to Accountant"
                 ToolsMenuClientSyncImport.SharedProps.Caption = "Client Synchronisation : &Import from Accountant"
 
-                If CType(appFinancials.CurrentCompany, cContact).CurrentMode = EditingMode.Normal Then
+                If appFinancials.CurrentCompany.CurrentMode = EditingMode.Normal Then
                     ToolsMenuClientSyncImport.SharedProps.Enabled = False
                 Else
                     ToolsMenuClientSyncImport.SharedProps.Enabled = True
@@ -695,7 +695,7 @@ Partial Public Class FinApp : Inherits System.Windows.Forms.Form
                 ToolsMenuClientSyncView.SharedProps.Enabled = True
             End If
 
-            If CType(appFinancials.CurrentCompany, cContact).CurrentMode = EditingMode.FromAccountant Or CType(appFinancials.CurrentCompany, cContact).CurrentMode = EditingMode.ExportedFromAccountant Then
+            If appFinancials.CurrentCompany.CurrentMode = EditingMode.FromAccountant Or appFinancials.CurrentCompany.CurrentMode = EditingMode.ExportedFromAccountant Then
                 ToolsMenuClientSyncExport.SharedProps.Caption = "Client Synchronisation : Export to &Client"
                 ToolsMenuClientSyncImport.SharedProps.Enabled = False
                 ToolsMenuClientSyncView.SharedProps.Enabled = False
