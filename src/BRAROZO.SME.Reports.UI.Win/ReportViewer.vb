@@ -1778,7 +1778,7 @@ Public Class ReportViewer
     ''' </summary>
     Private Sub selectRecsByCatAndBin(ByRef recordSelection As String, ByVal binColl As Collection, ByVal catColl As Collection)
         Dim i As Integer
-        Dim trans As Boolean
+        Dim binsAndCategories As Boolean
 
         If binColl.Count > 0 Then
             recordSelection = recordSelection & "("
@@ -1795,10 +1795,10 @@ Public Class ReportViewer
 
         If catColl.Count > 0 Then
             If recordSelection.Trim.Length > 0 Then
-                ' When bins are already present, trans records that an extra outer parenthesis
+                ' When bins are already present, binsAndCategories records that an extra outer parenthesis
                 ' was opened and must be closed.
                 recordSelection = "(" & recordSelection & " AND ("
-                trans = True
+                binsAndCategories = True
             Else
                 recordSelection = recordSelection & "("
             End If
@@ -1811,7 +1811,7 @@ Public Class ReportViewer
                 End If
             Next
 
-            If trans Then
+            If binsAndCategories Then
                 recordSelection = recordSelection & "))"
             Else
                 recordSelection = recordSelection & ")"
