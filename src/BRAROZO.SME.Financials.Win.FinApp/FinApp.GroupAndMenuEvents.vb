@@ -195,12 +195,12 @@ Partial Public Class FinApp
         l.Toolbar = tStandardMenuBar
         l.ToolbarManager = UltraToolbarsManager1
         l.Ledger = BRAROZO.SME.Invoice.UI.Win.InvoiceList.enumLedgerType.Sales
-        Dim glcs As New StringConstants
+        Dim strConsts As New StringConstants
 
         If Not Me.m_oForms Is Nothing Then
             ' The title must match the one given to CreateForm below. When OpenForm returns True,
             ' the InvoiceList built above is discarded.
-            If Me.m_oForms.OpenForm(glcs.NO_GUID, "Sales Invoice List") = False Then
+            If Me.m_oForms.OpenForm(strConsts.NO_GUID, "Sales Invoice List") = False Then
                 SelectGroup(ExGroups.Customers)
                 Me.m_oForms.CreateForm(l, ExGroups.Customers, "Sales Invoice List")
             Else
@@ -296,11 +296,11 @@ Partial Public Class FinApp
         l.Toolbar = tStandardMenuBar
         l.ToolbarManager = UltraToolbarsManager1
         l.Ledger = BRAROZO.SME.Invoice.UI.Win.InvoiceList.enumLedgerType.Purchase
-        Dim glcs As New StringConstants
+        Dim strConsts As New StringConstants
 
         If Not Me.m_oForms Is Nothing Then
             ' Same lookup-then-create pattern as the sales list, keyed by "Purchase Invoice List".
-            If Me.m_oForms.OpenForm(glcs.NO_GUID, "Purchase Invoice List") = False Then
+            If Me.m_oForms.OpenForm(strConsts.NO_GUID, "Purchase Invoice List") = False Then
                 SelectGroup(ExGroups.Suppliers)
                 Me.m_oForms.CreateForm(l, ExGroups.Suppliers, "Purchase Invoice List")
             Else
@@ -413,11 +413,11 @@ Partial Public Class FinApp
         pCheck.PasswordType = BRAROZO.SME.PasswordType.NominalPassword
         pCheck.ConnectionStringToCheck = Me.appFinancials.ConnectionBroker
         If pCheck.EnterNominalPassword() Then
-            Dim glcs As New StringConstants
+            Dim strConsts As New StringConstants
 
             If Not Me.m_oForms Is Nothing Then
                 ' The lookup uses the control's Name, not the "Period End" caption.
-                If Me.m_oForms.OpenForm(glcs.NO_GUID, i.Name) = False Then
+                If Me.m_oForms.OpenForm(strConsts.NO_GUID, i.Name) = False Then
                     Me.m_oForms.CreateForm(i, ExGroups.Generic, "Period End")
                 End If
             End If
@@ -434,10 +434,10 @@ Partial Public Class FinApp
         ' Same password gate as Period End. The lookup is by i.Name, not by the "Year End"
         ' caption.
         If pCheck.EnterNominalPassword() Then
-            Dim glcs As New StringConstants
+            Dim strConsts As New StringConstants
 
             If Not Me.m_oForms Is Nothing Then
-                If Me.m_oForms.OpenForm(glcs.NO_GUID, i.Name) = False Then
+                If Me.m_oForms.OpenForm(strConsts.NO_GUID, i.Name) = False Then
                     Me.m_oForms.CreateForm(i, ExGroups.Generic, "Year End")
                 End If
             End If
@@ -453,10 +453,10 @@ Partial Public Class FinApp
         pCheck.ConnectionStringToCheck = Me.appFinancials.ConnectionBroker
         ' Same password gate as Period End, so VAT closing needs the Nominal password too.
         If pCheck.EnterNominalPassword() Then
-            Dim glcs As New StringConstants
+            Dim strConsts As New StringConstants
 
             If Not Me.m_oForms Is Nothing Then
-                If Me.m_oForms.OpenForm(glcs.NO_GUID, i.Name) = False Then
+                If Me.m_oForms.OpenForm(strConsts.NO_GUID, i.Name) = False Then
                     Me.m_oForms.CreateForm(i, ExGroups.Generic, "VAT Period End")
                 End If
             End If
@@ -471,11 +471,11 @@ Partial Public Class FinApp
         ' already open.
         SelectGroup(ExGroups.Companies)
 
-        Dim glcs As New StringConstants
+        Dim strConsts As New StringConstants
 
 
         If Not Me.m_oForms Is Nothing Then
-            If Me.m_oForms.OpenForm(glcs.NO_GUID, vst.Name) = False Then
+            If Me.m_oForms.OpenForm(strConsts.NO_GUID, vst.Name) = False Then
                 ' RefreshValues runs only for a newly created form. An already open VAT Statistics
                 ' window is brought up with whatever values it last showed.
                 Me.m_oForms.CreateForm(vst, ExGroups.Companies, "VAT Statistics", , BRAROZO.SME.Financials.Win.WinManager.GenericForm.genTabs.ShowAllTabs)
@@ -597,12 +597,12 @@ Partial Public Class FinApp
         invStockIn.setFormType = "IN"
         invStockIn.Dock = DockStyle.Fill
         invStockIn.WindowsManager = Me.m_oForms
-        Dim glcs As New StringConstants
+        Dim strConsts As New StringConstants
 
         If Not Me.m_oForms Is Nothing Then
             ' The same open behaviour is passed to both OpenForm and CreateForm. Receive uses
             ' AllowDuplicates; dispatch uses AllowDuplicateForms.
-            If Me.m_oForms.OpenForm(glcs.NO_GUID, invStockIn.Name, DuplicateFormTypes.AllowDuplicates) = False Then
+            If Me.m_oForms.OpenForm(strConsts.NO_GUID, invStockIn.Name, DuplicateFormTypes.AllowDuplicates) = False Then
                 Me.m_oForms.CreateForm(invStockIn, ExGroups.Stock, "Receive Goods", , , , DuplicateFormTypes.AllowDuplicates)
             Else
                 invStockIn.Dispose()
@@ -619,11 +619,11 @@ Partial Public Class FinApp
         invStockOut.setFormType = "OUT"
         invStockOut.Dock = DockStyle.Fill
         invStockOut.WindowsManager = Me.m_oForms
-        Dim glcs As New StringConstants
+        Dim strConsts As New StringConstants
 
         If Not Me.m_oForms Is Nothing Then
             ' Uses the MDI variant of multi-open, unlike loadStockReceiveForm.
-            If Me.m_oForms.OpenForm(glcs.NO_GUID, invStockOut.Name, DuplicateFormTypes.AllowDuplicateForms) = False Then
+            If Me.m_oForms.OpenForm(strConsts.NO_GUID, invStockOut.Name, DuplicateFormTypes.AllowDuplicateForms) = False Then
                 Me.m_oForms.CreateForm(invStockOut, ExGroups.Stock, "Dispatch Goods", , , , DuplicateFormTypes.AllowDuplicateForms)
             Else
                 invStockOut.Dispose()

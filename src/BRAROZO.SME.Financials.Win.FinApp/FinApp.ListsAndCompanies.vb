@@ -27,7 +27,7 @@ Partial Public Class FinApp
 
     Private Sub loadStockCodeTablesForm()
         Dim codeTable As Stock.UI.Win.StockCodes
-        Dim nonguid As New StringConstants
+        Dim strConsts As New StringConstants
 
         codeTable = New Stock.UI.Win.StockCodes
         codeTable.Dock = DockStyle.Fill
@@ -37,7 +37,7 @@ Partial Public Class FinApp
 
         If Not m_oForms Is Nothing Then
             ' The code tables form is created only when no form with its name is already open.
-            If Not m_oForms.OpenForm(nonguid.NO_GUID, codeTable.Name) Then
+            If Not m_oForms.OpenForm(strConsts.NO_GUID, codeTable.Name) Then
                 m_oForms.CreateForm(codeTable, ExGroups.Stock, "View Stock Codes", , , "Code Tables")
 
             Else
@@ -607,7 +607,7 @@ Partial Public Class FinApp
 
     Private Sub BankMenuBankAccountActivity_ToolClick(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinToolbars.ToolClickEventArgs) Handles BankMenuBankAccountActivity.ToolClick
         Dim oBankActivity As Contact.UI.Win.BankAccountActivity
-        Dim nonguid As New StringConstants
+        Dim strConsts As New StringConstants
 
         Call SelectGroup(ExGroups.Banks)
 
@@ -620,7 +620,7 @@ Partial Public Class FinApp
         If Not m_oForms Is Nothing Then
             ' A form that is already open under the same name is brought up instead of
             ' creating a second one.
-            If Not m_oForms.OpenForm(nonguid.NO_GUID, oBankActivity.Name) Then
+            If Not m_oForms.OpenForm(strConsts.NO_GUID, oBankActivity.Name) Then
                 m_oForms.CreateForm(oBankActivity, ExGroups.Banks, "View Bank Account Activity", , , "NO GUID")
             Else
                 oBankActivity.Dispose()
@@ -632,7 +632,7 @@ Partial Public Class FinApp
 
     Private Sub BankMenuReceivePayment_ToolClick(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinToolbars.ToolClickEventArgs) Handles BankMenuReceivePayment.ToolClick
         Dim pReceiptsAndPayments As Contact.UI.Win.ReceiptsAndPayments
-        Dim nonguid As New StringConstants
+        Dim strConsts As New StringConstants
 
         SelectGroup(ExGroups.Banks)
 
@@ -649,7 +649,7 @@ Partial Public Class FinApp
         If Not m_oForms Is Nothing Then
             ' If a receipts form is already open, it is refreshed in place and the instance
             ' built here is disposed unused.
-            If Not m_oForms.OpenForm(nonguid.NO_GUID, pReceiptsAndPayments.Name, DuplicateFormTypes.RefreshContents) Then
+            If Not m_oForms.OpenForm(strConsts.NO_GUID, pReceiptsAndPayments.Name, DuplicateFormTypes.RefreshContents) Then
                 m_oForms.CreateForm(pReceiptsAndPayments, ExGroups.Banks, "Sales Receipts", , , "NO GUID", DuplicateFormTypes.RefreshContents)
 
             Else
