@@ -283,9 +283,9 @@ Partial Public Class FinApp
 
     Private Sub FileMenuOpenCompany_ToolClick(ByVal sender As System.Object, ByVal e As Infragistics.Win.UltraWinToolbars.ToolClickEventArgs) Handles FileMenuOpenCompany.ToolClick
         SelectGroup(ExGroups.Companies)
-        Dim openExisto As New OpenExistingCompany
-        openExisto.AppEngine = appFinancials
-        openExisto.ShowDialog()
+        Dim openExisting As New OpenExistingCompany
+        openExisting.AppEngine = appFinancials
+        openExisting.ShowDialog()
 
 
         Dim sMode As String
