@@ -336,7 +336,7 @@ Partial Public Class FinApp
         Dim objAr As New ArrayList
         Try
             objAr = CType(sender, ArrayList)
-            Dim dm As cCompany = CType(objAr(0), cCompany)
+            Dim migrationCompany As cCompany = CType(objAr(0), cCompany)
             ' The registration dialog is hidden, not disposed, because the wizard call below still
             ' reads ChartType, NominalFormat, VatRegistrationType, FileToRegister and
             ' NominalPassword from it.
@@ -355,7 +355,7 @@ Partial Public Class FinApp
                 m_oForms.CreateForm(oCompCreationWizard, ExGroups.Companies, "Create A New Company", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.None)
                 ' This runs after CreateForm, so the wizard is already hosted by the windows
                 ' manager when it receives the migration settings.
-                oCompCreationWizard.GrabMigrationFile(dm, oRegisterComp.ChartType, oRegisterComp.NominalFormat, oRegisterComp.VatRegistrationType, oRegisterComp.FileToRegister, oRegisterComp.NominalPassword)
+                oCompCreationWizard.GrabMigrationFile(migrationCompany, oRegisterComp.ChartType, oRegisterComp.NominalFormat, oRegisterComp.VatRegistrationType, oRegisterComp.FileToRegister, oRegisterComp.NominalPassword)
             End If
 
         Catch ex As Exception
