@@ -236,18 +236,18 @@ Partial Public Class FinApp
 
     End Sub
     Private Sub btSuppOption3_ToolClick(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinToolbars.ToolClickEventArgs) Handles btSuppOption3.ToolClick
-        Dim os As New Infragistics.Win.UltraWinGrid.Selected
-        Dim us As BRAROZO.SME.Contact.UI.Win.pContactDetails
+        Dim selRows As New Infragistics.Win.UltraWinGrid.Selected
+        Dim uc As BRAROZO.SME.Contact.UI.Win.pContactDetails
 
-        us = New BRAROZO.SME.Contact.UI.Win.pContactDetails
+        uc = New BRAROZO.SME.Contact.UI.Win.pContactDetails
         Dim oSupp As Object
 
         ' One selected supplier row wins; otherwise the active row is used; otherwise oSupp stays
         ' Nothing.
-        os = Me.ugrdSuppList.Selected
-        If Not os Is Nothing Then
-            If os.Rows.Count = 1 Then
-                oSupp = os.Rows(0).ListObject
+        selRows = Me.ugrdSuppList.Selected
+        If Not selRows Is Nothing Then
+            If selRows.Rows.Count = 1 Then
+                oSupp = selRows.Rows(0).ListObject
             Else
                 Dim activeRow As UltraGridRow
                 activeRow = Me.ugrdSuppList.ActiveRow
@@ -257,12 +257,12 @@ Partial Public Class FinApp
             End If
         End If
 
-        us.WindowsManager = Me.m_oForms
-        us.AppEngine = Me.appFinancials
-        us.BusinessObject = oSupp
+        uc.WindowsManager = Me.m_oForms
+        uc.AppEngine = Me.appFinancials
+        uc.BusinessObject = oSupp
 
 
-        Me.m_oForms.CreateForm(us, ExGroups.Suppliers, "Contact")
+        Me.m_oForms.CreateForm(uc, ExGroups.Suppliers, "Contact")
     End Sub
     Private Sub btSuppOption4_ToolClick(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinToolbars.ToolClickEventArgs) Handles btSuppOption4.ToolClick
         Dim selRows As New Infragistics.Win.UltraWinGrid.Selected
