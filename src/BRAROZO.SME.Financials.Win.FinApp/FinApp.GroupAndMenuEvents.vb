@@ -567,12 +567,12 @@ Partial Public Class FinApp
 
     Private Sub loadStockListGridForm()
         Dim invStockListGrid As New BRAROZO.SME.Stock.UI.Win.StockList
-        Dim opens As ArrayList
+        Dim openForms As ArrayList
         Dim isopen As Boolean
         Dim frm As Form
-        opens = Me.m_oForms.GetForms
+        openForms = Me.m_oForms.GetForms
 
-        For Each frm In opens
+        For Each frm In openForms
             ' The comparison ignores case and must match the caption passed to CreateForm below.
             ' The StockList built above is unused when a match is found.
             If frm.Name.ToUpper = "List Stock Items".ToUpper Then
