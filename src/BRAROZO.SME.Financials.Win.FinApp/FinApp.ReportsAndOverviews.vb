@@ -430,8 +430,8 @@ Partial Public Class FinApp
         Dim group As UltraExplorerBarGroup
         Dim tabIndex As Integer
         Dim selGroupName As String
-        Dim neForms As System.Collections.ArrayList
-        Dim neform As System.Windows.Forms.Form
+        Dim categoryForms As System.Collections.ArrayList
+        Dim categoryForm As System.Windows.Forms.Form
         Dim mgr As UltraComponentControlManagerBase
 
         If m_ShowOverviewScreens = True Then
@@ -530,7 +530,7 @@ Partial Public Class FinApp
             End If
 
             'Gets the forms in the current category
-            neForms = m_oForms.GetFormsInCategory(selGroupName)
+            categoryForms = m_oForms.GetFormsInCategory(selGroupName)
 
             'MDI Form Toolbar Buttons Enabled/Disabled depending on if there are
             'any forms in the current category.
@@ -539,16 +539,16 @@ Partial Public Class FinApp
 
             ' The tabbed MDI manager is turned off when the category has no open forms, and turned
             ' on again as soon as it has one.
-            If neForms.Count = 0 Then
+            If categoryForms.Count = 0 Then
                 mgr.Enabled = False
             Else
                 mgr.Enabled = True
             End If
 
-            For Each neform In neForms
-                neform.Visible = True
-                neform.BringToFront()
-                neform.Dock = DockStyle.Fill
+            For Each categoryForm In categoryForms
+                categoryForm.Visible = True
+                categoryForm.BringToFront()
+                categoryForm.Dock = DockStyle.Fill
             Next
         Else
             ' With overview screens switched off, any overview still attached to a group is
