@@ -655,7 +655,6 @@ Partial Public Class FinApp : Inherits System.Windows.Forms.Form
 
         If Not appFinancials Is Nothing Then
             m_Events.FireSetOpeningBalanceMode(appFinancials.OpeningBalancesMode)
-            ' CurrentCompany must be a cContact, or this cast throws.
             m_Events.FireSetClientSyncMode(appFinancials.CurrentCompany.CurrentMode)
             If appFinancials.OpeningBalancesMode Then
                 m_Events.FireUpdateStatusBar("Company in Opening Balance Mode", StatusBarPanels.DateTalk)

@@ -118,7 +118,6 @@ Public Class dlgOptions : Inherits System.Windows.Forms.Form
 
         m_Events.FireShowOverviews(ucbShowOverviewScreens.Checked)
         m_Events.FireFilterFormsByCategory(ucmbFilterFormsByCategory.Checked)
-        ' CType throws InvalidCastException if CurrentCompany is not a cContact.
         m_Events.FireSetClientSyncMode(appFinancials.CurrentCompany.CurrentMode)
 
         ' m_DoNotConfirmPassword is False until Apply has been pressed once. After that, OK
