@@ -131,23 +131,23 @@ Public Class dlgOptions : Inherits System.Windows.Forms.Form
         'If the Change Password Tabs have been selected, but no passwords have been entered this Commit Result should
         'also return true.
         'We do not want to prevent the form from closing if the passwords have not been altered.
-        Dim b1 As Boolean
+        Dim password1Unchanged As Boolean
         If Not ChangePassword1 Is Nothing Then
             If ChangePassword1.NoAlterationsMade Then
-                b1 = True
+                password1Unchanged = True
             End If
         End If
 
-        Dim b2 As Boolean
+        Dim password2Unchanged As Boolean
         If Not ChangePassword2 Is Nothing Then
             If ChangePassword2.NoAlterationsMade Then
-                b2 = True
+                password2Unchanged = True
             End If
         End If
 
         ' If either password control reports no alterations, the commit counts as successful,
         ' even when the other control's commit returned False.
-        If b1 Or b2 Then
+        If password1Unchanged Or password2Unchanged Then
             'No passwords have been changed and we can therefore continue.
             CommitResult = True
         End If
