@@ -141,8 +141,8 @@ namespace BRAROZO.SME.Contact
 			oleCommand.Parameters.Add(Resource.paramVATNumber, sVATNo);
 			oleCommand.Parameters.Add(Resource.paramEECCode, sECCode);
 			oleCommand.Parameters.Add(Resource.paramCurrCode, sCurrCode);
-			oleCommand.Parameters.Add(Resource.paramPurchCreditLimit, Convert.ToDouble(dPurchCreditLimit));
-			oleCommand.Parameters.Add(Resource.paramSalesCreditLimit, Convert.ToDouble(dSalesCreditLimit));
+			oleCommand.Parameters.Add(Resource.paramPurchCreditLimit, dPurchCreditLimit);
+			oleCommand.Parameters.Add(Resource.paramSalesCreditLimit, dSalesCreditLimit);
 			oleCommand.Parameters.Add(Resource.paramPSDiscount, sPSDisc);
 			oleCommand.Parameters.Add(Resource.paramNominalID, nNominalID);
 			// Flags go through ParseBool, so true is sent as -1 and false as 0.
@@ -415,8 +415,8 @@ namespace BRAROZO.SME.Contact
             oleCommand.Parameters.Add(Resource.paramVATNumber, sVATNo);
             oleCommand.Parameters.Add(Resource.paramEECCode, sECCode);
             oleCommand.Parameters.Add(Resource.paramCurrCode, sCurrCode);
-            oleCommand.Parameters.Add(Resource.paramPurchCreditLimit, Convert.ToDouble(dPurchCreditLimit));
-            oleCommand.Parameters.Add(Resource.paramSalesCreditLimit, Convert.ToDouble(dSalesCreditLimit));
+            oleCommand.Parameters.Add(Resource.paramPurchCreditLimit, dPurchCreditLimit);
+            oleCommand.Parameters.Add(Resource.paramSalesCreditLimit, dSalesCreditLimit);
             oleCommand.Parameters.Add(Resource.paramPSDiscount, sPSDisc);
             oleCommand.Parameters.Add(Resource.paramNominalID, nNominalID);
             oleCommand.Parameters.Add(Resource.paramCustomer, Convert.ToInt32(ParseBool(bCustomer)));
