@@ -65,7 +65,7 @@ namespace BRAROZO.SME.Codes
 		}	
 
 		//! Populate a cCategoryList from Xml file
-		public	void		Populate(string XmlFile, Boolean Defualts)
+		public	void		Populate(string XmlFile, Boolean Defaults)
 		{			
 			cCategoryCode	objCategory = new cCategoryCode();		
 							

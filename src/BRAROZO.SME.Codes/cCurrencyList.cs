@@ -16,7 +16,7 @@ namespace BRAROZO.SME.Codes
 		}
 	
 		//! Populate a cCurrencyList from Xml file
-		public	void Populate(string XmlFile, Boolean Defualts)
+		public	void Populate(string XmlFile, Boolean Defaults)
 		{			
 			cCurrencyCode	objCurrency = new cCurrencyCode();		
 							

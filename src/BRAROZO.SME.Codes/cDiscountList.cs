@@ -43,7 +43,7 @@ namespace BRAROZO.SME.Codes {
 		}
 
 
-		public void Populate(string XmlFile, bool Defualts)
+		public void Populate(string XmlFile, bool Defaults)
 		{
 			cPSDisc objCommon = new cPSDisc();
 			this.Clear();

@@ -68,7 +68,7 @@ namespace BRAROZO.SME.Codes
 				dR.Close(); 
 		}
 
-		public void Populate(string XmlFile, bool Defualts)
+		public void Populate(string XmlFile, bool Defaults)
 		{
 			cStockCategory objCommon = new cStockCategory();
 

@@ -74,7 +74,7 @@ namespace BRAROZO.SME.Codes
 		/// Each StockUnits element gets Code 0 and is marked new and changed, so Update inserts it.
 		/// Only its second child node is read, and only when that node is named Unit.
 		/// </summary>
-		public void Populate(string XmlFile, bool Defualts)
+		public void Populate(string XmlFile, bool Defaults)
 		{
 
 			cStockUnit code = new cStockUnit();
