@@ -180,14 +180,12 @@ namespace BRAROZO.SME.Codes
 		/// </summary>
 		public virtual int Delete()
 		{
-			int rs=0;
 			if(BeforeDelete !=null)
 				BeforeDelete(this);
 
 			if(!bCancelDelete)
 			{
-				rs = QueryLibCodes.DeleteStockCategory(connectString, Code);
-				return rs;
+				return QueryLibCodes.DeleteStockCategory(connectString, Code);
 			}
 
 			return 0;
