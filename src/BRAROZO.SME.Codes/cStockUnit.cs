@@ -127,15 +127,12 @@ namespace BRAROZO.SME.Codes
 		/// </summary>
 		public virtual int Delete()
 		{
-			int nResult = 0;
-
 			if (BeforeDelete != null)
 				BeforeDelete(this);
 
 			if (!bCancelDelete)
 			{
-				nResult = QueryLibCodes.DeleteStockUnit(connectString, Code);
-				return nResult;
+				return QueryLibCodes.DeleteStockUnit(connectString, Code);
 			}
 			return 0;
 		}
