@@ -106,13 +106,13 @@ Partial Public Class FinApp
             ' showButton is passed on only for Companies. An unknown category loads nothing and
             ' leaves the toolbar as it was.
             Case ExGroups.Companies
-                Dim sdSimpleForms As New SME.Contact.UI.Win.ToolbarMaster(appFinancials)
-                sdSimpleForms.AppEngine = appFinancials
-                sdSimpleForms.LoadCompanyToolbar(tStandardMenuBar, UltraToolbarsManager1, showButton)
+                Dim toolbarLoader As New SME.Contact.UI.Win.ToolbarMaster(appFinancials)
+                toolbarLoader.AppEngine = appFinancials
+                toolbarLoader.LoadCompanyToolbar(tStandardMenuBar, UltraToolbarsManager1, showButton)
                 ' The toolbar items were already added to tStandardMenuBar and
                 ' UltraToolbarsManager1, which outlive this helper, so it is disposed straight
                 ' away.
-                sdSimpleForms.Dispose()
+                toolbarLoader.Dispose()
                 Dim FormsToObjects As New Ledger.UI.Win.CommonLedgerFuncs(appFinancials)
                 ' These are shared fields, so every CommonLedgerFuncs user sees this toolbar and
                 ' manager. Only the Companies group sets them.
@@ -120,22 +120,22 @@ Partial Public Class FinApp
                 BRAROZO.SME.Ledger.UI.Win.CommonLedgerFuncs.m_ToolbarManager = UltraToolbarsManager1
 
             Case ExGroups.Customers
-                Dim sdSimpleForms As New SME.Contact.UI.Win.ToolbarMaster(appFinancials)
-                sdSimpleForms.AppEngine = appFinancials
-                sdSimpleForms.LoadCustomerToolbar(tStandardMenuBar, UltraToolbarsManager1)
-                sdSimpleForms.Dispose()
+                Dim toolbarLoader As New SME.Contact.UI.Win.ToolbarMaster(appFinancials)
+                toolbarLoader.AppEngine = appFinancials
+                toolbarLoader.LoadCustomerToolbar(tStandardMenuBar, UltraToolbarsManager1)
+                toolbarLoader.Dispose()
 
             Case ExGroups.Suppliers
-                Dim sdSimpleForms As New SME.Contact.UI.Win.ToolbarMaster(appFinancials)
-                sdSimpleForms.AppEngine = appFinancials
-                sdSimpleForms.LoadSupplierToolbar(tStandardMenuBar, UltraToolbarsManager1)
-                sdSimpleForms.Dispose()
+                Dim toolbarLoader As New SME.Contact.UI.Win.ToolbarMaster(appFinancials)
+                toolbarLoader.AppEngine = appFinancials
+                toolbarLoader.LoadSupplierToolbar(tStandardMenuBar, UltraToolbarsManager1)
+                toolbarLoader.Dispose()
 
             Case ExGroups.Banks
-                Dim sdSimpleForms As New SME.Contact.UI.Win.ToolbarMaster(appFinancials)
-                sdSimpleForms.AppEngine = appFinancials
-                sdSimpleForms.LoadBanksToolbar(tStandardMenuBar, UltraToolbarsManager1)
-                sdSimpleForms.Dispose()
+                Dim toolbarLoader As New SME.Contact.UI.Win.ToolbarMaster(appFinancials)
+                toolbarLoader.AppEngine = appFinancials
+                toolbarLoader.LoadBanksToolbar(tStandardMenuBar, UltraToolbarsManager1)
+                toolbarLoader.Dispose()
 
             Case ExGroups.Stock
                 Dim FormsToObjects As New Stock.UI.Win.CommonStockFuncs(appFinancials)
