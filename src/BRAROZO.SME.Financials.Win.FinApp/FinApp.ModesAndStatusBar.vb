@@ -503,35 +503,35 @@ Partial Public Class FinApp
     End Sub
 
     Private Sub PurchaseInvoice()
-        Dim afForm As New Invoice.UI.Win.ManualInvoice(appFinancials.ConnectionBroker, Invoice.UI.Win.eInvoiceLedger.invoicePurchase)
+        Dim miForm As New Invoice.UI.Win.ManualInvoice(appFinancials.ConnectionBroker, Invoice.UI.Win.eInvoiceLedger.invoicePurchase)
 
-        afForm.InvoiceLedger = Invoice.UI.Win.eInvoiceLedger.invoicePurchase
-        afForm.ConnectString = appFinancials.ConnectionBroker
-        afForm.AppEngine = appFinancials
-        afForm.Dock = DockStyle.Fill
-        afForm.Toolbar = tStandardMenuBar
-        afForm.ToolbarManager = UltraToolbarsManager1
-        afForm.WindowsManager = m_oForms
+        miForm.InvoiceLedger = Invoice.UI.Win.eInvoiceLedger.invoicePurchase
+        miForm.ConnectString = appFinancials.ConnectionBroker
+        miForm.AppEngine = appFinancials
+        miForm.Dock = DockStyle.Fill
+        miForm.Toolbar = tStandardMenuBar
+        miForm.ToolbarManager = UltraToolbarsManager1
+        miForm.WindowsManager = m_oForms
         ' The group is selected before CreateForm so the new tab opens under Suppliers.
         SelectGroup(ExGroups.Suppliers)
         ' DuplicateFormTypes.PurchInvoice is the type CreateForm uses to identify this kind of
         ' window.
-        m_oForms.CreateForm(afForm, ExGroups.Suppliers, "Purchase Invoicing", WinManager.GenericForm.genTabs.Introduction, WinManager.GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.PurchInvoice)
+        m_oForms.CreateForm(miForm, ExGroups.Suppliers, "Purchase Invoicing", WinManager.GenericForm.genTabs.Introduction, WinManager.GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.PurchInvoice)
     End Sub
 
     Private Sub SalesManualInvoice()
 
-        Dim afForm As New Invoice.UI.Win.ManualInvoice(appFinancials.ConnectionBroker, Invoice.UI.Win.eInvoiceLedger.invoiceSales)
+        Dim miForm As New Invoice.UI.Win.ManualInvoice(appFinancials.ConnectionBroker, Invoice.UI.Win.eInvoiceLedger.invoiceSales)
 
-        afForm.InvoiceLedger = Invoice.UI.Win.eInvoiceLedger.invoiceSales
-        afForm.ConnectString = appFinancials.ConnectionBroker
-        afForm.AppEngine = appFinancials
-        afForm.Dock = DockStyle.Fill
-        afForm.Toolbar = tStandardMenuBar
-        afForm.ToolbarManager = UltraToolbarsManager1
-        afForm.WindowsManager = m_oForms
+        miForm.InvoiceLedger = Invoice.UI.Win.eInvoiceLedger.invoiceSales
+        miForm.ConnectString = appFinancials.ConnectionBroker
+        miForm.AppEngine = appFinancials
+        miForm.Dock = DockStyle.Fill
+        miForm.Toolbar = tStandardMenuBar
+        miForm.ToolbarManager = UltraToolbarsManager1
+        miForm.WindowsManager = m_oForms
         SelectGroup(ExGroups.Customers)
-        m_oForms.CreateForm(afForm, ExGroups.Customers, "Sales Manual Invoicing", WinManager.GenericForm.genTabs.Introduction, WinManager.GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.SalesInvoice)
+        m_oForms.CreateForm(miForm, ExGroups.Customers, "Sales Manual Invoicing", WinManager.GenericForm.genTabs.Introduction, WinManager.GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.SalesInvoice)
     End Sub
 
     Private Sub SalesTradingInvoice()
