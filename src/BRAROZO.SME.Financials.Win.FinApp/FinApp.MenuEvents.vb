@@ -51,12 +51,12 @@ Partial Public Class FinApp
             .ToolbarManager = UltraToolbarsManager1
             .WindowsManager = m_oForms
 
-            Dim strings As New StringConstants
+            Dim strConsts As New StringConstants
 
             If Not m_oForms Is Nothing Then
                 ' When OpenForm returns True, this new instance is not used, so it is disposed to
                 ' release its controls and window handles.
-                If m_oForms.OpenForm(strings.NO_GUID, myForm.Name, DuplicateFormTypes.BankReceipts) = False Then
+                If m_oForms.OpenForm(strConsts.NO_GUID, myForm.Name, DuplicateFormTypes.BankReceipts) = False Then
                     m_oForms.CreateForm(myForm, ExGroups.Banks, "Bank Receipts", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.BankReceipts)
                 Else
                     myForm.Dispose()
@@ -80,10 +80,10 @@ Partial Public Class FinApp
             .ToolbarManager = UltraToolbarsManager1
             .WindowsManager = m_oForms
 
-            Dim Strings As New StringConstants
+            Dim strConsts As New StringConstants
 
             If Not m_oForms Is Nothing Then
-                If m_oForms.OpenForm(Strings.NO_GUID, myForm.Name, DuplicateFormTypes.BankPayments) = False Then
+                If m_oForms.OpenForm(strConsts.NO_GUID, myForm.Name, DuplicateFormTypes.BankPayments) = False Then
                     m_oForms.CreateForm(myForm, ExGroups.Banks, "Bank Payments", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.BankPayments)
                 Else
                     myForm.Dispose()
@@ -107,9 +107,9 @@ Partial Public Class FinApp
             .ToolbarManager = UltraToolbarsManager1
             .WindowsManager = m_oForms
 
-            Dim Strings As New StringConstants
+            Dim strConsts As New StringConstants
             If Not m_oForms Is Nothing Then
-                If m_oForms.OpenForm(Strings.NO_GUID, myForm.Name, DuplicateFormTypes.MakePayments) = False Then
+                If m_oForms.OpenForm(strConsts.NO_GUID, myForm.Name, DuplicateFormTypes.MakePayments) = False Then
                     m_oForms.CreateForm(myForm, ExGroups.Banks, "Purchase Payments", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.MakePayments)
                 Else
                     myForm.Dispose()
@@ -123,13 +123,13 @@ Partial Public Class FinApp
         SelectGroup(ExGroups.Banks)
         Dim myForm As New ListBankAccounts
 
-        Dim Strings As New StringConstants
+        Dim strConsts As New StringConstants
 
         myForm.WindowsManager = m_oForms
         myForm.AppEngine = appFinancials
         myForm.MDIParent = Me
         If Not m_oForms Is Nothing Then
-            If m_oForms.OpenForm(Strings.NO_GUID, myForm.Name, DuplicateFormTypes.None) = False Then
+            If m_oForms.OpenForm(strConsts.NO_GUID, myForm.Name, DuplicateFormTypes.None) = False Then
                 m_oForms.CreateForm(myForm, ExGroups.Banks, "List Bank Accounts", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.None)
             End If
         End If
@@ -149,10 +149,10 @@ Partial Public Class FinApp
             .Toolbar = tStandardMenuBar
             .ToolbarManager = UltraToolbarsManager1
             .WindowsManager = m_oForms
-            Dim Strings As New StringConstants
+            Dim strConsts As New StringConstants
 
             If Not m_oForms Is Nothing Then
-                If m_oForms.OpenForm(Strings.NO_GUID, .Name, DuplicateFormTypes.None) = False Then
+                If m_oForms.OpenForm(strConsts.NO_GUID, .Name, DuplicateFormTypes.None) = False Then
                     m_oForms.CreateForm(myForm, ExGroups.Banks, "Bank Reconciliation", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.None)
                 End If
 
@@ -174,10 +174,10 @@ Partial Public Class FinApp
         myForm.ToolbarManager = UltraToolbarsManager1
 
         With myForm
-            Dim Strings As New StringConstants
+            Dim strConsts As New StringConstants
 
             If Not m_oForms Is Nothing Then
-                If m_oForms.OpenForm(Strings.NO_GUID, myForm.Name, DuplicateFormTypes.None) = False Then
+                If m_oForms.OpenForm(strConsts.NO_GUID, myForm.Name, DuplicateFormTypes.None) = False Then
                     m_oForms.CreateForm(myForm, ExGroups.Banks, "Bank Transfer", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "Bank Transfer", DuplicateFormTypes.None)
                 End If
             End If
@@ -512,11 +512,11 @@ Partial Public Class FinApp
             myForm.nomSubGroup = Functions.Functions.GetNominalSubGroupLetter(NominalSubGroupIndex.FAD)  ' Fixed Asset Depreciation
 
             myForm.WindowsManager = m_oForms
-            Dim Strings As New StringConstants
+            Dim strConsts As New StringConstants
             If Not m_oForms Is Nothing Then
                 ' Only the depreciation branch checks OpenForm first, so an already open
                 ' depreciation rates window is not created twice.
-                If Not m_oForms.OpenForm(Strings.NO_GUID, myForm.Name, DuplicateFormTypes.None) Then
+                If Not m_oForms.OpenForm(strConsts.NO_GUID, myForm.Name, DuplicateFormTypes.None) Then
                     m_oForms.CreateForm(myForm, ExGroups.Nominal, "Fixed Assets - Depreciation Rates", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.None)
                 End If
             End If
