@@ -70,17 +70,17 @@ Public Class RunDate
 
     Private Sub dtRunDate_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles dtRunDate.ValueChanged
 
-        Dim dummyDate As Object
+        Dim chosenDate As Object
         If dtRunDate.Text.Length > 0 And Not formLoading Then
             ' An emptied combo gives DBNull; it is reset to today's date.
             If dtRunDate.Value Is DBNull.Value Then
                 dtRunDate.Value = Now().ToShortDateString
             Else
-                dummyDate = dtRunDate.Value.Date
+                chosenDate = dtRunDate.Value.Date
                 ' Today is tested first, so a last run date equal to today selects Today.
-                If dummyDate = Now().ToShortDateString Then
+                If chosenDate = Now().ToShortDateString Then
                     rbToday.Checked = True
-                ElseIf dummyDate = lastRunDate Then
+                ElseIf chosenDate = lastRunDate Then
                     rbLastRunDate.Checked = True
                 Else
                     rbAnotherDate.Checked = True
