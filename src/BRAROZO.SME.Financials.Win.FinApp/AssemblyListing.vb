@@ -17,16 +17,16 @@ Public Class AssemblyListing
     Private Sub AssemblyListing_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim filename As String
         Dim filenames As String()
-        Dim assmblyCol As New System.Data.DataColumn
+        Dim assemblyCol As New System.Data.DataColumn
         Dim binVersions As New System.Data.DataColumn
-        assmblyCol.Caption = "Filename"
-        assmblyCol.ColumnName = "Filename"
+        assemblyCol.Caption = "Filename"
+        assemblyCol.ColumnName = "Filename"
         binVersions.Caption = "File Version"
         binVersions.ColumnName = "Version"
 
         Dim Assembly_Listing As New System.Data.DataTable
         Dim newRow As System.Data.DataRow
-        Assembly_Listing.Columns.Add(assmblyCol)
+        Assembly_Listing.Columns.Add(assemblyCol)
         Assembly_Listing.Columns.Add(binVersions)
         filenames = System.IO.Directory.GetFiles(System.Windows.Forms.Application.StartupPath, "*.dll")
         Dim fileInfo As System.Diagnostics.FileVersionInfo
