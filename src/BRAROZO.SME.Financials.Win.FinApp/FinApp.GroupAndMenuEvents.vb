@@ -195,12 +195,12 @@ Partial Public Class FinApp
         l.Toolbar = tStandardMenuBar
         l.ToolbarManager = UltraToolbarsManager1
         l.Ledger = BRAROZO.SME.Invoice.UI.Win.InvoiceList.enumLedgerType.Sales
-        Dim glcs As New StringConstants
+        Dim strConsts As New StringConstants
 
         If Not Me.m_oForms Is Nothing Then
             ' The title must match the one given to CreateForm below. When OpenForm returns True,
             ' the InvoiceList built above is discarded.
-            If Me.m_oForms.OpenForm(glcs.NO_GUID, "Sales Invoice List") = False Then
+            If Me.m_oForms.OpenForm(strConsts.NO_GUID, "Sales Invoice List") = False Then
                 SelectGroup(ExGroups.Customers)
                 Me.m_oForms.CreateForm(l, ExGroups.Customers, "Sales Invoice List")
             Else
@@ -236,18 +236,18 @@ Partial Public Class FinApp
 
     End Sub
     Private Sub btSuppOption3_ToolClick(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinToolbars.ToolClickEventArgs) Handles btSuppOption3.ToolClick
-        Dim os As New Infragistics.Win.UltraWinGrid.Selected
-        Dim us As BRAROZO.SME.Contact.UI.Win.pContactDetails
+        Dim selRows As New Infragistics.Win.UltraWinGrid.Selected
+        Dim uc As BRAROZO.SME.Contact.UI.Win.pContactDetails
 
-        us = New BRAROZO.SME.Contact.UI.Win.pContactDetails
+        uc = New BRAROZO.SME.Contact.UI.Win.pContactDetails
         Dim oSupp As Object
 
         ' One selected supplier row wins; otherwise the active row is used; otherwise oSupp stays
         ' Nothing.
-        os = Me.ugrdSuppList.Selected
-        If Not os Is Nothing Then
-            If os.Rows.Count = 1 Then
-                oSupp = os.Rows(0).ListObject
+        selRows = Me.ugrdSuppList.Selected
+        If Not selRows Is Nothing Then
+            If selRows.Rows.Count = 1 Then
+                oSupp = selRows.Rows(0).ListObject
             Else
                 Dim activeRow As UltraGridRow
                 activeRow = Me.ugrdSuppList.ActiveRow
@@ -257,12 +257,12 @@ Partial Public Class FinApp
             End If
         End If
 
-        us.WindowsManager = Me.m_oForms
-        us.AppEngine = Me.appFinancials
-        us.BusinessObject = oSupp
+        uc.WindowsManager = Me.m_oForms
+        uc.AppEngine = Me.appFinancials
+        uc.BusinessObject = oSupp
 
 
-        Me.m_oForms.CreateForm(us, ExGroups.Suppliers, "Contact")
+        Me.m_oForms.CreateForm(uc, ExGroups.Suppliers, "Contact")
     End Sub
     Private Sub btSuppOption4_ToolClick(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinToolbars.ToolClickEventArgs) Handles btSuppOption4.ToolClick
         Dim selRows As New Infragistics.Win.UltraWinGrid.Selected
@@ -296,11 +296,11 @@ Partial Public Class FinApp
         l.Toolbar = tStandardMenuBar
         l.ToolbarManager = UltraToolbarsManager1
         l.Ledger = BRAROZO.SME.Invoice.UI.Win.InvoiceList.enumLedgerType.Purchase
-        Dim glcs As New StringConstants
+        Dim strConsts As New StringConstants
 
         If Not Me.m_oForms Is Nothing Then
             ' Same lookup-then-create pattern as the sales list, keyed by "Purchase Invoice List".
-            If Me.m_oForms.OpenForm(glcs.NO_GUID, "Purchase Invoice List") = False Then
+            If Me.m_oForms.OpenForm(strConsts.NO_GUID, "Purchase Invoice List") = False Then
                 SelectGroup(ExGroups.Suppliers)
                 Me.m_oForms.CreateForm(l, ExGroups.Suppliers, "Purchase Invoice List")
             Else
@@ -413,11 +413,11 @@ Partial Public Class FinApp
         pCheck.PasswordType = BRAROZO.SME.PasswordType.NominalPassword
         pCheck.ConnectionStringToCheck = Me.appFinancials.ConnectionBroker
         If pCheck.EnterNominalPassword() Then
-            Dim glcs As New StringConstants
+            Dim strConsts As New StringConstants
 
             If Not Me.m_oForms Is Nothing Then
                 ' The lookup uses the control's Name, not the "Period End" caption.
-                If Me.m_oForms.OpenForm(glcs.NO_GUID, i.Name) = False Then
+                If Me.m_oForms.OpenForm(strConsts.NO_GUID, i.Name) = False Then
                     Me.m_oForms.CreateForm(i, ExGroups.Generic, "Period End")
                 End If
             End If
@@ -434,10 +434,10 @@ Partial Public Class FinApp
         ' Same password gate as Period End. The lookup is by i.Name, not by the "Year End"
         ' caption.
         If pCheck.EnterNominalPassword() Then
-            Dim glcs As New StringConstants
+            Dim strConsts As New StringConstants
 
             If Not Me.m_oForms Is Nothing Then
-                If Me.m_oForms.OpenForm(glcs.NO_GUID, i.Name) = False Then
+                If Me.m_oForms.OpenForm(strConsts.NO_GUID, i.Name) = False Then
                     Me.m_oForms.CreateForm(i, ExGroups.Generic, "Year End")
                 End If
             End If
@@ -453,10 +453,10 @@ Partial Public Class FinApp
         pCheck.ConnectionStringToCheck = Me.appFinancials.ConnectionBroker
         ' Same password gate as Period End, so VAT closing needs the Nominal password too.
         If pCheck.EnterNominalPassword() Then
-            Dim glcs As New StringConstants
+            Dim strConsts As New StringConstants
 
             If Not Me.m_oForms Is Nothing Then
-                If Me.m_oForms.OpenForm(glcs.NO_GUID, i.Name) = False Then
+                If Me.m_oForms.OpenForm(strConsts.NO_GUID, i.Name) = False Then
                     Me.m_oForms.CreateForm(i, ExGroups.Generic, "VAT Period End")
                 End If
             End If
@@ -471,11 +471,11 @@ Partial Public Class FinApp
         ' already open.
         SelectGroup(ExGroups.Companies)
 
-        Dim glcs As New StringConstants
+        Dim strConsts As New StringConstants
 
 
         If Not Me.m_oForms Is Nothing Then
-            If Me.m_oForms.OpenForm(glcs.NO_GUID, vst.Name) = False Then
+            If Me.m_oForms.OpenForm(strConsts.NO_GUID, vst.Name) = False Then
                 ' RefreshValues runs only for a newly created form. An already open VAT Statistics
                 ' window is brought up with whatever values it last showed.
                 Me.m_oForms.CreateForm(vst, ExGroups.Companies, "VAT Statistics", , BRAROZO.SME.Financials.Win.WinManager.GenericForm.genTabs.ShowAllTabs)
@@ -567,12 +567,12 @@ Partial Public Class FinApp
 
     Private Sub loadStockListGridForm()
         Dim invStockListGrid As New BRAROZO.SME.Stock.UI.Win.StockList
-        Dim opens As ArrayList
+        Dim openForms As ArrayList
         Dim isopen As Boolean
         Dim frm As Form
-        opens = Me.m_oForms.GetForms
+        openForms = Me.m_oForms.GetForms
 
-        For Each frm In opens
+        For Each frm In openForms
             ' The comparison ignores case and must match the caption passed to CreateForm below.
             ' The StockList built above is unused when a match is found.
             If frm.Name.ToUpper = "List Stock Items".ToUpper Then
@@ -597,12 +597,12 @@ Partial Public Class FinApp
         invStockIn.setFormType = "IN"
         invStockIn.Dock = DockStyle.Fill
         invStockIn.WindowsManager = Me.m_oForms
-        Dim glcs As New StringConstants
+        Dim strConsts As New StringConstants
 
         If Not Me.m_oForms Is Nothing Then
             ' The same open behaviour is passed to both OpenForm and CreateForm. Receive uses
             ' AllowDuplicates; dispatch uses AllowDuplicateForms.
-            If Me.m_oForms.OpenForm(glcs.NO_GUID, invStockIn.Name, DuplicateFormTypes.AllowDuplicates) = False Then
+            If Me.m_oForms.OpenForm(strConsts.NO_GUID, invStockIn.Name, DuplicateFormTypes.AllowDuplicates) = False Then
                 Me.m_oForms.CreateForm(invStockIn, ExGroups.Stock, "Receive Goods", , , , DuplicateFormTypes.AllowDuplicates)
             Else
                 invStockIn.Dispose()
@@ -619,11 +619,11 @@ Partial Public Class FinApp
         invStockOut.setFormType = "OUT"
         invStockOut.Dock = DockStyle.Fill
         invStockOut.WindowsManager = Me.m_oForms
-        Dim glcs As New StringConstants
+        Dim strConsts As New StringConstants
 
         If Not Me.m_oForms Is Nothing Then
             ' Uses the MDI variant of multi-open, unlike loadStockReceiveForm.
-            If Me.m_oForms.OpenForm(glcs.NO_GUID, invStockOut.Name, DuplicateFormTypes.AllowDuplicateForms) = False Then
+            If Me.m_oForms.OpenForm(strConsts.NO_GUID, invStockOut.Name, DuplicateFormTypes.AllowDuplicateForms) = False Then
                 Me.m_oForms.CreateForm(invStockOut, ExGroups.Stock, "Dispatch Goods", , , , DuplicateFormTypes.AllowDuplicateForms)
             Else
                 invStockOut.Dispose()

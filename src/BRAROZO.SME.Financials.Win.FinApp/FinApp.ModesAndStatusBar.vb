@@ -106,13 +106,13 @@ Partial Public Class FinApp
             ' showButton is passed on only for Companies. An unknown category loads nothing and
             ' leaves the toolbar as it was.
             Case ExGroups.Companies
-                Dim sdSimpleForms As New SME.Contact.UI.Win.ToolbarMaster(appFinancials)
-                sdSimpleForms.AppEngine = appFinancials
-                sdSimpleForms.LoadCompanyToolbar(tStandardMenuBar, UltraToolbarsManager1, showButton)
+                Dim toolbarLoader As New SME.Contact.UI.Win.ToolbarMaster(appFinancials)
+                toolbarLoader.AppEngine = appFinancials
+                toolbarLoader.LoadCompanyToolbar(tStandardMenuBar, UltraToolbarsManager1, showButton)
                 ' The toolbar items were already added to tStandardMenuBar and
                 ' UltraToolbarsManager1, which outlive this helper, so it is disposed straight
                 ' away.
-                sdSimpleForms.Dispose()
+                toolbarLoader.Dispose()
                 Dim FormsToObjects As New Ledger.UI.Win.CommonLedgerFuncs(appFinancials)
                 ' These are shared fields, so every CommonLedgerFuncs user sees this toolbar and
                 ' manager. Only the Companies group sets them.
@@ -120,22 +120,22 @@ Partial Public Class FinApp
                 BRAROZO.SME.Ledger.UI.Win.CommonLedgerFuncs.m_ToolbarManager = UltraToolbarsManager1
 
             Case ExGroups.Customers
-                Dim sdSimpleForms As New SME.Contact.UI.Win.ToolbarMaster(appFinancials)
-                sdSimpleForms.AppEngine = appFinancials
-                sdSimpleForms.LoadCustomerToolbar(tStandardMenuBar, UltraToolbarsManager1)
-                sdSimpleForms.Dispose()
+                Dim toolbarLoader As New SME.Contact.UI.Win.ToolbarMaster(appFinancials)
+                toolbarLoader.AppEngine = appFinancials
+                toolbarLoader.LoadCustomerToolbar(tStandardMenuBar, UltraToolbarsManager1)
+                toolbarLoader.Dispose()
 
             Case ExGroups.Suppliers
-                Dim sdSimpleForms As New SME.Contact.UI.Win.ToolbarMaster(appFinancials)
-                sdSimpleForms.AppEngine = appFinancials
-                sdSimpleForms.LoadSupplierToolbar(tStandardMenuBar, UltraToolbarsManager1)
-                sdSimpleForms.Dispose()
+                Dim toolbarLoader As New SME.Contact.UI.Win.ToolbarMaster(appFinancials)
+                toolbarLoader.AppEngine = appFinancials
+                toolbarLoader.LoadSupplierToolbar(tStandardMenuBar, UltraToolbarsManager1)
+                toolbarLoader.Dispose()
 
             Case ExGroups.Banks
-                Dim sdSimpleForms As New SME.Contact.UI.Win.ToolbarMaster(appFinancials)
-                sdSimpleForms.AppEngine = appFinancials
-                sdSimpleForms.LoadBanksToolbar(tStandardMenuBar, UltraToolbarsManager1)
-                sdSimpleForms.Dispose()
+                Dim toolbarLoader As New SME.Contact.UI.Win.ToolbarMaster(appFinancials)
+                toolbarLoader.AppEngine = appFinancials
+                toolbarLoader.LoadBanksToolbar(tStandardMenuBar, UltraToolbarsManager1)
+                toolbarLoader.Dispose()
 
             Case ExGroups.Stock
                 Dim FormsToObjects As New Stock.UI.Win.CommonStockFuncs(appFinancials)
@@ -503,35 +503,35 @@ Partial Public Class FinApp
     End Sub
 
     Private Sub PurchaseInvoice()
-        Dim afForm As New Invoice.UI.Win.ManualInvoice(appFinancials.ConnectionBroker, Invoice.UI.Win.eInvoiceLedger.invoicePurchase)
+        Dim miForm As New Invoice.UI.Win.ManualInvoice(appFinancials.ConnectionBroker, Invoice.UI.Win.eInvoiceLedger.invoicePurchase)
 
-        afForm.InvoiceLedger = Invoice.UI.Win.eInvoiceLedger.invoicePurchase
-        afForm.ConnectString = appFinancials.ConnectionBroker
-        afForm.AppEngine = appFinancials
-        afForm.Dock = DockStyle.Fill
-        afForm.Toolbar = tStandardMenuBar
-        afForm.ToolbarManager = UltraToolbarsManager1
-        afForm.WindowsManager = m_oForms
+        miForm.InvoiceLedger = Invoice.UI.Win.eInvoiceLedger.invoicePurchase
+        miForm.ConnectString = appFinancials.ConnectionBroker
+        miForm.AppEngine = appFinancials
+        miForm.Dock = DockStyle.Fill
+        miForm.Toolbar = tStandardMenuBar
+        miForm.ToolbarManager = UltraToolbarsManager1
+        miForm.WindowsManager = m_oForms
         ' The group is selected before CreateForm so the new tab opens under Suppliers.
         SelectGroup(ExGroups.Suppliers)
         ' DuplicateFormTypes.PurchInvoice is the type CreateForm uses to identify this kind of
         ' window.
-        m_oForms.CreateForm(afForm, ExGroups.Suppliers, "Purchase Invoicing", WinManager.GenericForm.genTabs.Introduction, WinManager.GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.PurchInvoice)
+        m_oForms.CreateForm(miForm, ExGroups.Suppliers, "Purchase Invoicing", WinManager.GenericForm.genTabs.Introduction, WinManager.GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.PurchInvoice)
     End Sub
 
     Private Sub SalesManualInvoice()
 
-        Dim afForm As New Invoice.UI.Win.ManualInvoice(appFinancials.ConnectionBroker, Invoice.UI.Win.eInvoiceLedger.invoiceSales)
+        Dim miForm As New Invoice.UI.Win.ManualInvoice(appFinancials.ConnectionBroker, Invoice.UI.Win.eInvoiceLedger.invoiceSales)
 
-        afForm.InvoiceLedger = Invoice.UI.Win.eInvoiceLedger.invoiceSales
-        afForm.ConnectString = appFinancials.ConnectionBroker
-        afForm.AppEngine = appFinancials
-        afForm.Dock = DockStyle.Fill
-        afForm.Toolbar = tStandardMenuBar
-        afForm.ToolbarManager = UltraToolbarsManager1
-        afForm.WindowsManager = m_oForms
+        miForm.InvoiceLedger = Invoice.UI.Win.eInvoiceLedger.invoiceSales
+        miForm.ConnectString = appFinancials.ConnectionBroker
+        miForm.AppEngine = appFinancials
+        miForm.Dock = DockStyle.Fill
+        miForm.Toolbar = tStandardMenuBar
+        miForm.ToolbarManager = UltraToolbarsManager1
+        miForm.WindowsManager = m_oForms
         SelectGroup(ExGroups.Customers)
-        m_oForms.CreateForm(afForm, ExGroups.Customers, "Sales Manual Invoicing", WinManager.GenericForm.genTabs.Introduction, WinManager.GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.SalesInvoice)
+        m_oForms.CreateForm(miForm, ExGroups.Customers, "Sales Manual Invoicing", WinManager.GenericForm.genTabs.Introduction, WinManager.GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.SalesInvoice)
     End Sub
 
     Private Sub SalesTradingInvoice()

@@ -416,7 +416,7 @@ Public Class ReportViewer
         Select Case reportType
             Case eReportType.StockCodesList, eReportType.StockValuation,
                     eReportType.StockReorderList, eReportType.StockPriceList
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
                 ' Only the price list replaces a missing filter with "None"; the other stock
                 ' lists pass reportParams(3) as it is. Both operands of And are always
@@ -439,7 +439,7 @@ Public Class ReportViewer
                 End If
 
             Case eReportType.StockAuditTrails
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
 
             Case eReportType.TrialBalanceActive
@@ -465,18 +465,18 @@ Public Class ReportViewer
                 Else
                     oReport = (New Ledger.cLedgerReports.TrialBalanceReport(connectionString, reportFolder, 0, 0)).Report
                 End If
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
                 oReport.SetParameterValue("pfRangeType", reportParams(1))
                 oReport.SetParameterValue("pfRangeStart", reportParams(2))
                 oReport.SetParameterValue("pfRangeEnd", reportParams(3))
 
             Case eReportType.TrialBalanceAll
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
 
             Case eReportType.StockTurnover
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
                 oReport.SetParameterValue("pfReportTitle", "Turnover Report")
                 ' The "Filtered By: " prefix is stripped so the layout shows only the filter
@@ -532,7 +532,7 @@ Public Class ReportViewer
                 oReport.SetParameterValue("pfPrintCaptions", True)
 
             Case eReportType.BankReconciliation
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
                 oReport.SetParameterValue("pfReportTitle", "Bank Reconciliation Report - " & accName)
                 oReport.SetParameterValue("pfStatementDate", reportParams(1))
@@ -546,7 +546,7 @@ Public Class ReportViewer
                 oSubReport2.RecordSelectionFormula = "({qrySelectBankRecsRemittances.NominalID} = " & nomID & ")"
 
             Case eReportType.AuditTrails
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
                 ' ReportDataSet must be set beforehand, with the data in table 0.
                 oReport.SetDataSource(ReportDataSet.Tables.Item(0))
@@ -571,13 +571,13 @@ Public Class ReportViewer
                 CrystalReportViewer.ShowGroupTreeButton = False
 
             Case eReportType.NominalCodesList
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
                 oReport.SetParameterValue("pfTitle", "Nominal Code List")
 
             Case eReportType.Nominal_Ledger
                 Dim dataTab As New DataTable
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
                 oReport.SetParameterValue("pfReportTitle", "Nominal Ledger Report")
                 oReport.SetParameterValue("pfbooNarratives", reportParams(2))
@@ -666,7 +666,7 @@ Public Class ReportViewer
             Case eReportType.Customer_Ledger
                 Dim coll As New Collection
                 Dim i As Integer
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
                 oReport.SetParameterValue("pfReportTitle", "Customer Ledger Report")
                 oReport.SetParameterValue("pfAddress", reportParams(4))
@@ -685,24 +685,24 @@ Public Class ReportViewer
                         ' dated after RunDate.
                         selectRecsLedgerPeriod(strRecSel, "qrySelectSalesInvoiceAll")
                     Else 'Use Tran Dates
-                        Dim tpD, tpD1 As New Date
+                        Dim beginTM, endTM As New Date
                         ' The month bounds for pfBeginTM and pfEndTM come from RunDate, not
                         ' from startingDate and endingDate.
-                        m_Functions.getStartEndOfCurrentMonth(appFinancials.RunDate, tpD, tpD1)
+                        m_Functions.getStartEndOfCurrentMonth(appFinancials.RunDate, beginTM, endTM)
                         oReport.SetParameterValue("pfBeginTP", 0)
                         oReport.SetParameterValue("pfEndTP", 0)
-                        oReport.SetParameterValue("pfBeginTM", tpD)
-                        oReport.SetParameterValue("pfEndTM", tpD1)
+                        oReport.SetParameterValue("pfBeginTM", beginTM)
+                        oReport.SetParameterValue("pfEndTM", endTM)
                         oReport.SetParameterValue("pfUsePeriods", False)
                         selectRecsLedgerDate(strRecSel, "qrySelectSalesInvoiceAll")
                     End If
                 Else
-                    Dim tpD, tpD1 As New Date
-                    m_Functions.getStartEndOfCurrentMonth(appFinancials.RunDate, tpD, tpD1)
+                    Dim beginTM, endTM As New Date
+                    m_Functions.getStartEndOfCurrentMonth(appFinancials.RunDate, beginTM, endTM)
                     oReport.SetParameterValue("pfBeginTP", 0)
                     oReport.SetParameterValue("pfEndTP", 0)
-                    oReport.SetParameterValue("pfBeginTM", tpD)
-                    oReport.SetParameterValue("pfEndTM", tpD1)
+                    oReport.SetParameterValue("pfBeginTM", beginTM)
+                    oReport.SetParameterValue("pfEndTM", endTM)
                     oReport.SetParameterValue("pfUsePeriods", False)
                 End If
 
@@ -734,7 +734,7 @@ Public Class ReportViewer
             Case eReportType.Supplier_Ledger
                 Dim coll As New Collection
                 Dim i As Integer
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
                 oReport.SetParameterValue("pfReportTitle", "Supplier Ledger Report")
                 oReport.SetParameterValue("pfAddress", reportParams(4))
@@ -751,22 +751,22 @@ Public Class ReportViewer
                         oReport.SetParameterValue("pfUsePeriods", True)
                         selectRecsLedgerPeriod(strRecSel, "qrySelectPurchaseInvoicesReport")
                     Else 'Use Tran Dates
-                        Dim tpD, tpD1 As New Date
-                        m_Functions.getStartEndOfCurrentMonth(appFinancials.RunDate, tpD, tpD1)
+                        Dim beginTM, endTM As New Date
+                        m_Functions.getStartEndOfCurrentMonth(appFinancials.RunDate, beginTM, endTM)
                         oReport.SetParameterValue("pfBeginTP", 0)
                         oReport.SetParameterValue("pfEndTP", 0)
-                        oReport.SetParameterValue("pfBeginTM", tpD)
-                        oReport.SetParameterValue("pfEndTM", tpD1)
+                        oReport.SetParameterValue("pfBeginTM", beginTM)
+                        oReport.SetParameterValue("pfEndTM", endTM)
                         oReport.SetParameterValue("pfUsePeriods", False)
                         selectRecsLedgerDate(strRecSel, "qrySelectPurchaseInvoicesReport")
                     End If
                 Else
-                    Dim tpD, tpD1 As New Date
-                    m_Functions.getStartEndOfCurrentMonth(appFinancials.RunDate, tpD, tpD1)
+                    Dim beginTM, endTM As New Date
+                    m_Functions.getStartEndOfCurrentMonth(appFinancials.RunDate, beginTM, endTM)
                     oReport.SetParameterValue("pfBeginTP", 0)
                     oReport.SetParameterValue("pfEndTP", 0)
-                    oReport.SetParameterValue("pfBeginTM", tpD)
-                    oReport.SetParameterValue("pfEndTM", tpD1)
+                    oReport.SetParameterValue("pfBeginTM", beginTM)
+                    oReport.SetParameterValue("pfEndTM", endTM)
                     oReport.SetParameterValue("pfUsePeriods", False)
                 End If
 
@@ -811,7 +811,7 @@ Public Class ReportViewer
                 oReport.SetParameterValue("pfMsgM3", appFinancials.ThreeMonthMessage)
                 oReport.SetParameterValue("pfHidePaid", reportParams(4))
                 oReport.SetParameterValue("pfAddressPositionRight", appFinancials.AddressPositionStatements)
-                oReport.SetParameterValue("pfAddressID", CType(appFinancials.CurrentCompany, CContact).ContactID)
+                oReport.SetParameterValue("pfAddressID", appFinancials.CurrentCompany.ContactID)
 
 
                 ' reportParams(2) True means all transactions; otherwise reportParams(3) True
@@ -899,10 +899,10 @@ Public Class ReportViewer
                 ' company contact. Otherwise the AddressID is written unquoted, so it must be
                 ' numeric text.
                 If appFinancials.CurrentCompany.addressId Is Nothing OrElse appFinancials.CurrentCompany.addressId = "0" OrElse appFinancials.CurrentCompany.addressId.Trim.Length = 0 Then
-                    oSubReport1.RecordSelectionFormula = "{qrySelectActiveAddresses.ContactID} = " & CType(appFinancials.CurrentCompany, CContact).ContactID.ToString
+                    oSubReport1.RecordSelectionFormula = "{qrySelectActiveAddresses.ContactID} = " & appFinancials.CurrentCompany.ContactID.ToString
 
                 Else
-                    oSubReport1.RecordSelectionFormula = "{qrySelectActiveAddresses.ContactID} = " & CType(appFinancials.CurrentCompany, CContact).ContactID.ToString & " AND {qrySelectActiveAddresses.AddressID} = " & appFinancials.CurrentCompany.addressId.ToString
+                    oSubReport1.RecordSelectionFormula = "{qrySelectActiveAddresses.ContactID} = " & appFinancials.CurrentCompany.ContactID.ToString & " AND {qrySelectActiveAddresses.AddressID} = " & appFinancials.CurrentCompany.addressId.ToString
                 End If
 
                 oSubReport2 = oReport.OpenSubreport("ContactContactDetails.rpt")
@@ -920,7 +920,7 @@ Public Class ReportViewer
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
 
                 oReport.SetParameterValue("pfAddressPositionRight", appFinancials.AddressPositionStatements)
-                oReport.SetParameterValue("pfAddressID", CType(appFinancials.CurrentCompany, CContact).ContactID)
+                oReport.SetParameterValue("pfAddressID", appFinancials.CurrentCompany.ContactID)
 
                 ' reportParams(1) is the remittance data table. reportParams(2) is the list
                 ' kept for the printed prompt when the control is disposed.
@@ -953,17 +953,17 @@ Public Class ReportViewer
                 End If
 
                 If appFinancials.CurrentCompany.addressId Is Nothing OrElse appFinancials.CurrentCompany.addressId = "0" OrElse appFinancials.CurrentCompany.addressId.Trim.Length = 0 Then
-                    oSubReport1.RecordSelectionFormula = "{qrySelectActiveAddresses.ContactID} = " & CType(appFinancials.CurrentCompany, CContact).ContactID.ToString
+                    oSubReport1.RecordSelectionFormula = "{qrySelectActiveAddresses.ContactID} = " & appFinancials.CurrentCompany.ContactID.ToString
 
                 Else
-                    oSubReport1.RecordSelectionFormula = "{qrySelectActiveAddresses.ContactID} = " & CType(appFinancials.CurrentCompany, CContact).ContactID.ToString & " AND {qrySelectActiveAddresses.AddressID} = " & appFinancials.CurrentCompany.addressId.ToString
+                    oSubReport1.RecordSelectionFormula = "{qrySelectActiveAddresses.ContactID} = " & appFinancials.CurrentCompany.ContactID.ToString & " AND {qrySelectActiveAddresses.AddressID} = " & appFinancials.CurrentCompany.addressId.ToString
                 End If
                 oSubReport2 = oReport.OpenSubreport("ContactContactDetails.rpt")
 
             Case eReportType.Customer_History, eReportType.Supplier_History
                 Dim coll As New Collection
                 Dim i As Integer
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
                 oReport.SetParameterValue("pfRangeType", reportParams(3))
                 oReport.SetParameterValue("pfRangeStart", reportParams(4))
@@ -1005,7 +1005,7 @@ Public Class ReportViewer
                 oReport.RecordSelectionFormula = strRecSel
 
             Case eReportType.Customer_List, eReportType.Supplier_List
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
                 oReport.SetParameterValue("pfContact", IIf(reportType = eReportType.Customer_List, "Customer", "Supplier"))
                 oReport.SetParameterValue("pfOrder", reportParams(1))
@@ -1050,7 +1050,7 @@ Public Class ReportViewer
                     ' lands on that new document.
                     oReport = (New cContactReports.TurnoverReport(appFinancials.ConnectionBroker, reportFolder, sEnd, sStart, iSPrd, iEPrd)).Report()
                 End If
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
                 oReport.SetParameterValue("pfReportTitle", reportParams(1) & " Turnover Report")
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
                 ' Only the exact text "AccountCode" shows as "Account Code"; any other value
@@ -1094,7 +1094,7 @@ Public Class ReportViewer
                 End If
 
             Case eReportType.AgedDebtorsCreditors
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
                 oReport.SetParameterValue("pfReportType", reportParams(1))
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
                 oReport.SetParameterValue("pfOrder", reportParams(2))
@@ -1171,7 +1171,7 @@ Public Class ReportViewer
 
                 oReport.SetDataSource(dataTab)
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
 
             Case eReportType.QuickFigures 'Not Required in 1.3
                 ' DataRowTotal addresses rows by position. Adding, removing or reordering any
@@ -1179,7 +1179,7 @@ Public Class ReportViewer
                 ' optional VAT and bank rows so the later ranges follow them.
                 Dim dataTab As New DataTable("QuickFigures")
                 Dim NCL As Double
-                Dim netAssets As Double
+                Dim bankAndCash As Double
                 Dim row As Integer
                 Dim startRow As Integer
                 Dim description As String
@@ -1227,10 +1227,10 @@ Public Class ReportViewer
 
                 ' The bank and petty cash total is split the same way: zero or above is an
                 ' asset, below zero a liability, never both.
-                netAssets = -GroupBalance(NominalSubGroupIndex.Cash_at_Bank)
-                netAssets -= GroupBalance(NominalSubGroupIndex.Petty_Cash)
-                If netAssets >= 0 Then
-                    dataTab.Rows.Add(New Object() {"Bank and Cash in Hand", netAssets, "CurrentAssets"})
+                bankAndCash = -GroupBalance(NominalSubGroupIndex.Cash_at_Bank)
+                bankAndCash -= GroupBalance(NominalSubGroupIndex.Petty_Cash)
+                If bankAndCash >= 0 Then
+                    dataTab.Rows.Add(New Object() {"Bank and Cash in Hand", bankAndCash, "CurrentAssets"})
                     startRow += 1
                 End If
 
@@ -1245,8 +1245,8 @@ Public Class ReportViewer
                     startRow += 1
                 End If
 
-                If netAssets < 0 Then
-                    dataTab.Rows.Add(New Object() {"Bank and Cash in Hand", netAssets, "CurrentLiabilities"})
+                If bankAndCash < 0 Then
+                    dataTab.Rows.Add(New Object() {"Bank and Cash in Hand", bankAndCash, "CurrentLiabilities"})
                     startRow += 1
                 End If
 
@@ -1274,13 +1274,13 @@ Public Class ReportViewer
                 dataTab.Rows.Add(New Object() {description, DataRowTotal(dataTab, row - 1, startRow), "NetCurrentAssets"})
 
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
                 oReport.SetParameterValue("pfAssetOrLiability", description)
                 oReport.SetDataSource(dataTab)
 
             Case eReportType.StockCodeTables
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
 
                 oReport.SetParameterValue("pfCategories", reportParams(1))
                 oReport.SetParameterValue("pfBins", reportParams(2))
@@ -1313,12 +1313,12 @@ Public Class ReportViewer
                 Next
 
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
                 oReport.SetDataSource(dataTab)
 
             Case eReportType.CustomerListDetailed, eReportType.SupplierListDetailed, _
             eReportType.InvoiceListDetailed
-                oReport.SetParameterValue("pfCompanyName", CType(appFinancials.CurrentCompany, CContact).Name)
+                oReport.SetParameterValue("pfCompanyName", appFinancials.CurrentCompany.Name)
                 oReport.SetParameterValue("pfPrintDate", appFinancials.RunDate)
                 ' ReportDataSet must be set beforehand, with the data in table 0.
                 oReport.SetDataSource(ReportDataSet.Tables.Item(0))
@@ -1778,7 +1778,7 @@ Public Class ReportViewer
     ''' </summary>
     Private Sub selectRecsByCatAndBin(ByRef recordSelection As String, ByVal binColl As Collection, ByVal catColl As Collection)
         Dim i As Integer
-        Dim trans As Boolean
+        Dim binsAndCategories As Boolean
 
         If binColl.Count > 0 Then
             recordSelection = recordSelection & "("
@@ -1795,10 +1795,10 @@ Public Class ReportViewer
 
         If catColl.Count > 0 Then
             If recordSelection.Trim.Length > 0 Then
-                ' When bins are already present, trans records that an extra outer parenthesis
+                ' When bins are already present, binsAndCategories records that an extra outer parenthesis
                 ' was opened and must be closed.
                 recordSelection = "(" & recordSelection & " AND ("
-                trans = True
+                binsAndCategories = True
             Else
                 recordSelection = recordSelection & "("
             End If
@@ -1811,7 +1811,7 @@ Public Class ReportViewer
                 End If
             Next
 
-            If trans Then
+            If binsAndCategories Then
                 recordSelection = recordSelection & "))"
             Else
                 recordSelection = recordSelection & ")"
