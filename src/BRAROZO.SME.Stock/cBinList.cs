@@ -49,7 +49,7 @@ namespace BRAROZO.SME.Stock
 		/// as its first three children, in that order. A child in the wrong position is ignored,
 		/// and fewer than three children throws.
 		/// </summary>
-		public void Populate(string XmlFile, bool Defualts)
+		public void Populate(string XmlFile, bool Defaults)
 		{
 			// The bool is never read and only selects this overload. Bins made here have no
 			// connection string until Update supplies the list's.

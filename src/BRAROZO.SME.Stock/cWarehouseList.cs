@@ -45,7 +45,7 @@ namespace BRAROZO.SME.Stock
 				objReader.Close();
 		}
 
-		public void Populate(string XmlFile, bool Defualts)
+		public void Populate(string XmlFile, bool Defaults)
 		{
 			// The bool is never read and only selects this overload.
 			cWarehouse warehouse = new cWarehouse();
