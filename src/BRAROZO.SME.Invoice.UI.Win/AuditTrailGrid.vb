@@ -769,7 +769,6 @@ ByVal e As Infragistics.Win.UltraWinGrid.FilterRowEventArgs) _
         '***************DATA DECLARATION
         Dim oToolsToInsert As New Tools(m_AppEngine)
 
-        Dim NewPopupButtonToolColl As Microsoft.VisualBasic.Collection
         Dim tmpToolButtonToolColl As New Microsoft.VisualBasic.Collection
 
         Dim tmpNewPopupButtonToolColl As New Microsoft.VisualBasic.Collection

@@ -237,7 +237,6 @@ Public Class CommonInvoiceFuncs
     Public Function LoadOpeningBalanceToolbar(ByVal pToolbar As UltraToolbar, _
                                              ByVal pToolbarManager As UltraToolbarsManager) As Object
 
-        Dim lToolButton As ButtonTool
         Dim lButtonToolColl, lButtonsColl As Collection
         Dim lPopupButtonToolColl As Collection
 

@@ -423,7 +423,6 @@ Partial Public Class ManualInvoice
 
         Dim grdCols As Integer = 0
         Dim i As Integer = 0
-        Dim indcol As Object
         Dim colname As String
         Dim bandIsEC As Infragistics.Win.UltraWinGrid.UltraGridBand = grdInvoice.DisplayLayout.Bands(0)
         grdCols = bandIsEC.Columns.Count
@@ -463,7 +462,6 @@ Partial Public Class ManualInvoice
                 indStr = "None"
         End Select
 
-        Dim indcol As Object
         Dim invLine As cTransactionLine
         ' Every line gets the same code, overwriting any per-line value.
         For Each invLine In m_Invoice.Lines

@@ -106,7 +106,6 @@ Partial Public Class ManualInvoice
     Protected Sub ParentFormClosing(ByVal [sender] As System.Object, ByVal e As System.ComponentModel.CancelEventArgs)
         Dim thisForm As System.Windows.Forms.Form
         Dim eRes As MsgBoxResult
-        Dim bResult As Boolean
         ' Only fire if event comes from parent form
         thisForm = [sender]
         ' Closing events from other forms are ignored by comparing window handles. Answering

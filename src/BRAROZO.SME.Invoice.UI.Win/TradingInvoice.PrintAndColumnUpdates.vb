@@ -198,7 +198,6 @@ Partial Public Class TradingInvoice
             Exit Sub
         End If
 
-        Dim ua As String
         Dim oTmpLine As Object
 
 
@@ -282,7 +281,6 @@ Partial Public Class TradingInvoice
 
     Private Sub UpdateStockDescColumnXXXX(ByVal e As Infragistics.Win.UltraWinGrid.CellEventArgs)
         Dim cCmdLine As New cServiceLine(g_AppIFin.ConnectionBroker, VatLedger.Sales)
-        Dim ua As String
 
     End Sub
 
@@ -308,7 +306,6 @@ Partial Public Class TradingInvoice
     End Sub
 
     Private Sub UpdateAmountColumn(ByVal e As Infragistics.Win.UltraWinGrid.CellEventArgs)
-        Dim ua As String
         Dim oTmpLine As Object
 
         If Me.InvoiceFormat = eInvoiceFormat.invoiceService Then
@@ -329,7 +326,6 @@ Partial Public Class TradingInvoice
     Private Sub UpdateNomCodeColumn(ByVal e As Infragistics.Win.UltraWinGrid.CellEventArgs)
         Dim NomAcct As cNominalAccount
         Dim oTmpLine As cTransactionLine
-        Dim ua As String
 
         ' An unrecognised nominal code leaves the line unchanged.
         NomAcct = g_AppIFin.GetNominalAccount(e.Cell.Value)
@@ -342,7 +338,6 @@ Partial Public Class TradingInvoice
 
     Private Sub UpdateUnitCodeColumn(ByVal e As Infragistics.Win.UltraWinGrid.CellEventArgs)
         Dim oTmpLine As Object
-        Dim ua As String
 
 
         ' Units apply only to trading lines. Service invoices ignore unit edits, and an unknown
