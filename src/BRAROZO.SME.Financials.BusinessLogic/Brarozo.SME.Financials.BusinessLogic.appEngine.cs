@@ -348,7 +348,6 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 				double dblTotalNet = 0;
 				double dblTotalVat = 0;
 				double dblVATDiff = 0;
-				double dblExcludedNet = 0;
 				double dblExcludedVat = 0;
 				bool bCPSWithholdingTax = false;
 				foreach (cVatTrans objVatTrans in arlApportionVatTransList)

@@ -42,7 +42,6 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 			// Posts a settlement discount to the discount control account for sales, or to the
 			// discount received account for purchases. Returns -1 once posted and 1 when no open
 			// period covers transDate.
-			int nTranCode;
 			int nAccountId, nBankAccount;
 			double dTotal = 0.0;
 			TransactionType nTransacType;
@@ -72,7 +71,6 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 				return (int)Errors.PeriodEndLocked;
 			}
 			
-			nTranCode = 0;
 			// These values replace those set in the branch above. Example: baseAmount 10 and
 			// convRate 1.2 post -12 for a sales discount and +12 for a purchase discount.
 			if (Sales)
@@ -153,7 +151,6 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 			// Same as the overload above, but the period, bank, ledger entry, counter and audit
 			// writes use the given connection and transaction. The caller owns the commit or
 			// rollback.
-			int nTranCode;
 			int nAccountId, nBankAccount;
 			double dTotal = 0.0;
 			TransactionType nTransacType;
@@ -181,7 +178,6 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 				return (int)Errors.PeriodEndLocked;
 			}
 			
-			nTranCode = 0;
 			if (Sales)
 			{
 				nAccountId = ControlAccounts.DiscountControlAccount.AccountID;

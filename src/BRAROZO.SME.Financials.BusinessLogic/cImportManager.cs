@@ -592,7 +592,6 @@ namespace BRAROZO.SME.Financials.BusinessLogic
         public void DoBankTransfer(cJournalItem transferItem1, cJournalItem transferItem2)
         {
             cJournalList aList = new cJournalList();
-            cJournalItem aTransfer = null;
             
             try
                 {
@@ -672,8 +671,6 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 		private bool SaveJournalEntry(cJournalList JournalList)
 		{
 			bool posted = false;
-			bool sv = false;
-			bool advance = false;
 			int NextNumber = 0;
 			NextNumber = _parent.LookupCodes.Counters.NominalCount;
 			
