@@ -234,7 +234,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                 
                 int nRef = 0, nInvoiceID = 0, nPinSlip = 0;
                 bool flag;              
-                double receiptTotal = 0, vatTaotal = 0;
+                double receiptTotal = 0, vatTotal = 0;
 
                 int bankNominalAccountID = 0;
                 DateTime bankDate = DateTime.Now;
@@ -292,7 +292,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                             throw new Exception();
 
                         receiptTotal += cReceipt.BaseValue;
-                        vatTaotal = vatTaotal + NewVATAlloc;
+                        vatTotal = vatTotal + NewVATAlloc;
 
                         if (iReceipt == 1)
                             return iReceipt;
@@ -317,7 +317,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                     // The bank entry takes only cash and the debtor control takes cash plus
                     // discount. For example, 95 cash and 5 discount post -95 to the bank and +100
                     // to debtors, and PostDiscount writes the other side of the 5.
-                    if (receiptTotal + DiscountAmount != 0 || vatTaotal != 0)
+                    if (receiptTotal + DiscountAmount != 0 || vatTotal != 0)
                     {
                         // The id of this bank entry becomes the nominal ledger number written back
                         // onto every receipt that has none yet.
