@@ -252,10 +252,10 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                 oCustomer.Refresh();
 
                 // Set the correct month's balance
-                cSupplier o1 = new cSupplier();
-                // o1 is an empty supplier that only fills the ref parameter. Balances are
+                cSupplier emptySupplier = new cSupplier();
+                // emptySupplier only fills the ref parameter. Balances are
                 // converted by ConvRate, so 120 at a rate of 1.5 adds 180.
-                UpdateBalanceForCorrectMonth( ref oCustomer, ref o1, salesInvoice.TransDate, ( salesInvoice.BaseInvoiceNet + salesInvoice.BaseVatTotal ) * salesInvoice.ConvRate );
+                UpdateBalanceForCorrectMonth( ref oCustomer, ref emptySupplier, salesInvoice.TransDate, ( salesInvoice.BaseInvoiceNet + salesInvoice.BaseVatTotal ) * salesInvoice.ConvRate );
 
                 oCustomer.BalNow += ( salesInvoice.BaseInvoiceNet + salesInvoice.BaseVatTotal ) * salesInvoice.ConvRate;
                 // The turnover totals take net only, while BalNow takes net plus VAT.
@@ -570,8 +570,8 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                 oCustomer.Refresh();
 
                 // Set the correct month's balance
-                cSupplier o1 = new cSupplier();
-                UpdateBalanceForCorrectMonth( ref oCustomer, ref o1, salesInvoice.TransDate, ( salesInvoice.BaseInvoiceNet + salesInvoice.BaseVatTotal ) * salesInvoice.ConvRate );
+                cSupplier emptySupplier = new cSupplier();
+                UpdateBalanceForCorrectMonth( ref oCustomer, ref emptySupplier, salesInvoice.TransDate, ( salesInvoice.BaseInvoiceNet + salesInvoice.BaseVatTotal ) * salesInvoice.ConvRate );
 
                 oCustomer.BalNow += ( salesInvoice.BaseInvoiceNet + salesInvoice.BaseVatTotal ) * salesInvoice.ConvRate;
                 oCustomer.ToYTD += salesInvoice.BaseInvoiceNet * salesInvoice.ConvRate;
