@@ -81,7 +81,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 
 			int ctB = 0;
 			int c = 0;
-			int locB = 0;
+			int stockBatchRef = 0;
 
 			m_SourceAppID = SourceAppID;
 			cLedger newLedger = new cLedger();
@@ -156,13 +156,13 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                     // A stock counter value is taken and the counter advanced for every movement,
                     // even when neither ReceiveGoods nor ShipGoods runs. Only the in-memory
                     // counter changes here; it is not saved in this loop.
-                    locB = _parent.LookupCodes.Counters.StockCount;
+                    stockBatchRef = _parent.LookupCodes.Counters.StockCount;
                     _parent.LookupCodes.Counters.StockCount += 1;
-                    if (((stockTrans)_mvmtList[n]).TransactionType.ToString().ToUpper() == "IN" && found == false) { _parent.ReceiveGoods(_stock, _bin, ((stockTrans)_mvmtList[n]).Quantity, ((stockTrans)_mvmtList[n]).TransDate, ((stockTrans)_mvmtList[n]).Reference, ((stockTrans)_mvmtList[n]).TransactionType, ((stockTrans)_mvmtList[n]).PeriodID, locB); }
+                    if (((stockTrans)_mvmtList[n]).TransactionType.ToString().ToUpper() == "IN" && found == false) { _parent.ReceiveGoods(_stock, _bin, ((stockTrans)_mvmtList[n]).Quantity, ((stockTrans)_mvmtList[n]).TransDate, ((stockTrans)_mvmtList[n]).Reference, ((stockTrans)_mvmtList[n]).TransactionType, ((stockTrans)_mvmtList[n]).PeriodID, stockBatchRef); }
                     // Outgoing stock is valued at the stock item's SalePrice times the quantity.
                     // _stock only has StockID set just above, so this uses whatever SalePrice that
                     // object currently holds.
-                    if (((stockTrans)_mvmtList[n]).TransactionType.ToString().ToUpper() == "OUT" && found == false) { _parent.ShipGoods(_stock, _bin, ((stockTrans)_mvmtList[n]).Quantity, ((stockTrans)_mvmtList[n]).TransDate, ((stockTrans)_mvmtList[n]).Reference, ((stockTrans)_mvmtList[n]).TransactionType, ((stockTrans)_mvmtList[n]).PeriodID, true, _stock.SalePrice * ((stockTrans)_mvmtList[n]).Quantity, locB); }
+                    if (((stockTrans)_mvmtList[n]).TransactionType.ToString().ToUpper() == "OUT" && found == false) { _parent.ShipGoods(_stock, _bin, ((stockTrans)_mvmtList[n]).Quantity, ((stockTrans)_mvmtList[n]).TransDate, ((stockTrans)_mvmtList[n]).Reference, ((stockTrans)_mvmtList[n]).TransactionType, ((stockTrans)_mvmtList[n]).PeriodID, true, _stock.SalePrice * ((stockTrans)_mvmtList[n]).Quantity, stockBatchRef); }
                     
 				}
 			
@@ -929,27 +929,27 @@ namespace BRAROZO.SME.Financials.BusinessLogic
         /// </summary>
         private bool IsCashInHand(string Group, string SubGroup)
         {
-            bool aok = false;
-            if ((Group == "F") && (SubGroup == "E")) { aok = true; }
-            return aok;
+            bool isCashInHand = false;
+            if ((Group == "F") && (SubGroup == "E")) { isCashInHand = true; }
+            return isCashInHand;
         }
 
         public void onImportReceipt(object sender, System.EventArgs e)
         {
             cReceipt r = (cReceipt)sender;
             r.CurrencyCode = _parent.GetCurrencyCode(r.CurrencyCode.CurrencyCode);
-            bool isCashInHand = false;
+            bool useMasterBankAccount = false;
             if(r.BankAccount!=null)
             {
                 if((r.BankAccount.NominalAccount!=null))
                 {
-                    // isCashInHand is set when the bank nominal is NOT cash in hand. Only then is
+                    // useMasterBankAccount is set when the bank nominal is NOT cash in hand. Only then is
                     // the bank account replaced by the master entry with the same analysis code.
                     if(!(IsCashInHand(r.BankAccount.NominalAccount.Group, r.BankAccount.NominalAccount.SubGroup)))
-                        isCashInHand = true;
+                        useMasterBankAccount = true;
                 }
             }
-            if (isCashInHand) { r.BankAccount = _parent.BankAccountMasterList[r.BankAccount.NominalAccount.AnalysisCode]; }
+            if (useMasterBankAccount) { r.BankAccount = _parent.BankAccountMasterList[r.BankAccount.NominalAccount.AnalysisCode]; }
             // The customer comes from the master list, or else from customers imported in this
             // run, so customers have to arrive before their receipts.
             if (_parent.CustomerMasterList[r.Customer.Code] != null) { r.Customer = _parent.CustomerMasterList[r.Customer.Code]; }
@@ -969,16 +969,16 @@ namespace BRAROZO.SME.Financials.BusinessLogic
         {
             cRemittance r = (cRemittance)sender;
             r.CurrencyCode = _parent.GetCurrencyCode(r.CurrencyCode.CurrencyCode);
-            bool isCashInHand = false;
+            bool useMasterBankAccount = false;
             if (r.BankAccount != null)
             {
                 if ((r.BankAccount.NominalAccount != null))
                 {
                     if (!(IsCashInHand(r.BankAccount.NominalAccount.Group, r.BankAccount.NominalAccount.SubGroup)))
-                        isCashInHand = true;
+                        useMasterBankAccount = true;
                 }
             }
-            if (isCashInHand) { r.BankAccount = _parent.BankAccountMasterList[r.BankAccount.NominalAccount.AnalysisCode]; }
+            if (useMasterBankAccount) { r.BankAccount = _parent.BankAccountMasterList[r.BankAccount.NominalAccount.AnalysisCode]; }
             if (_parent.SupplierMasterList[r.Supplier.Code] != null) { r.Supplier = _parent.SupplierMasterList[r.Supplier.Code]; }
             else { r.Supplier = _suppList[r.Supplier.Code]; }
             if (r.BankAccount != null && r.BankAccount.NominalAccount != null && _parent.GetNominalAccount(r.BankAccount.NominalAccount.AccountID) != null) { r.BankAccount.NominalAccount = _parent.GetNominalAccount(r.BankAccount.NominalAccount.AccountID); }
