@@ -72,7 +72,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
             string endReport = "";
 			
 			int ledgerNumber = 0;
-            string lName = "";
+            string errorText = "";
             
             int lastCheck = 0;
 
@@ -270,7 +270,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                         }
                     }
                 }
-                else { lName = "Ledger does not balance"; _parent.ApplicationErrors.Add(new Exception(lName)); importExceptions.Add(lName); }
+                else { errorText = "Ledger does not balance"; _parent.ApplicationErrors.Add(new Exception(errorText)); importExceptions.Add(errorText); }
 
 
 
@@ -306,7 +306,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                         }
                         _parent.PostManualSalesInvoice(((cSalesInvoice)_salesList[n]), cnt, false);
                     }
-                    else { lName = "Customer not found for invoice: "; _parent.ApplicationErrors.Add(new Exception(lName)); importExceptions.Add(lName + ((cSalesInvoice)_salesList[n]).Reference); }
+                    else { errorText = "Customer not found for invoice: "; _parent.ApplicationErrors.Add(new Exception(errorText)); importExceptions.Add(errorText + ((cSalesInvoice)_salesList[n]).Reference); }
 				}
 
 				for(n=0; n < _invList.Count; n++)
@@ -338,7 +338,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                         }
                         _parent.PostPurchaseInvoice(((cPurchaseInvoice)_invList[n]), cnt, false);
                     }
-                    else { lName = "Supplier not found for invoice: "; _parent.ApplicationErrors.Add(new Exception(lName)); importExceptions.Add(lName + ((cPurchaseInvoice)_invList[n]).Reference); }
+                    else { errorText = "Supplier not found for invoice: "; _parent.ApplicationErrors.Add(new Exception(errorText)); importExceptions.Add(errorText + ((cPurchaseInvoice)_invList[n]).Reference); }
 				}
 
                 for (n = 0; n < _quoteList.Count; n++)
@@ -348,7 +348,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                     // list, which at this point includes customers saved above.
                     if (_parent.CustomerMasterList.Items(((cQuote)_quoteList[n]).Contact.ContactID) != null)
                         ((cQuote)_quoteList[n]).Save();
-                    else { lName = "Customer not found for quote: "; _parent.ApplicationErrors.Add(new Exception(lName)); importExceptions.Add(lName + ((cQuote)_quoteList[n]).Reference); }
+                    else { errorText = "Customer not found for quote: "; _parent.ApplicationErrors.Add(new Exception(errorText)); importExceptions.Add(errorText + ((cQuote)_quoteList[n]).Reference); }
                 }
 
                 lastCheck = 0;
@@ -382,7 +382,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                     if (_parent.CustomerMasterList.Items(((cReceipt)_receiptList[n]).Customer.ContactID) != null)
                     _parent.PostUnallocatedCashReceipt(((cReceipt)_receiptList[n]),
                         ((cReceipt)_receiptList[n]).BaseValue, ((cReceipt)_receiptList[n]).BaseDiscount, lastCheck, newVAT,newValue, false, _parent.LookupCodes.Counters.PinSlipNo);
-                    else { lName = "Customer not found for receipt: "; _parent.ApplicationErrors.Add(new Exception(lName)); importExceptions.Add(lName + ((cReceipt)_receiptList[n]).Reference); }
+                    else { errorText = "Customer not found for receipt: "; _parent.ApplicationErrors.Add(new Exception(errorText)); importExceptions.Add(errorText + ((cReceipt)_receiptList[n]).Reference); }
 					// The bank account is flagged as having posted transactions even when the
 					// receipt was rejected for a missing customer.
 					if(((cReceipt)_receiptList[n]).BankAccount != null)
@@ -434,7 +434,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                     if (_parent.SupplierMasterList.Items(((cRemittance)_remittanceList[n]).Supplier.ContactID) != null)
                         _parent.PostUnallocatedCashPayment(((cRemittance)_remittanceList[n]),
                         ((cRemittance)_remittanceList[n]).BaseValue, ((cRemittance)_remittanceList[n]).BaseDiscount, lastCheck, newVAT, newValue);
-                    else { lName = "Supplier not found for remittance: "; importExceptions.Add(lName + ((cRemittance)_remittanceList[n]).Reference); _parent.ApplicationErrors.Add(new Exception(lName)); }
+                    else { errorText = "Supplier not found for remittance: "; importExceptions.Add(errorText + ((cRemittance)_remittanceList[n]).Reference); _parent.ApplicationErrors.Add(new Exception(errorText)); }
 					if(((cRemittance)_remittanceList[n]).BankAccount != null)
 					{
 						if(((cRemittance)_remittanceList[n]).BankAccount.NominalAccount != null)
