@@ -458,8 +458,8 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 
 			PeriodEndLedger PELedger;
 			TransactionType Ttype;
-			string ax;
-			DateTime dt1;
+			string longDateText;
+			DateTime dateOnly;
 			// A single cPeriod instance is reused for every item in all three loops. SetPeriodID
 			// fills it, and PeriodId must be read straight after each call, before the next call
 			// overwrites it.
@@ -476,11 +476,11 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 					// Converting to a long date string and parsing it back drops the time of day,
 					// leaving midnight of the same date. Both steps use the current culture, so
 					// they stay consistent with each other.
-					ax = li.TransDate.ToLongDateString();
-					dt1 = Convert.ToDateTime(ax);
+					longDateText = li.TransDate.ToLongDateString();
+					dateOnly = Convert.ToDateTime(longDateText);
 					// The period is chosen according to the ledger type of the transaction,
 					// because sales, purchase and nominal periods can differ.
-					this.SetPeriodID(dt1, Period, PELedger, false);
+					this.SetPeriodID(dateOnly, Period, PELedger, false);
 					li.PeriodID = Period.PeriodId;
 					// Each item is saved one at a time. A failure partway through leaves the
 					// earlier items saved with their new periods.
@@ -498,9 +498,9 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 			{
 				if(salesInv.PeriodID == 0)
 				{
-					ax = salesInv.TransDate.ToLongDateString();
-					dt1 = Convert.ToDateTime(ax);
-					SetPeriodID(dt1, Period, PeriodEndLedger.eSalesLedger, false);
+					longDateText = salesInv.TransDate.ToLongDateString();
+					dateOnly = Convert.ToDateTime(longDateText);
+					SetPeriodID(dateOnly, Period, PeriodEndLedger.eSalesLedger, false);
 					salesInv.PeriodID = Period.PeriodId;
 					salesInv.Save();
 				}
@@ -515,9 +515,9 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 			{
 				if(purchInv.PeriodID == 0)
 				{
-					ax = purchInv.TransDate.ToLongDateString();
-					dt1 = Convert.ToDateTime(ax);
-					SetPeriodID(dt1, Period, PeriodEndLedger.ePurchaseLedger, false);
+					longDateText = purchInv.TransDate.ToLongDateString();
+					dateOnly = Convert.ToDateTime(longDateText);
+					SetPeriodID(dateOnly, Period, PeriodEndLedger.ePurchaseLedger, false);
 					purchInv.PeriodID = Period.PeriodId;
 					purchInv.Save();
 				}
