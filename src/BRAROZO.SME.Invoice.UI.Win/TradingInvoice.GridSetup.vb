@@ -228,13 +228,13 @@ Partial Public Class TradingInvoice
             vatCode = CType(VATList(0), cVATCode)
             ' The property is set by name through late binding. KEY_VALUE_INDCODE must
             ' therefore be the property name on both cGoodsLine and cServiceLine.
-            CallByName(line, KEY_VALUE_INDCODE, CallType.Let, CType(0, Codes.IndicatorCodeEnum))
+            CallByName(line, KEY_VALUE_INDCODE, CallType.Let, Codes.IndicatorCodeEnum.None)
         ElseIf m_Customer.EECCode.Code.Trim().ToUpper() = "XX" Then
             vatCode = g_AppIFin.GetVatCode(7)
-            CallByName(line, KEY_VALUE_INDCODE, CallType.Let, CType(0, Codes.IndicatorCodeEnum))
+            CallByName(line, KEY_VALUE_INDCODE, CallType.Let, Codes.IndicatorCodeEnum.None)
         Else
             vatCode = g_AppIFin.GetVatCode(8)
-            CallByName(line, KEY_VALUE_INDCODE, CallType.Let, CType(1, Codes.IndicatorCodeEnum))
+            CallByName(line, KEY_VALUE_INDCODE, CallType.Let, Codes.IndicatorCodeEnum.Goods)
         End If
         line.VATCode = vatCode
         line.Invoice = m_Invoice
