@@ -223,8 +223,8 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                                         // The line number counts VAT records across the whole
                                         // list, starting at 1.
                                         tInvoiceLine++;
-                                        double vatLocalAmount = (double)journal.BaseVATAmount;
-                                        double netLocalAmount = (double)journal.BaseAmount;
+                                        double vatLocalAmount = journal.BaseVATAmount;
+                                        double netLocalAmount = journal.BaseAmount;
 
                                         VatLedger VAT_Type;
                                         if (journal.VatType == VATType.VATOnOutput)
@@ -401,8 +401,8 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
                                                         TransactionType.Journal, journal.UserReference, 1, tPeriod.PeriodId, journal.Narrative, tVATCode);
                                         }
                                         tInvoiceLine++;
-                                        double vatLocalAmount = (double)journal.BaseVATAmount;
-                                        double netLocalAmount = (double)journal.BaseAmount;
+                                        double vatLocalAmount = journal.BaseVATAmount;
+                                        double netLocalAmount = journal.BaseAmount;
 
                                         VatLedger VAT_Type;
                                         if (journal.VatType == VATType.VATOnOutput)
