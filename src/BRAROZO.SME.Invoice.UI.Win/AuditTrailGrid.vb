@@ -655,7 +655,7 @@ ByVal e As Infragistics.Win.UltraWinGrid.FilterRowEventArgs) _
 
             rptDoc.Load(strReportPath)
 
-            rptDoc.SetParameterValue("pfCompanyName", CType(m_AppEngine.CurrentCompany, BRAROZO.SME.Contact.cContact).Name)
+            rptDoc.SetParameterValue("pfCompanyName", m_AppEngine.CurrentCompany.Name)
             rptDoc.SetParameterValue("pfPrintDate", m_AppEngine.RunDate.ToShortDateString)
             rptDoc.SetDataSource(BRAROZO.SME.Reports.UI.Win.Tools.GetDataSet(grdAuditTrail).Tables(0))
 
@@ -706,7 +706,7 @@ ByVal e As Infragistics.Win.UltraWinGrid.FilterRowEventArgs) _
 
         rptDoc.Load(strReportPath)
 
-        rptDoc.SetParameterValue("pfCompanyName", CType(m_AppEngine.CurrentCompany, BRAROZO.SME.Contact.cContact).Name)
+        rptDoc.SetParameterValue("pfCompanyName", m_AppEngine.CurrentCompany.Name)
         ' The print date here comes from the machine clock, while the viewer uses the engine's run
         ' date.
         rptDoc.SetParameterValue("pfPrintDate", Now.ToShortDateString)
