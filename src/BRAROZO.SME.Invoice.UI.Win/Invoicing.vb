@@ -374,8 +374,8 @@ Module Invoicing
         Dim contGroups As New ExplorerGroups
         Dim oCust As cCustomer
         Dim index As Integer
-        Dim sSupp As cSupplier
-        Dim sbank As cBank
+        Dim oSupp As cSupplier
+        Dim oBank As cBank
         Dim indexBank As Integer
 
         ' A contact is treated as a customer by its flag or by its exact type. A contact that
@@ -397,12 +397,12 @@ Module Invoicing
         End If
         If (m_Invoice.Contact.IsSupplier) Or ((m_Invoice.Contact).GetType Is GetType(BRAROZO.SME.Contact.cSupplier)) Then
             If m_oForms.m_CurrentCategory = contGroups.Suppliers Then
-                sSupp = New BRAROZO.SME.Contact.cSupplier(g_AppIFin.ConnectionBroker)
+                oSupp = New BRAROZO.SME.Contact.cSupplier(g_AppIFin.ConnectionBroker)
                 index = g_AppIFin.SupplierMasterList.IndexOf(g_AppIFin.SupplierMasterList.Item(m_Invoice.Contact.Code))
-                sSupp.ContactID = CInt(m_Invoice.Contact.ContactID)
+                oSupp.ContactID = CInt(m_Invoice.Contact.ContactID)
 
-                sSupp.Refresh()
-                g_AppIFin.SupplierMasterList.Item(index) = sSupp
+                oSupp.Refresh()
+                g_AppIFin.SupplierMasterList.Item(index) = oSupp
             End If
         End If
 
@@ -410,11 +410,11 @@ Module Invoicing
             ' Bank records are refreshed when the explorer shows banks or when the contact is
             ' a cBank, but only if IsBank is set.
             If m_oForms.m_CurrentCategory = contGroups.Banks Or m_Invoice.Contact.GetType Is GetType(BRAROZO.SME.Contact.cBank) Then ' the bank name can be changed from anywhere ..
-                sbank = New BRAROZO.SME.Contact.cBank(g_AppIFin.ConnectionBroker)
+                oBank = New BRAROZO.SME.Contact.cBank(g_AppIFin.ConnectionBroker)
                 indexBank = g_AppIFin.BankMasterList.IndexOf(g_AppIFin.BankMasterList.Item(m_Invoice.Contact.Code))
-                sbank.ContactID = CInt(m_Invoice.Contact.ContactID)
-                sbank.Refresh()
-                g_AppIFin.BankMasterList.Item(indexBank) = sbank
+                oBank.ContactID = CInt(m_Invoice.Contact.ContactID)
+                oBank.Refresh()
+                g_AppIFin.BankMasterList.Item(indexBank) = oBank
             End If
 
         End If
