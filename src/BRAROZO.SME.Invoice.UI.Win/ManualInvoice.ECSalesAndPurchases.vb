@@ -244,11 +244,11 @@ Partial Public Class ManualInvoice
 
     ''' <summary>
     ''' Rewrites every purchase line for the EC service rule, then sets IsECService from
-    ''' purInv.ECPurchaseFlagIsValid rather than from value. When value is False and FixBug is True,
+    ''' purInv.ECPurchaseFlagIsValid rather than from value. When value is False and leaveLinesIfCleared is True,
     ''' no line is touched and only the validation runs. Throws for any ledger other than purchase,
     ''' and after clearing IsECService when the validation is Invalid or Unassigned.
     ''' </summary>
-    Private Sub SetECPurchaseOfServiceFlag(ByVal value As Boolean, ByVal FixBug As Boolean)
+    Private Sub SetECPurchaseOfServiceFlag(ByVal value As Boolean, ByVal leaveLinesIfCleared As Boolean)
         If InvoiceLedger = eInvoiceLedger.invoicePurchase Then
 
             ' GetVatCode is called with VAT code numbers 9, 8 and 1. Only vat1 is used below.
@@ -280,8 +280,8 @@ Partial Public Class ManualInvoice
                             grdInvoice.DisplayLayout.Bands(0).Columns(KEY_BASEVAT).CellActivation = Infragistics.Win.UltraWinGrid.Activation.Disabled
                         End If
                     Else
-                        ' With FixBug True, unticking leaves the lines as they are.
-                        If FixBug = False Then
+                        ' With leaveLinesIfCleared True, unticking leaves the lines as they are.
+                        If leaveLinesIfCleared = False Then
                             'EC
                             If CBool(m_Account.EECCode.Code = "GB" Or _
                                 m_Account.EECCode.Code = "XX" Or _
@@ -394,7 +394,7 @@ Partial Public Class ManualInvoice
     End Sub
 
     ''' <summary>
-    ''' The checkbox drives the flag with FixBug False, so lines are rewritten on both tick and
+    ''' The checkbox drives the flag with leaveLinesIfCleared False, so lines are rewritten on both tick and
     ''' untick.
     ''' </summary>
     Private Sub chkIsPurchaseService_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkIsPurchaseService.CheckedChanged
