@@ -695,9 +695,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 				if((m_objConnection == null) || (m_objTransaction == null))
 					throw new Exception();
 
-				int BankAccSaved = bankAccount.Save(m_objConnection.ConnectionObject,m_objTransaction);
-
-				return BankAccSaved;
+				return bankAccount.Save(m_objConnection.ConnectionObject,m_objTransaction);
 			}
 			catch(Exception exp)
 			{

@@ -261,11 +261,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 		/// </summary>
 		private double CalculateDepreciationAmount(double dblTotal, double dblRate, int nDays)
 		{
-			double runningtotal;
-
-			runningtotal = (dblTotal * (dblRate / 100)) / 365 * nDays;
-
-			return runningtotal;
+			return (dblTotal * (dblRate / 100)) / 365 * nDays;
 		}
 
 		/// <summary>
