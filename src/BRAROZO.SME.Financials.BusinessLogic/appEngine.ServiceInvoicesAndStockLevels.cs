@@ -44,8 +44,8 @@ namespace BRAROZO.SME.Financials.BusinessLogic
             int z;
             cCustomer customer;
             cSupplier supplier;
-            string fin = "";
-            int finnum = 0;
+            string auditRecordTypeName = "";
+            int auditRecordType = 0;
             cNominalAccount pNA;
             cTransactionLine line;
             cNote lnote;
@@ -314,9 +314,9 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                     }
                 }
 
-                // fin is not read again in this method.
-                fin = TransactionType.ttCS.ToString();
-                finnum = (int)TransactionType.ttCS;
+                // auditRecordTypeName is not read again in this method.
+                auditRecordTypeName = TransactionType.ttCS.ToString();
+                auditRecordType = (int)TransactionType.ttCS;
 
                 pNA = new cNominalAccount(connectBroker);
                 line = new cTransactionLine();
@@ -352,7 +352,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                             m_objConnection.ConnectionObject,
                             m_objTransaction,
                             ledger.BatchRef,
-                            finnum,
+                            auditRecordType,
                             customer.Code,
                             ledger.TransDate,
                             line.NominalAccount.AnalysisCode,
