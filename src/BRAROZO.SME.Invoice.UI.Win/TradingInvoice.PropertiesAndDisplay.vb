@@ -259,7 +259,7 @@ Partial Public Class TradingInvoice
 
         Dim nAddress As Integer
         Dim oAddress As Object
-        Dim oAddressX As Object
+        Dim oDelAddress As Object
 
         'Display Contact and address
         '---------------------------
@@ -291,16 +291,16 @@ Partial Public Class TradingInvoice
                     Me.txtDelAddress.Visible = True
                     Me.AddressSelector2.Visible = False
 
-                    oAddressX = m_Invoice.DeliveryAddress
-                    Me.txtDelAddress.Text = oAddressX.AddressContact + vbCr + _
-                                            oAddressX.Address1 + vbCr + _
-                                            oAddressX.Address2 + vbCr + _
-                                            oAddressX.Address3 + vbCr + _
-                                            oAddressX.Town + vbCr + _
-                                            oAddressX.County + vbCr + _
-                                            oAddressX.Postcode + vbCr + _
-                                            oAddressX.Country
-                    oAddressX = Nothing
+                    oDelAddress = m_Invoice.DeliveryAddress
+                    Me.txtDelAddress.Text = oDelAddress.AddressContact + vbCr + _
+                                            oDelAddress.Address1 + vbCr + _
+                                            oDelAddress.Address2 + vbCr + _
+                                            oDelAddress.Address3 + vbCr + _
+                                            oDelAddress.Town + vbCr + _
+                                            oDelAddress.County + vbCr + _
+                                            oDelAddress.Postcode + vbCr + _
+                                            oDelAddress.Country
+                    oDelAddress = Nothing
 
                 Else
 
