@@ -72,7 +72,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
             string endReport = "";
 			
 			int ledgerNumber = 0;
-            string lName = "";
+            string errorText = "";
             
             int lastCheck = 0;
 
@@ -81,7 +81,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 
 			int ctB = 0;
 			int c = 0;
-			int locB = 0;
+			int stockBatchRef = 0;
 
 			m_SourceAppID = SourceAppID;
 			cLedger newLedger = new cLedger();
@@ -156,13 +156,13 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                     // A stock counter value is taken and the counter advanced for every movement,
                     // even when neither ReceiveGoods nor ShipGoods runs. Only the in-memory
                     // counter changes here; it is not saved in this loop.
-                    locB = _parent.LookupCodes.Counters.StockCount;
+                    stockBatchRef = _parent.LookupCodes.Counters.StockCount;
                     _parent.LookupCodes.Counters.StockCount += 1;
-                    if (((stockTrans)_mvmtList[n]).TransactionType.ToString().ToUpper() == "IN" && found == false) { _parent.ReceiveGoods(_stock, _bin, ((stockTrans)_mvmtList[n]).Quantity, ((stockTrans)_mvmtList[n]).TransDate, ((stockTrans)_mvmtList[n]).Reference, ((stockTrans)_mvmtList[n]).TransactionType, ((stockTrans)_mvmtList[n]).PeriodID, locB); }
+                    if (((stockTrans)_mvmtList[n]).TransactionType.ToString().ToUpper() == "IN" && found == false) { _parent.ReceiveGoods(_stock, _bin, ((stockTrans)_mvmtList[n]).Quantity, ((stockTrans)_mvmtList[n]).TransDate, ((stockTrans)_mvmtList[n]).Reference, ((stockTrans)_mvmtList[n]).TransactionType, ((stockTrans)_mvmtList[n]).PeriodID, stockBatchRef); }
                     // Outgoing stock is valued at the stock item's SalePrice times the quantity.
                     // _stock only has StockID set just above, so this uses whatever SalePrice that
                     // object currently holds.
-                    if (((stockTrans)_mvmtList[n]).TransactionType.ToString().ToUpper() == "OUT" && found == false) { _parent.ShipGoods(_stock, _bin, ((stockTrans)_mvmtList[n]).Quantity, ((stockTrans)_mvmtList[n]).TransDate, ((stockTrans)_mvmtList[n]).Reference, ((stockTrans)_mvmtList[n]).TransactionType, ((stockTrans)_mvmtList[n]).PeriodID, true, _stock.SalePrice * ((stockTrans)_mvmtList[n]).Quantity, locB); }
+                    if (((stockTrans)_mvmtList[n]).TransactionType.ToString().ToUpper() == "OUT" && found == false) { _parent.ShipGoods(_stock, _bin, ((stockTrans)_mvmtList[n]).Quantity, ((stockTrans)_mvmtList[n]).TransDate, ((stockTrans)_mvmtList[n]).Reference, ((stockTrans)_mvmtList[n]).TransactionType, ((stockTrans)_mvmtList[n]).PeriodID, true, _stock.SalePrice * ((stockTrans)_mvmtList[n]).Quantity, stockBatchRef); }
                     
 				}
 			
@@ -270,7 +270,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                         }
                     }
                 }
-                else { lName = "Ledger does not balance"; _parent.ApplicationErrors.Add(new Exception(lName)); importExceptions.Add(lName); }
+                else { errorText = "Ledger does not balance"; _parent.ApplicationErrors.Add(new Exception(errorText)); importExceptions.Add(errorText); }
 
 
 
@@ -306,7 +306,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                         }
                         _parent.PostManualSalesInvoice(((cSalesInvoice)_salesList[n]), cnt, false);
                     }
-                    else { lName = "Customer not found for invoice: "; _parent.ApplicationErrors.Add(new Exception(lName)); importExceptions.Add(lName + ((cSalesInvoice)_salesList[n]).Reference); }
+                    else { errorText = "Customer not found for invoice: "; _parent.ApplicationErrors.Add(new Exception(errorText)); importExceptions.Add(errorText + ((cSalesInvoice)_salesList[n]).Reference); }
 				}
 
 				for(n=0; n < _invList.Count; n++)
@@ -338,7 +338,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                         }
                         _parent.PostPurchaseInvoice(((cPurchaseInvoice)_invList[n]), cnt, false);
                     }
-                    else { lName = "Supplier not found for invoice: "; _parent.ApplicationErrors.Add(new Exception(lName)); importExceptions.Add(lName + ((cPurchaseInvoice)_invList[n]).Reference); }
+                    else { errorText = "Supplier not found for invoice: "; _parent.ApplicationErrors.Add(new Exception(errorText)); importExceptions.Add(errorText + ((cPurchaseInvoice)_invList[n]).Reference); }
 				}
 
                 for (n = 0; n < _quoteList.Count; n++)
@@ -348,7 +348,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                     // list, which at this point includes customers saved above.
                     if (_parent.CustomerMasterList.Items(((cQuote)_quoteList[n]).Contact.ContactID) != null)
                         ((cQuote)_quoteList[n]).Save();
-                    else { lName = "Customer not found for quote: "; _parent.ApplicationErrors.Add(new Exception(lName)); importExceptions.Add(lName + ((cQuote)_quoteList[n]).Reference); }
+                    else { errorText = "Customer not found for quote: "; _parent.ApplicationErrors.Add(new Exception(errorText)); importExceptions.Add(errorText + ((cQuote)_quoteList[n]).Reference); }
                 }
 
                 lastCheck = 0;
@@ -382,7 +382,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                     if (_parent.CustomerMasterList.Items(((cReceipt)_receiptList[n]).Customer.ContactID) != null)
                     _parent.PostUnallocatedCashReceipt(((cReceipt)_receiptList[n]),
                         ((cReceipt)_receiptList[n]).BaseValue, ((cReceipt)_receiptList[n]).BaseDiscount, lastCheck, newVAT,newValue, false, _parent.LookupCodes.Counters.PinSlipNo);
-                    else { lName = "Customer not found for receipt: "; _parent.ApplicationErrors.Add(new Exception(lName)); importExceptions.Add(lName + ((cReceipt)_receiptList[n]).Reference); }
+                    else { errorText = "Customer not found for receipt: "; _parent.ApplicationErrors.Add(new Exception(errorText)); importExceptions.Add(errorText + ((cReceipt)_receiptList[n]).Reference); }
 					// The bank account is flagged as having posted transactions even when the
 					// receipt was rejected for a missing customer.
 					if(((cReceipt)_receiptList[n]).BankAccount != null)
@@ -434,7 +434,7 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                     if (_parent.SupplierMasterList.Items(((cRemittance)_remittanceList[n]).Supplier.ContactID) != null)
                         _parent.PostUnallocatedCashPayment(((cRemittance)_remittanceList[n]),
                         ((cRemittance)_remittanceList[n]).BaseValue, ((cRemittance)_remittanceList[n]).BaseDiscount, lastCheck, newVAT, newValue);
-                    else { lName = "Supplier not found for remittance: "; importExceptions.Add(lName + ((cRemittance)_remittanceList[n]).Reference); _parent.ApplicationErrors.Add(new Exception(lName)); }
+                    else { errorText = "Supplier not found for remittance: "; importExceptions.Add(errorText + ((cRemittance)_remittanceList[n]).Reference); _parent.ApplicationErrors.Add(new Exception(errorText)); }
 					if(((cRemittance)_remittanceList[n]).BankAccount != null)
 					{
 						if(((cRemittance)_remittanceList[n]).BankAccount.NominalAccount != null)
@@ -592,7 +592,6 @@ namespace BRAROZO.SME.Financials.BusinessLogic
         public void DoBankTransfer(cJournalItem transferItem1, cJournalItem transferItem2)
         {
             cJournalList aList = new cJournalList();
-            cJournalItem aTransfer = null;
             
             try
                 {
@@ -672,8 +671,6 @@ namespace BRAROZO.SME.Financials.BusinessLogic
 		private bool SaveJournalEntry(cJournalList JournalList)
 		{
 			bool posted = false;
-			bool sv = false;
-			bool advance = false;
 			int NextNumber = 0;
 			NextNumber = _parent.LookupCodes.Counters.NominalCount;
 			
@@ -932,27 +929,27 @@ namespace BRAROZO.SME.Financials.BusinessLogic
         /// </summary>
         private bool IsCashInHand(string Group, string SubGroup)
         {
-            bool aok = false;
-            if ((Group == "F") && (SubGroup == "E")) { aok = true; }
-            return aok;
+            bool isCashInHand = false;
+            if ((Group == "F") && (SubGroup == "E")) { isCashInHand = true; }
+            return isCashInHand;
         }
 
         public void onImportReceipt(object sender, System.EventArgs e)
         {
             cReceipt r = (cReceipt)sender;
             r.CurrencyCode = _parent.GetCurrencyCode(r.CurrencyCode.CurrencyCode);
-            bool isCashInHand = false;
+            bool useMasterBankAccount = false;
             if(r.BankAccount!=null)
             {
                 if((r.BankAccount.NominalAccount!=null))
                 {
-                    // isCashInHand is set when the bank nominal is NOT cash in hand. Only then is
+                    // useMasterBankAccount is set when the bank nominal is NOT cash in hand. Only then is
                     // the bank account replaced by the master entry with the same analysis code.
                     if(!(IsCashInHand(r.BankAccount.NominalAccount.Group, r.BankAccount.NominalAccount.SubGroup)))
-                        isCashInHand = true;
+                        useMasterBankAccount = true;
                 }
             }
-            if (isCashInHand) { r.BankAccount = _parent.BankAccountMasterList[r.BankAccount.NominalAccount.AnalysisCode]; }
+            if (useMasterBankAccount) { r.BankAccount = _parent.BankAccountMasterList[r.BankAccount.NominalAccount.AnalysisCode]; }
             // The customer comes from the master list, or else from customers imported in this
             // run, so customers have to arrive before their receipts.
             if (_parent.CustomerMasterList[r.Customer.Code] != null) { r.Customer = _parent.CustomerMasterList[r.Customer.Code]; }
@@ -972,16 +969,16 @@ namespace BRAROZO.SME.Financials.BusinessLogic
         {
             cRemittance r = (cRemittance)sender;
             r.CurrencyCode = _parent.GetCurrencyCode(r.CurrencyCode.CurrencyCode);
-            bool isCashInHand = false;
+            bool useMasterBankAccount = false;
             if (r.BankAccount != null)
             {
                 if ((r.BankAccount.NominalAccount != null))
                 {
                     if (!(IsCashInHand(r.BankAccount.NominalAccount.Group, r.BankAccount.NominalAccount.SubGroup)))
-                        isCashInHand = true;
+                        useMasterBankAccount = true;
                 }
             }
-            if (isCashInHand) { r.BankAccount = _parent.BankAccountMasterList[r.BankAccount.NominalAccount.AnalysisCode]; }
+            if (useMasterBankAccount) { r.BankAccount = _parent.BankAccountMasterList[r.BankAccount.NominalAccount.AnalysisCode]; }
             if (_parent.SupplierMasterList[r.Supplier.Code] != null) { r.Supplier = _parent.SupplierMasterList[r.Supplier.Code]; }
             else { r.Supplier = _suppList[r.Supplier.Code]; }
             if (r.BankAccount != null && r.BankAccount.NominalAccount != null && _parent.GetNominalAccount(r.BankAccount.NominalAccount.AccountID) != null) { r.BankAccount.NominalAccount = _parent.GetNominalAccount(r.BankAccount.NominalAccount.AccountID); }
