@@ -1053,11 +1053,11 @@ namespace BRAROZO.SME.Stock
 					// not nessarily a read error, this may mean there are no warehouses in the database
 					if(dataReader.Read())
 					{
-						int nNewNominalID = 0;
-						nNewNominalID = int.Parse(dataReader[Resource.MaxWarehouse].ToString());
+						int nNewWarehouseID = 0;
+						nNewWarehouseID = int.Parse(dataReader[Resource.MaxWarehouse].ToString());
 						if ((dataReader != null) && (!dataReader.IsClosed))
 							dataReader.Close();
-						nWarehouseID = nNewNominalID;
+						nWarehouseID = nNewWarehouseID;
 					}
 					else
 					{
