@@ -131,7 +131,6 @@ Public Class BinSearchAndSelect
         ' clear the gridSelection 
         If Not row Is Nothing Then row.Selected = False
 
-        Dim iI As Integer
         Dim bFound As Boolean
         Dim firstSearch As Boolean = (FindNow.Text = "Find First")
         Do Until bFound Or row Is Nothing

@@ -125,8 +125,6 @@ Public Class StockCategorySearchAndSelect
             row.Selected = False
         End If
 
-        Dim colI As Integer
-
         Dim prevRow As Boolean
         Dim firstSearch As Boolean = (FindNow.Text = "Find First")
         ' A fresh search tests the start row itself first; later passes step to the next sibling
