@@ -125,11 +125,11 @@ Public Class StockCategorySearchAndSelect
             row.Selected = False
         End If
 
-        Dim prevRow As Boolean
+        Dim bFound As Boolean
         Dim firstSearch As Boolean = (FindNow.Text = "Find First")
         ' A fresh search tests the start row itself first; later passes step to the next sibling
         ' until a match or no row is left.
-        Do Until prevRow Or row Is Nothing
+        Do Until bFound Or row Is Nothing
             If FindNow.Text <> "Find First" Then
                 row = row.GetSibling(Infragistics.Win.UltraWinGrid.SiblingRow.Next)
             Else
@@ -137,16 +137,16 @@ Public Class StockCategorySearchAndSelect
 
             End If
             If MatchText(row) Then
-                prevRow = True
+                bFound = True
                 CCategoryGrid1.grdCatList.ActiveRow = row
                 CCategoryGrid1.grdCatList.ActiveRow.Selected = True
 
             End If
         Loop
-        If Not prevRow And firstSearch Then
+        If Not bFound And firstSearch Then
             MessageBox.Show("The string '" & searchString & "' could not be found.", "Search Contacts", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             FindNow.Text = "Find First"
-        ElseIf Not prevRow And Not firstSearch Then
+        ElseIf Not bFound And Not firstSearch Then
             MessageBox.Show("No more occurrences of '" & searchString & "' could be found.", "Search Contacts", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             ' The next click starts again from the first row.
             FindNow.Text = "Find First"
