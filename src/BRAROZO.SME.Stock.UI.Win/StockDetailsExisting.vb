@@ -1141,14 +1141,14 @@ Public Class StockDetailsExisting
         End If
     End Sub
     Protected Sub StockQtyDPChangeHandler()
-        Dim intResult As Integer
+        Dim selectedDP As Integer
         If Not Me.ParentForm Is Nothing Then
             If m_oForms Is Nothing Then m_oForms = New finWindowsManager(Me.ParentForm.ParentForm)
             If m_oFuncs.checkIfActive(Me.ParentForm, Me.ParentForm.ParentForm, m_oForms) Then
-                intResult = Convert.ToInt32(StockDP1.nudQty.Value)
+                selectedDP = Convert.ToInt32(StockDP1.nudQty.Value)
                 ' Only precisions 0 to 4 change the formats; any other value leaves the current
                 ' formats as they are. For example, 3 shows a level of 12.5 as 12.500.
-                Select Case intResult
+                Select Case selectedDP
                     Case 0
 
                         txtCurrentLevel.FormatString = "#0"
@@ -1197,15 +1197,15 @@ Public Class StockDetailsExisting
         End If
     End Sub
     Protected Sub StockPriceDPChangeHandler()
-        Dim intResult As Integer
+        Dim selectedDP As Integer
         If Not Me.ParentForm Is Nothing Then
             If m_oForms Is Nothing Then m_oForms = New finWindowsManager(Me.ParentForm.ParentForm)
             If m_oFuncs.checkIfActive(Me.ParentForm, Me.ParentForm.ParentForm, m_oForms) Then
-                intResult = Convert.ToInt32(StockDP1.nudPrices.Value)
+                selectedDP = Convert.ToInt32(StockDP1.nudPrices.Value)
                 ' The price precision is passed to StockPrices1 before the turnover value column
                 ' is reformatted.
-                StockPrices1.setDPPrice = intResult
-                Select Case intResult
+                StockPrices1.setDPPrice = selectedDP
+                Select Case selectedDP
                     Case 0
                         grdTurnover.DisplayLayout.Bands(0).Columns("TOVat").Format = "#0"
                     Case 1

@@ -724,7 +724,7 @@ Public Class StockDetailsNew
   End Sub
 
   Protected Sub StockPriceDPChangeHandler()
-    Dim qtyDP As Integer
+    Dim selectedDP As Integer
     If Not Me.ParentForm Is Nothing Then
       ' Use current window manager if App has a Windows Interface
       ' Otherwise, use global form references collection
@@ -733,11 +733,11 @@ Public Class StockDetailsNew
       End If
 
       If m_oFuncs.checkIfActive(Me.ParentForm, Me.ParentForm.ParentForm, m_oForms) = True Then
-        qtyDP = Convert.ToInt32(StockDP1.nudPrices.Value)
+        selectedDP = Convert.ToInt32(StockDP1.nudPrices.Value)
         ' The price precision is passed to the price control, and the same precision formats the
         ' turnover value column.
-        StockPrices1.setDPPrice = qtyDP
-        Select Case qtyDP
+        StockPrices1.setDPPrice = selectedDP
+        Select Case selectedDP
           Case 0
             grdTurnover.DisplayLayout.Bands(0).Columns("TOVat").Format = "#0"
           Case 1
