@@ -237,12 +237,12 @@ Public Class StockDetailsNew
 
 #Region " Public Procedures "
   Public Function SaveData(ByVal bTestExists As Boolean) As BRAROZO.SME.SaveReturnEnum
-    Dim intCount As Integer
+    Dim binCount As Integer
     Dim n As Integer
     Dim bDuplicateBin As Boolean
     Dim intListCount As Integer
     Dim oTempLevel As BRAROZO.SME.Stock.cStockLevel
-    Dim SLValidated As Boolean
+    Dim binMissing As Boolean
 
     If bTestExists = False Then
 
@@ -269,8 +269,8 @@ Public Class StockDetailsNew
             ' This counts the bins that exist at all, not the rows in this grid. Zero means
             ' nothing can be assigned, so the code tables screen is opened on its second tab for
             ' the user to add one.
-            intCount = BinDropDown1.cmbBin.Rows.Count
-            If intCount = 0 Then
+            binCount = BinDropDown1.cmbBin.Rows.Count
+            If binCount = 0 Then
               System.Windows.Forms.MessageBox.Show("A Bin is required for each Stock Item." & vbCrLf & "No Bins have been entered, so please add one in Stock Code Tables.", "No Bin Entered", MessageBoxButtons.OK, MessageBoxIcon.Warning)
               Dim CodeTables As New StockCodes
 
@@ -288,15 +288,15 @@ Public Class StockDetailsNew
             Else
               intListCount = CType(mStockLevelBObject.Count, Integer)
               If intListCount = 0 Then
-                SLValidated = validateStockLevelList(intCount, True)
+                binMissing = validateStockLevelList(binCount, True)
                 intListCount = CType(mStockLevelBObject.Count, Integer)
               Else
                 n = 0
 
                 ' Stops at the first row that settles the outcome: the list is exhausted, a
-                ' blank-bin row fails the bin check, or a bin is found twice. SLValidated set to
-                ' True here means the save must be blocked, not that the levels passed.
-                Do Until (n = intListCount Or SLValidated = True Or bDuplicateBin = True)
+                ' blank-bin row fails the bin check, or a bin is found twice. binMissing set to
+                ' True here means the save must be blocked.
+                Do Until (n = intListCount Or binMissing = True Or bDuplicateBin = True)
                   oTempLevel = mStockLevelBObject.Item(n)
 
                   ' A BinID of 0 means no bin has been chosen for this level.
@@ -305,7 +305,7 @@ Public Class StockDetailsNew
                     ' row. AddNewRow always leaves an empty trailing row for entry, so a blank
                     ' last row among others is ignored rather than treated as a missing bin.
                     If intListCount = 1 Or grdBinLevels.Rows(n).HasNextSibling Then
-                      SLValidated = validateStockLevelList(intCount, False)
+                      binMissing = validateStockLevelList(binCount, False)
                     End If
                   Else
                     bDuplicateBin = DuplicateBins(oTempLevel.Bin.BinID)
@@ -317,7 +317,7 @@ Public Class StockDetailsNew
                 errorSaving = True
                 System.Windows.Forms.MessageBox.Show("A duplicate Bin has been entered, this needs to be removed.", "Duplicate Bin", MessageBoxButtons.OK, MessageBoxIcon.Error)
               Else
-                If SLValidated = False Then
+                If binMissing = False Then
                   ' The stock item is saved before its levels so that StockID is available to
                   ' stamp on each level below.
                   mStockBObject.Save()
