@@ -132,7 +132,6 @@ Public Class StockDetailsExisting
         Dim subCtrl As Control
         Dim i As Integer
         Dim lowercase As String
-        Dim maxindex As Integer
         Dim LoadBand As Infragistics.Win.UltraWinGrid.UltraGridBand
         Dim CodeBand As Infragistics.Win.UltraWinGrid.UltraGridBand
 
@@ -213,10 +212,8 @@ Public Class StockDetailsExisting
     End Sub
     Private Sub populateFields()
         ' fills the controls on the form
-        Dim i, noOfLevels As Integer
         Dim supp As New cSupplier(connectionString)
         Dim stockLevel As New cStockLevel(connectionString)
-        Dim totLevel As Double
 
         StockCodeDesc1.setStockBO = mStockBObject
         StockCodeDesc1.LoadStockCode()

@@ -1071,7 +1071,6 @@ Public Class StockDetailsNew
   End Sub
 
   Private Sub grdBinLevels_InitializeLayout1(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinGrid.InitializeLayoutEventArgs) Handles grdBinLevels.InitializeLayout
-    Dim layout As Infragistics.Win.UltraWinGrid.UltraGridLayout = e.Layout
     Dim band As Infragistics.Win.UltraWinGrid.UltraGridBand
 
     ' Get the DisplayLayout object from the grid.
@@ -1086,7 +1085,6 @@ Public Class StockDetailsNew
     band.Columns("Bin Name").Header.VisiblePosition = 0
 
     band = Nothing
-    layout = Nothing
     grdBinLevels.DisplayLayout.AutoFitColumns = True
 
   End Sub
