@@ -131,7 +131,7 @@ Public Class StockDetailsExisting
     Private Sub StockDetailsExisting_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim subCtrl As Control
         Dim i As Integer
-        Dim lowercase As String
+        Dim upperKey As String
         Dim LoadBand As Infragistics.Win.UltraWinGrid.UltraGridBand
         Dim CodeBand As Infragistics.Win.UltraWinGrid.UltraGridBand
 
@@ -165,12 +165,12 @@ Public Class StockDetailsExisting
         ' Only the Code and Name columns stay visible in the drop down, with Code first. Keys are
         ' compared in upper case.
         For i = 0 To CodeBand.Columns.Count - 1
-            lowercase = UCase(CodeBand.Columns(i).Key)
-            If lowercase = "CODE" Then
+            upperKey = UCase(CodeBand.Columns(i).Key)
+            If upperKey = "CODE" Then
                 CodeBand.Columns(i).Width = 100
                 CodeBand.Columns(i).Header.VisiblePosition = 0
             Else
-                If lowercase = "NAME" Then
+                If upperKey = "NAME" Then
                     CodeBand.Columns(i).Width = 300
                     CodeBand.Columns(i).Header.VisiblePosition = 1
                 Else
@@ -185,12 +185,12 @@ Public Class StockDetailsExisting
 
         LoadBand = cmbAltSupp.DisplayLayout.Bands(0)
         For i = 0 To LoadBand.Columns.Count - 1
-            lowercase = UCase(LoadBand.Columns(i).Key)
-            If lowercase = "CODE" Then
+            upperKey = UCase(LoadBand.Columns(i).Key)
+            If upperKey = "CODE" Then
                 LoadBand.Columns(i).Width = 100
                 LoadBand.Columns(i).Header.VisiblePosition = 0
             Else
-                If lowercase = "NAME" Then
+                If upperKey = "NAME" Then
                     LoadBand.Columns(i).Width = 300
                     LoadBand.Columns(i).Header.VisiblePosition = 1
                 Else
@@ -563,7 +563,7 @@ Public Class StockDetailsExisting
     Private Sub setupGridColumns()
         ' sets the format of the grid
 
-        Dim lowercase As String
+        Dim upperCaption As String
         Dim i, maxIndex As Integer
 
         Dim Band As Infragistics.Win.UltraWinGrid.UltraGridBand = grdBinLevels.DisplayLayout.Bands(0)
@@ -571,43 +571,43 @@ Public Class StockDetailsExisting
         For i = 0 To maxIndex - 1
             ' Columns are matched on their upper-cased caption, then given display captions.
             ' VisiblePosition orders them as Bin Name, Lead Time, Reorder, Min, Current, Max.
-            lowercase = UCase(Band.Columns(i).Header.Caption)
-            If lowercase = "BIN NAME" Then
+            upperCaption = UCase(Band.Columns(i).Header.Caption)
+            If upperCaption = "BIN NAME" Then
                 Band.Columns(i).Width = 250
                 Band.Columns(i).Header.Caption = "Bin Name"
                 Band.Columns(i).Header.VisiblePosition = 0
                 Band.Columns(i).Style = Infragistics.Win.UltraWinGrid.ColumnStyle.DropDownValidate
                 Band.Columns(i).ValueList = BinDropDown1.cmbBin
             Else
-                If lowercase = "LEADTIME" Then
+                If upperCaption = "LEADTIME" Then
                     Band.Columns(i).Width = 100
                     Band.Columns(i).Header.Caption = "Lead Time"
                     Band.Columns(i).Format = "0"
                     Band.Columns(i).Header.VisiblePosition = 1
                     Band.Columns(i).CellAppearance.TextHAlign = Infragistics.Win.HAlign.Right
                 Else
-                    If lowercase = "REORDERLEVEL" Then
+                    If upperCaption = "REORDERLEVEL" Then
                         Band.Columns(i).Width = 100
                         Band.Columns(i).Header.Caption = "Reorder Level"
                         Band.Columns(i).Format = "0.00"
                         Band.Columns(i).Header.VisiblePosition = 2
                         Band.Columns(i).CellAppearance.TextHAlign = Infragistics.Win.HAlign.Right
                     Else
-                        If lowercase = "MINLEVEL" Then
+                        If upperCaption = "MINLEVEL" Then
                             Band.Columns(i).Width = 100
                             Band.Columns(i).Header.Caption = "Min Level"
                             Band.Columns(i).Format = "0.00"
                             Band.Columns(i).Header.VisiblePosition = 3
                             Band.Columns(i).CellAppearance.TextHAlign = Infragistics.Win.HAlign.Right
                         Else
-                            If lowercase = "MAXLEVEL" Then
+                            If upperCaption = "MAXLEVEL" Then
                                 Band.Columns(i).Width = 100
                                 Band.Columns(i).Header.Caption = "Max level"
                                 Band.Columns(i).Format = "0.00"
                                 Band.Columns(i).Header.VisiblePosition = 5
                                 Band.Columns(i).CellAppearance.TextHAlign = Infragistics.Win.HAlign.Right
                             Else
-                                If lowercase = "CURRENTLEVEL" Then
+                                If upperCaption = "CURRENTLEVEL" Then
                                     Band.Columns(i).Format = "0.00"
                                     Band.Columns(i).Header.Caption = "Current Level"
                                     ' Current levels are shown but cannot be edited here.
