@@ -132,8 +132,8 @@ Public Class StockDetailsExisting
         Dim subCtrl As Control
         Dim i As Integer
         Dim upperKey As String
-        Dim LoadBand As Infragistics.Win.UltraWinGrid.UltraGridBand
-        Dim CodeBand As Infragistics.Win.UltraWinGrid.UltraGridBand
+        Dim altSuppBand As Infragistics.Win.UltraWinGrid.UltraGridBand
+        Dim mainSuppBand As Infragistics.Win.UltraWinGrid.UltraGridBand
 
         ' assign help file
         isNew = False
@@ -161,44 +161,44 @@ Public Class StockDetailsExisting
         cmbMainSupp.DataSource = suppList
         cmbMainSupp.ValueMember = "Code"
 
-        CodeBand = cmbMainSupp.DisplayLayout.Bands(0)
+        mainSuppBand = cmbMainSupp.DisplayLayout.Bands(0)
         ' Only the Code and Name columns stay visible in the drop down, with Code first. Keys are
         ' compared in upper case.
-        For i = 0 To CodeBand.Columns.Count - 1
-            upperKey = UCase(CodeBand.Columns(i).Key)
+        For i = 0 To mainSuppBand.Columns.Count - 1
+            upperKey = UCase(mainSuppBand.Columns(i).Key)
             If upperKey = "CODE" Then
-                CodeBand.Columns(i).Width = 100
-                CodeBand.Columns(i).Header.VisiblePosition = 0
+                mainSuppBand.Columns(i).Width = 100
+                mainSuppBand.Columns(i).Header.VisiblePosition = 0
             Else
                 If upperKey = "NAME" Then
-                    CodeBand.Columns(i).Width = 300
-                    CodeBand.Columns(i).Header.VisiblePosition = 1
+                    mainSuppBand.Columns(i).Width = 300
+                    mainSuppBand.Columns(i).Header.VisiblePosition = 1
                 Else
-                    CodeBand.Columns(i).Hidden = True
+                    mainSuppBand.Columns(i).Hidden = True
                 End If
             End If
         Next
-        CodeBand = Nothing
+        mainSuppBand = Nothing
 
         cmbAltSupp.DataSource = suppList
         cmbAltSupp.ValueMember = "Code"
 
-        LoadBand = cmbAltSupp.DisplayLayout.Bands(0)
-        For i = 0 To LoadBand.Columns.Count - 1
-            upperKey = UCase(LoadBand.Columns(i).Key)
+        altSuppBand = cmbAltSupp.DisplayLayout.Bands(0)
+        For i = 0 To altSuppBand.Columns.Count - 1
+            upperKey = UCase(altSuppBand.Columns(i).Key)
             If upperKey = "CODE" Then
-                LoadBand.Columns(i).Width = 100
-                LoadBand.Columns(i).Header.VisiblePosition = 0
+                altSuppBand.Columns(i).Width = 100
+                altSuppBand.Columns(i).Header.VisiblePosition = 0
             Else
                 If upperKey = "NAME" Then
-                    LoadBand.Columns(i).Width = 300
-                    LoadBand.Columns(i).Header.VisiblePosition = 1
+                    altSuppBand.Columns(i).Width = 300
+                    altSuppBand.Columns(i).Header.VisiblePosition = 1
                 Else
-                    LoadBand.Columns(i).Hidden = True
+                    altSuppBand.Columns(i).Hidden = True
                 End If
             End If
         Next
-        LoadBand = Nothing
+        altSuppBand = Nothing
 
         PopulateTurnoverGrid()
         SetupTurnoverGrid()
