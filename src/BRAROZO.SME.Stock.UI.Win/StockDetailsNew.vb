@@ -1045,7 +1045,7 @@ Public Class StockDetailsNew
 
     If Not grdBinLevels.ActiveCell Is Nothing Then
       'moving out of the grid or saving the data
-      If e.KeyValue = 9 Or e.KeyValue = 13 Then
+      If e.KeyValue = Keys.Tab Or e.KeyValue = Keys.Enter Then
         'moving back up the grid
         If e.Shift = True Then
           'if we are the first row
