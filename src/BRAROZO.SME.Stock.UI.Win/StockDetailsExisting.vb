@@ -1121,7 +1121,7 @@ Public Class StockDetailsExisting
         End If
     End Sub
     Protected Sub StockBinSelectedHandler()
-        Dim tmpBin As New cBin
+        Dim currentBin As New cBin
         If Not Me.ParentForm Is Nothing Then
             If m_oForms Is Nothing Then m_oForms = New finWindowsManager(Me.ParentForm.ParentForm)
             If m_oFuncs.checkIfActive(Me.ParentForm, Me.ParentForm.ParentForm, m_oForms) Then
@@ -1129,10 +1129,10 @@ Public Class StockDetailsExisting
                 ' parent form.
                 If Me.ParentForm.ActiveControl Is Me Then
 
-                    tmpBin = BinDropDown1.setBinBO
+                    currentBin = BinDropDown1.setBinBO
                     ' Stores the cBin itself in the bound "Bin" cell. InitializeRow later derives
                     ' the Bin Name text from it.
-                    grdBinLevels.ActiveRow.Cells("Bin").Value = tmpBin
+                    grdBinLevels.ActiveRow.Cells("Bin").Value = currentBin
                 End If
             End If
         End If
