@@ -150,7 +150,7 @@ Partial Public Class StockDetailsPerBin
         Dim bin As New cBin(connectionString)
         Dim nomCode As New cNominalAccount(connectionString)
         Dim stkLevel As New cStockLevel(connectionString)
-        Dim mainSuppCode As New cSupplier(connectionString)
+        Dim supplier As New cSupplier(connectionString)
 
         'load stock code and desc
         StockCodeDesc1.setStockBO = mStockBObject
@@ -191,20 +191,20 @@ Partial Public Class StockDetailsPerBin
 
             'Main supplier population
             If mStockBObject.MainSupplier.ContactID <> 0 Then
-                mainSuppCode.ContactID = mStockBObject.MainSupplier.ContactID
-                mainSuppCode.Refresh()
-                cmbMainSupp.Text = mainSuppCode.Code
-                lblMainSuppName.Text = mainSuppCode.Name
+                supplier.ContactID = mStockBObject.MainSupplier.ContactID
+                supplier.Refresh()
+                cmbMainSupp.Text = supplier.Code
+                lblMainSuppName.Text = supplier.Name
             End If
 
             'alternative supplier population
             If mStockBObject.AlternativeSupplier.ContactID <> 0 Then
                 ' Reuses the same cSupplier object; Refresh reloads it by ContactID, and the main
                 ' supplier labels were already filled.
-                mainSuppCode.ContactID = mStockBObject.AlternativeSupplier.ContactID
-                mainSuppCode.Refresh()
-                cmbAltSupp.Text = mainSuppCode.Code
-                lblAltSuppName.Text = mainSuppCode.Name
+                supplier.ContactID = mStockBObject.AlternativeSupplier.ContactID
+                supplier.Refresh()
+                cmbAltSupp.Text = supplier.Code
+                lblAltSuppName.Text = supplier.Name
             End If
 
 
