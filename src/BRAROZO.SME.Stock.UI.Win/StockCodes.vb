@@ -772,9 +772,9 @@ Public Class StockCodes
     Private Sub AddNewUnit()
 
         ' Add new blank stock unit
-        Dim myCategory As New BRAROZO.SME.Codes.cStockUnit()
+        Dim newBlankUnit As New BRAROZO.SME.Codes.cStockUnit()
 
-        Call listUnits.Add(myCategory)
+        Call listUnits.Add(newBlankUnit)
 
         ' Refresh screen
         Call grdUnit.Rows.Refresh(RefreshRow.ReloadData)
