@@ -106,8 +106,6 @@ Public Class StockMovements
             Next
         End If
 
-        Dim keys(1) As DataColumn       'To hold the primary key(s).
-
         If UCase(formType) = "IN" Then
             ' The turnover adjustment only feeds ShipGoods, so it has no use for goods in.
             chkAdjStock.Visible = False
@@ -210,7 +208,6 @@ Public Class StockMovements
 
     Private Sub ResetForm()
         Dim rowCtr As Integer
-        Dim row As Infragistics.Win.UltraWinGrid.UltraGridRow
 
         hideMessage = True
         ' Count is read once, and each delete shifts the next row into slot 0, so deleting Rows(0)
@@ -251,8 +248,6 @@ Public Class StockMovements
 
     Private Sub setupGridColumns()
 
-        Dim treatment_index As Integer
-        Dim typeIndex As Integer
         Dim s As cStockList = New cStockList()
         Dim ub As Infragistics.Win.UltraWinGrid.UltraGridBand = grdStockMoves.DisplayLayout.Bands(0)
 
