@@ -286,16 +286,16 @@ Public Class StockMovements
     ''' </summary>
     Private Sub populateBinList(ByVal stock As cStock)
         Dim binList As cBinList = New cBinList()
-        Dim binx As cBin
+        Dim bin As cBin
         Dim stockLevelList As cStockLevelList = New cStockLevelList()
         Dim stockLevel As cStockLevel = New cStockLevel()
 
-        binx = New cBin()
+        bin = New cBin()
         stockLevelList.PopulateByItem(connectionString, stock.StockID)
         For Each stockLevel In stockLevelList
-            binx = stockLevel.Bin
-            binx.Refresh()
-            binList.Add(binx)
+            bin = stockLevel.Bin
+            bin.Refresh()
+            binList.Add(bin)
         Next
 
         If binList.Count = 1 Then
