@@ -892,7 +892,7 @@ Public Class StockMovements
         Dim rowCount As Integer
         Dim rowCtr As Integer
         Dim row As Infragistics.Win.UltraWinGrid.UltraGridRow
-        Dim satisfied As Boolean
+        Dim problemFound As Boolean
 
 
         ' The loop stops at the first failing row, and the return is True when a problem was
@@ -901,11 +901,11 @@ Public Class StockMovements
         rowCount = grdStockMoves.Rows.Count
         ' Start at the beginning row
 
-        While (satisfied = False) And (rowCtr <> rowCount)
+        While (problemFound = False) And (rowCtr <> rowCount)
             row = grdStockMoves.Rows(rowCtr)
 
             If Not Functions.Functions.ValidatePostingDate(CType(row.Cells("Date").Text, DateTime), "Stock Error") Then
-                satisfied = True
+                problemFound = True
                 grdStockMoves.ActiveRow = row
                 grdStockMoves.ActiveCell = row.Cells("Date")
             End If
@@ -921,25 +921,25 @@ Public Class StockMovements
                             ' A bin passes only if its text is non-blank and appBookkeeping.GetBin
                             ' finds it by that text.
                             If row.Cells("Bin").Text.Trim.Length = 0 Or appBookkeeping.GetBin(row.Cells("Bin").Text.Trim) Is Nothing Then
-                                satisfied = True
+                                problemFound = True
                                 grdStockMoves.ActiveRow = row
                                 grdStockMoves.ActiveCell = row.Cells("Bin")
                                 MessageBox.Show("A valid Bin has not been entered.", "Stock Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                             End If
                         Else
-                            satisfied = True
+                            problemFound = True
                             grdStockMoves.ActiveRow = row
                             grdStockMoves.ActiveCell = row.Cells("Quantity")
                             MessageBox.Show("Quantity must be greater than 0.", "Stock Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         End If
                     Catch
-                        satisfied = True
+                        problemFound = True
                         grdStockMoves.ActiveRow = row
                         grdStockMoves.ActiveCell = row.Cells("Quantity")
                         MessageBox.Show("Quantity cannot be bigger than 2,147,483,647", "Stock Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 Else
-                    satisfied = True
+                    problemFound = True
                     grdStockMoves.ActiveRow = row
                     grdStockMoves.ActiveCell = row.Cells("Quantity")
                     MessageBox.Show("Quantity must be greater than 0.", "Stock Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -958,7 +958,7 @@ Public Class StockMovements
                         ' to exclude *this* row, because it CAN'T be an unselected
                         ' (and blank tabbed through, as that will generate a new row) 
                         ' row with no siblings.
-                        satisfied = True
+                        problemFound = True
                         ' A blank row followed by another row is rejected. A blank last row is
                         ' skipped, since it is the empty row added after Tab or Enter on the last
                         ' Bin cell.
@@ -972,7 +972,7 @@ Public Class StockMovements
 
                     ' With only one row, that row must carry a stock code, so an empty grid never
                     ' posts.
-                    satisfied = True
+                    problemFound = True
                     grdStockMoves.ActiveRow = row
                     grdStockMoves.ActiveCell = row.Cells("Code")
                     MessageBox.Show("A Valid Stock Code has not been entered.", "Stock Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -984,7 +984,7 @@ Public Class StockMovements
             rowCtr = rowCtr + 1
         End While
 
-        Return satisfied
+        Return problemFound
     End Function
 
     ''' <summary>
