@@ -128,7 +128,6 @@ Public Class StockListView
     End Sub
 
     Private Sub createContextMenu()
-        Dim i As Integer
         Dim button As Infragistics.Win.UltraWinToolbars.ButtonTool
         Dim objTools As Financials.Win.Tools.Tools
 
@@ -279,7 +278,6 @@ Public Class StockListView
     End Sub
 
     Protected Sub OpenStockItem()
-        Dim i As Integer
 
         Console.WriteLine(Me.Name)
 
