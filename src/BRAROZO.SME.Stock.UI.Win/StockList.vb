@@ -114,7 +114,7 @@ Partial Public Class StockList
     End Sub
 
     Private Sub grdStockRecs_InitializeRow(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinGrid.InitializeRowEventArgs) Handles grdStockRecs.InitializeRow
-        Dim stockItm As cStockLevel = New cStockLevel()
+        Dim stockLevel As cStockLevel = New cStockLevel()
         Dim i As Integer
         Dim dblCurLvl As Double
 
@@ -128,8 +128,8 @@ Partial Public Class StockList
             ' Loop through all of the levels for this stock item and add
             ' each current level to the total
             For i = 0 To StockLevelList.Count - 1
-                stockItm = CType(StockLevelList.Item(i), cStockLevel)
-                dblCurLvl = dblCurLvl + stockItm.CurrentLevel
+                stockLevel = CType(StockLevelList.Item(i), cStockLevel)
+                dblCurLvl = dblCurLvl + stockLevel.CurrentLevel
             Next
         End If
 
