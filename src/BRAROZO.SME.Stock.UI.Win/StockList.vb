@@ -330,7 +330,7 @@ Partial Public Class StockList
     End Sub
 
     Protected Sub FormActivate(ByVal ActiveForm As System.Windows.Forms.Form)
-        Dim m_gFunctions As CommonStockFuncs = New CommonStockFuncs(appBookkeeping)
+        Dim stockFuncs As CommonStockFuncs = New CommonStockFuncs(appBookkeeping)
 
         ' Every StockList gets this shared event, so only the one whose parent form was activated
         ' acts on it.
@@ -338,18 +338,18 @@ Partial Public Class StockList
             ' The first activation loads the toolbar and keeps its tool collections; later
             ' activations reuse them.
             If localToolbarCreated = True Then
-                m_gFunctions.CreateSpecificToolbar(ToolsToInsert, Nothing, NewPopupButtonsToInsert, CommonStockFuncs.stockToolbar, CommonStockFuncs.stockToolbarManager)
+                stockFuncs.CreateSpecificToolbar(ToolsToInsert, Nothing, NewPopupButtonsToInsert, CommonStockFuncs.stockToolbar, CommonStockFuncs.stockToolbarManager)
             Else
-                m_gFunctions.LoadStockToolbar(CommonStockFuncs.stockToolbar, CommonStockFuncs.stockToolbarManager, CommonStockFuncs.FormType.StockList)
+                stockFuncs.LoadStockToolbar(CommonStockFuncs.stockToolbar, CommonStockFuncs.stockToolbarManager, CommonStockFuncs.FormType.StockList)
 
                 'Here, I populate the two collections with the two new collection objects 
-                ToolsToInsert = m_gFunctions.collToolsToInsert
-                NewPopupButtonsToInsert = m_gFunctions.collPopupButtonsToInsert
+                ToolsToInsert = stockFuncs.collToolsToInsert
+                NewPopupButtonsToInsert = stockFuncs.collPopupButtonsToInsert
 
                 localToolbarCreated = True
             End If
         End If
-        m_gFunctions = Nothing
+        stockFuncs = Nothing
     End Sub
 
     Private localToolbarCreated As Boolean
@@ -371,8 +371,8 @@ Partial Public Class StockList
             ' A collection supplied through setToolsColl before Load is used as is; otherwise the
             ' default stock buttons are created.
             If toolsColl Is Nothing Then
-                Dim m_gTools As New BRAROZO.SME.Financials.Win.Tools.Tools(appBookkeeping)
-                toolsColl = m_gTools.CreateStockButtons(True, True)
+                Dim stockTools As New BRAROZO.SME.Financials.Win.Tools.Tools(appBookkeeping)
+                toolsColl = stockTools.CreateStockButtons(True, True)
             End If
 
             For Each tool In toolsColl
