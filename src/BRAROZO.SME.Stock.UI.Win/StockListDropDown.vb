@@ -57,8 +57,8 @@ Public Class StockListDropDown
                     Dim stockItem As New cStock
                     stockItem.Code = "*"
                     stockItem.StockID = -1
-                    stockItem.VatCode = Me.appFinancials.GetVatCode(Me.appFinancials.GetDefault(3, 1).DefaultValue)
-                    stockItem.NominalAccount = Me.appFinancials.GetNominalAccount(Me.appFinancials.GetDefault(3, 2).DefaultValue)
+                    stockItem.VatCode = Me.appFinancials.GetVatCode(Me.appFinancials.GetDefault(BRAROZO.SME.DefaultsType.STK, BRAROZO.SME.DefaultsSubType.STKVAT).DefaultValue)
+                    stockItem.NominalAccount = Me.appFinancials.GetNominalAccount(Me.appFinancials.GetDefault(BRAROZO.SME.DefaultsType.STK, BRAROZO.SME.DefaultsSubType.STKACCT).DefaultValue)
                     stockItem.Description = "<Non Stock Item>"
                     ' The non-stock row goes first, with StockID -1 and Code "*", so callers can
                     ' tell it from real stock items.
@@ -168,8 +168,8 @@ Public Class StockListDropDown
             Dim stockItem As New cStock
             stockItem.Code = "*"
             stockItem.StockID = -1
-            stockItem.VatCode = Me.appFinancials.GetVatCode(Me.appFinancials.GetDefault(3, 1).DefaultValue)
-            stockItem.NominalAccount = Me.appFinancials.GetNominalAccount(Me.appFinancials.GetDefault(3, 2).DefaultValue)
+            stockItem.VatCode = Me.appFinancials.GetVatCode(Me.appFinancials.GetDefault(BRAROZO.SME.DefaultsType.STK, BRAROZO.SME.DefaultsSubType.STKVAT).DefaultValue)
+            stockItem.NominalAccount = Me.appFinancials.GetNominalAccount(Me.appFinancials.GetDefault(BRAROZO.SME.DefaultsType.STK, BRAROZO.SME.DefaultsSubType.STKACCT).DefaultValue)
             stockItem.Description = "<Non Stock Item>"
             Me.stockList.Insert(0, stockItem)
         End If
