@@ -105,7 +105,6 @@ Public Class StockTOVAT
     ''' </summary>
     Private Sub formatPrices()
         Dim dValue As Double
-        Dim i As Integer
 
         ' Any other value leaves the labels as they are.
         Select Case dpPrice
