@@ -61,7 +61,7 @@ Partial Public Class StockTOQty
 
     Public Sub LoadStockTurnover()
         Dim tempStockLevel As New cStockLevel(connectionString)
-        Dim intLoop As Integer, intstockClassCount As Integer
+        Dim intLoop As Integer, levelCount As Integer
 
         If Not mStockLevelBObject Is Nothing Then
             ' Only a type named cStockLevel, in any letter case, is read directly; any other
@@ -75,8 +75,8 @@ Partial Public Class StockTOQty
                 lblValQtyTY.Text = Format$(mStockLevelBObject.QtyTY, "#0.00")
 
             Else
-                intstockClassCount = mStockLevelBObject.Count()
-                For intLoop = 0 To (intstockClassCount - 1)
+                levelCount = mStockLevelBObject.Count()
+                For intLoop = 0 To (levelCount - 1)
                     ' Each item overwrites the same four labels, so the last item's figures are
                     ' the ones left showing; an empty collection leaves the labels unchanged.
                     tempStockLevel = mStockLevelBObject.Item(intLoop)
