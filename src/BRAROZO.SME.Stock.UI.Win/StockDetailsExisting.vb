@@ -131,10 +131,9 @@ Public Class StockDetailsExisting
     Private Sub StockDetailsExisting_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim subCtrl As Control
         Dim i As Integer
-        Dim lowercase As String
-        Dim maxindex As Integer
-        Dim LoadBand As Infragistics.Win.UltraWinGrid.UltraGridBand
-        Dim CodeBand As Infragistics.Win.UltraWinGrid.UltraGridBand
+        Dim upperKey As String
+        Dim altSuppBand As Infragistics.Win.UltraWinGrid.UltraGridBand
+        Dim mainSuppBand As Infragistics.Win.UltraWinGrid.UltraGridBand
 
         ' assign help file
         isNew = False
@@ -162,44 +161,44 @@ Public Class StockDetailsExisting
         cmbMainSupp.DataSource = suppList
         cmbMainSupp.ValueMember = "Code"
 
-        CodeBand = cmbMainSupp.DisplayLayout.Bands(0)
+        mainSuppBand = cmbMainSupp.DisplayLayout.Bands(0)
         ' Only the Code and Name columns stay visible in the drop down, with Code first. Keys are
         ' compared in upper case.
-        For i = 0 To CodeBand.Columns.Count - 1
-            lowercase = UCase(CodeBand.Columns(i).Key)
-            If lowercase = "CODE" Then
-                CodeBand.Columns(i).Width = 100
-                CodeBand.Columns(i).Header.VisiblePosition = 0
+        For i = 0 To mainSuppBand.Columns.Count - 1
+            upperKey = UCase(mainSuppBand.Columns(i).Key)
+            If upperKey = "CODE" Then
+                mainSuppBand.Columns(i).Width = 100
+                mainSuppBand.Columns(i).Header.VisiblePosition = 0
             Else
-                If lowercase = "NAME" Then
-                    CodeBand.Columns(i).Width = 300
-                    CodeBand.Columns(i).Header.VisiblePosition = 1
+                If upperKey = "NAME" Then
+                    mainSuppBand.Columns(i).Width = 300
+                    mainSuppBand.Columns(i).Header.VisiblePosition = 1
                 Else
-                    CodeBand.Columns(i).Hidden = True
+                    mainSuppBand.Columns(i).Hidden = True
                 End If
             End If
         Next
-        CodeBand = Nothing
+        mainSuppBand = Nothing
 
         cmbAltSupp.DataSource = suppList
         cmbAltSupp.ValueMember = "Code"
 
-        LoadBand = cmbAltSupp.DisplayLayout.Bands(0)
-        For i = 0 To LoadBand.Columns.Count - 1
-            lowercase = UCase(LoadBand.Columns(i).Key)
-            If lowercase = "CODE" Then
-                LoadBand.Columns(i).Width = 100
-                LoadBand.Columns(i).Header.VisiblePosition = 0
+        altSuppBand = cmbAltSupp.DisplayLayout.Bands(0)
+        For i = 0 To altSuppBand.Columns.Count - 1
+            upperKey = UCase(altSuppBand.Columns(i).Key)
+            If upperKey = "CODE" Then
+                altSuppBand.Columns(i).Width = 100
+                altSuppBand.Columns(i).Header.VisiblePosition = 0
             Else
-                If lowercase = "NAME" Then
-                    LoadBand.Columns(i).Width = 300
-                    LoadBand.Columns(i).Header.VisiblePosition = 1
+                If upperKey = "NAME" Then
+                    altSuppBand.Columns(i).Width = 300
+                    altSuppBand.Columns(i).Header.VisiblePosition = 1
                 Else
-                    LoadBand.Columns(i).Hidden = True
+                    altSuppBand.Columns(i).Hidden = True
                 End If
             End If
         Next
-        LoadBand = Nothing
+        altSuppBand = Nothing
 
         PopulateTurnoverGrid()
         SetupTurnoverGrid()
@@ -213,10 +212,8 @@ Public Class StockDetailsExisting
     End Sub
     Private Sub populateFields()
         ' fills the controls on the form
-        Dim i, noOfLevels As Integer
         Dim supp As New cSupplier(connectionString)
         Dim stockLevel As New cStockLevel(connectionString)
-        Dim totLevel As Double
 
         StockCodeDesc1.setStockBO = mStockBObject
         StockCodeDesc1.LoadStockCode()
@@ -566,7 +563,7 @@ Public Class StockDetailsExisting
     Private Sub setupGridColumns()
         ' sets the format of the grid
 
-        Dim lowercase As String
+        Dim upperCaption As String
         Dim i, maxIndex As Integer
 
         Dim Band As Infragistics.Win.UltraWinGrid.UltraGridBand = grdBinLevels.DisplayLayout.Bands(0)
@@ -574,43 +571,43 @@ Public Class StockDetailsExisting
         For i = 0 To maxIndex - 1
             ' Columns are matched on their upper-cased caption, then given display captions.
             ' VisiblePosition orders them as Bin Name, Lead Time, Reorder, Min, Current, Max.
-            lowercase = UCase(Band.Columns(i).Header.Caption)
-            If lowercase = "BIN NAME" Then
+            upperCaption = UCase(Band.Columns(i).Header.Caption)
+            If upperCaption = "BIN NAME" Then
                 Band.Columns(i).Width = 250
                 Band.Columns(i).Header.Caption = "Bin Name"
                 Band.Columns(i).Header.VisiblePosition = 0
                 Band.Columns(i).Style = Infragistics.Win.UltraWinGrid.ColumnStyle.DropDownValidate
                 Band.Columns(i).ValueList = BinDropDown1.cmbBin
             Else
-                If lowercase = "LEADTIME" Then
+                If upperCaption = "LEADTIME" Then
                     Band.Columns(i).Width = 100
                     Band.Columns(i).Header.Caption = "Lead Time"
                     Band.Columns(i).Format = "0"
                     Band.Columns(i).Header.VisiblePosition = 1
                     Band.Columns(i).CellAppearance.TextHAlign = Infragistics.Win.HAlign.Right
                 Else
-                    If lowercase = "REORDERLEVEL" Then
+                    If upperCaption = "REORDERLEVEL" Then
                         Band.Columns(i).Width = 100
                         Band.Columns(i).Header.Caption = "Reorder Level"
                         Band.Columns(i).Format = "0.00"
                         Band.Columns(i).Header.VisiblePosition = 2
                         Band.Columns(i).CellAppearance.TextHAlign = Infragistics.Win.HAlign.Right
                     Else
-                        If lowercase = "MINLEVEL" Then
+                        If upperCaption = "MINLEVEL" Then
                             Band.Columns(i).Width = 100
                             Band.Columns(i).Header.Caption = "Min Level"
                             Band.Columns(i).Format = "0.00"
                             Band.Columns(i).Header.VisiblePosition = 3
                             Band.Columns(i).CellAppearance.TextHAlign = Infragistics.Win.HAlign.Right
                         Else
-                            If lowercase = "MAXLEVEL" Then
+                            If upperCaption = "MAXLEVEL" Then
                                 Band.Columns(i).Width = 100
                                 Band.Columns(i).Header.Caption = "Max level"
                                 Band.Columns(i).Format = "0.00"
                                 Band.Columns(i).Header.VisiblePosition = 5
                                 Band.Columns(i).CellAppearance.TextHAlign = Infragistics.Win.HAlign.Right
                             Else
-                                If lowercase = "CURRENTLEVEL" Then
+                                If upperCaption = "CURRENTLEVEL" Then
                                     Band.Columns(i).Format = "0.00"
                                     Band.Columns(i).Header.Caption = "Current Level"
                                     ' Current levels are shown but cannot be edited here.
@@ -1124,7 +1121,7 @@ Public Class StockDetailsExisting
         End If
     End Sub
     Protected Sub StockBinSelectedHandler()
-        Dim tmpBin As New cBin
+        Dim currentBin As New cBin
         If Not Me.ParentForm Is Nothing Then
             If m_oForms Is Nothing Then m_oForms = New finWindowsManager(Me.ParentForm.ParentForm)
             If m_oFuncs.checkIfActive(Me.ParentForm, Me.ParentForm.ParentForm, m_oForms) Then
@@ -1132,23 +1129,23 @@ Public Class StockDetailsExisting
                 ' parent form.
                 If Me.ParentForm.ActiveControl Is Me Then
 
-                    tmpBin = BinDropDown1.setBinBO
+                    currentBin = BinDropDown1.setBinBO
                     ' Stores the cBin itself in the bound "Bin" cell. InitializeRow later derives
                     ' the Bin Name text from it.
-                    grdBinLevels.ActiveRow.Cells("Bin").Value = tmpBin
+                    grdBinLevels.ActiveRow.Cells("Bin").Value = currentBin
                 End If
             End If
         End If
     End Sub
     Protected Sub StockQtyDPChangeHandler()
-        Dim intResult As Integer
+        Dim selectedDP As Integer
         If Not Me.ParentForm Is Nothing Then
             If m_oForms Is Nothing Then m_oForms = New finWindowsManager(Me.ParentForm.ParentForm)
             If m_oFuncs.checkIfActive(Me.ParentForm, Me.ParentForm.ParentForm, m_oForms) Then
-                intResult = Convert.ToInt32(StockDP1.nudQty.Value)
+                selectedDP = Convert.ToInt32(StockDP1.nudQty.Value)
                 ' Only precisions 0 to 4 change the formats; any other value leaves the current
                 ' formats as they are. For example, 3 shows a level of 12.5 as 12.500.
-                Select Case intResult
+                Select Case selectedDP
                     Case 0
 
                         txtCurrentLevel.FormatString = "#0"
@@ -1197,15 +1194,15 @@ Public Class StockDetailsExisting
         End If
     End Sub
     Protected Sub StockPriceDPChangeHandler()
-        Dim intResult As Integer
+        Dim selectedDP As Integer
         If Not Me.ParentForm Is Nothing Then
             If m_oForms Is Nothing Then m_oForms = New finWindowsManager(Me.ParentForm.ParentForm)
             If m_oFuncs.checkIfActive(Me.ParentForm, Me.ParentForm.ParentForm, m_oForms) Then
-                intResult = Convert.ToInt32(StockDP1.nudPrices.Value)
+                selectedDP = Convert.ToInt32(StockDP1.nudPrices.Value)
                 ' The price precision is passed to StockPrices1 before the turnover value column
                 ' is reformatted.
-                StockPrices1.setDPPrice = intResult
-                Select Case intResult
+                StockPrices1.setDPPrice = selectedDP
+                Select Case selectedDP
                     Case 0
                         grdTurnover.DisplayLayout.Bands(0).Columns("TOVat").Format = "#0"
                     Case 1
