@@ -585,9 +585,9 @@ Public Class JournalEntries
                         End If
                     End If
                 Else
-                    Dim KeyValue As String
-                    KeyValue = UCase(Me.grdJournals.ActiveCell.Column.Key)
-                    ' e.KeyValue is the pressed key's code. The local KeyValue holds the
+                    Dim sUpperColKey As String
+                    sUpperColKey = UCase(Me.grdJournals.ActiveCell.Column.Key)
+                    ' e.KeyValue is the pressed key's code. The local sUpperColKey holds the
                     ' upper-cased column key.
                     Select Case e.KeyValue
                         Case Windows.Forms.Keys.Up
@@ -617,7 +617,7 @@ Public Class JournalEntries
                             .PerformAction(Infragistics.Win.UltraWinGrid.UltraGridAction.EnterEditMode, False, False)
 
                         Case Windows.Forms.Keys.Tab, Windows.Forms.Keys.Enter
-                            If KeyValue <> KEY_NARRATIVE Then
+                            If sUpperColKey <> KEY_NARRATIVE Then
                                 If Me.grdJournals.ActiveCell.Column.Key = KEY_NOMCODE Then
                                     ' The typed entry is checked against the dropdown's selected
                                     ' analysis code. On a mismatch the typed text is restored and
