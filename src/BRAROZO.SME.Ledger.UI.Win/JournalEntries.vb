@@ -497,27 +497,27 @@ Public Class JournalEntries
         grid.EventManager.SetEnabled(Infragistics.Win.UltraWinGrid.GridEventIds.BeforeCellActivate, False)
         grid.EventManager.SetEnabled(Infragistics.Win.UltraWinGrid.GridEventIds.AfterRowActivate, False)
 
-        Dim temp As String
-        temp = CType(grid.DataSource, cJournalList).Item(e.Row.Index).NominalAccount.AnalysisCode
-        e.Row.Cells(KEY_NOMCODE).Value = temp
-        temp = CType(grid.DataSource, cJournalList).Item(e.Row.Index).NominalAccount.Description
-        e.Row.Cells(KEY_NOMDESC).Value = temp
+        Dim cellText As String
+        cellText = CType(grid.DataSource, cJournalList).Item(e.Row.Index).NominalAccount.AnalysisCode
+        e.Row.Cells(KEY_NOMCODE).Value = cellText
+        cellText = CType(grid.DataSource, cJournalList).Item(e.Row.Index).NominalAccount.Description
+        e.Row.Cells(KEY_NOMDESC).Value = cellText
 
-        temp = CType(grid.DataSource, cJournalList).Item(e.Row.Index).VATCode.Code
-        If temp = "" Then temp = "0"
-        e.Row.Cells(KEY_VATCODE).Value = temp
+        cellText = CType(grid.DataSource, cJournalList).Item(e.Row.Index).VATCode.Code
+        If cellText = "" Then cellText = "0"
+        e.Row.Cells(KEY_VATCODE).Value = cellText
 
         ' Amounts are shown as absolute values. For example, 1234.5 displays as "1,234.50 ".
-        temp = Format(System.Math.Abs(CType(grid.DataSource, cJournalList).Item(e.Row.Index).Debits), JE_VALUE_FORMAT)
-        e.Row.Cells(KEY_DEBIT).Value = temp
+        cellText = Format(System.Math.Abs(CType(grid.DataSource, cJournalList).Item(e.Row.Index).Debits), JE_VALUE_FORMAT)
+        e.Row.Cells(KEY_DEBIT).Value = cellText
 
-        temp = Format(System.Math.Abs(CType(grid.DataSource, cJournalList).Item(e.Row.Index).Credits), JE_VALUE_FORMAT)
-        e.Row.Cells(KEY_CREDIT).Value = temp
+        cellText = Format(System.Math.Abs(CType(grid.DataSource, cJournalList).Item(e.Row.Index).Credits), JE_VALUE_FORMAT)
+        e.Row.Cells(KEY_CREDIT).Value = cellText
 
-        temp = CType(grid.DataSource, cJournalList).Item(e.Row.Index).VatType.ToString
-        If temp = BRAROZO.SME.VATType.InputVAT.ToString Then
+        cellText = CType(grid.DataSource, cJournalList).Item(e.Row.Index).VatType.ToString
+        If cellText = BRAROZO.SME.VATType.InputVAT.ToString Then
             e.Row.Cells(KEY_VAT_TYPE).Value = INPUT_VAT_DESC
-        ElseIf temp = BRAROZO.SME.VATType.OutputVAT.ToString Then
+        ElseIf cellText = BRAROZO.SME.VATType.OutputVAT.ToString Then
             e.Row.Cells(KEY_VAT_TYPE).Value = OUTPUT_VAT_DESC
         End If
 
@@ -1124,23 +1124,23 @@ Public Class JournalEntries
     ''' </summary>
     Private Sub grdJournals_BeforeCellUpdate(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinGrid.BeforeCellUpdateEventArgs) Handles grdJournals.BeforeCellUpdate
         If Not e.NewValue Is System.DBNull.Value Then
-            Dim sTemp As String = e.NewValue
+            Dim sNewValue As String = e.NewValue
             Dim LI As cCustomLedgerItem
             LI = m_TempJournals.Item(e.Cell.Row.Index)
 
             Select Case e.Cell.Column.Key.ToUpper
                 Case KEY_DEBIT
-                    If IsNumeric(sTemp.Trim) = False Then
+                    If IsNumeric(sNewValue.Trim) = False Then
                         LI.Debits = 0
                         e.Cancel = True
                     End If
                 Case KEY_CREDIT
-                    If IsNumeric(sTemp.Trim) = False Then
+                    If IsNumeric(sNewValue.Trim) = False Then
                         LI.Credits = 0
                         e.Cancel = True
                     End If
                 Case KEY_BASEVATAMOUNT
-                    If IsNumeric(sTemp.Trim) = False Then
+                    If IsNumeric(sNewValue.Trim) = False Then
                         LI.BaseVATAmount = 0
                         e.Cancel = True
                     Else
@@ -1159,7 +1159,7 @@ Public Class JournalEntries
                         End If
                     End If
                 Case KEY_NOMCODE
-                    If sTemp.Trim = "" Then
+                    If sNewValue.Trim = "" Then
                         e.Cancel = True
                     End If
             End Select
