@@ -760,30 +760,30 @@ namespace BRAROZO.SME.Ledger
 		/// Writes one report row per box. A transaction that feeds several boxes therefore appears
 		/// several times, once with each BoxNo.
 		/// </summary>
-		void CreateDataSetRow(cVatTrans newRow, int BoxNo)
+		void CreateDataSetRow(cVatTrans vatTran, int BoxNo)
 		{
 			DataRow tableRow = VATTable.NewRow();
-			tableRow["InvoiceID"] = newRow.InvoiceID;
+			tableRow["InvoiceID"] = vatTran.InvoiceID;
 			// The date is stored as text in the current culture's format, so sorting on this
 			// column is textual.
-			tableRow["Date"] = newRow.TransDate.Date.ToString();
+			tableRow["Date"] = vatTran.TransDate.Date.ToString();
 			// Blank source, reference and batch values are stored as a single space.
-			if (newRow.TransSource.Length > 0)
-				tableRow["TransSource"] = newRow.TransSource;
+			if (vatTran.TransSource.Length > 0)
+				tableRow["TransSource"] = vatTran.TransSource;
 			else
 				tableRow["TransSource"] = " ";
-			if (newRow.Reference.Length > 0)
-				tableRow["Reference"] = newRow.Reference;
+			if (vatTran.Reference.Length > 0)
+				tableRow["Reference"] = vatTran.Reference;
 			else
 				tableRow["Reference"] = " ";
-			tableRow["Ledger"] = newRow.VatLedger;
-			tableRow["VATCode"] = newRow.VATCode.Code;
-			if (newRow.BatchRef.Length > 0)
-				tableRow["BatchRef"] = newRow.BatchRef;
+			tableRow["Ledger"] = vatTran.VatLedger;
+			tableRow["VATCode"] = vatTran.VATCode.Code;
+			if (vatTran.BatchRef.Length > 0)
+				tableRow["BatchRef"] = vatTran.BatchRef;
 			else
 				tableRow["BatchRef"] = " ";
-			tableRow["NETPaid"] = newRow.NetPaid;
-			tableRow["VATPaid"] = newRow.VATPaid;
+			tableRow["NETPaid"] = vatTran.NetPaid;
+			tableRow["VATPaid"] = vatTran.VATPaid;
 			tableRow["BoxNo"] = BoxNo;
 
 			VATTable.Rows.Add(tableRow);
@@ -825,27 +825,27 @@ namespace BRAROZO.SME.Ledger
 			VAT101Table.Columns.Add(colField);
 		}
 
-		void CreateDataSetRow101Row(cVatTrans newRow, int BoxNo)
+		void CreateDataSetRow101Row(cVatTrans vatTran, int BoxNo)
 		{
 			DataRow tableRow = VATTable.NewRow();
-			tableRow["InvoiceID"] = newRow.InvoiceID;
-			tableRow["Date"] = newRow.TransDate.Date.ToString();
-			if (newRow.TransSource.Length > 0)
-				tableRow["TransSource"] = newRow.TransSource;
+			tableRow["InvoiceID"] = vatTran.InvoiceID;
+			tableRow["Date"] = vatTran.TransDate.Date.ToString();
+			if (vatTran.TransSource.Length > 0)
+				tableRow["TransSource"] = vatTran.TransSource;
 			else
 				tableRow["TransSource"] = " ";
-			if (newRow.Reference.Length > 0)
-				tableRow["Reference"] = newRow.Reference;
+			if (vatTran.Reference.Length > 0)
+				tableRow["Reference"] = vatTran.Reference;
 			else
 				tableRow["Reference"] = " ";
-			tableRow["Ledger"] = newRow.VatLedger;
-			tableRow["VATCode"] = newRow.VATCode.Code;
-			if (newRow.BatchRef.Length > 0)
-				tableRow["BatchRef"] = newRow.BatchRef;
+			tableRow["Ledger"] = vatTran.VatLedger;
+			tableRow["VATCode"] = vatTran.VATCode.Code;
+			if (vatTran.BatchRef.Length > 0)
+				tableRow["BatchRef"] = vatTran.BatchRef;
 			else
 				tableRow["BatchRef"] = " ";
-			tableRow["NETPaid"] = newRow.NetPaid;
-			tableRow["VATPaid"] = newRow.VATPaid;
+			tableRow["NETPaid"] = vatTran.NetPaid;
+			tableRow["VATPaid"] = vatTran.VATPaid;
 			tableRow["BoxNo"] = BoxNo;
 
 			VATTable.Rows.Add(tableRow);
