@@ -303,7 +303,7 @@ namespace BRAROZO.SME.Ledger
 																this.bUseDraftTable,
                                                                 this.nVatCodeID);
 			
-				///Save narrative IT1029
+				///Save narrative
 				if(this.LedgerID > 0){
 					// Only the first note is saved, and only right after an insert. Notes on an
 					// existing entry are written by SaveNarratives.
@@ -369,7 +369,7 @@ namespace BRAROZO.SME.Ledger
                     this.bUseDraftTable,
                     this.nVatCodeID);
 			
-				///Save narrative IT1029
+				///Save narrative
 				if(this.LedgerID > 0){
 					if(bNew){
 						cNote note = new cNote();
