@@ -412,9 +412,7 @@ namespace BRAROZO.SME.Ledger
 								else
 								{
 									// Input VAT is rounded per transaction before it goes into box
-									// 4. For example, 12.347 and 3.333 add 12.35 + 3.33 = 15.68
-									// rather than 15.68 from 15.680. Box 5 is reduced by the
-									// unrounded value.
+									// 4. Box 5 is reduced by the unrounded value.
 									this.StatsBox4 += Math.Round(vatTran.VATPaid, 2);	//In MAC, .RVVAT records.[tot4id] = 140, 116, 41, 39, ...
 									this.StatsBox5 -= vatTran.VATPaid;	//In MAC, .RVVAT records.[totalid] = 2, 2
 									this.StatsBox7 += vatTran.NetPaid;	//In MAC, .RVVAT records.[input2id] = 139, 144, 40, 38, 63, 120, 96
