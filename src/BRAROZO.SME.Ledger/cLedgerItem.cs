@@ -578,9 +578,8 @@ namespace BRAROZO.SME.Ledger
 		/// as the identifier. 
 		/// </summary>
 		public void SaveNarratives(){
-			int nID = 0;
 			foreach(cNote note in this.Narrative)
-				nID = QueryLibLedger.SaveNote(this.ConnectionBroker, this.LedgerID, note.Title, note.Narrative);
+				QueryLibLedger.SaveNote(this.ConnectionBroker, this.LedgerID, note.Title, note.Narrative);
 		}
 		#endregion
 	
