@@ -149,7 +149,7 @@ Public Class NominalListView
     '****************************************************************************************************
     Private Sub createContextMenu()
         Dim oTool As New Financials.Win.Tools.Tools(appBookkeeping)
-        Dim tempTool As Infragistics.Win.UltraWinToolbars.ButtonTool
+        Dim btnTool As Infragistics.Win.UltraWinToolbars.ButtonTool
 
         ' Each button goes into the manager's Tools first and then into the popup menu. This runs
         ' once, from Load.
@@ -159,12 +159,12 @@ Public Class NominalListView
         Me.nominalToolbarManager.Tools.Add(mnuPopup)
 
         ' Every item in toolsColl must be a ButtonTool, or the loop throws InvalidCastException.
-        For Each tempTool In toolsColl
+        For Each btnTool In toolsColl
             'add to toolbar manager's tool collection
-            nominalToolbarManager.Tools.Add(tempTool)
+            nominalToolbarManager.Tools.Add(btnTool)
 
             'add to pop up menu
-            mnuPopup.Tools.Add(tempTool)
+            mnuPopup.Tools.Add(btnTool)
 
         Next
     End Sub
