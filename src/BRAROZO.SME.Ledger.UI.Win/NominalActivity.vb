@@ -333,7 +333,7 @@ Public Class NominalActivity
         Dim row As DataRow
         Dim LineItem As cLedgerItem
         LineItem = New cLedgerItem(Me.connectionString)
-        Dim total As Double
+        Dim amount As Double
         Dim oLedger As cLedger = New cLedger
         Dim functions As Functions.Functions = New Functions.Functions
         Dim selectPeriod As Period.SelectPeriodDates = New Period.SelectPeriodDates
@@ -362,23 +362,23 @@ Public Class NominalActivity
 
             row("Batch Ref") = LineItem.BatchRef
             row("Transaction Type") = functions.getTransTypeString(nTransType)
-            total = LineItem.BaseAmount
-            row("BaseAmount") = total
+            amount = LineItem.BaseAmount
+            row("BaseAmount") = amount
             ' In nominal activity mode a negative amount goes under Debits and a positive one
             ' under Credits. Otherwise the sides are swapped and the headers read Payments and
             ' Receipts. For example, -250 shows as Debits 250 in nominal mode but as Receipts 250
             ' otherwise. Only one of the two cells is set, and the other stays null.
             If isNominalActivity Then
-                If total < 0 Then
-                    row("Debits") = -1 * total
+                If amount < 0 Then
+                    row("Debits") = -1 * amount
                 Else
-                    row("Credits") = total
+                    row("Credits") = amount
                 End If
             Else
-                If total < 0 Then
-                    row("Credits") = -1 * total
+                If amount < 0 Then
+                    row("Credits") = -1 * amount
                 Else
-                    row("Debits") = total
+                    row("Debits") = amount
                 End If
             End If
             tableLedger.Rows.Add(row)
@@ -397,7 +397,7 @@ Public Class NominalActivity
         Dim batchRef As String
         Dim LineItem As cLedgerItem
         Dim row As DataRow
-        Dim total As Double
+        Dim amount As Double
         batchRef = CType(e.Row.Cells("Batch Ref").Value, String)
         oLedger.Populate(Me.connectionString, nomID, batchRef)
         For Each LineItem In oLedger
@@ -416,18 +416,18 @@ Public Class NominalActivity
                 row("Narrative") = ""
             End If
 
-            total = LineItem.BaseAmount
+            amount = LineItem.BaseAmount
             If isNominalActivity Then
-                If total < 0 Then
-                    row("Debits") = -1 * total
+                If amount < 0 Then
+                    row("Debits") = -1 * amount
                 Else
-                    row("Credits") = total
+                    row("Credits") = amount
                 End If
             Else
-                If total < 0 Then
-                    row("Credits") = -1 * total
+                If amount < 0 Then
+                    row("Credits") = -1 * amount
                 Else
-                    row("Debits") = total
+                    row("Debits") = amount
                 End If
 
                 ' Contact details are looked up only for purchase and sales payments outside
