@@ -181,7 +181,7 @@ Public Class NominalActivity
         oBand1.Columns("Balance").Header.VisiblePosition = 6
         oBand1.Columns("Balance").CellAppearance.TextHAlign = Infragistics.Win.HAlign.Right
         oBand1.Columns("Balance").CellActivation = Infragistics.Win.UltraWinGrid.Activation.NoEdit
-        'CHG0003563 change wording of column headers on drilldown
+        'change wording of column headers on drilldown
         If Not isNominalActivity Then
             oBand1.Columns("Debits").Header.Caption = "Payments"
             oBand1.Columns("Credits").Header.Caption = "Receipts"
@@ -225,7 +225,7 @@ Public Class NominalActivity
             oBand2.Columns("Debits").CellAppearance.TextHAlign = Infragistics.Win.HAlign.Right
             oBand2.Columns("Credits").Width = 100
             oBand2.Columns("Credits").Header.VisiblePosition = 6
-            'CHG0003563 change wording of column headers on drilldown
+            'change wording of column headers on drilldown
             oBand2.Columns("Debits").Header.Caption = "Payments"
             oBand2.Columns("Credits").Header.Caption = "Receipts"
         End If
@@ -523,7 +523,7 @@ Public Class NominalActivity
         End If
     End Sub
 
-    'CHG0003563 default filter to current period
+    'default filter to current period
     Private Sub FilterRows()
         Dim columnFilters As Infragistics.Win.UltraWinGrid.ColumnFiltersCollection
         Dim currentPeriod As Integer
