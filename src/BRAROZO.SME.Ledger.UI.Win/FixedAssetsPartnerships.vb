@@ -513,55 +513,55 @@ Public Class FixedAssetsPartnerships
     '                   Partners follow their defined series (see chart.dbf)
     ' ***********************************************************************************
     Private Function getDefaultNomCode(ByVal group As String, ByVal subGroup As String) As String
-        Dim lowCode As String = "", nomTest As cNominalAccount, testInt As Long
-        Dim nomChk As New cNominalList, tempCode As String
-        Dim lowID As Integer = 0
+        Dim baseCode As String = "", nomTest As cNominalAccount, nextCodeNo As Long
+        Dim nomChk As New cNominalList, codePrefix As String
+        Dim highestID As Integer = 0
         nomChk.Populate(connectionString, group, subGroup, True)     ' use single command
         ' The base is the account with the highest AccountID, which is the most recently created
         ' one, not the highest code.
         For Each nomTest In nomChk              ' iterate through existing Fixed Asset and Partnership Accounts
-            If nomTest.AccountID > lowID Then
-                lowID = nomTest.AccountID
-                lowCode = nomTest.AnalysisCode
+            If nomTest.AccountID > highestID Then
+                highestID = nomTest.AccountID
+                baseCode = nomTest.AnalysisCode
             End If
         Next
 
         ' Integer.Parse drops leading zeros and throws on a code that is not all digits. For
         ' example, "000200" in an Industry chart gives "201".
-        If lowCode.Length > 0 Then              ' design to look for a common sequence of numbers i.e. 000200, 000250
-            If InStr(lowCode, "/") = 0 Then
+        If baseCode.Length > 0 Then              ' design to look for a common sequence of numbers i.e. 000200, 000250
+            If InStr(baseCode, "/") = 0 Then
                 If appBookkeeping.ChartType = ChartTypeEnum.Industry Then
-                    testInt = Integer.Parse(lowCode) + 1
-                    Return testInt.ToString
+                    nextCodeNo = Integer.Parse(baseCode) + 1
+                    Return nextCodeNo.ToString
                 ElseIf appBookkeeping.NominalFormat = NominalFormat.Numeric Then
                     If formType = formUse.Fixed_Assets Then
-                        testInt = Integer.Parse(lowCode) + 60
+                        nextCodeNo = Integer.Parse(baseCode) + 60
                     Else
                         If appBookkeeping.ChartType = ChartTypeEnum.Housing_Association Then
-                            testInt = Integer.Parse(lowCode) + 100
+                            nextCodeNo = Integer.Parse(baseCode) + 100
                         Else
-                            testInt = Integer.Parse(lowCode) + 1
+                            nextCodeNo = Integer.Parse(baseCode) + 1
                         End If
                     End If
-                    Return testInt.ToString
+                    Return nextCodeNo.ToString
                 Else
                     ' Any other format steps by 10. For example, 200 gives 210.
-                    testInt = Integer.Parse(lowCode) + 10
-                    Return testInt.ToString
+                    nextCodeNo = Integer.Parse(baseCode) + 10
+                    Return nextCodeNo.ToString
                 End If
             Else
                 ' Only the part before the first "/" is incremented. InStr is 1-based, so
                 ' subtracting 1 gives that part's length. For example, "200/01" gives "210/01", or
                 ' "201/01" in an Industry chart.
-                tempCode = lowCode.Substring(0, InStr(lowCode, "/") - 1)
+                codePrefix = baseCode.Substring(0, InStr(baseCode, "/") - 1)
                 If appBookkeeping.ChartType = ChartTypeEnum.Industry Then
-                    testInt = Integer.Parse(tempCode) + 1
-                    lowCode = Replace(lowCode, tempCode, CStr(testInt))
-                    Return lowCode.ToString
+                    nextCodeNo = Integer.Parse(codePrefix) + 1
+                    baseCode = Replace(baseCode, codePrefix, CStr(nextCodeNo))
+                    Return baseCode.ToString
                 Else
-                    testInt = Integer.Parse(tempCode) + 10
-                    lowCode = Replace(lowCode, tempCode, CStr(testInt))
-                    Return lowCode.ToString
+                    nextCodeNo = Integer.Parse(codePrefix) + 10
+                    baseCode = Replace(baseCode, codePrefix, CStr(nextCodeNo))
+                    Return baseCode.ToString
                 End If
             End If
         Else                                        ' no existing Accounts in FA/Partners
@@ -569,14 +569,14 @@ Public Class FixedAssetsPartnerships
             ' gets sensible default depending on whether using co or CIPFA chart
             Dim initialCode As String = getInitialCode(group, subGroup)
             If String.IsNullOrEmpty(initialCode) Then Return ""
-            lowCode = CStr(Integer.Parse(initialCode))      ' get default setting for sub-group nominal from charts.mdb
+            baseCode = CStr(Integer.Parse(initialCode))      ' get default setting for sub-group nominal from charts.mdb
 
             If appBookkeeping.ChartType = ChartTypeEnum.Industry Then
-                testInt = Integer.Parse(lowCode) + 1                           ' get next available company code
-                Return testInt.ToString                    ' return new value 
+                nextCodeNo = Integer.Parse(baseCode) + 1                           ' get next available company code
+                Return nextCodeNo.ToString                    ' return new value 
             Else
-                testInt = Integer.Parse(lowCode) + 10
-                Return testInt.ToString
+                nextCodeNo = Integer.Parse(baseCode) + 10
+                Return nextCodeNo.ToString
             End If
         End If
 
