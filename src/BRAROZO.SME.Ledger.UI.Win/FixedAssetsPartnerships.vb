@@ -592,14 +592,14 @@ Public Class FixedAssetsPartnerships
     Private Function areCodesValid() As Boolean
         Dim bMissingAnalCode As Boolean, bDuplicatedAnalCode As Boolean
         Dim i As Integer, iUBound As Integer
-        Dim bDupDesc As Boolean
+        Dim bMissingDesc As Boolean
         Dim nomAcct As New cNominalAccount
         Dim nomChk As New cNominalAccount
 
         iUBound = nomList.Count
         ' The loop stops at the first problem found, and only one message is shown. A blank code
         ' is reported before a duplicate, and a duplicate before a blank name.
-        While Not (i = iUBound Or bMissingAnalCode Or bDuplicatedAnalCode Or bDupDesc)
+        While Not (i = iUBound Or bMissingAnalCode Or bDuplicatedAnalCode Or bMissingDesc)
             nomChk = nomList.Item(i)
             ' An unsaved account (ID 0) is a duplicate if any account already has its code. A
             ' saved account is a duplicate only if its code belongs to a different account.
@@ -619,7 +619,7 @@ Public Class FixedAssetsPartnerships
                 End If
 
                 If nomList.Item(i).Description.Length = 0 Then
-                    bDupDesc = True
+                    bMissingDesc = True
                 End If
             Else
                 If nomChk.AnalysisCode.Length > 0 Then
@@ -635,7 +635,7 @@ Public Class FixedAssetsPartnerships
                 End If
 
                 If nomList.Item(i).Description.Length = 0 Then
-                    bDupDesc = True
+                    bMissingDesc = True
                 End If
             End If
             i += 1
@@ -647,7 +647,7 @@ Public Class FixedAssetsPartnerships
         ElseIf bDuplicatedAnalCode Then
             MessageBox.Show("Duplicate Account Code entered. All Codes must be different!", "Save Nominal Account", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Return False
-        ElseIf bDupDesc Then
+        ElseIf bMissingDesc Then
             MessageBox.Show("An Account Name is blank. All Accounts must have a Name!", "Save Nominal Account", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Return False
         Else
