@@ -745,10 +745,10 @@ Public Class FixedAssetsPartnerships
     ' PURPOSE:      Control keys for access to the grids details
     ' ***********************************************************************************
     Private Sub grdCodes_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles grdCodes.KeyDown
-        ' Allowed keys: top-row digits, keypad digits 96-105, arrows 37-40, 191 and keypad 111
-        ' (both give "/"), Backspace 8 and Delete 46. Any other key is swallowed in KeyPress.
-        If (e.KeyValue < Asc("0") Or e.KeyValue > Asc("9")) And (e.KeyValue < 96 Or e.KeyValue > 105) _
-        And (e.KeyValue < 37 Or e.KeyValue > 40) And e.KeyValue <> 191 And e.KeyValue <> 8 And e.KeyValue <> 46 And e.KeyValue <> 111 Then
+        ' Allowed keys: top-row digits, keypad digits, arrows, OemQuestion and keypad Divide
+        ' (both give "/"), Backspace and Delete. Any other key is swallowed in KeyPress.
+        If (e.KeyValue < Asc("0") Or e.KeyValue > Asc("9")) And (e.KeyValue < Keys.NumPad0 Or e.KeyValue > Keys.NumPad9) _
+        And (e.KeyValue < Keys.Left Or e.KeyValue > Keys.Down) And e.KeyValue <> Keys.OemQuestion And e.KeyValue <> Keys.Back And e.KeyValue <> Keys.Delete And e.KeyValue <> Keys.Divide Then
             booRestrictKeypress = True
         Else
             booRestrictKeypress = False
