@@ -137,7 +137,7 @@ Public Class DepreciationAdjuster
             Dim Groupcode, subgroupcode As String
             Dim windowPos As Integer
             Dim cpCurrent As cPeriod
-            Dim objTB As New cNominalRate(ApplicationEngine.ConnectionBroker)
+            Dim nomRate As New cNominalRate(ApplicationEngine.ConnectionBroker)
             Dim nominalAccountBalance As cNominalAccountBalance
 
             Groupcode = functions.GetNominalGroupLetter(NominalGroupIndex.FixedAssets)
@@ -201,13 +201,13 @@ Public Class DepreciationAdjuster
             ' cost.
             mCost = -mCost
 
-            objTB.AccountId = Account.AccountID
-            objTB.Refresh()
+            nomRate.AccountId = Account.AccountID
+            nomRate.Refresh()
 
             ' Rate is assigned through the property rather than mRate so that Actual and
             ' Adjustment are recomputed, and it must come after cost, depreciation and posted
             ' are loaded because they feed that calculation.
-            Rate = objTB.NomRate
+            Rate = nomRate.NomRate
         End Sub
 
         ''' <summary>
@@ -215,13 +215,13 @@ Public Class DepreciationAdjuster
         ''' and replaces NomRate.
         ''' </summary>
         Public Sub SaveRate()
-            Dim objTB As New cNominalRate(ApplicationEngine.ConnectionBroker)
+            Dim nomRate As New cNominalRate(ApplicationEngine.ConnectionBroker)
 
-            objTB.AccountID = Account.AccountID
-            objTB.Refresh()
+            nomRate.AccountID = Account.AccountID
+            nomRate.Refresh()
 
-            objTB.NomRate = mRate
-            objTB.Save()
+            nomRate.NomRate = mRate
+            nomRate.Save()
         End Sub
 
 #End Region
