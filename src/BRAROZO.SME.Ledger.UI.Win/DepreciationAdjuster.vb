@@ -135,7 +135,7 @@ Public Class DepreciationAdjuster
         Public Sub Reset()
             Dim functions As New BRAROZO.SME.Functions.Functions
             Dim Groupcode, subgroupcode As String
-            Dim windowPos As Integer
+            Dim separatorPos As Integer
             Dim cpCurrent As cPeriod
             Dim nomRate As New cNominalRate(ApplicationEngine.ConnectionBroker)
             Dim nominalAccountBalance As cNominalAccountBalance
@@ -156,14 +156,14 @@ Public Class DepreciationAdjuster
 
             cpCurrent.Refresh()
 
-            ' InStrRev is one-based, so Substring(0, windowPos - 1) keeps the text before the
+            ' InStrRev is one-based, so Substring(0, separatorPos - 1) keeps the text before the
             ' last " - ". "Plant - Posted" becomes "Plant"; a description without the
             ' separator is kept whole.
-            windowPos = InStrRev(Account.Description, " - ")
-            If windowPos = 0 Then
+            separatorPos = InStrRev(Account.Description, " - ")
+            If separatorPos = 0 Then
                 mDescription = Account.Description
             Else
-                mDescription = Account.Description.Substring(0, windowPos - 1)
+                mDescription = Account.Description.Substring(0, separatorPos - 1)
             End If
 
             mCode = Account.AnalysisCode
@@ -706,13 +706,13 @@ Public Class DepreciationAdjuster
     End Sub
 
     Private Sub DepreciationAdjuster_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim NewControl As System.Windows.Forms.Control
+        Dim ctl As System.Windows.Forms.Control
 
         HelpProvider1.HelpNamespace = Application.StartupPath & "\" & "bkhelp.chm"
 
-        For Each NewControl In Me.Controls
-            HelpProvider1.SetHelpKeyword(NewControl, "fixed_assets_adjust_depreciation.htm")
-            HelpProvider1.SetHelpNavigator(NewControl, System.Windows.Forms.HelpNavigator.Topic)
+        For Each ctl In Me.Controls
+            HelpProvider1.SetHelpKeyword(ctl, "fixed_assets_adjust_depreciation.htm")
+            HelpProvider1.SetHelpNavigator(ctl, System.Windows.Forms.HelpNavigator.Topic)
         Next
 
     End Sub
