@@ -10,7 +10,7 @@ Partial Public Class nominalLedger
     Inherits System.Windows.Forms.UserControl
     Private appBookkeeping As appEngine
     Private connectionString As String
-    Private a As New cLedger
+    Private nomLedger As New cLedger
     Private noColsVisible As Integer
     Private m_oForms As finWindowsManager
     Private rowSelected As Infragistics.Win.UltraWinGrid.UltraGridRow
@@ -183,8 +183,8 @@ Partial Public Class nominalLedger
         ' appearance.
         If Me.grdNominal.DisplayLayout.Appearances.Count > 0 Then Me.grdNominal.DisplayLayout.Appearances.Clear()
 
-        a.Clear()
-        a.Populate(connectionString, "ALLORDERED")
+        nomLedger.Clear()
+        nomLedger.Populate(connectionString, "ALLORDERED")
 
         grdNominal.BeginUpdate()
 
@@ -197,7 +197,7 @@ Partial Public Class nominalLedger
 
         'Bind the grid to the ledger collection
         grdNominal.DataSource = Nothing
-        grdNominal.DataSource = a
+        grdNominal.DataSource = nomLedger
 
         grdNominal.EndUpdate()
 
@@ -551,7 +551,7 @@ Partial Public Class nominalLedger
     ''' </summary>
     Protected Sub refreshList()
 
-        a.Populate(connectionString, "ALLORDERED")
+        nomLedger.Populate(connectionString, "ALLORDERED")
 
         'only refresh the rows which are visible with the active filters
         grdNominal.Rows.Refresh(Infragistics.Win.UltraWinGrid.RefreshRow.FireInitializeRow)
