@@ -579,25 +579,25 @@ Partial Public Class nominalLedger
     ''' </summary>
     Protected Sub FormActivate(ByVal ActiveForm As System.Windows.Forms.Form)
 
-        Dim obj As New CommonLedgerFuncs(appBookkeeping)
+        Dim oCommonLedgerFuncs As New CommonLedgerFuncs(appBookkeeping)
 
         If ActiveForm Is Me.ParentForm Then
 
             If localToolbarCreated Then
                 'if this window has already been opened before then
                 'just use the same toolbars as before
-                obj.CreateSpecificToolbar(ToolsToInsert, Nothing, NewPopupButtonsToInsert, CommonLedgerFuncs.m_Toolbar, CommonLedgerFuncs.m_ToolbarManager)
+                oCommonLedgerFuncs.CreateSpecificToolbar(ToolsToInsert, Nothing, NewPopupButtonsToInsert, CommonLedgerFuncs.m_Toolbar, CommonLedgerFuncs.m_ToolbarManager)
             Else
                 'otherwise load the toolbar
-                obj.LoadNominalToolbar(CommonLedgerFuncs.m_Toolbar, CommonLedgerFuncs.m_ToolbarManager, CommonLedgerFuncs.FormType.Ledger)
-                ToolsToInsert = obj.collToolsToInsert
-                NewPopupButtonsToInsert = obj.collPopupButtonsToInsert
+                oCommonLedgerFuncs.LoadNominalToolbar(CommonLedgerFuncs.m_Toolbar, CommonLedgerFuncs.m_ToolbarManager, CommonLedgerFuncs.FormType.Ledger)
+                ToolsToInsert = oCommonLedgerFuncs.collToolsToInsert
+                NewPopupButtonsToInsert = oCommonLedgerFuncs.collPopupButtonsToInsert
                 localToolbarCreated = True
             End If
 
         End If
 
-        obj = Nothing
+        oCommonLedgerFuncs = Nothing
 
     End Sub
 
