@@ -243,9 +243,9 @@ Public Class NominalCodes
             tNominalList.Populate(m_ConnectionString, NominalListFilter.Supplier)
         End If
 
-        Dim tempArray As New ArrayList
+        Dim listedAccounts As New ArrayList
 
-        ' Rebuilt in step with tempArray so both always hold the same codes.
+        ' Rebuilt in step with listedAccounts so both always hold the same codes.
         m_NominalCodes.Clear()
 
         For iCount = 0 To tNominalList.Count - 1
@@ -268,7 +268,7 @@ Public Class NominalCodes
                     ' below.
                     If m_PopulateCalledFrom_ExcludeNominalCode Then 'populated from ExcludeNominalCode
                         If Not tNominalAccount.Assigned Then
-                            tempArray.Add(tNominalAccount)
+                            listedAccounts.Add(tNominalAccount)
                             m_NominalCodes.Add(tNominalAccount.AnalysisCode)
                         End If
 
@@ -276,7 +276,7 @@ Public Class NominalCodes
 
                         If (Not tNominalAccount.Assigned) _
                         Or (tNominalAccount.AnalysisCode = sAnalysisCodeToDisplay) Then
-                            tempArray.Add(tNominalAccount)
+                            listedAccounts.Add(tNominalAccount)
                             m_NominalCodes.Add(tNominalAccount.AnalysisCode)
                         End If
 
@@ -290,7 +290,7 @@ Public Class NominalCodes
                 Dim tNominalAccount As New cNominalAccount(Me.m_ConnectionString)
                 tNominalAccount = tNominalList(iCount)
                 If Not tNominalAccount Is Nothing Then
-                    tempArray.Add(tNominalAccount)
+                    listedAccounts.Add(tNominalAccount)
                     m_NominalCodes.Add(tNominalAccount.AnalysisCode)
                 End If
 
@@ -304,8 +304,8 @@ Public Class NominalCodes
         End If
 
 
-        If tempArray.Count > 0 Then
-            ucmbNominalCodes.DataSource = tempArray
+        If listedAccounts.Count > 0 Then
+            ucmbNominalCodes.DataSource = listedAccounts
         Else
             ucmbNominalCodes.DropDownStyle = UltraComboStyle.DropDown
 
