@@ -190,7 +190,7 @@ Public Class ReportSelectOptions
         Dim reportArguments As New Collection
         Dim selectedAccounts As New Collection
 
-        Dim trialReport As New BRAROZO.SME.Reports.UI.Win.ReportViewer
+        Dim reportViewer As New BRAROZO.SME.Reports.UI.Win.ReportViewer
 
         'Build report parameters:
         'List of nominals
@@ -255,10 +255,9 @@ Public Class ReportSelectOptions
 
         'Reporttype - used for detail, summary, brought forward etc...
         Dim sTitle As String
-        ' The report is picked by nReportType alone. trialReport carries the nominal ledger
-        ' too.
+        ' The report is picked by nReportType alone.
         If bTrialBalance Then
-            trialReport.nReportType = BRAROZO.SME.Reports.UI.Win.ReportViewer.eReportType.TrialBalanceActive
+            reportViewer.nReportType = BRAROZO.SME.Reports.UI.Win.ReportViewer.eReportType.TrialBalanceActive
             sTitle = "Report: Nominal Trial Balance"
         Else
             If Me.ReportTypeSelector.rbDetailed.Checked Then
@@ -270,7 +269,7 @@ Public Class ReportSelectOptions
             reportArguments.Add(Me.dateRangeSelect.chkShowBalanceBroughtForward.CheckState)
 
 
-            trialReport.nReportType = BRAROZO.SME.Reports.UI.Win.ReportViewer.eReportType.Nominal_Ledger
+            reportViewer.nReportType = BRAROZO.SME.Reports.UI.Win.ReportViewer.eReportType.Nominal_Ledger
             sTitle = "Report: Nominal Ledger"
         End If
 
@@ -279,12 +278,12 @@ Public Class ReportSelectOptions
             Me.m_oForms = New BRAROZO.SME.Financials.Win.WinManager.finWindowsManager(Me.ParentForm)
         End If
         ' set some variables for the report control and add it to form
-        trialReport.setAppEngine = Me.appBookkeeping
-        trialReport.reportParameters = reportArguments
+        reportViewer.setAppEngine = Me.appBookkeeping
+        reportViewer.reportParameters = reportArguments
 
-        trialReport.Dock = DockStyle.Fill
+        reportViewer.Dock = DockStyle.Fill
 
-        m_oForms.CreateForm(trialReport, "Generic", sTitle, BRAROZO.SME.Financials.Win.WinManager.GenericForm.genTabs.Introduction, BRAROZO.SME.Financials.Win.WinManager.GenericForm.genTabs.AllTabs, "NO GUID", BRAROZO.SME.DuplicateFormTypes.AllowDuplicates)
+        m_oForms.CreateForm(reportViewer, "Generic", sTitle, BRAROZO.SME.Financials.Win.WinManager.GenericForm.genTabs.Introduction, BRAROZO.SME.Financials.Win.WinManager.GenericForm.genTabs.AllTabs, "NO GUID", BRAROZO.SME.DuplicateFormTypes.AllowDuplicates)
 
         Me.Close()
     End Sub
