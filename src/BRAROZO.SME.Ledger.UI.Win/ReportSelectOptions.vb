@@ -293,10 +293,10 @@ Public Class ReportSelectOptions
     End Sub
 
     ''' <summary>
-    ''' Adds the AccountID of every ticked row to binColl, which the caller passes in. Nothing
+    ''' Adds the AccountID of every ticked row to accountIDs, which the caller passes in. Nothing
     ''' is added unless "print selected" is chosen.
     ''' </summary>
-    Private Sub createNominalCollection(ByRef binColl As Collection)
+    Private Sub createNominalCollection(ByRef accountIDs As Collection)
         Dim nominalID As Integer
         If Me.NominalSelector.NominalLedger1.rbPrintSelected.Checked Then
             Dim row As Infragistics.Win.UltraWinGrid.UltraGridRow
@@ -305,7 +305,7 @@ Public Class ReportSelectOptions
                     ' Row.ListIndex is the position in the cLedger data source, whatever the
                     ' sort order of the grid rows.
                     nominalID = CType(Me.NominalSelector.NominalLedger1.grdNominal.DataSource, cLedger).Item(row.ListIndex).NominalAccount.AccountID
-                    binColl.Add(nominalID)
+                    accountIDs.Add(nominalID)
                 End If
             Next
         End If
