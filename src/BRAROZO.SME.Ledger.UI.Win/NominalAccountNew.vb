@@ -338,13 +338,13 @@ Public Class NominalAccountNew
     End Sub
     Private Function checkForDuplicates(ByVal nominalAccount As cNominalAccount) As Boolean
 
-        Dim newnominalAccount As New cNominalAccount(connectionString)
+        Dim existingAccount As New cNominalAccount(connectionString)
 
-        newnominalAccount = appBookkeeping.GetNominalAccount(nominalAccount.AnalysisCode)
-        If newnominalAccount IsNot Nothing Then
+        existingAccount = appBookkeeping.GetNominalAccount(nominalAccount.AnalysisCode)
+        If existingAccount IsNot Nothing Then
             ' A match on the same AccountID is the account itself, not a duplicate. With no match
             ' the function returns False by default.
-            If newnominalAccount.AccountID <> nominalAccount.AccountID Then
+            If existingAccount.AccountID <> nominalAccount.AccountID Then
                 Return True
             End If
         End If
