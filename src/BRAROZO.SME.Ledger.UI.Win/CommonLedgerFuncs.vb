@@ -148,12 +148,12 @@ Public Class CommonLedgerFuncs
         Dim newToolsToInsertColl As Microsoft.VisualBasic.Collection = oTools.CreateNominalButtons(False)
         ' Add the necessary tools to the new toolbar from the ToolsToInsert collection
         ' in which the required tools were added
-        Dim newPopups As Infragistics.Win.UltraWinToolbars.ButtonTool
+        Dim newTool As Infragistics.Win.UltraWinToolbars.ButtonTool
         ' ToolsToInsert starts empty on every Load call, so earlier calls add nothing to it.
         ToolsToInsert = New Microsoft.VisualBasic.Collection
         newPopupButtonsToInsertColl = New Microsoft.VisualBasic.Collection
-        For Each newPopups In newToolsToInsertColl
-            If IsNominalToolbarItem(newPopups.Key, Form) Then ToolsToInsert.Add(newPopups, , , )
+        For Each newTool In newToolsToInsertColl
+            If IsNominalToolbarItem(newTool.Key, Form) Then ToolsToInsert.Add(newTool, , , )
 
         Next
 
@@ -161,17 +161,17 @@ Public Class CommonLedgerFuncs
         ' Add here the Popup comps to the toolbar depends on which
         ' form want the particular toolbar
         Dim NewPopupButtonsColl As Microsoft.VisualBasic.Collection = oTools.GetPopupButtonTools
-        Dim newPopups1 As Infragistics.Win.UltraWinToolbars.ButtonTool
+        Dim newPopup As Infragistics.Win.UltraWinToolbars.ButtonTool
         ' Making the first Popup comp with the new child
-        For Each newPopups1 In NewPopupButtonsColl
-            If newPopups1.Key = NewPopupKey.NewNominalCode.ToString Then
-                newPopupButtonsToInsertColl.Add(newPopups1, , , )
+        For Each newPopup In NewPopupButtonsColl
+            If newPopup.Key = NewPopupKey.NewNominalCode.ToString Then
+                newPopupButtonsToInsertColl.Add(newPopup, , , )
             End If
         Next
         ' Making the second Popup
-        For Each newPopups1 In NewPopupButtonsColl
-            If Not newPopups1.Key = NewPopupKey.NewNominalCode.ToString Then
-                newPopupButtonsToInsertColl.Add(newPopups1, , , )
+        For Each newPopup In NewPopupButtonsColl
+            If Not newPopup.Key = NewPopupKey.NewNominalCode.ToString Then
+                newPopupButtonsToInsertColl.Add(newPopup, , , )
             End If
         Next
 
@@ -213,13 +213,13 @@ Public Class CommonLedgerFuncs
 
         ' Add the necessary tools to the new toolbar from the ToolsToInsert collection
         ' in which the required tools were added
-        Dim newPopups As Infragistics.Win.UltraWinToolbars.ButtonTool
+        Dim newTool As Infragistics.Win.UltraWinToolbars.ButtonTool
         ' This fills the same instance-level ToolsToInsert as LoadNominalToolbar, starting
         ' from an empty list on every call.
         ToolsToInsert = New Microsoft.VisualBasic.Collection
         newPopupButtonsToInsertColl = New Microsoft.VisualBasic.Collection
-        For Each newPopups In newToolsToInsertColl
-            If IsNomRatesToolbarItem(newPopups.Key, Form) Then ToolsToInsert.Add(newPopups, , , )
+        For Each newTool In newToolsToInsertColl
+            If IsNomRatesToolbarItem(newTool.Key, Form) Then ToolsToInsert.Add(newTool, , , )
 
         Next
 
@@ -227,17 +227,17 @@ Public Class CommonLedgerFuncs
         ' Add here the Popup comps to the toolbar depends on which
         ' form want the particular toolbar
         Dim NewPopupButtonsColl As Microsoft.VisualBasic.Collection = oTools.GetPopupButtonTools
-        Dim newPopups1 As Infragistics.Win.UltraWinToolbars.ButtonTool
+        Dim newPopup As Infragistics.Win.UltraWinToolbars.ButtonTool
         ' Making the first Popup comp with the new child
-        For Each newPopups1 In NewPopupButtonsColl
-            If newPopups1.Key = NewPopupKey.NewNominalCode.ToString Then
-                newPopupButtonsToInsertColl.Add(newPopups1, , , )
+        For Each newPopup In NewPopupButtonsColl
+            If newPopup.Key = NewPopupKey.NewNominalCode.ToString Then
+                newPopupButtonsToInsertColl.Add(newPopup, , , )
             End If
         Next
         ' Making the second Popup
-        For Each newPopups1 In NewPopupButtonsColl
-            If Not newPopups1.Key = NewPopupKey.NewNominalCode.ToString Then
-                newPopupButtonsToInsertColl.Add(newPopups1, , , )
+        For Each newPopup In NewPopupButtonsColl
+            If Not newPopup.Key = NewPopupKey.NewNominalCode.ToString Then
+                newPopupButtonsToInsertColl.Add(newPopup, , , )
             End If
         Next
 
