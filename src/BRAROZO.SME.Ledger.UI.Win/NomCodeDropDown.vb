@@ -104,9 +104,9 @@ Public Class NomCodeDropDown
 
 
     Public Sub ConfigureNomCodeDropDown()
-        Dim cBandIterator As Integer
-        Dim cNumColumns As Integer
-        Dim cNomColHeaderColumn As String
+        Dim colIndex As Integer
+        Dim numColumns As Integer
+        Dim colKey As String
         'populate nom list
         cNomList.Populate(ConnectionString, False)
         ultraDropNom.DataSource = cNomList
@@ -117,18 +117,18 @@ Public Class NomCodeDropDown
         'columns we dont want to view before displaying the GUI
 
         With ultraDropNom.DisplayLayout.Bands(0)
-            cNumColumns = .Columns.Count
-            For cBandIterator = 0 To cNumColumns - 1
+            numColumns = .Columns.Count
+            For colIndex = 0 To numColumns - 1
                 ' Upper-cased so the keys match the constants whatever case the list uses. Only
                 ' the code and description columns stay visible.
-                cNomColHeaderColumn = UCase(.Columns(cBandIterator).Key)
-                Select Case cNomColHeaderColumn
+                colKey = UCase(.Columns(colIndex).Key)
+                Select Case colKey
                     Case KEY_NOMLIST_DESC, KEY_NOMLIST_ANALCODE
-                        .Columns(cBandIterator).Hidden = False
+                        .Columns(colIndex).Hidden = False
                     Case Else
-                        .Columns(cBandIterator).Hidden = True
+                        .Columns(colIndex).Hidden = True
                 End Select
-            Next cBandIterator
+            Next colIndex
             .Columns(KEY_NOMLIST_ANALCODE).Header.Caption = "Code"
             .Columns(KEY_NOMLIST_DESC).Header.Caption = "Description"
             .Columns(KEY_NOMLIST_ANALCODE).Width = 60
