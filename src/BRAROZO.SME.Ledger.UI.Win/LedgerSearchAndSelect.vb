@@ -223,7 +223,7 @@ Public Class LedgerSearchAndSelect
 
         ' Loop through each col in the band
         i = 0
-        Do Until found = True Or i = CType(NominalLedger1.grdNominal.DisplayLayout.Bands(0).Columns.Count, Integer)
+        Do Until found = True Or i = NominalLedger1.grdNominal.DisplayLayout.Bands(0).Columns.Count
             column = NominalLedger1.grdNominal.DisplayLayout.Bands(0).Columns(i)
 
             If StrComp(column.Key.ToUpper, "CODE") = 0 Or _
