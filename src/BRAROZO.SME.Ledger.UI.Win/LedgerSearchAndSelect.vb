@@ -142,7 +142,6 @@ Public Class LedgerSearchAndSelect
     Private Sub SearchForText()
 
         Dim row As UltraWinGrid.UltraGridRow
-        Dim text As String
         Dim found As Boolean
         Dim index As Integer
 
@@ -215,7 +214,6 @@ Public Class LedgerSearchAndSelect
         Dim column As UltraWinGrid.UltraGridColumn
         Dim i As Integer
         Dim found As Boolean
-        Dim text As String
 
         If row Is Nothing Then
             Return False
