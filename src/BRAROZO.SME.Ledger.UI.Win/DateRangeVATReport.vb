@@ -245,20 +245,20 @@ Partial Public Class DateRangeVATReport
     ''' collections. Later activations rebuild the toolbar from that cache.
     ''' </summary>
     Protected Sub FormActivate(ByVal ActiveForm As Form)
-        Dim CommonLedgerFuncs As New CommonLedgerFuncs(appBookkeeping)
+        Dim oCommonLedgerFuncs As New CommonLedgerFuncs(appBookkeeping)
         If ActiveForm Is Me.ParentForm Then
             If localToolbarCreated Then
-                CommonLedgerFuncs.CreateSpecificToolbar(ToolsToInsert, Nothing, NewPopupButtonsToInsert, _
+                oCommonLedgerFuncs.CreateSpecificToolbar(ToolsToInsert, Nothing, NewPopupButtonsToInsert, _
                         CommonLedgerFuncs.m_Toolbar, CommonLedgerFuncs.m_ToolbarManager)
             Else
-                CommonLedgerFuncs.LoadNominalToolbar(CommonLedgerFuncs.m_Toolbar, CommonLedgerFuncs.m_ToolbarManager, _
+                oCommonLedgerFuncs.LoadNominalToolbar(CommonLedgerFuncs.m_Toolbar, CommonLedgerFuncs.m_ToolbarManager, _
                                                         CommonLedgerFuncs.FormType.NominalReports)
-                ToolsToInsert = CommonLedgerFuncs.collToolsToInsert
-                NewPopupButtonsToInsert = CommonLedgerFuncs.collPopupButtonsToInsert
+                ToolsToInsert = oCommonLedgerFuncs.collToolsToInsert
+                NewPopupButtonsToInsert = oCommonLedgerFuncs.collPopupButtonsToInsert
                 localToolbarCreated = True
             End If
         End If
-        CommonLedgerFuncs = Nothing
+        oCommonLedgerFuncs = Nothing
     End Sub
 
     Private Sub DateRangeVATReport_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
