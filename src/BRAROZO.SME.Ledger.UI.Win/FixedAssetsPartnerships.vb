@@ -513,55 +513,55 @@ Public Class FixedAssetsPartnerships
     '                   Partners follow their defined series (see chart.dbf)
     ' ***********************************************************************************
     Private Function getDefaultNomCode(ByVal group As String, ByVal subGroup As String) As String
-        Dim lowCode As String = "", nomTest As cNominalAccount, testInt As Long
-        Dim nomChk As New cNominalList, tempCode As String
-        Dim lowID As Integer = 0
+        Dim baseCode As String = "", nomTest As cNominalAccount, nextCodeNo As Long
+        Dim nomChk As New cNominalList, codePrefix As String
+        Dim highestID As Integer = 0
         nomChk.Populate(connectionString, group, subGroup, True)     ' use single command
         ' The base is the account with the highest AccountID, which is the most recently created
         ' one, not the highest code.
         For Each nomTest In nomChk              ' iterate through existing Fixed Asset and Partnership Accounts
-            If nomTest.AccountID > lowID Then
-                lowID = nomTest.AccountID
-                lowCode = nomTest.AnalysisCode
+            If nomTest.AccountID > highestID Then
+                highestID = nomTest.AccountID
+                baseCode = nomTest.AnalysisCode
             End If
         Next
 
         ' Integer.Parse drops leading zeros and throws on a code that is not all digits. For
         ' example, "000200" in an Industry chart gives "201".
-        If lowCode.Length > 0 Then              ' design to look for a common sequence of numbers i.e. 000200, 000250
-            If InStr(lowCode, "/") = 0 Then
+        If baseCode.Length > 0 Then              ' design to look for a common sequence of numbers i.e. 000200, 000250
+            If InStr(baseCode, "/") = 0 Then
                 If appBookkeeping.ChartType = ChartTypeEnum.Industry Then
-                    testInt = Integer.Parse(lowCode) + 1
-                    Return testInt.ToString
+                    nextCodeNo = Integer.Parse(baseCode) + 1
+                    Return nextCodeNo.ToString
                 ElseIf appBookkeeping.NominalFormat = NominalFormat.Numeric Then
                     If formType = formUse.Fixed_Assets Then
-                        testInt = Integer.Parse(lowCode) + 60
+                        nextCodeNo = Integer.Parse(baseCode) + 60
                     Else
                         If appBookkeeping.ChartType = ChartTypeEnum.Housing_Association Then
-                            testInt = Integer.Parse(lowCode) + 100
+                            nextCodeNo = Integer.Parse(baseCode) + 100
                         Else
-                            testInt = Integer.Parse(lowCode) + 1
+                            nextCodeNo = Integer.Parse(baseCode) + 1
                         End If
                     End If
-                    Return testInt.ToString
+                    Return nextCodeNo.ToString
                 Else
                     ' Any other format steps by 10. For example, 200 gives 210.
-                    testInt = Integer.Parse(lowCode) + 10
-                    Return testInt.ToString
+                    nextCodeNo = Integer.Parse(baseCode) + 10
+                    Return nextCodeNo.ToString
                 End If
             Else
                 ' Only the part before the first "/" is incremented. InStr is 1-based, so
                 ' subtracting 1 gives that part's length. For example, "200/01" gives "210/01", or
                 ' "201/01" in an Industry chart.
-                tempCode = lowCode.Substring(0, InStr(lowCode, "/") - 1)
+                codePrefix = baseCode.Substring(0, InStr(baseCode, "/") - 1)
                 If appBookkeeping.ChartType = ChartTypeEnum.Industry Then
-                    testInt = Integer.Parse(tempCode) + 1
-                    lowCode = Replace(lowCode, tempCode, CStr(testInt))
-                    Return lowCode.ToString
+                    nextCodeNo = Integer.Parse(codePrefix) + 1
+                    baseCode = Replace(baseCode, codePrefix, CStr(nextCodeNo))
+                    Return baseCode.ToString
                 Else
-                    testInt = Integer.Parse(tempCode) + 10
-                    lowCode = Replace(lowCode, tempCode, CStr(testInt))
-                    Return lowCode.ToString
+                    nextCodeNo = Integer.Parse(codePrefix) + 10
+                    baseCode = Replace(baseCode, codePrefix, CStr(nextCodeNo))
+                    Return baseCode.ToString
                 End If
             End If
         Else                                        ' no existing Accounts in FA/Partners
@@ -569,14 +569,14 @@ Public Class FixedAssetsPartnerships
             ' gets sensible default depending on whether using co or CIPFA chart
             Dim initialCode As String = getInitialCode(group, subGroup)
             If String.IsNullOrEmpty(initialCode) Then Return ""
-            lowCode = CStr(Integer.Parse(initialCode))      ' get default setting for sub-group nominal from charts.mdb
+            baseCode = CStr(Integer.Parse(initialCode))      ' get default setting for sub-group nominal from charts.mdb
 
             If appBookkeeping.ChartType = ChartTypeEnum.Industry Then
-                testInt = Integer.Parse(lowCode) + 1                           ' get next available company code
-                Return testInt.ToString                    ' return new value 
+                nextCodeNo = Integer.Parse(baseCode) + 1                           ' get next available company code
+                Return nextCodeNo.ToString                    ' return new value 
             Else
-                testInt = Integer.Parse(lowCode) + 10
-                Return testInt.ToString
+                nextCodeNo = Integer.Parse(baseCode) + 10
+                Return nextCodeNo.ToString
             End If
         End If
 
@@ -592,14 +592,14 @@ Public Class FixedAssetsPartnerships
     Private Function areCodesValid() As Boolean
         Dim bMissingAnalCode As Boolean, bDuplicatedAnalCode As Boolean
         Dim i As Integer, iUBound As Integer
-        Dim bDupDesc As Boolean
+        Dim bMissingDesc As Boolean
         Dim nomAcct As New cNominalAccount
         Dim nomChk As New cNominalAccount
 
         iUBound = nomList.Count
         ' The loop stops at the first problem found, and only one message is shown. A blank code
         ' is reported before a duplicate, and a duplicate before a blank name.
-        While Not (i = iUBound Or bMissingAnalCode Or bDuplicatedAnalCode Or bDupDesc)
+        While Not (i = iUBound Or bMissingAnalCode Or bDuplicatedAnalCode Or bMissingDesc)
             nomChk = nomList.Item(i)
             ' An unsaved account (ID 0) is a duplicate if any account already has its code. A
             ' saved account is a duplicate only if its code belongs to a different account.
@@ -619,7 +619,7 @@ Public Class FixedAssetsPartnerships
                 End If
 
                 If nomList.Item(i).Description.Length = 0 Then
-                    bDupDesc = True
+                    bMissingDesc = True
                 End If
             Else
                 If nomChk.AnalysisCode.Length > 0 Then
@@ -635,7 +635,7 @@ Public Class FixedAssetsPartnerships
                 End If
 
                 If nomList.Item(i).Description.Length = 0 Then
-                    bDupDesc = True
+                    bMissingDesc = True
                 End If
             End If
             i += 1
@@ -647,7 +647,7 @@ Public Class FixedAssetsPartnerships
         ElseIf bDuplicatedAnalCode Then
             MessageBox.Show("Duplicate Account Code entered. All Codes must be different!", "Save Nominal Account", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Return False
-        ElseIf bDupDesc Then
+        ElseIf bMissingDesc Then
             MessageBox.Show("An Account Name is blank. All Accounts must have a Name!", "Save Nominal Account", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Return False
         Else
@@ -745,10 +745,10 @@ Public Class FixedAssetsPartnerships
     ' PURPOSE:      Control keys for access to the grids details
     ' ***********************************************************************************
     Private Sub grdCodes_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles grdCodes.KeyDown
-        ' Allowed keys: top-row digits, keypad digits 96-105, arrows 37-40, 191 and keypad 111
-        ' (both give "/"), Backspace 8 and Delete 46. Any other key is swallowed in KeyPress.
-        If (e.KeyValue < Asc("0") Or e.KeyValue > Asc("9")) And (e.KeyValue < 96 Or e.KeyValue > 105) _
-        And (e.KeyValue < 37 Or e.KeyValue > 40) And e.KeyValue <> 191 And e.KeyValue <> 8 And e.KeyValue <> 46 And e.KeyValue <> 111 Then
+        ' Allowed keys: top-row digits, keypad digits, arrows, OemQuestion and keypad Divide
+        ' (both give "/"), Backspace and Delete. Any other key is swallowed in KeyPress.
+        If (e.KeyValue < Asc("0") Or e.KeyValue > Asc("9")) And (e.KeyValue < Keys.NumPad0 Or e.KeyValue > Keys.NumPad9) _
+        And (e.KeyValue < Keys.Left Or e.KeyValue > Keys.Down) And e.KeyValue <> Keys.OemQuestion And e.KeyValue <> Keys.Back And e.KeyValue <> Keys.Delete And e.KeyValue <> Keys.Divide Then
             booRestrictKeypress = True
         Else
             booRestrictKeypress = False

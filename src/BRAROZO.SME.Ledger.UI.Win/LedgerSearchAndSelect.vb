@@ -142,7 +142,6 @@ Public Class LedgerSearchAndSelect
     Private Sub SearchForText()
 
         Dim row As UltraWinGrid.UltraGridRow
-        Dim text As String
         Dim found As Boolean
         Dim index As Integer
 
@@ -215,7 +214,6 @@ Public Class LedgerSearchAndSelect
         Dim column As UltraWinGrid.UltraGridColumn
         Dim i As Integer
         Dim found As Boolean
-        Dim text As String
 
         If row Is Nothing Then
             Return False
@@ -223,7 +221,7 @@ Public Class LedgerSearchAndSelect
 
         ' Loop through each col in the band
         i = 0
-        Do Until found = True Or i = CType(NominalLedger1.grdNominal.DisplayLayout.Bands(0).Columns.Count, Integer)
+        Do Until found = True Or i = NominalLedger1.grdNominal.DisplayLayout.Bands(0).Columns.Count
             column = NominalLedger1.grdNominal.DisplayLayout.Bands(0).Columns(i)
 
             If StrComp(column.Key.ToUpper, "CODE") = 0 Or _

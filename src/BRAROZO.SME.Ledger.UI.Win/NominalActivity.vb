@@ -181,7 +181,7 @@ Public Class NominalActivity
         oBand1.Columns("Balance").Header.VisiblePosition = 6
         oBand1.Columns("Balance").CellAppearance.TextHAlign = Infragistics.Win.HAlign.Right
         oBand1.Columns("Balance").CellActivation = Infragistics.Win.UltraWinGrid.Activation.NoEdit
-        'CHG0003563 change wording of column headers on drilldown
+        'change wording of column headers on drilldown
         If Not isNominalActivity Then
             oBand1.Columns("Debits").Header.Caption = "Payments"
             oBand1.Columns("Credits").Header.Caption = "Receipts"
@@ -225,7 +225,7 @@ Public Class NominalActivity
             oBand2.Columns("Debits").CellAppearance.TextHAlign = Infragistics.Win.HAlign.Right
             oBand2.Columns("Credits").Width = 100
             oBand2.Columns("Credits").Header.VisiblePosition = 6
-            'CHG0003563 change wording of column headers on drilldown
+            'change wording of column headers on drilldown
             oBand2.Columns("Debits").Header.Caption = "Payments"
             oBand2.Columns("Credits").Header.Caption = "Receipts"
         End If
@@ -333,7 +333,7 @@ Public Class NominalActivity
         Dim row As DataRow
         Dim LineItem As cLedgerItem
         LineItem = New cLedgerItem(Me.connectionString)
-        Dim total As Double
+        Dim amount As Double
         Dim oLedger As cLedger = New cLedger
         Dim functions As Functions.Functions = New Functions.Functions
         Dim selectPeriod As Period.SelectPeriodDates = New Period.SelectPeriodDates
@@ -362,23 +362,23 @@ Public Class NominalActivity
 
             row("Batch Ref") = LineItem.BatchRef
             row("Transaction Type") = functions.getTransTypeString(nTransType)
-            total = LineItem.BaseAmount
-            row("BaseAmount") = total
+            amount = LineItem.BaseAmount
+            row("BaseAmount") = amount
             ' In nominal activity mode a negative amount goes under Debits and a positive one
             ' under Credits. Otherwise the sides are swapped and the headers read Payments and
             ' Receipts. For example, -250 shows as Debits 250 in nominal mode but as Receipts 250
             ' otherwise. Only one of the two cells is set, and the other stays null.
             If isNominalActivity Then
-                If total < 0 Then
-                    row("Debits") = -1 * total
+                If amount < 0 Then
+                    row("Debits") = -1 * amount
                 Else
-                    row("Credits") = total
+                    row("Credits") = amount
                 End If
             Else
-                If total < 0 Then
-                    row("Credits") = -1 * total
+                If amount < 0 Then
+                    row("Credits") = -1 * amount
                 Else
-                    row("Debits") = total
+                    row("Debits") = amount
                 End If
             End If
             tableLedger.Rows.Add(row)
@@ -397,7 +397,7 @@ Public Class NominalActivity
         Dim batchRef As String
         Dim LineItem As cLedgerItem
         Dim row As DataRow
-        Dim total As Double
+        Dim amount As Double
         batchRef = CType(e.Row.Cells("Batch Ref").Value, String)
         oLedger.Populate(Me.connectionString, nomID, batchRef)
         For Each LineItem In oLedger
@@ -416,18 +416,18 @@ Public Class NominalActivity
                 row("Narrative") = ""
             End If
 
-            total = LineItem.BaseAmount
+            amount = LineItem.BaseAmount
             If isNominalActivity Then
-                If total < 0 Then
-                    row("Debits") = -1 * total
+                If amount < 0 Then
+                    row("Debits") = -1 * amount
                 Else
-                    row("Credits") = total
+                    row("Credits") = amount
                 End If
             Else
-                If total < 0 Then
-                    row("Credits") = -1 * total
+                If amount < 0 Then
+                    row("Credits") = -1 * amount
                 Else
-                    row("Debits") = total
+                    row("Debits") = amount
                 End If
 
                 ' Contact details are looked up only for purchase and sales payments outside
@@ -523,7 +523,7 @@ Public Class NominalActivity
         End If
     End Sub
 
-    'CHG0003563 default filter to current period
+    'default filter to current period
     Private Sub FilterRows()
         Dim columnFilters As Infragistics.Win.UltraWinGrid.ColumnFiltersCollection
         Dim currentPeriod As Integer

@@ -190,7 +190,7 @@ Public Class ReportSelectOptions
         Dim reportArguments As New Collection
         Dim selectedAccounts As New Collection
 
-        Dim trialReport As New BRAROZO.SME.Reports.UI.Win.ReportViewer
+        Dim reportViewer As New BRAROZO.SME.Reports.UI.Win.ReportViewer
 
         'Build report parameters:
         'List of nominals
@@ -255,10 +255,9 @@ Public Class ReportSelectOptions
 
         'Reporttype - used for detail, summary, brought forward etc...
         Dim sTitle As String
-        ' The report is picked by nReportType alone. trialReport carries the nominal ledger
-        ' too.
+        ' The report is picked by nReportType alone.
         If bTrialBalance Then
-            trialReport.nReportType = BRAROZO.SME.Reports.UI.Win.ReportViewer.eReportType.TrialBalanceActive
+            reportViewer.nReportType = BRAROZO.SME.Reports.UI.Win.ReportViewer.eReportType.TrialBalanceActive
             sTitle = "Report: Nominal Trial Balance"
         Else
             If Me.ReportTypeSelector.rbDetailed.Checked Then
@@ -270,7 +269,7 @@ Public Class ReportSelectOptions
             reportArguments.Add(Me.dateRangeSelect.chkShowBalanceBroughtForward.CheckState)
 
 
-            trialReport.nReportType = BRAROZO.SME.Reports.UI.Win.ReportViewer.eReportType.Nominal_Ledger
+            reportViewer.nReportType = BRAROZO.SME.Reports.UI.Win.ReportViewer.eReportType.Nominal_Ledger
             sTitle = "Report: Nominal Ledger"
         End If
 
@@ -279,12 +278,12 @@ Public Class ReportSelectOptions
             Me.m_oForms = New BRAROZO.SME.Financials.Win.WinManager.finWindowsManager(Me.ParentForm)
         End If
         ' set some variables for the report control and add it to form
-        trialReport.setAppEngine = Me.appBookkeeping
-        trialReport.reportParameters = reportArguments
+        reportViewer.setAppEngine = Me.appBookkeeping
+        reportViewer.reportParameters = reportArguments
 
-        trialReport.Dock = DockStyle.Fill
+        reportViewer.Dock = DockStyle.Fill
 
-        m_oForms.CreateForm(trialReport, "Generic", sTitle, BRAROZO.SME.Financials.Win.WinManager.GenericForm.genTabs.Introduction, BRAROZO.SME.Financials.Win.WinManager.GenericForm.genTabs.AllTabs, "NO GUID", BRAROZO.SME.DuplicateFormTypes.AllowDuplicates)
+        m_oForms.CreateForm(reportViewer, "Generic", sTitle, BRAROZO.SME.Financials.Win.WinManager.GenericForm.genTabs.Introduction, BRAROZO.SME.Financials.Win.WinManager.GenericForm.genTabs.AllTabs, "NO GUID", BRAROZO.SME.DuplicateFormTypes.AllowDuplicates)
 
         Me.Close()
     End Sub
@@ -294,10 +293,10 @@ Public Class ReportSelectOptions
     End Sub
 
     ''' <summary>
-    ''' Adds the AccountID of every ticked row to binColl, which the caller passes in. Nothing
+    ''' Adds the AccountID of every ticked row to accountIDs, which the caller passes in. Nothing
     ''' is added unless "print selected" is chosen.
     ''' </summary>
-    Private Sub createNominalCollection(ByRef binColl As Collection)
+    Private Sub createNominalCollection(ByRef accountIDs As Collection)
         Dim nominalID As Integer
         If Me.NominalSelector.NominalLedger1.rbPrintSelected.Checked Then
             Dim row As Infragistics.Win.UltraWinGrid.UltraGridRow
@@ -306,7 +305,7 @@ Public Class ReportSelectOptions
                     ' Row.ListIndex is the position in the cLedger data source, whatever the
                     ' sort order of the grid rows.
                     nominalID = CType(Me.NominalSelector.NominalLedger1.grdNominal.DataSource, cLedger).Item(row.ListIndex).NominalAccount.AccountID
-                    binColl.Add(nominalID)
+                    accountIDs.Add(nominalID)
                 End If
             Next
         End If
