@@ -147,7 +147,6 @@ Public Class AddressSelector
                 Me.Contact.Addresses.Add(frmEditor.Address)
 
                 'Save address information ahead of this contact's save
-                'Bug fix 3519
                 frmEditor.Address.ConnectionBroker = Me.Contact.ConnectionBroker
                 ' The address is linked to the contact and saved now, so it exists before the
                 ' contact itself is saved.
