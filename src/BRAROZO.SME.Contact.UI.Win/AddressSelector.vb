@@ -104,33 +104,33 @@ Public Class AddressSelector
             Exit Sub
         End If
 
-        Dim spaces As String
+        Dim widestCounter As String
         Dim desc As String = CType(ComboBox1.Items.Item(e.Index), cAddress).Description
         ' Counter shows the one-based position, e.g. the third of 12 addresses draws "(3/12)".
-        Dim thing As String = "(" & (e.Index + 1).ToString & "/" & Me.Contact.Addresses.Count.ToString & ")"
+        Dim counter As String = "(" & (e.Index + 1).ToString & "/" & Me.Contact.Addresses.Count.ToString & ")"
 
         ' A sample of the widest counter for this digit count is measured so every counter
         ' starts at the same column; 12 addresses measure "(88/88)".
         Select Case Me.Contact.Addresses.Count
             Case Is < 10
-                spaces = "(8/8)"
+                widestCounter = "(8/8)"
             Case Is < 100
-                spaces = "(88/88)"
+                widestCounter = "(88/88)"
             Case Else
-                spaces = "(888/888)"
+                widestCounter = "(888/888)"
         End Select
 
         Dim numCharFit As Integer
         Dim numLineFit As Integer
         Dim layoutSize As New SizeF(e.Bounds.Width - 8, e.Bounds.Height)
         Dim points As Point = e.Bounds.Location
-        Dim size As SizeF = e.Graphics.MeasureString(spaces, Me.Font, layoutSize, StringFormat.GenericDefault, numCharFit, numLineFit)
+        Dim size As SizeF = e.Graphics.MeasureString(widestCounter, Me.Font, layoutSize, StringFormat.GenericDefault, numCharFit, numLineFit)
         points.Y = e.Bounds.Y
         ' Right-aligns the counter against the item's width.
         points.X = e.Bounds.Width - CInt(size.Width)
         e.DrawBackground()
         e.Graphics.DrawString(desc, Me.Font, SystemBrushes.ControlText, e.Bounds.X, e.Bounds.Y)
-        e.Graphics.DrawString(thing, Me.Font, SystemBrushes.ControlText, points.X, points.Y)
+        e.Graphics.DrawString(counter, Me.Font, SystemBrushes.ControlText, points.X, points.Y)
         e.DrawFocusRectangle()
 
     End Sub
@@ -184,8 +184,8 @@ Public Class AddressSelector
                 ' Contact name on the first line, then each non-empty part on its own line;
                 ' Trim drops the final line break.
                 Dim sbAddress As New StringBuilder(Me.Contact.Name & vbCrLf)
-                Dim sAddress As cAddress = CType(ComboBox1.SelectedItem, cAddress)
-                With sAddress
+                Dim oAddress As cAddress = CType(ComboBox1.SelectedItem, cAddress)
+                With oAddress
                     If .Address1 <> "" Then sbAddress.Append(.Address1 & vbCrLf)
                     If .Address2 <> "" Then sbAddress.Append(.Address2 & vbCrLf)
                     If .Address3 <> "" Then sbAddress.Append(.Address3 & vbCrLf)
@@ -195,7 +195,7 @@ Public Class AddressSelector
                     If .Country <> "" Then sbAddress.Append(.Country & vbCrLf)
                 End With
                 TextBox1.Text = sbAddress.ToString.Trim
-                m_address = sAddress
+                m_address = oAddress
             End If
         End If
     End Sub
