@@ -431,7 +431,7 @@ Public Class BankAccountActivity
         selected = grdBankAccountActivity.Selected
         selectedRows = selected.Rows
 
-        Dim BAID As Integer
+        Dim nominalAccountID As Integer
 
         '\\ Check that a single row has been selected.
         If selectedRows.Count > 0 Then
@@ -450,13 +450,13 @@ Public Class BankAccountActivity
                         If oBA.GetType Is fBA.GetType Then
                             If Not oBA Is Nothing Then
                                 If Not oBA.NominalAccount Is Nothing Then
-                                    ' BAID is the nominal account's ID, not the bank account's own
-                                    ' ID, and AllowDelete checks activity against it.
-                                    BAID = oBA.NominalAccount.AccountID
+                                    ' This is the nominal account's ID, not the bank account's own ID,
+                                    ' and AllowDelete checks activity against it.
+                                    nominalAccountID = oBA.NominalAccount.AccountID
                                     '\\ Check that there is no activity on it , otherwise
                                     '\\ dont delete as this cause financial inconsistencies (A bit like shooting yourself in the head)
 
-                                    If oContactFuncs.AllowDelete(BAID, Nothing) Then
+                                    If oContactFuncs.AllowDelete(nominalAccountID, Nothing) Then
                                         '\\ Unassign the Nominal Account
                                         Dim oNom As BRAROZO.SME.Codes.cNominalAccount = oBA.NominalAccount
                                         ' The nominal account is unassigned and saved before the
@@ -524,24 +524,24 @@ Public Class BankAccountActivity
                     If Not UltraGridRow.ListObject Is Nothing Then
 
                         'Handle the Bank-account to be passed
-                        Dim BAID As Integer
+                        Dim nominalAccountID As Integer
                         With Me
-                            Dim navbar As New BRAROZO.SME.Ledger.UI.Win.NominalActivity
+                            Dim nominalActivity As New BRAROZO.SME.Ledger.UI.Win.NominalActivity
                             ' The list object is accessed late-bound, so it must expose
                             ' NominalAccount.AccountID.
-                            BAID = UltraGridRow.ListObject.NominalAccount.AccountID
-                            nom = m_AppEngine.GetNominalAccount(BAID)
-                            navbar.setAppEngine = m_AppEngine
-                            navbar.setNomAcc = nom
-                            navbar.Dock = DockStyle.Fill
-                            navbar.WindowsManager = WindowsManager
+                            nominalAccountID = UltraGridRow.ListObject.NominalAccount.AccountID
+                            nom = m_AppEngine.GetNominalAccount(nominalAccountID)
+                            nominalActivity.setAppEngine = m_AppEngine
+                            nominalActivity.setNomAcc = nom
+                            nominalActivity.Dock = DockStyle.Fill
+                            nominalActivity.WindowsManager = WindowsManager
                             If Not m_oForms Is Nothing Then
                                 ' Bank windows are keyed "B" plus the nominal account ID, for
                                 ' example "B42". The cash-in-hand grid uses the bare ID, "42", so
                                 ' the two keys never match each other. A new window is created
                                 ' only when OpenForm returns False for the key.
                                 If m_oForms.OpenForm("B" & nom.AccountID.ToString, "", BRAROZO.SME.DuplicateFormTypes.DoNotProcess) = False Then
-                                    m_oForms.CreateForm(navbar, "Generic", "Bank Account Activity", Brarozo.SME.Financials.Win.WinManager.GenericForm.genTabs.Introduction, Brarozo.SME.Financials.Win.WinManager.GenericForm.genTabs.Advanced, "NO GUID", BRAROZO.SME.DuplicateFormTypes.DoNotProcess)
+                                    m_oForms.CreateForm(nominalActivity, "Generic", "Bank Account Activity", Brarozo.SME.Financials.Win.WinManager.GenericForm.genTabs.Introduction, Brarozo.SME.Financials.Win.WinManager.GenericForm.genTabs.Advanced, "NO GUID", BRAROZO.SME.DuplicateFormTypes.DoNotProcess)
                                 End If
                             End If
                         End With
@@ -581,19 +581,19 @@ Public Class BankAccountActivity
                         Dim naID As Integer
                         Dim obj As Object
                         With Me
-                            Dim navbar As New BRAROZO.SME.Ledger.UI.Win.NominalActivity
+                            Dim nominalActivity As New BRAROZO.SME.Ledger.UI.Win.NominalActivity
                             obj = UltraGridRow.Listobject
                             If Not obj Is Nothing Then
                                 nom = obj.NominalAccount
                             End If
-                            navbar.setAppEngine = m_AppEngine
-                            navbar.setNomAcc = nom
-                            navbar.Dock = DockStyle.Fill
+                            nominalActivity.setAppEngine = m_AppEngine
+                            nominalActivity.setNomAcc = nom
+                            nominalActivity.Dock = DockStyle.Fill
                             If Not m_oForms Is Nothing Then
                                 ' The key is the bare account ID with no "B" prefix, unlike the
                                 ' bank grid.
                                 If m_oForms.OpenForm(nom.AccountID.ToString, "", BRAROZO.SME.DuplicateFormTypes.DoNotProcess) = False Then
-                                    m_oForms.CreateForm(navbar, "Generic", "Cash In Hand Activity", Brarozo.SME.Financials.Win.WinManager.GenericForm.genTabs.Introduction, Brarozo.SME.Financials.Win.WinManager.GenericForm.genTabs.Advanced, "NO GUID", BRAROZO.SME.DuplicateFormTypes.DoNotProcess)
+                                    m_oForms.CreateForm(nominalActivity, "Generic", "Cash In Hand Activity", Brarozo.SME.Financials.Win.WinManager.GenericForm.genTabs.Introduction, Brarozo.SME.Financials.Win.WinManager.GenericForm.genTabs.Advanced, "NO GUID", BRAROZO.SME.DuplicateFormTypes.DoNotProcess)
                                 End If
                             End If
                         End With
