@@ -578,7 +578,6 @@ Public Class BankAccountActivity
                     If Not UltraGridRow.ListObject Is Nothing Then
 
                         'Handle the Bank-account to be passed
-                        Dim naID As Integer
                         Dim obj As Object
                         With Me
                             Dim nominalActivity As New BRAROZO.SME.Ledger.UI.Win.NominalActivity
@@ -654,8 +653,6 @@ Public Class BankAccountActivity
 
         '\\ This will hold a reference to the toolbar to be used for the bank-account activity screen.
         Dim oToolbarMaster As ToolbarMaster
-        Dim oToolbar As Infragistics.Win.UltraWinToolbars.UltraToolbar
-        Dim oToolbarManager As Infragistics.Win.UltraWinToolbars.UltraToolbarsManager
         Dim oTool As New BRAROZO.SME.Financials.Win.Tools.Tools(m_AppEngine)
         Dim oToolsToInsertColl As New Collection
         Dim oNewPopupButtonsColl As New Collection
