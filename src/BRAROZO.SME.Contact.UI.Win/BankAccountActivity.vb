@@ -620,13 +620,11 @@ Public Class BankAccountActivity
 
     Private Sub FormActivated(ByVal aform As Form)
         Dim gform As BRAROZO.SME.Financials.Win.WinManager.GenericForm
-        Dim myForm As Form
 
         '\\ Check that the form is currently active.
 
-        myForm = aform
         ' The form passed in must be a GenericForm, or this cast throws.
-        gform = CType(myForm, BRAROZO.SME.Financials.Win.WinManager.GenericForm)
+        gform = CType(aform, BRAROZO.SME.Financials.Win.WinManager.GenericForm)
         If Not Me.ParentForm Is Nothing Then
             If Not m_oForms Is Nothing Then
                 ' The toolbar is loaded only when the activated window is the one hosting this
