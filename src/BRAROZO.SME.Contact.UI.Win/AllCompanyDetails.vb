@@ -30,7 +30,7 @@ Public Class AllCompanyDetails
     Private m_oForms As finWindowsManager
 #End Region
 
-    Private Sub CompanyDetails_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+    Private Sub AllCompanyDetails_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
         RemoveHandlers()
     End Sub
 
