@@ -89,7 +89,6 @@ Public Class AddressSelector
 #End Region
 
 #Region " Form handling "
-    Dim previousAddress As cAddress
 
     Private Sub ComboBox1_DrawItem(ByVal sender As Object, ByVal e As System.Windows.Forms.DrawItemEventArgs) Handles ComboBox1.DrawItem
         If e.Index < 0 Then Exit Sub
