@@ -193,15 +193,15 @@ Public Class BankAccountDropDown
 
             Dim bankAcct As New cBankAccount(m_sConnectString)
             Dim nomAcc As New BRAROZO.SME.Codes.cNominalAccount(m_sConnectString)
-            Dim objType As Object = cmb.SelectedRow.ListObject
+            Dim selectedObject As Object = cmb.SelectedRow.ListObject
 
-            If objType.GetType Is bankAcct.GetType Then
+            If selectedObject.GetType Is bankAcct.GetType Then
                 Me.NominalCode = CType(CType(UltraCombo1.DataSource, ArrayList).Item(cmb.SelectedRow.ListIndex), cBankAccount).NominalAccount.AnalysisCode
                 Me.NominalID = CType(CType(UltraCombo1.DataSource, ArrayList).Item(cmb.SelectedRow.ListIndex), cBankAccount).NominalAccount.AccountID
                 lblName.Text = CType(CType(UltraCombo1.DataSource, ArrayList).Item(cmb.SelectedRow.ListIndex), cBankAccount).NominalAccount.Description
             End If
 
-            If objType.GetType Is nomAcc.GetType Then
+            If selectedObject.GetType Is nomAcc.GetType Then
                 Me.NominalCode = CType(CType(UltraCombo1.DataSource, ArrayList).Item(cmb.SelectedRow.ListIndex), BRAROZO.SME.Codes.cNominalAccount).AnalysisCode
                 Me.NominalID = CType(CType(UltraCombo1.DataSource, ArrayList).Item(cmb.SelectedRow.ListIndex), BRAROZO.SME.Codes.cNominalAccount).AccountID
                 lblName.Text = CType(CType(UltraCombo1.DataSource, ArrayList).Item(cmb.SelectedRow.ListIndex), BRAROZO.SME.Codes.cNominalAccount).Description
