@@ -392,32 +392,32 @@ Partial Public Class BankAccounts
         ' which has been truncated
         Dim i, j As Integer
         Dim oBankAcc As New cBankAccount(m_connectionstring)
-        Dim oBankAccs1() As cBankAccount
+        Dim oRemainingAccs() As cBankAccount
 
         ' Temporary array of bank accounts which will hold all the bank
         ' accounts from the cBank object except the one to be truncated
-        ReDim Preserve oBankAccs1(oBankAccs.Length - 2)
+        ReDim Preserve oRemainingAccs(oBankAccs.Length - 2)
 
         For Each b As cBankAccount In Me.oBankAccs
             If b IsNot Me.oBankAccs(iPlaceHolder) Then
-                If i < oBankAccs1.Length Then
-                    oBankAccs1(i) = b
+                If i < oRemainingAccs.Length Then
+                    oRemainingAccs(i) = b
                     i += 1
                 End If
             End If
         Next
 
-        ReDim oBankAccs(oBankAccs1.Length - 1)
-        oBankAccs = oBankAccs1
+        ReDim oBankAccs(oRemainingAccs.Length - 1)
+        oBankAccs = oRemainingAccs
 
         ' A single remaining slot that holds Nothing counts as no accounts at all.
-        If oBankAccs1.Length = 1 Then
-            If oBankAccs1(0) Is Nothing Then
-                oBankAccs1 = Nothing
+        If oRemainingAccs.Length = 1 Then
+            If oRemainingAccs(0) Is Nothing Then
+                oRemainingAccs = Nothing
                 oBankAccs = Nothing
             Else
-                ReDim oBankAccs(oBankAccs1.Length - 1)
-                oBankAccs = oBankAccs1
+                ReDim oBankAccs(oRemainingAccs.Length - 1)
+                oBankAccs = oRemainingAccs
             End If
         End If
 
@@ -446,15 +446,15 @@ Partial Public Class BankAccounts
     Public Function SaveBankAccount() As Boolean
 
         Dim bFormInvalid As Boolean
-        Dim bIsCOMPleteStepOK As Boolean
+        Dim bIsCompleteStepOK As Boolean
 
         Dim oBankAcc As New cBankAccount(m_connectionstring)
 
         Me.CausesValidation = True
 
         If m_SaveMode Then
-            bIsCOMPleteStepOK = CheckStepIsComplete()
-            bFormInvalid = Not bIsCOMPleteStepOK
+            bIsCompleteStepOK = CheckStepIsComplete()
+            bFormInvalid = Not bIsCompleteStepOK
 
             If Not bFormInvalid Then
                 If m_BObject IsNot Nothing Then
@@ -580,11 +580,11 @@ Partial Public Class BankAccounts
                 BankLedgerRef = newBankAccount.NominalAccount.AccountID
             End If
         End If
-        Dim e As New BRAROZO.SME.Codes.cNominalAccountBalance(m_connectionstring, BankLedgerRef)
+        Dim oNomBalance As New BRAROZO.SME.Codes.cNominalAccountBalance(m_connectionstring, BankLedgerRef)
         Dim dBank As Double
         If newBankAccount IsNot Nothing Then
             If newBankAccount.NominalAccount IsNot Nothing Then
-                dBank = -1.0 * e.NomBalance
+                dBank = -1.0 * oNomBalance.NomBalance
             End If
         End If
         ' Instance of cJournalItem object
@@ -614,9 +614,9 @@ Partial Public Class BankAccounts
                 oJournalList.Add(oJournalItem)
             End With
 
-            Dim oJournalItem1 As New BRAROZO.SME.Ledger.cJournalItem(Me.AppEngine.ConnectionBroker)
+            Dim oSuspenseItem As New BRAROZO.SME.Ledger.cJournalItem(Me.AppEngine.ConnectionBroker)
 
-            With oJournalItem1
+            With oSuspenseItem
                 .NominalAccount = AppEngine.ControlAccounts.ContrasSuspenseAccount
                 .BaseAmount = dblBalance
                 .TransDate = AppEngine.RunDate
@@ -629,7 +629,7 @@ Partial Public Class BankAccounts
                 .CurrencyCode = AppEngine.GetCurrencyCode("GBP")
                 .TransactionNumber = AppEngine.LookupCodes.Counters.BankCount
 
-                oJournalList.Add(oJournalItem1)
+                oJournalList.Add(oSuspenseItem)
 
             End With
 
@@ -915,7 +915,7 @@ Partial Public Class BankAccounts
                 AccountNumberError.SetError(txtAccountNumber, "The account number must be numeric")
                 txtAccountNumber.SelectionStart = txtAccountNumber.Text.Length
             Else
-                Dim oBankAcc2 As New cBankAccount(m_connectionstring)
+                Dim oBlankAccount As New cBankAccount(m_connectionstring)
                 AccountNumberError.SetError(txtAccountNumber, "")
                 b_ChangesMade = True
                 ShowSaveMode(True)
@@ -924,7 +924,7 @@ Partial Public Class BankAccounts
                 ' on demand. The same pattern is used in the other change handlers.
                 If oBankAccs Is Nothing Then
                     ReDim Preserve Me.oBankAccs(0)
-                    oBankAccs(0) = oBankAcc2
+                    oBankAccs(0) = oBlankAccount
                 End If
                 ' Each edit is written both to the scratch account and to the current element
                 ' of the array.
@@ -935,28 +935,28 @@ Partial Public Class BankAccounts
     End Sub
 
     Private Sub txtRollNumber_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtRollNumber.TextChanged
-        Dim oBankAcc2 As New cBankAccount(m_connectionstring)
+        Dim oBlankAccount As New cBankAccount(m_connectionstring)
 
         b_ChangesMade = True
         ShowSaveMode(True)
 
         If oBankAccs Is Nothing Then
             ReDim Preserve Me.oBankAccs(0)
-            oBankAccs(0) = oBankAcc2
+            oBankAccs(0) = oBlankAccount
         End If
         oNewBankAccount.RollNumber = txtRollNumber.Text
         Me.oBankAccs(m_iCurrentBankAcc).RollNumber = txtRollNumber.Text
     End Sub
 
     Private Sub txtSortCode1_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtSortCode1.TextChanged
-        Dim oBankAcc2 As New cBankAccount(m_connectionstring)
+        Dim oBlankAccount As New cBankAccount(m_connectionstring)
 
         b_ChangesMade = True
         ShowSaveMode(True)
 
         If oBankAccs Is Nothing Then
             ReDim Preserve Me.oBankAccs(0)
-            oBankAccs(0) = oBankAcc2
+            oBankAccs(0) = oBlankAccount
         End If
         oNewBankAccount.SortCode = txtSortCode1.Text
 
@@ -1013,8 +1013,8 @@ Partial Public Class BankAccounts
                     End If
                 End If
                 If Me.oBankAccs(i).NominalAccount IsNot Nothing Then
-                    Dim e As New BRAROZO.SME.Codes.cNominalAccountBalance(m_connectionstring, Me.oBankAccs(i).NominalAccount.AccountID)
-                    nomBalance += -1.0 * e.NomBalance
+                    Dim oNomBalance As New BRAROZO.SME.Codes.cNominalAccountBalance(m_connectionstring, Me.oBankAccs(i).NominalAccount.AccountID)
+                    nomBalance += -1.0 * oNomBalance.NomBalance
                 End If
                 i += 1
             End While
@@ -1024,7 +1024,7 @@ Partial Public Class BankAccounts
     End Function
 
     Protected Sub HaveNewNominalID(ByVal pNewNominalAccountID As Integer)
-        Dim oBankAcc2 As New cBankAccount(m_connectionstring)
+        Dim oBlankAccount As New cBankAccount(m_connectionstring)
 
         If Me.ParentForm IsNot Nothing Then
             ' The nominal-ID event is shared by all windows, so only the control on the active
@@ -1036,7 +1036,7 @@ Partial Public Class BankAccounts
 
                 If oBankAccs Is Nothing Then
                     ReDim Preserve Me.oBankAccs(0)
-                    oBankAccs(0) = oBankAcc2
+                    oBankAccs(0) = oBlankAccount
                 End If
 
                 If m_AppEngine IsNot Nothing Then
@@ -1059,8 +1059,8 @@ Partial Public Class BankAccounts
         End If
     End Sub
 
-    Protected Sub ContactSelectionChanged(ByVal m_contact As Object)
-        PopulateFields(m_contact)
+    Protected Sub ContactSelectionChanged(ByVal oContact As Object)
+        PopulateFields(oContact)
     End Sub
 
     Protected Sub HaveContactID(ByVal pContactID As Integer)
@@ -1071,7 +1071,7 @@ Partial Public Class BankAccounts
 
     End Sub
 
-    Protected Sub ProcessContactForSave(ByVal m_contact As Object)
+    Protected Sub ProcessContactForSave(ByVal oContact As Object)
         DoSave()
     End Sub
 
@@ -1144,14 +1144,14 @@ Partial Public Class BankAccounts
     End Function
 
     Private Sub cmbAccountType_SelectedValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbAccountType.SelectedValueChanged
-        Dim oBankAcc2 As New cBankAccount(m_connectionstring)
+        Dim oBlankAccount As New cBankAccount(m_connectionstring)
 
         b_ChangesMade = True
         ShowSaveMode(True)
 
         If oBankAccs Is Nothing Then
             ReDim Preserve Me.oBankAccs(0)
-            oBankAccs(0) = oBankAcc2
+            oBankAccs(0) = oBlankAccount
         End If
 
         ' The selected index is stored directly as the account type.
@@ -1169,7 +1169,7 @@ Partial Public Class BankAccounts
     ''' suspended and non-suspended modals (30.01.07) </remarks>
     Private Function GetBankBalance() As Double
         Dim oBankAccountDb As New cBankAccountList
-        Dim lngContactID As Integer
+        Dim iContactID As Integer
         Dim oBankAcc As cBankAccount
         Dim i As Integer
 
@@ -1178,19 +1178,19 @@ Partial Public Class BankAccounts
         ' we can get the bank account balance need to be different.
         If Me.m_BObject IsNot Nothing Then
             'Need to check whether we have a contactID coming from the contact control from the Main screen
-            lngContactID = CInt(Me.m_BObject.ContactID)
+            iContactID = CInt(Me.m_BObject.ContactID)
         End If
 
         ' If we have a contactID and we are NOT in the process of batch save pop the bank account 
         ' from the database and add all the amounts
-        If lngContactID <> 0 Then
-            oBankAccountDb.Populate(m_connectionstring, lngContactID)
+        If iContactID <> 0 Then
+            oBankAccountDb.Populate(m_connectionstring, iContactID)
             For Each oBankAcc In oBankAccountDb
                 retVal += oBankAcc.CurrentBalance
             Next
         Else
             'We are in batch save mode
-            If lngContactID = 0 Or Me.m_bIsBatchSave Then
+            If iContactID = 0 Or Me.m_bIsBatchSave Then
                 'Now we are working with the oBankAccs object that holds all the un saved information
                 If Me.m_bIsBatchSave Then
                     If Me.oBankAccs IsNot Nothing Then
@@ -1302,14 +1302,14 @@ Partial Public Class BankAccounts
                 ' Only new accounts have their nominal checked or created; an existing account
                 ' keeps the nominal it has.
                 If Me.oBankAccs(m_iCurrentBankAcc).IsNew Then ' Check if the bank account is new
-                    Dim cNominalList As New BRAROZO.SME.Codes.cNominalList
+                    Dim oNominalList As New BRAROZO.SME.Codes.cNominalList
                     Dim oNominalAccount As New BRAROZO.SME.Codes.cNominalAccount(m_connectionstring)
 
                     ' Populate Nominal List
-                    cNominalList.Populate(m_connectionstring, Functions.Functions.GetNominalGroupLetter(NominalGroupIndex.Debtors), _
+                    oNominalList.Populate(m_connectionstring, Functions.Functions.GetNominalGroupLetter(NominalGroupIndex.Debtors), _
                             Functions.Functions.GetNominalSubGroupLetter(NominalSubGroupIndex.DebSundryDebtors), True)
 
-                    For Each oNominalAccount In cNominalList
+                    For Each oNominalAccount In oNominalList
                         ' Check to see if this is in the list
 
                         If Not bNominalCodeFound Then
@@ -1420,14 +1420,14 @@ Partial Public Class BankAccounts
 
     End Function
     Private Sub mbCurrentBalance2_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles mbCurrentBalance2.TextChanged
-        Dim oBankAcc2 As New cBankAccount(m_connectionstring)
+        Dim oBlankAccount As New cBankAccount(m_connectionstring)
 
         b_ChangesMade = True
         ShowSaveMode(True)
 
         If oBankAccs Is Nothing Then
             ReDim Preserve oBankAccs(0)
-            oBankAccs(0) = oBankAcc2
+            oBankAccs(0) = oBlankAccount
         End If
 
         ' "0.00" and "0.0" count as zero. Text that is not numeric leaves the stored balance
@@ -1448,14 +1448,14 @@ Partial Public Class BankAccounts
     End Sub
 
     Private Sub mbRecBalance2_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles mbRecBalance2.TextChanged
-        Dim oBankAcc2 As New cBankAccount(m_connectionstring)
+        Dim oBlankAccount As New cBankAccount(m_connectionstring)
 
         b_ChangesMade = True
         ShowSaveMode(True)
 
         If oBankAccs Is Nothing Then
             ReDim Preserve oBankAccs(0)
-            oBankAccs(0) = oBankAcc2
+            oBankAccs(0) = oBlankAccount
         End If
 
         ' "0.00" is not listed here, but CDbl turns it into 0 as well.
