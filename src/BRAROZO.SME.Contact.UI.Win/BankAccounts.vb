@@ -1076,7 +1076,6 @@ Partial Public Class BankAccounts
     End Sub
 
     Private Function DoSave()
-        Dim eConfirmResponse As MsgBoxResult
 
         ' Runs only with unsaved edits. A failed save keeps the form open.
         If m_SaveMode = True Then
