@@ -77,7 +77,7 @@ Public Class BankReceiptsAndPayments
     Private Sub BankReceiptsAndPayments_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.HelpProvider1.HelpNamespace = (Application.StartupPath & "\" & "bkhelp.chm")
         Dim reccontrol As Control
-        If Ledger = 0 Then
+        If Ledger = enumLedgerType.Sales Then
             For Each reccontrol In Me.Controls
                 Me.HelpProvider1.SetHelpKeyword(reccontrol, "bank_receipts.htm")
                 Me.HelpProvider1.SetHelpNavigator(reccontrol, HelpNavigator.Topic)
@@ -454,9 +454,9 @@ Public Class BankReceiptsAndPayments
                         grid.PerformAction(UltraGridAction.NextCellInRow, False, False)
                         e.Handled = True
                         grid.PerformAction(UltraGridAction.EnterEditMode, False, False)
-                    ' 13 is the Enter key code, so Enter moves between cells like Tab. With Shift
+                    ' Enter moves between cells like Tab. With Shift
                     ' held, the move goes backwards.
-                    Case Keys.Tab, 13
+                    Case Keys.Tab, Keys.Enter
                         ' A new default line is added only on Tab or Enter in the VAT cell of the
                         ' last row, which is the last editable column before the read-only Net.
                         If grid.ActiveRow.Index = (grid.Rows.Count - 1) Then
