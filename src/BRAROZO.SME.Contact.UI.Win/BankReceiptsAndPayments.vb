@@ -387,7 +387,7 @@ Public Class BankReceiptsAndPayments
 
     Private Sub grdReceipts_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles grdReceipts.KeyDown
         Dim grid As UltraGrid
-        Dim colcells As UltraGridCell
+        Dim cell As UltraGridCell
         Dim currentRow As UltraGridRow
         grid = CType(sender, UltraGrid)
         grid = CType(sender, UltraGrid)
@@ -401,11 +401,11 @@ Public Class BankReceiptsAndPayments
                 e.Handled = True
                 If Not grid.ActiveCell Is Nothing Then
                     currentRow = grid.ActiveCell.Row
-                    colcells = grid.ActiveCell
+                    cell = grid.ActiveCell
                     ' F6 copies the same column's value from the row above. The first row has no
                     ' row above, so nothing happens there.
                     If currentRow.Index >= 1 Then
-                        colcells.Value = grid.Rows(currentRow.Index - 1).Cells(colcells.Column).Value
+                        cell.Value = grid.Rows(currentRow.Index - 1).Cells(cell.Column).Value
                         grid.Rows.Refresh(RefreshRow.FireInitializeRow)
                     End If
                 End If
