@@ -328,7 +328,6 @@ Public Class BankReconciliation
         Dim oRow As Infragistics.Win.UltraWinGrid.UltraGridRow
         Dim oChildRow As Infragistics.Win.UltraWinGrid.UltraGridRow
         Dim bFinished As Boolean
-        Dim nothingWasFiltered As Boolean
 
         mRecItemsBalance = 0
         mUnRecItemsBalance = 0
@@ -496,7 +495,6 @@ Public Class BankReconciliation
     Private Sub grdTransactions_CellChange(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinGrid.CellEventArgs) Handles grdTransactions.CellChange
         Dim oChildRow As Infragistics.Win.UltraWinGrid.UltraGridRow
         Dim bFinished As Boolean
-        Dim nothingWasFiltered As Boolean
 
         'If reconciled is clicked, loop through all its siblings and set the 
         If e.Cell.Column.Header.Caption = "Reconciled" Then
@@ -775,11 +773,10 @@ Public Class BankReconciliation
             If Me.m_oFuncs.checkIfActive(Me.ParentForm, Me.ParentForm.ParentForm, m_oForms) Then
 
                 'Call the Print Report Window
-                Dim oFms As BRAROZO.SME.Financials.Win.WinManager.finWindowsManager = m_oForms
                 Dim ReportControl As New BRAROZO.SME.Reports.UI.Win.ReportViewer
                 Dim viewerControl As BRAROZO.SME.Reports.UI.Win.ReportViewerControl
                 Dim report As CrystalDecisions.CrystalReports.Engine.ReportDocument
-                Dim header, path, bankAccountName As String
+                Dim path, bankAccountName As String
                 Dim bFinish As Boolean
                 Dim dRowDate As Date
                 Dim oRow As Infragistics.Win.UltraWinGrid.UltraGridRow
@@ -863,7 +860,6 @@ Public Class BankReconciliation
             End If
 
             If Me.m_oFuncs.checkIfActive(Me.ParentForm, Me.ParentForm.ParentForm, m_oForms) Then
-                Dim oFms As BRAROZO.SME.Financials.Win.WinManager.finWindowsManager = m_oForms
                 Dim adjustWin As New BankRecAdjustment
                 adjustWin.setAppEngine = appBookkeeping
                 adjustWin.setNomID = nomID
@@ -1136,10 +1132,9 @@ Public Class BankReconciliation
         Dim bankRec As New cBankRec(connectionString)
         Dim dAmount As Double
         Dim iTransType As Integer
-        Dim dCredit, dDebit, dTotal As Double
+        Dim dTotal As Double
         Dim oFuncs As New BRAROZO.SME.Functions.Functions
         Dim iTempPaySlipIntNo As Integer = 0
-        Dim drTrans As DataRow
         Dim oNomLedger As New BRAROZO.SME.Ledger.cLedger
 
         'All transactions for bank
