@@ -472,15 +472,15 @@ Public Class BankReconciliation
     ''' throw, so those cases leave the last difference in place.
     ''' </summary>
     Private Sub calculateDifference()
-        Dim dTotal As Double
+        Dim dStatementBalance As Double
 
         If txtStatementBal.Text.Trim.Length <> 0 And txtStatementBal.Text <> "-" Then
             Try
-                dTotal = CDbl(txtStatementBal.Text)
+                dStatementBalance = CDbl(txtStatementBal.Text)
             Catch ex As InvalidCastException
                 Exit Sub
             End Try
-            txtDifferenceValue.Text = Format(mOpeningBalance - dTotal, "#0.00")
+            txtDifferenceValue.Text = Format(mOpeningBalance - dStatementBalance, "#0.00")
         End If
 
     End Sub
@@ -1012,7 +1012,7 @@ Public Class BankReconciliation
         Dim tableBankRecsPayslipIntNo, tableDrillDownPayslipIntNo As DataColumn
         Dim tableBankRecsReconciled, tableDrillDownReconciled As DataColumn
         Dim pk() As DataColumn
-        Dim relation1 As DataRelation
+        Dim payslipRelation As DataRelation
 
         'Set up the mainTable
         tableBankRecsPKLedgerID = New DataColumn("LedgerID", GetType(System.Int32))
@@ -1069,10 +1069,10 @@ Public Class BankReconciliation
         mTransactionDataSet.Tables.Add(tableDrillDown)
 
         'Establish relationships
-        relation1 = New DataRelation("PaySlipLink", tableBankRecsPayslipIntNo, tableDrillDownPayslipIntNo)
+        payslipRelation = New DataRelation("PaySlipLink", tableBankRecsPayslipIntNo, tableDrillDownPayslipIntNo)
 
         'Add it
-        mTransactionDataSet.Relations.Add(relation1)
+        mTransactionDataSet.Relations.Add(payslipRelation)
 
 
         'create data tables.
@@ -1096,20 +1096,20 @@ Public Class BankReconciliation
         For Each RowBankRecsParent In tableBankRecs.Rows
 
             'Set reconciled value
-            Dim mRows() As DataRow
+            Dim childRows() As DataRow
             ' The key is concatenated into the filter text, so a synthetic key gives an expression
             ' such as "PaySlipIntNo = -3".
-            mRows = tableDrillDown.Select("PaySlipIntNo" & " = " & RowBankRecsParent("PaySlipIntNo"))
+            childRows = tableDrillDown.Select("PaySlipIntNo" & " = " & RowBankRecsParent("PaySlipIntNo"))
 
-            If mRows.Length > 0 Then
+            If childRows.Length > 0 Then
                 bReconciled = True
                 i = 0
 
                 Do
-                    RowBankRecsChild = mRows(i)
+                    RowBankRecsChild = childRows(i)
                     bReconciled = CBool(RowBankRecsChild("Reconciled"))
                     i = i + 1
-                Loop Until bReconciled = False Or i = mRows.Length
+                Loop Until bReconciled = False Or i = childRows.Length
 
                 RowBankRecsParent("Reconciled") = bReconciled
 
