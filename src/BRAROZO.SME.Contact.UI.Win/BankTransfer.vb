@@ -284,7 +284,7 @@ Public Class BankTransfer
         Dim oBank As cBank
         Dim oBankAcc As cBankAccount
         Dim oBanks As cBankList
-        Dim oContactID As Integer
+        Dim iContactID As Integer
         Dim bankListItemNom As Integer
 
         If Not Me.ParentForm Is Nothing Then
@@ -318,9 +318,9 @@ Public Class BankTransfer
                 oBankAcc.NominalAccount.AccountID = Me.cmbBankAccSource.NominalID
 
                 oBankAcc.Refresh()
-                oContactID = oBankAcc.ContactID
-                If oContactID <> 0 Then
-                    oBanks.Populate(connectionString, oContactID)
+                iContactID = oBankAcc.ContactID
+                If iContactID <> 0 Then
+                    oBanks.Populate(connectionString, iContactID)
                     If Not oBanks(0) Is Nothing Then
                         oBank = oBanks(0)
                     End If
@@ -332,8 +332,8 @@ Public Class BankTransfer
 
                     oBankAcc.NominalAccount.AccountID = bankListItemNom
                     oBankAcc.Refresh()
-                    oContactID = oBankAcc.ContactID
-                    oBanks.Populate(connectionString, oContactID)
+                    iContactID = oBankAcc.ContactID
+                    oBanks.Populate(connectionString, iContactID)
                     If Not oBanks(0) Is Nothing Then
                         oBank = oBanks(0)
                     End If
@@ -436,7 +436,7 @@ Public Class BankTransfer
     Protected Sub BankAccSelected()
 
         Dim bankItemList As cBankAccountList
-        Dim bankItem As Integer
+        Dim nominalID As Integer
         Dim oNominalAccountValue As cNominalAccount
 
         bankItemList = New cBankAccountList
@@ -453,24 +453,24 @@ Public Class BankTransfer
             ' An unknown account name zeroes the shown balance, warns and clears the combo. The
             ' stored ID keeps its previous value.
             If oNominalAccountValue Is Nothing Then
-                bankItem = 0
+                nominalID = 0
                 Me.txtBalSource.Value = 0R
                 MessageBox.Show("The Source Bank Account is not valid.", _
                     "Invalid Bank Account", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Me.cmbBankAccSource.UltraCombo1.ResetText()
             Else
-                bankItem = oNominalAccountValue.AccountID
+                nominalID = oNominalAccountValue.AccountID
 
                 If oNominalAccountValue.Group = Functions.Functions.GetNominalGroupLetter(NominalGroupIndex.CurrentLiabilities) And _
               oNominalAccountValue.SubGroup = Functions.Functions.GetNominalSubGroupLetter(NominalSubGroupIndex.CreditCards) Then
                     ' customer account mode only
-                    Dim oNomAcc As New cNominalAccountBalance(connectionString, bankItem)
+                    Dim oNomBalance As New cNominalAccountBalance(connectionString, nominalID)
                     ' For a credit card account under current liabilities, the shown balance is
                     ' the nominal balance negated. For example, a NomBalance of -300.00 displays
                     ' as 300.00.
-                    Me.txtBalSource.Value = -1 * oNomAcc.NomBalance
+                    Me.txtBalSource.Value = -1 * oNomBalance.NomBalance
                 Else
-                    bankItemList.Populate(connectionString, bankItem, True)
+                    bankItemList.Populate(connectionString, nominalID, True)
                     If bankItemList.Count > 0 Then
                         Me.txtBalSource.Value = bankItemList.Item(0).CurrentBalance
                     End If
@@ -479,10 +479,10 @@ Public Class BankTransfer
                 ' The resulting balance is recalculated and the ID stored only when a different
                 ' account is picked. The balance above is already refreshed, so the recalculation
                 ' uses the new account's current balance.
-                If bankItem <> Me.sourceBankNomID Then
+                If nominalID <> Me.sourceBankNomID Then
                     calculateNewSourceBalance()
-                    Me.sourceBankNomID = bankItem
-                    bankItem = 0
+                    Me.sourceBankNomID = nominalID
+                    nominalID = 0
                 End If
 
             End If
@@ -497,21 +497,21 @@ Public Class BankTransfer
             oNominalAccountValue = appBookkeeping.GetNominalAccount(Me.cmbBankAccDest.UltraCombo1.Text)
 
             If oNominalAccountValue Is Nothing Then
-                bankItem = 0
+                nominalID = 0
                 txtBalDest.Value = 0R
                 MessageBox.Show("The Destination Bank Account is not valid.", _
                     "Invalid Bank Account", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Me.cmbBankAccDest.UltraCombo1.ResetText()
             Else
-                bankItem = oNominalAccountValue.AccountID
+                nominalID = oNominalAccountValue.AccountID
 
                 If oNominalAccountValue.Group = Functions.Functions.GetNominalGroupLetter(NominalGroupIndex.CurrentLiabilities) And _
                oNominalAccountValue.SubGroup = Functions.Functions.GetNominalSubGroupLetter(NominalSubGroupIndex.CreditCards) Then
                     ' customer account mode only
-                    Dim oNomAcc As New cNominalAccountBalance(connectionString, bankItem)
-                    Me.txtBalDest.Value = -1 * oNomAcc.NomBalance
+                    Dim oNomBalance As New cNominalAccountBalance(connectionString, nominalID)
+                    Me.txtBalDest.Value = -1 * oNomBalance.NomBalance
                 Else
-                    bankItemList.Populate(connectionString, bankItem, True)
+                    bankItemList.Populate(connectionString, nominalID, True)
                     If bankItemList.Count > 0 Then
                         Me.txtBalDest.Value = bankItemList.Item(0).CurrentBalance
                     End If
@@ -519,10 +519,10 @@ Public Class BankTransfer
 
                 ' Same rule as for the source: recalculate with the refreshed balance, then
                 ' remember the ID for the same-account check in SaveData.
-                If bankItem <> Me.destinationBankNomID Then
+                If nominalID <> Me.destinationBankNomID Then
                     calculateNewDestinationBalance()
-                    Me.destinationBankNomID = bankItem
-                    bankItem = 0
+                    Me.destinationBankNomID = nominalID
+                    nominalID = 0
                 End If
 
             End If
