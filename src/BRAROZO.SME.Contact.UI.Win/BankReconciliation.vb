@@ -328,7 +328,6 @@ Public Class BankReconciliation
         Dim oRow As Infragistics.Win.UltraWinGrid.UltraGridRow
         Dim oChildRow As Infragistics.Win.UltraWinGrid.UltraGridRow
         Dim bFinished As Boolean
-        Dim nothingWasFiltered As Boolean
 
         mRecItemsBalance = 0
         mUnRecItemsBalance = 0
@@ -473,15 +472,15 @@ Public Class BankReconciliation
     ''' throw, so those cases leave the last difference in place.
     ''' </summary>
     Private Sub calculateDifference()
-        Dim dTotal As Double
+        Dim dStatementBalance As Double
 
         If txtStatementBal.Text.Trim.Length <> 0 And txtStatementBal.Text <> "-" Then
             Try
-                dTotal = CDbl(txtStatementBal.Text)
+                dStatementBalance = CDbl(txtStatementBal.Text)
             Catch ex As InvalidCastException
                 Exit Sub
             End Try
-            txtDifferenceValue.Text = Format(mOpeningBalance - dTotal, "#0.00")
+            txtDifferenceValue.Text = Format(mOpeningBalance - dStatementBalance, "#0.00")
         End If
 
     End Sub
@@ -496,7 +495,6 @@ Public Class BankReconciliation
     Private Sub grdTransactions_CellChange(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinGrid.CellEventArgs) Handles grdTransactions.CellChange
         Dim oChildRow As Infragistics.Win.UltraWinGrid.UltraGridRow
         Dim bFinished As Boolean
-        Dim nothingWasFiltered As Boolean
 
         'If reconciled is clicked, loop through all its siblings and set the 
         If e.Cell.Column.Header.Caption = "Reconciled" Then
@@ -775,11 +773,10 @@ Public Class BankReconciliation
             If Me.m_oFuncs.checkIfActive(Me.ParentForm, Me.ParentForm.ParentForm, m_oForms) Then
 
                 'Call the Print Report Window
-                Dim oFms As BRAROZO.SME.Financials.Win.WinManager.finWindowsManager = m_oForms
                 Dim ReportControl As New BRAROZO.SME.Reports.UI.Win.ReportViewer
                 Dim viewerControl As BRAROZO.SME.Reports.UI.Win.ReportViewerControl
                 Dim report As CrystalDecisions.CrystalReports.Engine.ReportDocument
-                Dim header, path, bankAccountName As String
+                Dim path, bankAccountName As String
                 Dim bFinish As Boolean
                 Dim dRowDate As Date
                 Dim oRow As Infragistics.Win.UltraWinGrid.UltraGridRow
@@ -863,7 +860,6 @@ Public Class BankReconciliation
             End If
 
             If Me.m_oFuncs.checkIfActive(Me.ParentForm, Me.ParentForm.ParentForm, m_oForms) Then
-                Dim oFms As BRAROZO.SME.Financials.Win.WinManager.finWindowsManager = m_oForms
                 Dim adjustWin As New BankRecAdjustment
                 adjustWin.setAppEngine = appBookkeeping
                 adjustWin.setNomID = nomID
@@ -1016,7 +1012,7 @@ Public Class BankReconciliation
         Dim tableBankRecsPayslipIntNo, tableDrillDownPayslipIntNo As DataColumn
         Dim tableBankRecsReconciled, tableDrillDownReconciled As DataColumn
         Dim pk() As DataColumn
-        Dim relation1 As DataRelation
+        Dim payslipRelation As DataRelation
 
         'Set up the mainTable
         tableBankRecsPKLedgerID = New DataColumn("LedgerID", GetType(System.Int32))
@@ -1073,10 +1069,10 @@ Public Class BankReconciliation
         mTransactionDataSet.Tables.Add(tableDrillDown)
 
         'Establish relationships
-        relation1 = New DataRelation("PaySlipLink", tableBankRecsPayslipIntNo, tableDrillDownPayslipIntNo)
+        payslipRelation = New DataRelation("PaySlipLink", tableBankRecsPayslipIntNo, tableDrillDownPayslipIntNo)
 
         'Add it
-        mTransactionDataSet.Relations.Add(relation1)
+        mTransactionDataSet.Relations.Add(payslipRelation)
 
 
         'create data tables.
@@ -1100,20 +1096,20 @@ Public Class BankReconciliation
         For Each RowBankRecsParent In tableBankRecs.Rows
 
             'Set reconciled value
-            Dim mRows() As DataRow
+            Dim childRows() As DataRow
             ' The key is concatenated into the filter text, so a synthetic key gives an expression
             ' such as "PaySlipIntNo = -3".
-            mRows = tableDrillDown.Select("PaySlipIntNo" & " = " & RowBankRecsParent("PaySlipIntNo"))
+            childRows = tableDrillDown.Select("PaySlipIntNo" & " = " & RowBankRecsParent("PaySlipIntNo"))
 
-            If mRows.Length > 0 Then
+            If childRows.Length > 0 Then
                 bReconciled = True
                 i = 0
 
                 Do
-                    RowBankRecsChild = mRows(i)
+                    RowBankRecsChild = childRows(i)
                     bReconciled = CBool(RowBankRecsChild("Reconciled"))
                     i = i + 1
-                Loop Until bReconciled = False Or i = mRows.Length
+                Loop Until bReconciled = False Or i = childRows.Length
 
                 RowBankRecsParent("Reconciled") = bReconciled
 
@@ -1136,10 +1132,9 @@ Public Class BankReconciliation
         Dim bankRec As New cBankRec(connectionString)
         Dim dAmount As Double
         Dim iTransType As Integer
-        Dim dCredit, dDebit, dTotal As Double
+        Dim dTotal As Double
         Dim oFuncs As New BRAROZO.SME.Functions.Functions
         Dim iTempPaySlipIntNo As Integer = 0
-        Dim drTrans As DataRow
         Dim oNomLedger As New BRAROZO.SME.Ledger.cLedger
 
         'All transactions for bank
