@@ -361,7 +361,7 @@ Public Class ListContacts
     ''' A selected row whose list object is not a cContact is returned as it is.
     ''' </summary>
     Private Function GetSelectedContacts() As Object
-        Dim cnt As Integer
+        Dim iContactID As Integer
         Dim ColCntr As Integer
         Dim grdSelected As New Infragistics.Win.UltraWinGrid.Selected
         Dim oSelUnknown As Object
@@ -408,13 +408,13 @@ Public Class ListContacts
                     ' CurrentCompany and is not looked up.
                     If GetSelectedContacts.GetType Is mContact.GetType Then
                         mContact = CType(GetSelectedContacts, cContact)
-                        cnt = mContact.ContactID
-                        If cnt <> m_AppEngine.CurrentCompany.ContactID Then
-                            mCustList.Populate(m_ConnectionString, cnt)
+                        iContactID = mContact.ContactID
+                        If iContactID <> m_AppEngine.CurrentCompany.ContactID Then
+                            mCustList.Populate(m_ConnectionString, iContactID)
                             If mCustList.Count > 0 Then GetSelectedContacts = mCustList.Item(0)
-                            mSuppList.Populate(m_ConnectionString, cnt)
+                            mSuppList.Populate(m_ConnectionString, iContactID)
                             If mSuppList.Count > 0 Then GetSelectedContacts = mSuppList.Item(0)
-                            mBankList.Populate(m_ConnectionString, cnt)
+                            mBankList.Populate(m_ConnectionString, iContactID)
                             If mBankList.Count > 0 Then GetSelectedContacts = mBankList.Item(0)
                         Else
                             GetSelectedContacts = m_AppEngine.CurrentCompany
@@ -442,13 +442,13 @@ Public Class ListContacts
 
                         If Me.grdContactList.ActiveRow.ListObject.GetType Is mContact.GetType Then
                             mContact = CType(Me.grdContactList.ActiveRow.ListObject, cContact)
-                            cnt = mContact.ContactID
-                            If cnt <> m_AppEngine.CurrentCompany.ContactID Then
-                                mCustList.Populate(m_ConnectionString, cnt)
+                            iContactID = mContact.ContactID
+                            If iContactID <> m_AppEngine.CurrentCompany.ContactID Then
+                                mCustList.Populate(m_ConnectionString, iContactID)
                                 If mCustList.Count > 0 Then GetSelectedContacts = mCustList.Item(0)
-                                mSuppList.Populate(m_ConnectionString, cnt)
+                                mSuppList.Populate(m_ConnectionString, iContactID)
                                 If mSuppList.Count > 0 Then GetSelectedContacts = mSuppList.Item(0)
-                                mBankList.Populate(m_ConnectionString, cnt)
+                                mBankList.Populate(m_ConnectionString, iContactID)
                                 If mBankList.Count > 0 Then GetSelectedContacts = mBankList.Item(0)
                             Else
                                 GetSelectedContacts = m_AppEngine.CurrentCompany
@@ -1792,31 +1792,31 @@ Public Class ListContacts
                 Dim uie As Infragistics.Win.UIElement
                 uie = grdContactList.DisplayLayout.UIElement.ElementFromPoint(mp)
 
-                Dim cell As Infragistics.Win.UltraWinGrid.UltraGridRow
-                cell = CType(uie.GetContext(GetType(Infragistics.Win.UltraWinGrid.UltraGridRow)), Infragistics.Win.UltraWinGrid.UltraGridRow)
+                Dim oRow As Infragistics.Win.UltraWinGrid.UltraGridRow
+                oRow = CType(uie.GetContext(GetType(Infragistics.Win.UltraWinGrid.UltraGridRow)), Infragistics.Win.UltraWinGrid.UltraGridRow)
 
-                If Not cell Is Nothing Then
+                If Not oRow Is Nothing Then
                     ' Making the clicked row active lets GetSelectedContacts fall back to it when
                     ' no rows are selected, so context-menu commands act on the row under the
                     ' mouse.
-                    Me.grdContactList.ActiveRow = cell
+                    Me.grdContactList.ActiveRow = oRow
 
                     '-- Get the business objects 
-                    If cell.ListObject IsNot Nothing Then
+                    If oRow.ListObject IsNot Nothing Then
 
                         ' Right-clicking replaces m_BObject with the clicked record, resolved the
                         ' same way as in GetSelectedContacts. LoadToolbar, the filter drop-down
                         ' and the layout type checks all read m_BObject, so afterwards they see
                         ' the clicked record's type.
-                        If cell.ListObject.GetType Is mContact.GetType Then
-                            mContact = CType(cell.ListObject, cContact)
-                            Dim cnt As Integer = mContact.ContactID
-                            If cnt <> m_AppEngine.CurrentCompany.ContactID Then
-                                mCustList.Populate(m_ConnectionString, cnt)
+                        If oRow.ListObject.GetType Is mContact.GetType Then
+                            mContact = CType(oRow.ListObject, cContact)
+                            Dim iContactID As Integer = mContact.ContactID
+                            If iContactID <> m_AppEngine.CurrentCompany.ContactID Then
+                                mCustList.Populate(m_ConnectionString, iContactID)
                                 If mCustList.Count > 0 Then m_BObject = mCustList.Item(0)
-                                mSuppList.Populate(m_ConnectionString, cnt)
+                                mSuppList.Populate(m_ConnectionString, iContactID)
                                 If mSuppList.Count > 0 Then m_BObject = mSuppList.Item(0)
-                                mBankList.Populate(m_ConnectionString, cnt)
+                                mBankList.Populate(m_ConnectionString, iContactID)
                                 If mBankList.Count > 0 Then m_BObject = mBankList.Item(0)
                             Else
                                 bIsCompany = True
@@ -1824,16 +1824,16 @@ Public Class ListContacts
                             End If
 
                         End If
-                        If cell.ListObject.GetType Is mCustomer.GetType Then
-                            mCustomer = CType(cell.ListObject, cCustomer)
+                        If oRow.ListObject.GetType Is mCustomer.GetType Then
+                            mCustomer = CType(oRow.ListObject, cCustomer)
                             m_BObject = mCustomer
                         End If
-                        If cell.ListObject.GetType Is mSupplier.GetType Then
-                            mSupplier = CType(cell.ListObject, cSupplier)
+                        If oRow.ListObject.GetType Is mSupplier.GetType Then
+                            mSupplier = CType(oRow.ListObject, cSupplier)
                             m_BObject = mSupplier
                         End If
-                        If cell.ListObject.GetType Is mBank.GetType Then
-                            mBank = CType(cell.ListObject, cBank)
+                        If oRow.ListObject.GetType Is mBank.GetType Then
+                            mBank = CType(oRow.ListObject, cBank)
                             m_BObject = mBank
                         End If
                     End If
