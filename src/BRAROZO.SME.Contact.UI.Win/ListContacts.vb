@@ -1707,7 +1707,7 @@ Public Class ListContacts
     End Sub
 
 
-    Private Sub DisableAllContextMenuItems()
+    Private Sub EnableAllContextMenuItems()
 
         cmenuAddNew.Enabled = True
         cmenuDelete.Enabled = True
