@@ -70,7 +70,7 @@ Public Class ListBankAccounts
 
     Private Sub grdBankAccounts_InitializeLayout(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinGrid.InitializeLayoutEventArgs) Handles grdBankAccounts.InitializeLayout
         Dim i As Integer
-        Dim bKey As String
+        Dim sKey As String
         Dim subGrid As Infragistics.Win.UltraWinGrid.UltraGrid
         Dim oTestNominalAccount As BRAROZO.SME.Codes.cNominalAccount
 
@@ -93,9 +93,9 @@ Public Class ListBankAccounts
             ' Every column not named in the Select Case is hidden, so a new property on the bound
             ' item stays hidden until added to that list.
             For i = 0 To .Bands(0).Columns.Count - 1
-                bKey = .Bands(0).Columns(i).Key
+                sKey = .Bands(0).Columns(i).Key
                 'Show only relevant code properties
-                Select Case bKey
+                Select Case sKey
                     Case "BankName", "AccountNumber", "NominalCode", "NominalDescription", "CurrentBalance", _
                         "ReconciledBalance", "RollNumber", "SortCode"
                         .Bands(0).Columns(i).Hidden = False
@@ -177,7 +177,7 @@ Public Class ListBankAccounts
 
 
         Dim i As Integer
-        Dim bKey As String
+        Dim sKey As String
         Dim subGrid As Infragistics.Win.UltraWinGrid.UltraGrid
 
         subGrid = sender
@@ -193,9 +193,9 @@ Public Class ListBankAccounts
 
         With grdCashInHand.DisplayLayout
             For i = 0 To .Bands(0).Columns.Count - 1
-                bKey = .Bands(0).Columns(i).Key
+                sKey = .Bands(0).Columns(i).Key
                 'Show only relevant code properties
-                Select Case bKey
+                Select Case sKey
                     Case "AnalysisCode", "Description", "VATCode", "NominalBalance"
                         .Bands(0).Columns(i).Hidden = False
                     Case Else
@@ -278,7 +278,7 @@ Public Class ListBankAccounts
         Dim oAccount As BRAROZO.SME.Codes.cNominalAccount
         Dim aCash As ArrayList = New ArrayList
         Dim oBalance As BRAROZO.SME.Codes.cNominalAccountBalance
-        Dim lIn As Integer
+        Dim iNominalID As Integer
 
         oAccounts = New cBankAccountList
 
@@ -310,7 +310,7 @@ Public Class ListBankAccounts
 
         End If
 
-        oBalance = New BRAROZO.SME.Codes.cNominalAccountBalance(m_connectionString, lIn)
+        oBalance = New BRAROZO.SME.Codes.cNominalAccountBalance(m_connectionString, iNominalID)
 
         oAccounts.Populate(m_connectionString)
 
@@ -355,32 +355,32 @@ Public Class ListBankAccounts
         End If
     End Sub
     Private Function OpenCashInHandAccount()
-        Dim oAllocNomAcc As BRAROZO.SME.Codes.cNominalAccount
+        Dim oCashNominalAccount As BRAROZO.SME.Codes.cNominalAccount
         Dim oNomAcc As BRAROZO.SME.Ledger.UI.Win.NominalAccount
         Dim oTestNominalAccount As BRAROZO.SME.Codes.cNominalAccount
         oTestNominalAccount = New BRAROZO.SME.Codes.cNominalAccount(m_connectionString)
 
-        Dim oAllocCont As Object
+        Dim oSelectedCashAccount As Object
         Dim oNominalObj As Object
         oNomAcc = New BRAROZO.SME.Ledger.UI.Win.NominalAccount
 
-        oAllocCont = GetCashInHandSelection()
+        oSelectedCashAccount = GetCashInHandSelection()
         ' With no selection oNominalObj stays Nothing and nothing opens.
-        If Not oAllocCont Is Nothing Then
-            oNominalObj = oAllocCont.NominalAccount
+        If Not oSelectedCashAccount Is Nothing Then
+            oNominalObj = oSelectedCashAccount.NominalAccount
         End If
 
         ' The exact runtime type must be cNominalAccount. The instance built above only supplies
         ' that type, and a derived type would not match.
         If Not oNominalObj Is Nothing AndAlso oNominalObj.GetType() Is oTestNominalAccount.GetType Then
 
-            oAllocNomAcc = oNominalObj
+            oCashNominalAccount = oNominalObj
             oNomAcc.setAppEngine = m_AppEngine
-            oNomAcc.setNomAcc = oAllocNomAcc
+            oNomAcc.setNomAcc = oCashNominalAccount
             oNomAcc.setFormType = 2
             ' The account code cannot be changed from this editor.
             oNomAcc.txtCode.Enabled = False
-            m_oForms.CreateForm(oNomAcc, "Generic", "Nominal Account: " & oAllocNomAcc.AnalysisCode, GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, oAllocNomAcc.AccountID, DuplicateFormTypes.Generic)
+            m_oForms.CreateForm(oNomAcc, "Generic", "Nominal Account: " & oCashNominalAccount.AnalysisCode, GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, oCashNominalAccount.AccountID, DuplicateFormTypes.Generic)
 
         End If
     End Function
@@ -388,7 +388,7 @@ Public Class ListBankAccounts
         Dim selected As New Infragistics.Win.UltraWinGrid.Selected
         Dim aCollection As Infragistics.Win.UltraWinGrid.SelectedRowsCollection = New Infragistics.Win.UltraWinGrid.SelectedRowsCollection
         Dim colIt As Infragistics.Win.UltraWinGrid.SelectedColsCollection = New Infragistics.Win.UltraWinGrid.SelectedColsCollection
-        Dim e As Object
+        Dim oRow As Object
         Dim idx As Integer
         Dim oSelObject As Object
 
@@ -400,13 +400,13 @@ Public Class ListBankAccounts
         If aCollection.Count > 1 Then
 
             For idx = 0 To aCollection.Count - 1
-                e = aCollection.Item(idx)
+                oRow = aCollection.Item(idx)
             Next
         ElseIf aCollection.Count > 0 Then
 
-            e = aCollection.Item(0)
-            If Not e Is Nothing Then
-                oSelObject = e.ListObject
+            oRow = aCollection.Item(0)
+            If Not oRow Is Nothing Then
+                oSelObject = oRow.ListObject
             End If
         End If
 
@@ -427,7 +427,7 @@ Public Class ListBankAccounts
         Dim selected As New Infragistics.Win.UltraWinGrid.Selected
         Dim aCollection As Infragistics.Win.UltraWinGrid.SelectedRowsCollection = New Infragistics.Win.UltraWinGrid.SelectedRowsCollection
         Dim colIt As Infragistics.Win.UltraWinGrid.SelectedColsCollection = New Infragistics.Win.UltraWinGrid.SelectedColsCollection
-        Dim e As Object
+        Dim oRow As Object
         Dim idx As Integer
         Dim oSelObject As Object
 
@@ -437,13 +437,13 @@ Public Class ListBankAccounts
         If aCollection.Count > 1 Then
 
             For idx = 0 To aCollection.Count - 1
-                e = aCollection.Item(idx)
+                oRow = aCollection.Item(idx)
             Next
         ElseIf aCollection.Count > 0 Then
 
-            e = aCollection.Item(0)
-            If Not e Is Nothing Then
-                oSelObject = e.ListObject
+            oRow = aCollection.Item(0)
+            If Not oRow Is Nothing Then
+                oSelObject = oRow.ListObject
             End If
         End If
 
