@@ -112,7 +112,7 @@ Public Class LoadedCompanyDetails
                 txtVATScheme.Text = "Non Vat Registered"
             End If
 
-            ' Any format other than ltdCo is shown as partnership or sole trader.
+            ' Any format other than Limited is shown as partnership or sole trader.
             If AppEngine.NominalFormat = BRAROZO.SME.NominalFormat.Limited Then
                 txtNomFormat.Text = "Limited Company"
             Else
