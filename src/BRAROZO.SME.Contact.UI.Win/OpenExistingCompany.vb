@@ -62,11 +62,11 @@ Public Class OpenExistingCompany
     End Function
 
     Public Function GetFilename(ByVal sFullFilename As String)
-        Dim iPathSeparator As String
-        iPathSeparator = "\"
+        Dim sPathSeparator As String
+        sPathSeparator = "\"
         ' Example: "C:\Data\Shop.ACC" has its last "\" at 8 and length 16, so Mid(s, 9, 8) gives
         ' "Shop.ACC"; with no "\", the whole string is returned.
-        GetFilename = Mid(sFullFilename, InStrRev(sFullFilename, iPathSeparator) + 1, Len(sFullFilename) - InStrRev(sFullFilename, iPathSeparator))
+        GetFilename = Mid(sFullFilename, InStrRev(sFullFilename, sPathSeparator) + 1, Len(sFullFilename) - InStrRev(sFullFilename, sPathSeparator))
     End Function
     Public Function GetPath(ByVal sFullFilename As String) As String
         ' Keeps the trailing separator, so "C:\Data\Shop.ACC" gives "C:\Data\", and a name with no
