@@ -620,7 +620,7 @@ Public Class ReceiptsAndPayments
     Private Sub AccountSelectedFromDropDownEvent(ByVal sender As Object)
 
         Dim objContactList As Object
-        Dim nAccountID As Integer
+        Dim nPeriodID As Integer
         Dim dblBalance As Double
         Dim bDirection As Boolean
 
@@ -655,14 +655,14 @@ Public Class ReceiptsAndPayments
 
                 'Get the appropriate Period ID.
                 If Me.Ledger = enumLedgerType.Sales Then
-                    nAccountID = m_AppIFin.CurrentSalesPeriodID
+                    nPeriodID = m_AppIFin.CurrentSalesPeriodID
                 Else
-                    nAccountID = m_AppIFin.CurrentPurchasePeriodID
+                    nPeriodID = m_AppIFin.CurrentPurchasePeriodID
                 End If
 
                 ' The lists are cleared and repopulated in place. Replacing the objects would
                 ' detach the grid, which was bound to this instance on load.
-                m_InvoiceList.Populate(m_AppIFin.ConnectionBroker, Me.ContactAccounts1.ContactID, bDirection, nAccountID)
+                m_InvoiceList.Populate(m_AppIFin.ConnectionBroker, Me.ContactAccounts1.ContactID, bDirection, nPeriodID)
 
                 ' The arrays are sized before CreateReceiptList fills them and before the grid
                 ' reload reads them. ReDim to -1 gives an empty array when the contact has no
@@ -710,7 +710,7 @@ Public Class ReceiptsAndPayments
 
     Private Sub CreateReceiptList()
 
-        Dim VatCode As Object
+        Dim oLine As Object
         Dim iCount As Integer
         Dim oReceipt As Object
         Dim arVatCodes As New ArrayList
@@ -723,9 +723,9 @@ Public Class ReceiptsAndPayments
             End If
 
             arVatCodes.Clear()
-            For Each VatCode In m_InvoiceList(iCount).Lines
-                If Not arVatCodes.Contains(VatCode.VATCode.Code) Then
-                    arVatCodes.Add(VatCode.VATCode.Code)
+            For Each oLine In m_InvoiceList(iCount).Lines
+                If Not arVatCodes.Contains(oLine.VATCode.Code) Then
+                    arVatCodes.Add(oLine.VATCode.Code)
                 End If
             Next
 
@@ -902,7 +902,7 @@ Public Class ReceiptsAndPayments
 
     Private Function PostReceipt() As Boolean
 
-        Dim PeriodCount As Integer
+        Dim nIndex As Integer
         Dim UCBalance As Double
         Dim UCAmount As Double
         Dim VATTotal As Double
@@ -918,22 +918,22 @@ Public Class ReceiptsAndPayments
         Dim bBankTransReceipts As Boolean
         Dim objReceipt As Object
         Dim objInvoice As Object
-        Dim objContactList As Object
+        Dim objContact As Object
 
-        Dim bIsVATFailure As Boolean
+        Dim bAllocationsValid As Boolean
 
         Dim cBnkAcc As New cBankAccount(ConnectString)
 
 
-        ' bIsVATFailure is True when the allocation check passes. Outside cash accounting the
+        ' bAllocationsValid is True when the allocation check passes. Outside cash accounting the
         ' check is skipped and posting proceeds.
         If m_AppIFin.CashAccounting Then
-            bIsVATFailure = ValidateAllocations()
+            bAllocationsValid = ValidateAllocations()
         Else
-            bIsVATFailure = True
+            bAllocationsValid = True
         End If
 
-        If bIsVATFailure Then
+        If bAllocationsValid Then
             If m_nContactID > 0 Then
                 If m_nBankNomID > 0 Then
 
@@ -944,19 +944,19 @@ Public Class ReceiptsAndPayments
                     If Me.Ledger = enumLedgerType.Sales Then
                         objReceipt = New cReceipt
                         objInvoice = New cSalesInvoice
-                        objContactList = New cCustomer(ConnectString)
+                        objContact = New cCustomer(ConnectString)
                     Else
                         objReceipt = New cRemittance
                         objInvoice = New cPurchaseInvoice
-                        objContactList = New cSupplier(ConnectString)
+                        objContact = New cSupplier(ConnectString)
                         ' Get the remittance number
                         m_AppIFin.LookupCodes.Counters.RemittanceCount += 1
                         TransNo = m_AppIFin.LookupCodes.Counters.RemittanceCount
                         m_AppIFin.LookupCodes.Counters.Save()
                     End If
 
-                    objContactList.ContactID = m_nContactID
-                    objContactList.Refresh()
+                    objContact.ContactID = m_nContactID
+                    objContact.Refresh()
 
                     ' The batch number is read from BankCount once and kept in m_nBatchNo for
                     ' later posts from this control. The counter is only advanced after the post
@@ -982,14 +982,14 @@ Public Class ReceiptsAndPayments
 
                         'Get the line values to populate the relevant invoice fields.
                         Do
-                            objInvoice = m_InvoiceList(PeriodCount)
-                            objReceipt = m_cReceiptList(PeriodCount)
+                            objInvoice = m_InvoiceList(nIndex)
+                            objReceipt = m_cReceiptList(nIndex)
 
                             'Cash accounts: get $ VAT of all Unallocated invoices that are completely paid.
                             If m_AppIFin.CashAccounting Then
                                 If Functions.Functions.isInvoiceUnallocated(objInvoice.Status) Then
                                     If objReceipt.BaseValue <> 0 Then
-                                        dblInvoicePaid = m_InvoicePaid(PeriodCount)
+                                        dblInvoicePaid = m_InvoicePaid(nIndex)
                                         ' Each receipt takes a share of the item's VAT in
                                         ' proportion to the paid-at-load amount. For example, VAT
                                         ' 20 on 120 paid with a receipt of 60 gives -10 VAT and
@@ -1001,9 +1001,9 @@ Public Class ReceiptsAndPayments
                                 End If
                             End If
 
-                            SetReceiptHeaderValues(objReceipt, objInvoice, objContactList)
-                            PeriodCount += 1
-                        Loop Until PeriodCount = m_cReceiptList.Count
+                            SetReceiptHeaderValues(objReceipt, objInvoice, objContact)
+                            nIndex += 1
+                        Loop Until nIndex = m_cReceiptList.Count
 
                         If Me.Ledger = enumLedgerType.Sales Then
                             TransID = m_AppIFin.PostInvoiceListReceipts(0, m_InvoiceList, m_cReceiptList, m_nBatchNo, m_nPinSlipNo, nVatTotal, nVatBase, UCBalance, UCAmount, m_dblDiscount, m_InvoicePaid)
@@ -1055,7 +1055,7 @@ Public Class ReceiptsAndPayments
                         End If
 
                         objInvoice = Nothing
-                        SetReceiptHeaderValues(objReceipt, objInvoice, objContactList)
+                        SetReceiptHeaderValues(objReceipt, objInvoice, objContact)
                         ' Without a chosen code, the sales VAT code is used for both ledgers.
                         ' Int32.Parse needs the code to be numeric text and throws otherwise.
                         If VATCodeForUnallocated Is Nothing Then
@@ -1141,16 +1141,16 @@ Public Class ReceiptsAndPayments
                         Dim objSupp As New cSupplier(m_ConnectionString)
                         Dim objBank As New cBank(m_ConnectionString)
 
-                        If objContactList.IsCustomer Or objContactList.GetType Is objCust.GetType Then
+                        If objContact.IsCustomer Or objContact.GetType Is objCust.GetType Then
 
                             Dim objGotCust As New cCustomer(ConnectString)
 
                             ' The master list entry is found by contact code and replaced with the
                             ' refreshed contact, so other screens see the new balance.
-                            Dim index As Integer = m_AppIFin.CustomerMasterList.IndexOf(m_AppIFin.CustomerMasterList.Item(objContactList.Code))
+                            Dim index As Integer = m_AppIFin.CustomerMasterList.IndexOf(m_AppIFin.CustomerMasterList.Item(objContact.Code))
                             objGotCust = m_AppIFin.CustomerMasterList(index)
 
-                            objGotCust = objContactList
+                            objGotCust = objContact
                             objGotCust.Refresh()
 
 
@@ -1158,39 +1158,39 @@ Public Class ReceiptsAndPayments
 
                             ' Refresh customer list view
                             If BRAROZO.SME.Financials.Win.WinManager.finWindowsManager.m_CurrentCategory = oGroups.Customers Then
-                                m_Events.FireRefreshContactsListView(objContactList)
+                                m_Events.FireRefreshContactsListView(objContact)
                             End If
 
                         End If
 
-                        If objContactList.IsSupplier Or objContactList.GetType Is objSupp.GetType Then
+                        If objContact.IsSupplier Or objContact.GetType Is objSupp.GetType Then
 
                             Dim objGotSupp As New cSupplier(ConnectString)
 
-                            Dim index As Integer = m_AppIFin.SupplierMasterList.IndexOf(m_AppIFin.SupplierMasterList.Item(objContactList.Code))
+                            Dim index As Integer = m_AppIFin.SupplierMasterList.IndexOf(m_AppIFin.SupplierMasterList.Item(objContact.Code))
                             objGotSupp = m_AppIFin.SupplierMasterList(index)
 
-                            objGotSupp = objContactList
+                            objGotSupp = objContact
                             objGotSupp.Refresh()
 
                             m_AppIFin.SupplierMasterList(index) = objGotSupp
 
                             ' Refresh supplier list view
                             If BRAROZO.SME.Financials.Win.WinManager.finWindowsManager.m_CurrentCategory = oGroups.Suppliers Then
-                                m_Events.FireRefreshContactsListView(objContactList)
+                                m_Events.FireRefreshContactsListView(objContact)
                             End If
 
                         End If
 
                         If Not m_oForms Is Nothing Then
                             If BRAROZO.SME.Financials.Win.WinManager.finWindowsManager.m_CurrentCategory = oGroups.Banks Then
-                                If objContactList.IsBank = True Then
-                                    m_Events.FireRefreshContactsListView(objContactList)
+                                If objContact.IsBank = True Then
+                                    m_Events.FireRefreshContactsListView(objContact)
                                 End If
                             End If
                         End If
 
-                        m_Events.FireRefreshContactScreen(objContactList)
+                        m_Events.FireRefreshContactScreen(objContact)
 
 
                         ' Refresh bank list
@@ -1267,7 +1267,7 @@ Public Class ReceiptsAndPayments
     Private Function ValidateAllocations() As Boolean
 
         Dim objInvoice As Object
-        Dim PeriodCount As Integer
+        Dim nIndex As Integer
         Dim objReceipt As Object
         Dim objRecTrans As cVatTrans
         Dim objRecVATList As New cVatList
@@ -1277,7 +1277,7 @@ Public Class ReceiptsAndPayments
 
         'Get the VAT codes of the unallocated cash being allocated.
         For Each objInvoice In m_InvoiceList
-            objReceipt = m_cReceiptList(PeriodCount)
+            objReceipt = m_cReceiptList(nIndex)
             If Not objReceipt.BaseValue = 0 Then
                 If Functions.Functions.isInvoiceUnallocated(objInvoice.Status) Then
                     objRecVATList.Populate(m_AppIFin.ConnectionBroker, False, objInvoice.InvoiceID, True)
@@ -1291,9 +1291,9 @@ Public Class ReceiptsAndPayments
                 End If
             End If
 
-            PeriodCount += 1
+            nIndex += 1
         Next
-        PeriodCount = 0
+        nIndex = 0
 
         'Check that the variables gathered are okay.
         If arMiscVatCodes.Count = 1 Then
@@ -1301,7 +1301,7 @@ Public Class ReceiptsAndPayments
             sMiscCode = arMiscVatCodes(0)
             For Each objInvoice In m_InvoiceList
                 'Get the receipt object.
-                objReceipt = m_cReceiptList(PeriodCount)
+                objReceipt = m_cReceiptList(nIndex)
                 If Not objReceipt.BaseValue = 0 Then
                     If Not Functions.Functions.isInvoiceUnallocated(objInvoice.Status) Then
                         objRecVATList.Populate(m_AppIFin.ConnectionBroker, False, objInvoice.InvoiceID, True)
@@ -1313,7 +1313,7 @@ Public Class ReceiptsAndPayments
                     End If
                 End If
 
-                PeriodCount += 1
+                nIndex += 1
             Next
         ElseIf arMiscVatCodes.Count > 1 Then
             'Vat Code mismatch.
@@ -1606,7 +1606,7 @@ Public Class ReceiptsAndPayments
         Dim CommonBankFuncs As New CommonBankFuncs(Me.m_AppIFin, Me.ParentForm)
         Dim createNewToolbar As Boolean
         Dim objToolButton As Infragistics.Win.UltraWinToolbars.ButtonTool
-        Dim gTools As Boolean
+        Dim bButtonAvailable As Boolean
         Dim newToolsColl As Microsoft.VisualBasic.Collection
         If ActiveForm Is Me.ParentForm Then
             ' In DBReview modes the narrative navigation buttons are dropped from the tool
@@ -1622,8 +1622,8 @@ Public Class ReceiptsAndPayments
                 newToolsColl = New Microsoft.VisualBasic.Collection
                 If Not createNewToolbar Then
                     For Each objToolButton In CommonBankFuncs.gToolsToInsertColl
-                        gTools = IsButtonAvailableInDBReviewMode(objToolButton)
-                        If gTools Then
+                        bButtonAvailable = IsButtonAvailableInDBReviewMode(objToolButton)
+                        If bButtonAvailable Then
                             newToolsColl.Add(objToolButton, Nothing, Nothing, Nothing)
                         End If
                     Next
@@ -1646,9 +1646,9 @@ Public Class ReceiptsAndPayments
     End Sub
 
     Private Function IsButtonAvailableInDBReviewMode(ByVal toolButton As Object)
-        Dim buttonState As Object
-        buttonState = toolButton.Key
-        Select Case buttonState
+        Dim buttonKey As Object
+        buttonKey = toolButton.Key
+        Select Case buttonKey
             Case ToolbuttonKey.PreviousNarrative.ToString, ToolbuttonKey.NextNarrative.ToString
                 Return False
             Case Else
