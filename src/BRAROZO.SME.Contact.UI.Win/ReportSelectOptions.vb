@@ -103,10 +103,10 @@ Public Class ReportSelectOptions
 
         Dim catColl As New Collection
         Dim contactColl As New Collection
-        Dim DatesColl As New Collection
+        Dim reportParams As New Collection
 
         Dim RepView As ReportViewer
-        Dim success As Boolean
+        Dim bByPeriods As Boolean
         Dim dtblFromDates As DataTable
         Dim noneToReport As Boolean
 
@@ -130,54 +130,54 @@ Public Class ReportSelectOptions
                         RepView.startingPeriod = appBookkeeping.CurrentPurchasePeriodID
                         RepView.endingPeriod = appBookkeeping.CurrentPurchasePeriodID
                     End If
-                    success = True
+                    bByPeriods = True
                     ' Ledgers get a leading flag before the period flag. For the current period
                     ' that flag is always False; for other choices it follows rbAll (below).
                     ' History reports get no such flag, so their items start one place earlier.
-                    If formType = ReportType.Cust_Ledger Or formType = ReportType.Supp_Ledger Then DatesColl.Add((False), Nothing, Nothing, Nothing)
+                    If formType = ReportType.Cust_Ledger Or formType = ReportType.Supp_Ledger Then reportParams.Add((False), Nothing, Nothing, Nothing)
                 Else
                     ' True means the range is given in periods (current period or a period range).
                     ' False means a date range or All.
-                    If DateRangeChoices.rbPeriodRange.Checked = True Then success = True Else success = False
+                    If DateRangeChoices.rbPeriodRange.Checked = True Then bByPeriods = True Else bByPeriods = False
                     RepView.startingPeriod = DateRangeChoices.StartingPeriod
                     RepView.endingPeriod = DateRangeChoices.EndingPeriod
                     ' Only the ledger types can reach this test inside this branch.
                     If formType = ReportType.Supp_Remiitance Or formType = ReportType.Cust_Ledger Or formType = ReportType.Supp_Ledger Or formType = ReportType.Cust_Statement Then
                         If DateRangeChoices.rbAll.Checked Then
-                            DatesColl.Add((True), Nothing, Nothing, Nothing)
+                            reportParams.Add((True), Nothing, Nothing, Nothing)
                         Else
-                            DatesColl.Add((False), Nothing, Nothing, Nothing)
+                            reportParams.Add((False), Nothing, Nothing, Nothing)
                         End If
                     End If
                 End If
 
                 ' For ledger and history the order so far is: [ledger flag], period flag, contact
                 ' IDs. Then come the type-specific items.
-                DatesColl.Add((success), Nothing, Nothing, Nothing)
+                reportParams.Add((bByPeriods), Nothing, Nothing, Nothing)
                 CreateContactCollection(contactColl)
-                DatesColl.Add((contactColl), Nothing, Nothing, Nothing)
+                reportParams.Add((contactColl), Nothing, Nothing, Nothing)
 
                 If formType = ReportType.Cust_History Or formType = ReportType.Supp_History Then
                     'put in items for customer history
-                    DatesColl.Add((DateRangeChoices.reportTypeNumber), Nothing, Nothing, Nothing)
+                    reportParams.Add((DateRangeChoices.reportTypeNumber), Nothing, Nothing, Nothing)
                     Dim sStartDate As String
                     Dim sEndDate As String
                     DateRangeChoices.GetRangeDesc(sStartDate, sEndDate)
-                    DatesColl.Add((sStartDate), Nothing, Nothing, Nothing)
+                    reportParams.Add((sStartDate), Nothing, Nothing, Nothing)
                     ' An empty string keeps the next item, Detailed or Summary, in its fixed
                     ' position when there is no end date.
                     If sEndDate Is Nothing Then
-                        DatesColl.Add((""))
+                        reportParams.Add((""))
                     Else
-                        DatesColl.Add((sEndDate))
+                        reportParams.Add((sEndDate))
                     End If
                     If ContactChoices.rbDetailed.Checked Then
-                    DatesColl.Add(("Detailed"), Nothing, Nothing, Nothing)
-                    Else : DatesColl.Add(("Summary"), Nothing, Nothing, Nothing)
+                    reportParams.Add(("Detailed"), Nothing, Nothing, Nothing)
+                    Else : reportParams.Add(("Summary"), Nothing, Nothing, Nothing)
                     End If
                 ElseIf formType = ReportType.Cust_Ledger Or formType = ReportType.Supp_Ledger Then
-                    DatesColl.Add((ContactChoices.chkAddress.Checked))
-                    DatesColl.Add((DateRangeChoices.chkHidePaid.Checked))
+                    reportParams.Add((ContactChoices.chkAddress.Checked))
+                    reportParams.Add((DateRangeChoices.chkHidePaid.Checked))
                 End If
 
 
@@ -221,26 +221,26 @@ Public Class ReportSelectOptions
                 ' a warning instead.
                 If dtblFromDates.Rows.Count > 0 Then
                     RepView = New ReportViewer
-                    DatesColl.Add((dtblFromDates))
+                    reportParams.Add((dtblFromDates))
                     RepView.startingDate = DateRangeChoices.StartingDate
                     RepView.endingDate = DateRangeChoices.EndingDate
                     If DateRangeChoices.rbCurrent.Checked Then
                         RepView.startingPeriod = appBookkeeping.CurrentSalesPeriodID
                         RepView.endingPeriod = appBookkeeping.CurrentSalesPeriodID
-                        success = True
-                        DatesColl.Add((False))
+                        bByPeriods = True
+                        reportParams.Add((False))
                     Else
-                        If DateRangeChoices.rbPeriodRange.Checked = True Then success = True Else success = False
+                        If DateRangeChoices.rbPeriodRange.Checked = True Then bByPeriods = True Else bByPeriods = False
                         RepView.startingPeriod = DateRangeChoices.StartingPeriod
                         RepView.endingPeriod = DateRangeChoices.EndingPeriod
                         If DateRangeChoices.rbAll.Checked Then
-                            DatesColl.Add((True))
+                            reportParams.Add((True))
                         Else
-                            DatesColl.Add((False))
+                            reportParams.Add((False))
                         End If
                     End If
-                    DatesColl.Add((success))
-                    DatesColl.Add((DateRangeChoices.chkHidePaid.Checked))
+                    reportParams.Add((bByPeriods))
+                    reportParams.Add((DateRangeChoices.chkHidePaid.Checked))
                 Else
                     noneToReport = True
                 End If
@@ -263,10 +263,10 @@ Public Class ReportSelectOptions
                 CreateRemittanceDataTable(dtblFromDates, suppRemittances, contactColl)
                 If dtblFromDates.Rows.Count > 0 Then
                     RepView = New ReportViewer
-                    DatesColl.Add((dtblFromDates))
+                    reportParams.Add((dtblFromDates))
                     ' CreateRemittanceDataTable filtered this list in step with the table, so both
                     ' hold the same remittances in the same order.
-                    DatesColl.Add((suppRemittances))
+                    reportParams.Add((suppRemittances))
                 Else
                     noneToReport = True
                 End If
@@ -274,46 +274,46 @@ Public Class ReportSelectOptions
             Case ReportType.Cust_List, ReportType.Supp_List, ReportType.Cust_List_Detailed, ReportType.Supp_List_Detailed
                 RepView = New ReportViewer
                 If OrderByChoices.rbCode.Checked = True Then
-                    DatesColl.Add(("Code"), Nothing, Nothing, Nothing)
+                    reportParams.Add(("Code"), Nothing, Nothing, Nothing)
                 Else
-                    DatesColl.Add(("Name"), Nothing, Nothing, Nothing)
+                    reportParams.Add(("Name"), Nothing, Nothing, Nothing)
                 End If
                 CreateCategoryCollection(catColl)
-                DatesColl.Add((catColl), Nothing, Nothing, Nothing)
+                reportParams.Add((catColl), Nothing, Nothing, Nothing)
 
             Case ReportType.Aged_Debtors, ReportType.Aged_Creditors
                 RepView = New ReportViewer
 
                 If formType = ReportType.Aged_Creditors Then
-                    DatesColl.Add(("Creditor"), Nothing, Nothing, Nothing)
+                    reportParams.Add(("Creditor"), Nothing, Nothing, Nothing)
                 Else
-                    DatesColl.Add(("Debtor"), Nothing, Nothing, Nothing)
+                    reportParams.Add(("Debtor"), Nothing, Nothing, Nothing)
                 End If
                 If OrderByChoices.rbCodeAged.Checked Then
-                    DatesColl.Add(("Code"), Nothing, Nothing, Nothing)
+                    reportParams.Add(("Code"), Nothing, Nothing, Nothing)
                 ElseIf OrderByChoices.rbNameAged.Checked Then
-                    DatesColl.Add(("Name"), Nothing, Nothing, Nothing)
+                    reportParams.Add(("Name"), Nothing, Nothing, Nothing)
 
                 ElseIf OrderByChoices.rbBalance.Checked Then
-                    DatesColl.Add(("Current"), Nothing, Nothing, Nothing)
+                    reportParams.Add(("Current"), Nothing, Nothing, Nothing)
                 ElseIf OrderByChoices.rbCurrentPeriod.Checked Then
-                    DatesColl.Add(("ThisMonth"), Nothing, Nothing, Nothing)
+                    reportParams.Add(("ThisMonth"), Nothing, Nothing, Nothing)
                 ElseIf OrderByChoices.rb1Period.Checked Then
-                    DatesColl.Add(("MonthOne"), Nothing, Nothing, Nothing)
+                    reportParams.Add(("MonthOne"), Nothing, Nothing, Nothing)
                 ElseIf OrderByChoices.rb2Period.Checked Then
-                    DatesColl.Add(("MonthTwo"), Nothing, Nothing, Nothing)
-                Else : DatesColl.Add(("MonthThreePlus"), Nothing, Nothing, Nothing)
+                    reportParams.Add(("MonthTwo"), Nothing, Nothing, Nothing)
+                Else : reportParams.Add(("MonthThreePlus"), Nothing, Nothing, Nothing)
 
                 End If
                 ' Only the exact text "Ascending" sorts ascending. Any other text, including
                 ' empty, sorts descending.
                 If OrderByChoices.cmbSort.Text = "Ascending" Then
-                    DatesColl.Add(("AscendingOrder"), Nothing, Nothing, Nothing)
-                Else : DatesColl.Add(("DescendingOrder"), Nothing, Nothing, Nothing)
+                    reportParams.Add(("AscendingOrder"), Nothing, Nothing, Nothing)
+                Else : reportParams.Add(("DescendingOrder"), Nothing, Nothing, Nothing)
                 End If
 
                 CreateCategoryCollection(catColl)
-                DatesColl.Add((catColl))
+                reportParams.Add((catColl))
 
             Case ReportType.Sales_Turnover, ReportType.Purchase_Turnover
                 RepView = New ReportViewer
@@ -321,56 +321,56 @@ Public Class ReportSelectOptions
                 With TurnoverChoices
 
                     If formType = ReportType.Sales_Turnover Then
-                        DatesColl.Add(("Customer"), Nothing, Nothing, Nothing)
+                        reportParams.Add(("Customer"), Nothing, Nothing, Nothing)
                     Else
-                        DatesColl.Add(("Supplier"), Nothing, Nothing, Nothing)
+                        reportParams.Add(("Supplier"), Nothing, Nothing, Nothing)
                     End If
-                    DatesColl.Add((.txtMinValue.Text), Nothing, Nothing, Nothing)
+                    reportParams.Add((.txtMinValue.Text), Nothing, Nothing, Nothing)
                     If OrderByChoices.rbCodeTurnover.Checked Then
-                        DatesColl.Add(("AccountCode"), Nothing, Nothing, Nothing)
+                        reportParams.Add(("AccountCode"), Nothing, Nothing, Nothing)
                     Else
                         ' The sort value sent here is the text of the Turnover tree key. Renaming
                         ' that node also changes the sort value the report receives.
-                        DatesColl.Add((KEY_TURNOVER_NODE), Nothing, Nothing, Nothing)
+                        reportParams.Add((KEY_TURNOVER_NODE), Nothing, Nothing, Nothing)
                     End If
                     CreateCategoryCollection(catColl)
-                    DatesColl.Add((catColl), Nothing, Nothing, Nothing)
+                    reportParams.Add((catColl), Nothing, Nothing, Nothing)
 
                     ' The period choice can come from either TurnoverOptions' own radios or from
                     ' its embedded DateSelector. The first match wins.
                     If .rbCurrentPeriod.Checked Or .DateSelector1.rbCurrent.Checked Then
-                        DatesColl.Add(("Current Period"), Nothing, Nothing, Nothing)
+                        reportParams.Add(("Current Period"), Nothing, Nothing, Nothing)
                     ElseIf .rbTY.Checked Then
-                        DatesColl.Add(("Current Year"), Nothing, Nothing, Nothing)
+                        reportParams.Add(("Current Year"), Nothing, Nothing, Nothing)
                     ElseIf .rbLY.Checked Then
-                        DatesColl.Add(("Last Year"), Nothing, Nothing, Nothing)
+                        reportParams.Add(("Last Year"), Nothing, Nothing, Nothing)
                     ElseIf .rbAT.Checked Or .DateSelector1.rbAll.Checked Then
-                        DatesColl.Add(("All Time"), Nothing, Nothing, Nothing)
+                        reportParams.Add(("All Time"), Nothing, Nothing, Nothing)
 
                     ElseIf .rbDateRange.Checked Then
                         If .DateSelector1.rbDateRange.Checked Then
-                            DatesColl.Add(("Date Range"), Nothing, Nothing, Nothing)
-                            DatesColl.Add((.DateSelector1.dateStart.Text), Nothing, Nothing, Nothing) 'Start date
-                            DatesColl.Add((.DateSelector1.dateEnd.Text), Nothing, Nothing, Nothing)   'End date
+                            reportParams.Add(("Date Range"), Nothing, Nothing, Nothing)
+                            reportParams.Add((.DateSelector1.dateStart.Text), Nothing, Nothing, Nothing) 'Start date
+                            reportParams.Add((.DateSelector1.dateEnd.Text), Nothing, Nothing, Nothing)   'End date
                             ' Both range kinds send four bounds in the same positions: start date,
                             ' end date, start period, end period. The pair not chosen by the user
                             ' gets fixed wide values.
-                            DatesColl.Add((0), Nothing, Nothing, Nothing)   'Start Period
-                            DatesColl.Add((32000), Nothing, Nothing, Nothing) 'end period
+                            reportParams.Add((0), Nothing, Nothing, Nothing)   'Start Period
+                            reportParams.Add((32000), Nothing, Nothing, Nothing) 'end period
                         Else
                             'period range
-                            DatesColl.Add(("Period Range"), Nothing, Nothing, Nothing)
-                            DatesColl.Add(("01/01/1900")) 'Start date
-                            DatesColl.Add(("01/01/9999"))   'End date
-                            DatesColl.Add((.DateSelector1.cmbPeriodStart.Text))   'Start Period
-                            DatesColl.Add((.DateSelector1.cmbPeriodEnd.Text)) 'end period
+                            reportParams.Add(("Period Range"), Nothing, Nothing, Nothing)
+                            reportParams.Add(("01/01/1900")) 'Start date
+                            reportParams.Add(("01/01/9999"))   'End date
+                            reportParams.Add((.DateSelector1.cmbPeriodStart.Text))   'Start Period
+                            reportParams.Add((.DateSelector1.cmbPeriodEnd.Text)) 'end period
                         End If
                     End If
                 End With
         End Select
         ' RepView is assigned in every case that leaves noneToReport False.
         If Not noneToReport Then
-            RepView.reportParameters = DatesColl
+            RepView.reportParameters = reportParams
             RepView.setAppEngine = appBookkeeping
 
             Select Case formType
@@ -416,7 +416,7 @@ Public Class ReportSelectOptions
                     ' the contact type, minimum value, sort key and category list. "Date Range"
                     ' and "Period Range" both end in "Range" and pick the range report. Keep those
                     ' labels and that order in step.
-                    If Strings.Right(CStr(DatesColl.Item(5)), 5) = "Range" Then
+                    If Strings.Right(CStr(reportParams.Item(5)), 5) = "Range" Then
                         RepView.nReportType = ReportViewer.eReportType.TurnoverComplex
                     Else
                         RepView.nReportType = ReportViewer.eReportType.Turnover
@@ -427,7 +427,7 @@ Public Class ReportSelectOptions
                     ' Both aged reports use the AgedDebtorsCreditors report type. Debtor or creditor is
                     ' told apart only by item 1 ("Debtor" or "Creditor"), which also gives the
                     ' title, e.g. "Aged Creditor".
-                    m_oForms.CreateForm(RepView, "Generic", "Aged " & CStr(DatesColl.Item(1)), Financials.Win.WinManager.GenericForm.genTabs.Advanced, Financials.Win.WinManager.GenericForm.genTabs.ShowAllTabs, "NO GUID", SME.DuplicateFormTypes.None)
+                    m_oForms.CreateForm(RepView, "Generic", "Aged " & CStr(reportParams.Item(1)), Financials.Win.WinManager.GenericForm.genTabs.Advanced, Financials.Win.WinManager.GenericForm.genTabs.ShowAllTabs, "NO GUID", SME.DuplicateFormTypes.None)
             End Select
         Else
             ' Only statements and remittances can set noneToReport, so these are the only titles
@@ -546,16 +546,16 @@ Public Class ReportSelectOptions
     ''' </summary>
     Private Sub CreateContactCollection(ByRef ContactColl As Collection)
         Dim gridRow As Infragistics.Win.UltraWinGrid.UltraGridRow
-        Dim cntrow As Object
+        Dim oRow As Object
         If Not ContactChoices.rbPrintAll.Checked Then
 
             For Each gridRow In ContactChoices.ContactSearchAndSelect1.ListContacts1.grdContactList.Rows
                 ' The check box cell is read as text, compared without regard to case or
                 ' surrounding spaces.
                 If gridRow.Cells.Item("Selected").Text.Trim.ToUpper = "TRUE" Then
-                    cntrow = gridRow
-                    ' cntrow is declared Object, so ListObject.ContactID is resolved at run time.
-                    ContactColl.Add(cntrow.ListObject.ContactID)
+                    oRow = gridRow
+                    ' oRow is declared Object, so ListObject.ContactID is resolved at run time.
+                    ContactColl.Add(oRow.ListObject.ContactID)
                 End If
             Next
         End If
@@ -567,14 +567,14 @@ Public Class ReportSelectOptions
     ''' </summary>
     Private Sub CreateCategoryCollection(ByRef catColl As Collection)
         Dim treeGridRow As Infragistics.Win.UltraWinGrid.UltraGridRow
-        Dim cntrow As String
+        Dim sCategoryCode As String
         If Not CategoryChoices.chkSelectAll.Checked Then
             For Each treeGridRow In CategoryChoices.grdCategories.Rows
                 If treeGridRow.Cells.Item("Selected").Text.Trim.ToUpper = "TRUE" Then
                     ' The grid row's Index is used as its position in the cCategoryList data
                     ' source, so the rows must stay in data-source order.
-                    cntrow = CType(CType(CategoryChoices.grdCategories.DataSource, SME.Codes.cCategoryList).Item(treeGridRow.Index), SME.Codes.cCategoryCode).Code
-                    catColl.Add(CStr(cntrow))
+                    sCategoryCode = CType(CType(CategoryChoices.grdCategories.DataSource, SME.Codes.cCategoryList).Item(treeGridRow.Index), SME.Codes.cCategoryCode).Code
+                    catColl.Add(CStr(sCategoryCode))
                 End If
             Next
         End If
