@@ -574,7 +574,7 @@ Public Class ReportSelectOptions
                     ' The grid row's Index is used as its position in the cCategoryList data
                     ' source, so the rows must stay in data-source order.
                     sCategoryCode = CType(CType(CategoryChoices.grdCategories.DataSource, SME.Codes.cCategoryList).Item(treeGridRow.Index), SME.Codes.cCategoryCode).Code
-                    catColl.Add(CStr(sCategoryCode))
+                    catColl.Add(sCategoryCode)
                 End If
             Next
         End If
