@@ -44,12 +44,12 @@ Public Class SelectedCompanyDetails
     Public Sub SelectionChanged(ByVal Company As BRAROZO.SME.Licensing.Company)
         Dim clCompany As New cCompany("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & Company.DataPath & "")
 
-        Dim StockFileInfo As System.IO.FileInfo
+        Dim DataFileInfo As System.IO.FileInfo
 
         Dim DefaultInvoiceAddressID As String
         ' Creating the FileInfo does not need the file to exist. Length is only read inside the
         ' Exists branch.
-        StockFileInfo = New System.IO.FileInfo(Company.DataPath)
+        DataFileInfo = New System.IO.FileInfo(Company.DataPath)
 
         Dim dDefaultInvoiceAddress As New BRAROZO.SME.Financials.BusinessLogic.cDefaults("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & Company.DataPath & "")
 
@@ -145,7 +145,7 @@ Public Class SelectedCompanyDetails
             DataPath.Text = strDataPath
             ' Size in KB, then MB once above 1024 KB. For example, 1,536,000 bytes gives 1500 KB,
             ' then 1.46, stored as 1.
-            lngFileSize = StockFileInfo.Length / 1024
+            lngFileSize = DataFileInfo.Length / 1024
 
             If lngFileSize > 1024 Then
                 lngFileSize = lngFileSize / 1024
