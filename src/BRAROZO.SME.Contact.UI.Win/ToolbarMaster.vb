@@ -158,7 +158,6 @@ Public Class ToolbarMaster
 
     Private Function IsOtherToolbarItem(ByVal pKey As String) As Boolean
         Dim bIsCheque As Boolean = False
-        Dim sKey As String = pKey
 
         Return bIsCheque
 
