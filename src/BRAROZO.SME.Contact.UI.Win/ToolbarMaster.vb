@@ -157,9 +157,9 @@ Public Class ToolbarMaster
 
 
     Private Function IsOtherToolbarItem(ByVal pKey As String) As Boolean
-        Dim bIsCheque As Boolean = False
+        Dim bIsOtherItem As Boolean = False
 
-        Return bIsCheque
+        Return bIsOtherItem
 
 
     End Function
