@@ -311,7 +311,7 @@ Public Class UpgradedCompanyPeriodDetails
         Else
             iYear = Date.Now.Year
         End If
-        m_PeriodEnd = GetMonthEnd(iMonth, CShort(iYear))
+        m_PeriodEnd = GetMonthEnd(iMonth, iYear)
     End Sub
 
     Private Sub cbYear_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbYear.TextChanged
@@ -508,7 +508,7 @@ Public Class UpgradedCompanyPeriodDetails
 
         rowEnumerator = grdYears.Rows.GetEnumerator()
         Do While rowEnumerator.MoveNext
-            objRow = DirectCast(rowEnumerator.Current, Infragistics.Win.UltraWinGrid.UltraGridRow)
+            objRow = rowEnumerator.Current
             'Loop Through each row and make sure that the "Period Setup" column is entered.
             If objRow.Cells(KEY_Period).Text.Trim.Length = 0 Then
                 errorFound = True
@@ -553,7 +553,7 @@ Public Class UpgradedCompanyPeriodDetails
 
         rowEnumerator = grdYears.Rows.GetEnumerator()
         Do While rowEnumerator.MoveNext
-            objRow = DirectCast(rowEnumerator.Current, Infragistics.Win.UltraWinGrid.UltraGridRow)
+            objRow = rowEnumerator.Current
             iYearID = iYearID + 1
             Select Case objRow.Cells(KEY_Period).Text
                 Case "Quarterly"
