@@ -307,12 +307,12 @@ Public Class UpgradedCompany_NewNominalCodes
                 'if Financial, add 100
                 lngCode = Int32.Parse(strCode) + 100
                 outCode = lngCode.ToString & nomCode.Substring(strCode.Length)
-                Return outCode.ToString
+                Return outCode
             Else
                 'If trading, add to final 1 digits
                 lngCode = Int32.Parse(strCode) + 1
                 outCode = lngCode.ToString & nomCode.Substring(strCode.Length)
-                Return outCode.ToString
+                Return outCode
             End If
         End If
     End Function
