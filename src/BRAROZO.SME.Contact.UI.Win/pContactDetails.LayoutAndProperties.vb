@@ -485,8 +485,8 @@ Partial Public Class pContactDetails
     Private Function GetUpdatedFields()
         Dim bCancelInsert As Boolean
         Dim oBankCon As cBank
-        Dim m_custCon As cCustomer
-        Dim m_suppCon As cSupplier
+        Dim oCustomerCon As cCustomer
+        Dim oSupplierCon As cSupplier
         Dim oCusCon As cCustomer
         Dim oECCode As cECCode
 
@@ -500,8 +500,8 @@ Partial Public Class pContactDetails
             Exit Function
         End If
 
-        m_custCon = New cCustomer(m_ConnectionString)
-        m_suppCon = New cSupplier(m_ConnectionString)
+        oCustomerCon = New cCustomer(m_ConnectionString)
+        oSupplierCon = New cSupplier(m_ConnectionString)
         oBankCon = New cBank(m_ConnectionString)
 
         If Not (m_BObject Is Nothing) Then
