@@ -36,7 +36,7 @@ Partial Public Class pContactDetails
 
         Dim oSupplier As New cSupplier(m_ConnectionString)
 
-        Dim bankAccount As New cBank(m_ConnectionString)
+        Dim oBank As New cBank(m_ConnectionString)
 
 
         If Not pBObject Is Nothing Then
@@ -211,7 +211,7 @@ Partial Public Class pContactDetails
 
         ' Bank accounts reuse TabPage2 under the title "Bank Accounts" and hide all customer and
         ' supplier fields.
-        If m_BObject.GetType Is bankAccount.GetType Then
+        If m_BObject.GetType Is oBank.GetType Then
             Me.txtCreditLimit.Visible = False
             Me.lbCreditLimit.Visible = False
             Me.txtVatNo.Visible = False
@@ -263,7 +263,7 @@ Partial Public Class pContactDetails
 
         Dim oSupplier As New cSupplier(m_ConnectionString)
 
-        Dim bankAccount As New cBank(m_ConnectionString)
+        Dim oBank As New cBank(m_ConnectionString)
 
         If m_BObject.GetType Is oCustomer.GetType Then
             ucmbCollection.Populate(m_ConnectionString, CUSTCAT1)
@@ -271,7 +271,7 @@ Partial Public Class pContactDetails
         ElseIf m_BObject.GetType Is oSupplier.GetType Then
             ucmbCollection.Populate(m_ConnectionString, SUPPCAT1)
             ucmbCollection1.Populate(m_ConnectionString, SUPPCAT2)
-        ElseIf m_BObject.GetType Is bankAccount.GetType Then
+        ElseIf m_BObject.GetType Is oBank.GetType Then
 
             Me.ucmbCat1.Visible = False
             Me.lbCategory1.Visible = False
@@ -370,7 +370,7 @@ Partial Public Class pContactDetails
 
         Dim oSupplier As New cSupplier(m_ConnectionString)
 
-        Dim bankAccount As New cBank(m_ConnectionString)
+        Dim oBank As New cBank(m_ConnectionString)
 
         If Not m_oForms Is Nothing Then
             If m_oForms.ActiveGenericForm Is Me.ParentForm Then
@@ -406,10 +406,10 @@ Partial Public Class pContactDetails
                         End If
                     End If
 
-                    If m_BObject.GetType Is bankAccount.GetType Then
-                        bankAccount = m_AppEngine.BankMasterList(sContCode)
-                        If Not bankAccount Is Nothing Then
-                            If bankAccount.Code.ToUpper <> m_BObject.Code.ToUpper Then
+                    If m_BObject.GetType Is oBank.GetType Then
+                        oBank = m_AppEngine.BankMasterList(sContCode)
+                        If Not oBank Is Nothing Then
+                            If oBank.Code.ToUpper <> m_BObject.Code.ToUpper Then
                                 StopProcesses()
                             Else
                                 EnableProcesses()
@@ -446,8 +446,8 @@ Partial Public Class pContactDetails
         Dim oSupplierList As cSupplierList
         Dim oSupplier As New cSupplier(m_ConnectionString)
 
-        Dim bankAccountList As cBankList
-        Dim bankAccount As New cBank(m_ConnectionString)
+        Dim oBankList As cBankList
+        Dim oBank As New cBank(m_ConnectionString)
 
         ' Contact code change for LICENCE 
         If Not m_bSuppressEvents Then
@@ -472,13 +472,13 @@ Partial Public Class pContactDetails
                 End If
             End If
 
-            If m_BObject.GetType Is bankAccount.GetType Then
-                bankAccountList = New cBankList
-                bankAccountList.Populate(m_ConnectionString, ucmbContactCodes.Text)
-                If bankAccountList.Count > 0 Then
+            If m_BObject.GetType Is oBank.GetType Then
+                oBankList = New cBankList
+                oBankList.Populate(m_ConnectionString, ucmbContactCodes.Text)
+                If oBankList.Count > 0 Then
                     m_bNewContactSelected = True
-                    ChangeFormName(m_oForms.ActiveGenericForm, bankAccountList.Item(0), False)
-                    m_Events.FireContactSelectionChanged(bankAccountList.Item(0))
+                    ChangeFormName(m_oForms.ActiveGenericForm, oBankList.Item(0), False)
+                    m_Events.FireContactSelectionChanged(oBankList.Item(0))
                 End If
             End If
 
@@ -527,7 +527,7 @@ Partial Public Class pContactDetails
 
         Dim oSupplier As New cSupplier(m_ConnectionString)
 
-        Dim bankAccount As New cBank(m_ConnectionString)
+        Dim oBank As New cBank(m_ConnectionString)
 
         ' Only customers and suppliers carry a VAT number; typing in this box does nothing for a
         ' bank account.
