@@ -60,7 +60,7 @@ Partial Public Class pContactDetails
 
         ucmbPSDisc.setAppEngine = m_AppEngine
 
-        Dim bFormLookupExists As Boolean = False
+        Dim bControlCreated As Boolean = False
 
         If ContactAddress1 Is Nothing Then
             Me.ContactAddress1 = New ContactAddress
@@ -115,12 +115,12 @@ Partial Public Class pContactDetails
             Me.TabPage2.Text = "Summary"
             Me.TabPage2.Visible = True
 
-            ' bFormLookupExists turns True only when the summary control is new, so it is added to
+            ' bControlCreated turns True only when the summary control is new, so it is added to
             ' TabPage2 once. The customer/supplier branch and the bank branch cannot both run in
             ' one call, so sharing the flag between them is safe.
             If ContactSummary Is Nothing Then
                 ContactSummary = New ContactBalanceSummary
-                bFormLookupExists = True
+                bControlCreated = True
             End If
             ContactSummary.AppEngine = AppEngine
             ContactSummary.BackColor = MyBase.BackColor
@@ -134,7 +134,7 @@ Partial Public Class pContactDetails
             ContactSummary.BusinessObject = m_BObject
             Me.ContactSummary.Dock = DockStyle.Fill
             ContactSummary.RefreshValues()
-            If bFormLookupExists Then Me.TabPage2.Controls.Add(Me.ContactSummary)
+            If bControlCreated Then Me.TabPage2.Controls.Add(Me.ContactSummary)
             ' Customers and suppliers show the same fields, except that the prompt-payment
             ' discount is shown only for customers.
             If m_BObject.GetType Is oCustomer.GetType Then
@@ -230,7 +230,7 @@ Partial Public Class pContactDetails
 
             If BankAccounts1 Is Nothing Then
                 BankAccounts1 = New BankAccounts
-                bFormLookupExists = True
+                bControlCreated = True
             End If
             BankAccounts1.BackColor = MyBase.BackColor
             BankAccounts1.BusinessObject = Nothing
@@ -242,7 +242,7 @@ Partial Public Class pContactDetails
             BankAccounts1.BusinessObject = m_BObject
             BankAccounts1.WindowsManager = m_oForms
             Me.BankAccounts1.Dock = DockStyle.Fill
-            If bFormLookupExists Then Me.TabPage2.Controls.Add(Me.BankAccounts1)
+            If bControlCreated Then Me.TabPage2.Controls.Add(Me.BankAccounts1)
         End If
 
         ' The address control is given the contact last, after all tabs have been built.
