@@ -33,27 +33,27 @@ Partial Public Class pContactDetails
 
         If m_BObject.GetType Is cust.GetType() Then
             ' see if code exists for newly added contact
-            Dim m_oCustList As New BRAROZO.SME.Contact.cCustomerList
-            m_oCustList.Populate(m_ConnectionString, m_BObject.Code.Trim)
-            If m_oCustList.Count = 1 And m_BObject.ContactID = 0 Then
+            Dim oCustList As New BRAROZO.SME.Contact.cCustomerList
+            oCustList.Populate(m_ConnectionString, m_BObject.Code.Trim)
+            If oCustList.Count = 1 And m_BObject.ContactID = 0 Then
                 bResult = True
             Else
                 bResult = False
             End If
         ElseIf m_BObject.GetType Is supp.GetType Then
             ' see if code exists for newly added contact
-            Dim m_oSuppList As New BRAROZO.SME.Contact.cSupplierList
-            m_oSuppList.Populate(m_ConnectionString, m_BObject.Code.Trim)
-            If m_oSuppList.Count = 1 And m_BObject.ContactID = 0 Then
+            Dim oSuppList As New BRAROZO.SME.Contact.cSupplierList
+            oSuppList.Populate(m_ConnectionString, m_BObject.Code.Trim)
+            If oSuppList.Count = 1 And m_BObject.ContactID = 0 Then
                 bResult = True
             Else
                 bResult = False
             End If
         ElseIf m_BObject.GetType Is bank.GetType Then
             ' see if code exists for newly added contact
-            Dim m_oBankList As New BRAROZO.SME.Contact.cBankList
-            m_oBankList.Populate(m_ConnectionString, m_BObject.Code.Trim)
-            If m_oBankList.Count = 1 And m_BObject.ContactID = 0 Then
+            Dim oBankList As New BRAROZO.SME.Contact.cBankList
+            oBankList.Populate(m_ConnectionString, m_BObject.Code.Trim)
+            If oBankList.Count = 1 And m_BObject.ContactID = 0 Then
                 bResult = True
             Else
                 bResult = False
@@ -107,20 +107,20 @@ Partial Public Class pContactDetails
 
                         ' Validate email addresses
                         If m_BObject.GetType Is oTempCustomer.GetType Then
-                            Dim m_CurrCust As cCustomer = m_BObject
-                            If Not oValidateString.IsEmail(m_CurrCust.Email) Then
+                            Dim oCurrCust As cCustomer = m_BObject
+                            If Not oValidateString.IsEmail(oCurrCust.Email) Then
                                 Return SaveReturnEnum.DataInvalid
                             End If
                         End If
                         If m_BObject.GetType Is oTempSupplier.GetType Then
-                            Dim m_CurrSupp As cSupplier = m_BObject
-                            If Not oValidateString.IsEmail(m_CurrSupp.Email) Then
+                            Dim oCurrSupp As cSupplier = m_BObject
+                            If Not oValidateString.IsEmail(oCurrSupp.Email) Then
                                 Return SaveReturnEnum.DataInvalid
                             End If
                         End If
                         If m_BObject.GetType Is oTempBank.GetType Then
-                            Dim m_CurrBank As cBank = m_BObject
-                            If Not oValidateString.IsEmail(m_CurrBank.Email) Then
+                            Dim oCurrBank As cBank = m_BObject
+                            If Not oValidateString.IsEmail(oCurrBank.Email) Then
                                 Return SaveReturnEnum.DataInvalid
                             End If
                         End If
