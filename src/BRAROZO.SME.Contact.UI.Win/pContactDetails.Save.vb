@@ -76,7 +76,7 @@ Partial Public Class pContactDetails
         If Not m_oForms Is Nothing Then
             If m_oForms.ActiveGenericForm Is Me.ParentForm Then
 
-                Dim customerID As Integer
+                Dim iContactID As Integer
                 Dim oTempCustomer As New cCustomer(m_ConnectionString)
                 Dim oTempSupplier As New cSupplier(m_ConnectionString)
                 Dim oTempBank As New cBank(m_ConnectionString)
@@ -179,11 +179,11 @@ Partial Public Class pContactDetails
                                 ' as new. For example, a new customer has ContactID 0 here and is
                                 ' added to the master list. An existing one with ID 42 has its
                                 ' cached entry, found by code, refreshed instead.
-                                customerID = oTempCustomer.ContactID
+                                iContactID = oTempCustomer.ContactID
 
                                 oTempCustomer.Save()
 
-                                If customerID <> 0 Then
+                                If iContactID <> 0 Then
                                     'update customer object within the cAppengine object when saving the second step only
                                     m_AppEngine.CustomerMasterList(oTempCustomer.Code).Refresh()
                                     m_AppEngine.CustomerMasterList.Update()
@@ -205,11 +205,11 @@ Partial Public Class pContactDetails
                                 ' Same as the customer branch: an ID of 0 before Save means the
                                 ' supplier is added to the cached list, otherwise its cached entry
                                 ' is refreshed.
-                                customerID = oTempSupplier.ContactID
+                                iContactID = oTempSupplier.ContactID
 
                                 oTempSupplier.Save()
 
-                                If customerID <> 0 Then
+                                If iContactID <> 0 Then
                                     'update supplier object within the cAppengine object when saving the second step only
                                     m_AppEngine.SupplierMasterList(oTempSupplier.Code).Refresh()
                                     m_AppEngine.SupplierMasterList.Update()
@@ -230,7 +230,7 @@ Partial Public Class pContactDetails
 
                                 ' Same rule for banks. The cached bank list is only updated for an
                                 ' existing bank, with no per-code refresh.
-                                customerID = oTempBank.ContactID
+                                iContactID = oTempBank.ContactID
 
                                 oTempBank.Save()
 
@@ -238,7 +238,7 @@ Partial Public Class pContactDetails
                                 'We may be updating existing details/adding new so need to feed the object with the data from screen
                                 oTempBank.Accounts = Me.BankAccounts1.BankAccountList
 
-                                If customerID <> 0 Then
+                                If iContactID <> 0 Then
 
                                     'update bank object within the cAppengine object when saving the second step only
                                     m_AppEngine.BankMasterList.Update()
