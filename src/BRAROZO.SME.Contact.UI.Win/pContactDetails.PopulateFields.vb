@@ -10,9 +10,9 @@ Partial Public Class pContactDetails
     Private Function PopulateFields(Optional ByVal pBObject As Object = Nothing)
 
         If Not pBObject Is Nothing Then
-            ' An empty object clears the screen before it replaces m_BObject, so no values from
-            ' the previous contact stay on screen.
-            If ObjectIsEmpty(pBObject) Then
+            ' An object with a ContactID clears the screen before it replaces m_BObject, so no
+            ' values from the previous contact stay on screen.
+            If ObjectHasContactID(pBObject) Then
                 ClearScreenValues()
             End If
         End If

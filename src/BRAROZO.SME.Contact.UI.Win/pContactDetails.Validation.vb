@@ -498,12 +498,12 @@ Partial Public Class pContactDetails
 #End Region
     End Sub
 
-    Private Function ObjectIsEmpty(ByVal obj As Object) As Boolean
+    Private Function ObjectHasContactID(ByVal obj As Object) As Boolean
         If obj IsNot Nothing Then
             ' Returns True only for a non-Nothing object with a non-zero ContactID. It returns
             ' False for Nothing or ContactID 0.
             If obj.ContactID <> 0 Then
-                ObjectIsEmpty = True
+                ObjectHasContactID = True
             End If
         End If
 
