@@ -10,9 +10,9 @@ Partial Public Class pContactDetails
     Private Function PopulateFields(Optional ByVal pBObject As Object = Nothing)
 
         If Not pBObject Is Nothing Then
-            ' An empty object clears the screen before it replaces m_BObject, so no values from
-            ' the previous contact stay on screen.
-            If ObjectIsEmpty(pBObject) Then
+            ' An object with a ContactID clears the screen before it replaces m_BObject, so no
+            ' values from the previous contact stay on screen.
+            If ObjectHasContactID(pBObject) Then
                 ClearScreenValues()
             End If
         End If
@@ -36,7 +36,7 @@ Partial Public Class pContactDetails
 
         Dim oSupplier As New cSupplier(m_ConnectionString)
 
-        Dim bankAccount As New cBank(m_ConnectionString)
+        Dim oBank As New cBank(m_ConnectionString)
 
 
         If Not pBObject Is Nothing Then
@@ -60,7 +60,7 @@ Partial Public Class pContactDetails
 
         ucmbPSDisc.setAppEngine = m_AppEngine
 
-        Dim bFormLookupExists As Boolean = False
+        Dim bControlCreated As Boolean = False
 
         If ContactAddress1 Is Nothing Then
             Me.ContactAddress1 = New ContactAddress
@@ -115,12 +115,12 @@ Partial Public Class pContactDetails
             Me.TabPage2.Text = "Summary"
             Me.TabPage2.Visible = True
 
-            ' bFormLookupExists turns True only when the summary control is new, so it is added to
+            ' bControlCreated turns True only when the summary control is new, so it is added to
             ' TabPage2 once. The customer/supplier branch and the bank branch cannot both run in
             ' one call, so sharing the flag between them is safe.
             If ContactSummary Is Nothing Then
                 ContactSummary = New ContactBalanceSummary
-                bFormLookupExists = True
+                bControlCreated = True
             End If
             ContactSummary.AppEngine = AppEngine
             ContactSummary.BackColor = MyBase.BackColor
@@ -134,7 +134,7 @@ Partial Public Class pContactDetails
             ContactSummary.BusinessObject = m_BObject
             Me.ContactSummary.Dock = DockStyle.Fill
             ContactSummary.RefreshValues()
-            If bFormLookupExists Then Me.TabPage2.Controls.Add(Me.ContactSummary)
+            If bControlCreated Then Me.TabPage2.Controls.Add(Me.ContactSummary)
             ' Customers and suppliers show the same fields, except that the prompt-payment
             ' discount is shown only for customers.
             If m_BObject.GetType Is oCustomer.GetType Then
@@ -211,7 +211,7 @@ Partial Public Class pContactDetails
 
         ' Bank accounts reuse TabPage2 under the title "Bank Accounts" and hide all customer and
         ' supplier fields.
-        If m_BObject.GetType Is bankAccount.GetType Then
+        If m_BObject.GetType Is oBank.GetType Then
             Me.txtCreditLimit.Visible = False
             Me.lbCreditLimit.Visible = False
             Me.txtVatNo.Visible = False
@@ -230,7 +230,7 @@ Partial Public Class pContactDetails
 
             If BankAccounts1 Is Nothing Then
                 BankAccounts1 = New BankAccounts
-                bFormLookupExists = True
+                bControlCreated = True
             End If
             BankAccounts1.BackColor = MyBase.BackColor
             BankAccounts1.BusinessObject = Nothing
@@ -242,7 +242,7 @@ Partial Public Class pContactDetails
             BankAccounts1.BusinessObject = m_BObject
             BankAccounts1.WindowsManager = m_oForms
             Me.BankAccounts1.Dock = DockStyle.Fill
-            If bFormLookupExists Then Me.TabPage2.Controls.Add(Me.BankAccounts1)
+            If bControlCreated Then Me.TabPage2.Controls.Add(Me.BankAccounts1)
         End If
 
         ' The address control is given the contact last, after all tabs have been built.
@@ -263,7 +263,7 @@ Partial Public Class pContactDetails
 
         Dim oSupplier As New cSupplier(m_ConnectionString)
 
-        Dim bankAccount As New cBank(m_ConnectionString)
+        Dim oBank As New cBank(m_ConnectionString)
 
         If m_BObject.GetType Is oCustomer.GetType Then
             ucmbCollection.Populate(m_ConnectionString, CUSTCAT1)
@@ -271,7 +271,7 @@ Partial Public Class pContactDetails
         ElseIf m_BObject.GetType Is oSupplier.GetType Then
             ucmbCollection.Populate(m_ConnectionString, SUPPCAT1)
             ucmbCollection1.Populate(m_ConnectionString, SUPPCAT2)
-        ElseIf m_BObject.GetType Is bankAccount.GetType Then
+        ElseIf m_BObject.GetType Is oBank.GetType Then
 
             Me.ucmbCat1.Visible = False
             Me.lbCategory1.Visible = False
@@ -370,7 +370,7 @@ Partial Public Class pContactDetails
 
         Dim oSupplier As New cSupplier(m_ConnectionString)
 
-        Dim bankAccount As New cBank(m_ConnectionString)
+        Dim oBank As New cBank(m_ConnectionString)
 
         If Not m_oForms Is Nothing Then
             If m_oForms.ActiveGenericForm Is Me.ParentForm Then
@@ -406,10 +406,10 @@ Partial Public Class pContactDetails
                         End If
                     End If
 
-                    If m_BObject.GetType Is bankAccount.GetType Then
-                        bankAccount = m_AppEngine.BankMasterList(sContCode)
-                        If Not bankAccount Is Nothing Then
-                            If bankAccount.Code.ToUpper <> m_BObject.Code.ToUpper Then
+                    If m_BObject.GetType Is oBank.GetType Then
+                        oBank = m_AppEngine.BankMasterList(sContCode)
+                        If Not oBank Is Nothing Then
+                            If oBank.Code.ToUpper <> m_BObject.Code.ToUpper Then
                                 StopProcesses()
                             Else
                                 EnableProcesses()
@@ -446,8 +446,8 @@ Partial Public Class pContactDetails
         Dim oSupplierList As cSupplierList
         Dim oSupplier As New cSupplier(m_ConnectionString)
 
-        Dim bankAccountList As cBankList
-        Dim bankAccount As New cBank(m_ConnectionString)
+        Dim oBankList As cBankList
+        Dim oBank As New cBank(m_ConnectionString)
 
         ' Contact code change for LICENCE 
         If Not m_bSuppressEvents Then
@@ -472,13 +472,13 @@ Partial Public Class pContactDetails
                 End If
             End If
 
-            If m_BObject.GetType Is bankAccount.GetType Then
-                bankAccountList = New cBankList
-                bankAccountList.Populate(m_ConnectionString, ucmbContactCodes.Text)
-                If bankAccountList.Count > 0 Then
+            If m_BObject.GetType Is oBank.GetType Then
+                oBankList = New cBankList
+                oBankList.Populate(m_ConnectionString, ucmbContactCodes.Text)
+                If oBankList.Count > 0 Then
                     m_bNewContactSelected = True
-                    ChangeFormName(m_oForms.ActiveGenericForm, bankAccountList.Item(0), False)
-                    m_Events.FireContactSelectionChanged(bankAccountList.Item(0))
+                    ChangeFormName(m_oForms.ActiveGenericForm, oBankList.Item(0), False)
+                    m_Events.FireContactSelectionChanged(oBankList.Item(0))
                 End If
             End If
 
@@ -527,7 +527,7 @@ Partial Public Class pContactDetails
 
         Dim oSupplier As New cSupplier(m_ConnectionString)
 
-        Dim bankAccount As New cBank(m_ConnectionString)
+        Dim oBank As New cBank(m_ConnectionString)
 
         ' Only customers and suppliers carry a VAT number; typing in this box does nothing for a
         ' bank account.
