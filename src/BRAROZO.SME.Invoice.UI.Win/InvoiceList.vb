@@ -379,10 +379,10 @@ Partial Public Class InvoiceList
             ' A positive value gets a trailing space and a negative one a trailing minus, so
             ' digits line up. For example, 1234.5 shows as "1,234.50 " and -1234.5 as
             ' "1,234.50-".
-            .Columns(KEY_BaseInvoiceNet).Format = "#,##0.00 ;#,##0.00-"
-            .Columns(KEY_BaseVATTotal).Format = "#,##0.00 ;#,##0.00-"
-            .Columns(KEY_BaseInvoiceTotal).Format = "#,##0.00 ;#,##0.00-"
-            .Columns(KEY_BasePaid).Format = "#,##0.00 ;#,##0.00-"
+            .Columns(KEY_BaseInvoiceNet).Format = INV_VALUE_FORMAT
+            .Columns(KEY_BaseVATTotal).Format = INV_VALUE_FORMAT
+            .Columns(KEY_BaseInvoiceTotal).Format = INV_VALUE_FORMAT
+            .Columns(KEY_BasePaid).Format = INV_VALUE_FORMAT
 
 
             .Columns(KEY_ContactCode).Header.VisiblePosition = 0

@@ -158,14 +158,14 @@ Partial Public Class ManualInvoice
         If Me.InvoiceLedger = eInvoiceLedger.invoicePurchase Then
             thisPurchInvoice = m_Invoice
             thisPurchInvoice.TotalInvoice()
-            txtNetTotal.Text = Format(thisPurchInvoice.BaseInvoiceNet, "#,##0.00 ;#,##0.00-")
-            txtVATTotal.Text = Format(thisPurchInvoice.BaseVatTotal, "#,##0.00 ;#,##0.00-")
-            txtInvTotal.Text = Format(thisPurchInvoice.BaseInvoiceTotal, "#,##0.00 ;#,##0.00-")
+            txtNetTotal.Text = Format(thisPurchInvoice.BaseInvoiceNet, INV_VALUE_FORMAT)
+            txtVATTotal.Text = Format(thisPurchInvoice.BaseVatTotal, INV_VALUE_FORMAT)
+            txtInvTotal.Text = Format(thisPurchInvoice.BaseInvoiceTotal, INV_VALUE_FORMAT)
         Else
             m_Invoice.TotalInvoice()
-            txtNetTotal.Text = Format(m_Invoice.BaseInvoiceNet, "#,##0.00 ;#,##0.00-")
-            txtVATTotal.Text = Format(m_Invoice.BaseVATTotal, "#,##0.00 ;#,##0.00-")
-            txtInvTotal.Text = Format(m_Invoice.BaseInvoiceTotal, "#,##0.00 ;#,##0.00-")
+            txtNetTotal.Text = Format(m_Invoice.BaseInvoiceNet, INV_VALUE_FORMAT)
+            txtVATTotal.Text = Format(m_Invoice.BaseVATTotal, INV_VALUE_FORMAT)
+            txtInvTotal.Text = Format(m_Invoice.BaseInvoiceTotal, INV_VALUE_FORMAT)
         End If
     End Sub
 #End Region

@@ -148,9 +148,9 @@ Partial Public Class ManualInvoice
 
         ' Positive values get a trailing space and negatives a trailing minus, so 0 shows as "0.00
         ' ".
-        Me.txtNetTotal.Text = Format(0, "#,##0.00 ;#,##0.00-")
-        Me.txtVATTotal.Text = Format(0, "#,##0.00 ;#,##0.00-")
-        Me.txtInvTotal.Text = Format(0, "#,##0.00 ;#,##0.00-")
+        Me.txtNetTotal.Text = Format(0, INV_VALUE_FORMAT)
+        Me.txtVATTotal.Text = Format(0, INV_VALUE_FORMAT)
+        Me.txtInvTotal.Text = Format(0, INV_VALUE_FORMAT)
         ' The reset lines are not user edits, so the form starts unchanged.
         m_bChangesMade = False
         m_Invoice.TransDate = dtpInvDate.Value

@@ -132,17 +132,17 @@ Partial Public Class ManualInvoice
 
             ' Positive values get a trailing space and negatives a trailing minus, so digits
             ' line up. For example, 1234.5 shows as "1,234.50 " and -1234.5 as "1,234.50-".
-            .DisplayLayout.Bands(0).Columns(KEY_BASENET).Format = "#,##0.00 ;#,##0.00-"
+            .DisplayLayout.Bands(0).Columns(KEY_BASENET).Format = INV_VALUE_FORMAT
             ' Each amount cell accepts 0 to 10,000,000, so negative lines cannot be typed in.
             ' Credits depend on the invoice sub type, not on the sign.
             .DisplayLayout.Bands(0).Columns(KEY_BASENET).MinValue = 0
             .DisplayLayout.Bands(0).Columns(KEY_BASENET).MaxValue = 10000000.0
 
-            .DisplayLayout.Bands(0).Columns(KEY_BASEVAT).Format = "#,##0.00 ;#,##0.00-"
+            .DisplayLayout.Bands(0).Columns(KEY_BASEVAT).Format = INV_VALUE_FORMAT
             .DisplayLayout.Bands(0).Columns(KEY_BASEVAT).MinValue = 0
             .DisplayLayout.Bands(0).Columns(KEY_BASEVAT).MaxValue = 10000000.0
 
-            .DisplayLayout.Bands(0).Columns(KEY_BASEGROSS).Format = "#,##0.00 ;#,##0.00-"
+            .DisplayLayout.Bands(0).Columns(KEY_BASEGROSS).Format = INV_VALUE_FORMAT
             .DisplayLayout.Bands(0).Columns(KEY_BASEGROSS).MinValue = 0
             .DisplayLayout.Bands(0).Columns(KEY_BASEGROSS).MaxValue = 10000000.0
 

@@ -420,9 +420,9 @@ Partial Public Class ManualInvoice
         ' The format puts a trailing space on positive numbers and a trailing minus on
         ' negative ones. For example, 1234.5 becomes "1,234.50 ", -1234.5 becomes "1,234.50-",
         ' and zero becomes "0.00 ".
-        txtNetTotal.Text = Format(0, "#,##0.00 ;#,##0.00-")
-        txtVATTotal.Text = Format(0, "#,##0.00 ;#,##0.00-")
-        txtInvTotal.Text = Format(0, "#,##0.00 ;#,##0.00-")
+        txtNetTotal.Text = Format(0, INV_VALUE_FORMAT)
+        txtVATTotal.Text = Format(0, INV_VALUE_FORMAT)
+        txtInvTotal.Text = Format(0, INV_VALUE_FORMAT)
 
         m_bChangesMade = False
 

@@ -162,7 +162,7 @@ Partial Public Class TradingInvoice
         Band.Columns(KEY_AMOUNT).CellAppearance.TextHAlign = HAlign.Right
         ' Positives carry a trailing space and negatives a trailing minus, so digits line up.
         ' For example, 1234.5 shows as "1,234.50 " and -1234.5 as "1,234.50-".
-        Band.Columns(KEY_AMOUNT).Format = "#,##0.00 ;#,##0.00-"
+        Band.Columns(KEY_AMOUNT).Format = INV_VALUE_FORMAT
         ' Amount entry is limited to 0 through 10,000,000.
         Band.Columns(KEY_AMOUNT).MinValue = 0
         Band.Columns(KEY_AMOUNT).MaxValue = 10000000.0

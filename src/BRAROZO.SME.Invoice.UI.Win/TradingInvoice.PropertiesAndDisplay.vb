@@ -452,8 +452,8 @@ Partial Public Class TradingInvoice
 
 
         ' set up format string for the display of the values' number formatting
-        oBand.Columns.Item("Goods").Format = "#,##0.00 ;#,##0.00-"
-        oBand.Columns.Item("VAT").Format = "#,##0.00 ;#,##0.00-"
+        oBand.Columns.Item("Goods").Format = INV_VALUE_FORMAT
+        oBand.Columns.Item("VAT").Format = INV_VALUE_FORMAT
         oBand.Columns.Item("VATRate").Format = "#,##0.00 ;#,##0.00-"
 
         ' Set up column headers

@@ -354,9 +354,9 @@ Partial Public Class TradingInvoice
         m_Invoice.TotalInvoice()
         ' Positives get a trailing space and negatives a trailing minus, so columns stay aligned.
         ' For example, 1234.5 shows as "1,234.50 " and -1234.5 as "1,234.50-".
-        txtNet.Text = Format(m_Invoice.BaseInvoiceNet, "#,##0.00 ;#,##0.00-")
-        txtVAT.Text = Format(m_Invoice.BaseVatTotal, "#,##0.00 ;#,##0.00-")
-        txtTotal.Text = Format(m_Invoice.BaseInvoiceTotal, "#,##0.00 ;#,##0.00-")
+        txtNet.Text = Format(m_Invoice.BaseInvoiceNet, INV_VALUE_FORMAT)
+        txtVAT.Text = Format(m_Invoice.BaseVatTotal, INV_VALUE_FORMAT)
+        txtTotal.Text = Format(m_Invoice.BaseInvoiceTotal, INV_VALUE_FORMAT)
     End Sub
 
 #End Region
