@@ -61,13 +61,13 @@ Partial Public Class ManualInvoice
             If Not IsNumeric(grdInvoice.ActiveCell.Text) Then
                 MsgBox("You have entered an invalid value. Please try again.", MsgBoxStyle.Information, "Invalid Value")
 
-            ElseIf (CDbl(grdInvoice.ActiveCell.Text) <= 0) Or (CDbl(grdInvoice.ActiveCell.Text) >= 10000000) Then
+            ElseIf (CDbl(grdInvoice.ActiveCell.Text) <= INV_MINVALUE) Or (CDbl(grdInvoice.ActiveCell.Text) >= INV_MAXVALUE) Then
 
                 Dim sMessage As New StringBuilder
                 sMessage.Append("Please enter a value between ")
-                sMessage.Append(0.ToString)
+                sMessage.Append(INV_MINVALUE.ToString)
                 sMessage.Append(" and ")
-                sMessage.Append(CDbl(10000000).ToString)
+                sMessage.Append(INV_MAXVALUE.ToString)
                 sMessage.Append(".")
 
                 MsgBox(sMessage.ToString, MsgBoxStyle.Information, "Invalid Value")

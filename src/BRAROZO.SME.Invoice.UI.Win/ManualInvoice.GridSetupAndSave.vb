@@ -135,16 +135,16 @@ Partial Public Class ManualInvoice
             .DisplayLayout.Bands(0).Columns(KEY_BASENET).Format = INV_VALUE_FORMAT
             ' Each amount cell accepts 0 to 10,000,000, so negative lines cannot be typed in.
             ' Credits depend on the invoice sub type, not on the sign.
-            .DisplayLayout.Bands(0).Columns(KEY_BASENET).MinValue = 0
-            .DisplayLayout.Bands(0).Columns(KEY_BASENET).MaxValue = 10000000.0
+            .DisplayLayout.Bands(0).Columns(KEY_BASENET).MinValue = INV_MINVALUE
+            .DisplayLayout.Bands(0).Columns(KEY_BASENET).MaxValue = INV_MAXVALUE
 
             .DisplayLayout.Bands(0).Columns(KEY_BASEVAT).Format = INV_VALUE_FORMAT
-            .DisplayLayout.Bands(0).Columns(KEY_BASEVAT).MinValue = 0
-            .DisplayLayout.Bands(0).Columns(KEY_BASEVAT).MaxValue = 10000000.0
+            .DisplayLayout.Bands(0).Columns(KEY_BASEVAT).MinValue = INV_MINVALUE
+            .DisplayLayout.Bands(0).Columns(KEY_BASEVAT).MaxValue = INV_MAXVALUE
 
             .DisplayLayout.Bands(0).Columns(KEY_BASEGROSS).Format = INV_VALUE_FORMAT
-            .DisplayLayout.Bands(0).Columns(KEY_BASEGROSS).MinValue = 0
-            .DisplayLayout.Bands(0).Columns(KEY_BASEGROSS).MaxValue = 10000000.0
+            .DisplayLayout.Bands(0).Columns(KEY_BASEGROSS).MinValue = INV_MINVALUE
+            .DisplayLayout.Bands(0).Columns(KEY_BASEGROSS).MaxValue = INV_MAXVALUE
 
             With .DisplayLayout.Bands(0)
 

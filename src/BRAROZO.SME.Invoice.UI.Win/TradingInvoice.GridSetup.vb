@@ -164,8 +164,8 @@ Partial Public Class TradingInvoice
         ' For example, 1234.5 shows as "1,234.50 " and -1234.5 as "1,234.50-".
         Band.Columns(KEY_AMOUNT).Format = INV_VALUE_FORMAT
         ' Amount entry is limited to 0 through 10,000,000.
-        Band.Columns(KEY_AMOUNT).MinValue = 0
-        Band.Columns(KEY_AMOUNT).MaxValue = 10000000.0
+        Band.Columns(KEY_AMOUNT).MinValue = INV_MINVALUE
+        Band.Columns(KEY_AMOUNT).MaxValue = INV_MAXVALUE
         Band = Nothing
 
         grdInvoice.DisplayLayout.Scrollbars = Scrollbars.Both
