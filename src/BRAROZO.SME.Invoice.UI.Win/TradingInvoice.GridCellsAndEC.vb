@@ -28,8 +28,8 @@ Partial Public Class TradingInvoice
         grd = CType(sender, UltraGrid)
 
         'Diaplay default to 2 Decimals Place.
-        e.Row.Cells(KEY_DPQTY).Value = 2
-        e.Row.Cells(KEY_DPPRICE).Value = 2
+        e.Row.Cells(KEY_DPQTY).Value = INV_DEFAULT_DPQTY
+        e.Row.Cells(KEY_DPPRICE).Value = INV_DEFAULT_DPPRICE
 
         If InvoiceFormat = eInvoiceFormat.invoiceTrading Then
             ' Trading rows need a cGoodsLineList data source, otherwise this cast throws. Stock,
