@@ -1131,7 +1131,7 @@ Partial Public Class InvoiceList
             currPeriod = g_AppIFin.CurrentPurchasePeriodID
         End If
 
-        SelectInvoices(1, currPeriod, 0, 0, Nothing, Nothing) '1 is the value of the enumarator for current selection
+        SelectInvoices(Invoice.DateRangeChoice.CurrentPeriod, currPeriod, 0, 0, Nothing, Nothing)
     End Sub
 
     ''' <summary>
