@@ -470,7 +470,7 @@ Partial Public Class ManualInvoice
 
         For Each Row As Infragistics.Win.UltraWinGrid.UltraGridRow In grdInvoice.Rows()
             For Each Cell As Infragistics.Win.UltraWinGrid.UltraGridCell In Row.Cells
-                If CBool(Cell.Column.Key = Me.KEY_DISPLAY_INDCODE) Then
+                If Cell.Column.Key = Me.KEY_DISPLAY_INDCODE Then
                     Cell.Value = indStr
                 End If
             Next

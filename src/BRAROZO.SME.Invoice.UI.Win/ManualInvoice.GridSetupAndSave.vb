@@ -57,7 +57,7 @@ Partial Public Class ManualInvoice
             'hide the columns not required in the managed view
             With Me.grdInvoice.DisplayLayout.Bands(0)
                 nColumnCount = .Columns.Count
-                For nColumnNumber = 0 To CInt(nColumnCount - 1)
+                For nColumnNumber = 0 To nColumnCount - 1
                     ' Keys are upper-cased before the Select Case, so the visible-column
                     ' constants below must be upper-case to match.
                     sColumnKey = UCase(.Columns.Item(nColumnNumber).Key)
