@@ -33,7 +33,7 @@ Partial Public Class ManualInvoice
         Dim nKeyPressCode As Integer
         Dim strNewVal As String
         Dim bKeySet As Boolean
-        Dim strDesiredCode As String
+        Dim strDisplayMember As String
 
         theGrid = sender
 
@@ -73,10 +73,10 @@ Partial Public Class ManualInvoice
                     Me.NomCodeDropDown1.SetDisplayMember("ANALYSISCODE")
                 End If
             ElseIf strColKey = KEY_VATCODE Then
-                strDesiredCode = Me.VATCodeDropDown1.ultraDropVAT.DisplayMember
+                strDisplayMember = Me.VATCodeDropDown1.ultraDropVAT.DisplayMember
                 ' Each press cycles through code, description and rate. Any other current
                 ' member is left unchanged.
-                Select Case strDesiredCode
+                Select Case strDisplayMember
                     Case "CODE"
                         Me.VATCodeDropDown1.SetDisplayMember("DESCRIPTION")
                     Case "DESCRIPTION"
