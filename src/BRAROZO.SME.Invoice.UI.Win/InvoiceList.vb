@@ -560,7 +560,7 @@ Partial Public Class InvoiceList
 
     Private Sub CancelInvoice()
         Dim CancelledInvoice As Object
-        Dim nSalesPeriod As Integer
+        Dim nCurrentPeriod As Integer
         Dim MsgBtnPressed As MsgBoxResult
         Dim sBatchRef As String
         Dim selectedInvoice As Object
@@ -576,25 +576,25 @@ Partial Public Class InvoiceList
                     Exit Sub
                 End If
 
-                Dim bTradingorService As Boolean
-                Dim bSalesPeriod As Boolean
+                Dim bSalesInvoice As Boolean
+                Dim bClosedPeriod As Boolean
                 ' The four sales types, opening balance sales included, are checked against
                 ' the current sales period; every other type is checked against the current
                 ' purchase period.
-                bTradingorService = m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).Type = BRAROZO.SME.InvoiceType.SalesTrading
-                bTradingorService = bTradingorService Or m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).Type = BRAROZO.SME.InvoiceType.SalesService
-                bTradingorService = bTradingorService Or m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).Type = BRAROZO.SME.InvoiceType.SalesManual
-                bTradingorService = bTradingorService Or m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).Type = BRAROZO.SME.InvoiceType.OpeningBalanceSales
+                bSalesInvoice = m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).Type = BRAROZO.SME.InvoiceType.SalesTrading
+                bSalesInvoice = bSalesInvoice Or m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).Type = BRAROZO.SME.InvoiceType.SalesService
+                bSalesInvoice = bSalesInvoice Or m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).Type = BRAROZO.SME.InvoiceType.SalesManual
+                bSalesInvoice = bSalesInvoice Or m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).Type = BRAROZO.SME.InvoiceType.OpeningBalanceSales
 
-                If bTradingorService Then
-                    nSalesPeriod = g_AppIFin.CurrentSalesPeriodID
+                If bSalesInvoice Then
+                    nCurrentPeriod = g_AppIFin.CurrentSalesPeriodID
                 Else
-                    nSalesPeriod = g_AppIFin.CurrentPurchasePeriodID
+                    nCurrentPeriod = g_AppIFin.CurrentPurchasePeriodID
                 End If
                 'Only invoices from the current sales/purchase periods can be cancelled
-                bSalesPeriod = m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).PeriodID <> 0
-                bSalesPeriod = bSalesPeriod And m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).PeriodID < nSalesPeriod
-                If bSalesPeriod Then
+                bClosedPeriod = m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).PeriodID <> 0
+                bClosedPeriod = bClosedPeriod And m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).PeriodID < nCurrentPeriod
+                If bClosedPeriod Then
                     MessageBox.Show("An invoice from a closed period cannot be cancelled.", "Closed Period", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Exit Sub
                 End If
@@ -818,22 +818,22 @@ Partial Public Class InvoiceList
 
                     ' An invoice with any non-zero BasePaid cannot be modified.
                     If (m_InvoiceList).Item(Me.grdInvoiceList.ActiveRow.ListIndex).BasePaid = 0 Then
-                        Dim bTradingorService As Boolean
-                        Dim bSalesPeriod As Boolean
-                        bTradingorService = m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).Type = BRAROZO.SME.InvoiceType.SalesTrading
-                        bTradingorService = bTradingorService Or m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).Type = BRAROZO.SME.InvoiceType.SalesService
-                        bTradingorService = bTradingorService Or m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).Type = BRAROZO.SME.InvoiceType.SalesManual
-                        bTradingorService = bTradingorService Or m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).Type = BRAROZO.SME.InvoiceType.OpeningBalanceSales
+                        Dim bSalesInvoice As Boolean
+                        Dim bClosedPeriod As Boolean
+                        bSalesInvoice = m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).Type = BRAROZO.SME.InvoiceType.SalesTrading
+                        bSalesInvoice = bSalesInvoice Or m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).Type = BRAROZO.SME.InvoiceType.SalesService
+                        bSalesInvoice = bSalesInvoice Or m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).Type = BRAROZO.SME.InvoiceType.SalesManual
+                        bSalesInvoice = bSalesInvoice Or m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).Type = BRAROZO.SME.InvoiceType.OpeningBalanceSales
 
-                        If bTradingorService Then
+                        If bSalesInvoice Then
                             nPeriodId = g_AppIFin.CurrentSalesPeriodID
                         Else
                             nPeriodId = g_AppIFin.CurrentPurchasePeriodID
                         End If
 
                         'Only invoices from the current sales/purchase periods can be modified
-                        bSalesPeriod = m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).PeriodID < nPeriodId
-                        If bSalesPeriod Then
+                        bClosedPeriod = m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).PeriodID < nPeriodId
+                        If bClosedPeriod Then
                             MessageBox.Show("An invoice from a closed period cannot be modified.", "Closed Period", MessageBoxButtons.OK, MessageBoxIcon.Error)
                             Exit Sub
                         End If
@@ -1139,16 +1139,16 @@ Partial Public Class InvoiceList
     ''' </summary>
     Private Function IsInvoiceListGrouped() As Boolean
         Dim index As Integer
-        Dim break As Boolean
+        Dim bGrouped As Boolean
         For index = 0 To Me.grdInvoiceList.DisplayLayout.Bands(0).Columns.Count - 1
             If Me.grdInvoiceList.DisplayLayout.Bands(0).Columns(index).IsGroupByColumn = True Then
                 'If the user decides to not reset the grouping
                 ' the export to Excel feature cannot be executed
-                break = True
+                bGrouped = True
                 Exit For
             End If
         Next
-        Return break
+        Return bGrouped
     End Function
 
 #End Region
