@@ -424,19 +424,19 @@ Partial Public Class ManualInvoice
         Dim grdCols As Integer = 0
         Dim i As Integer = 0
         Dim colname As String
-        Dim bandIsEC As Infragistics.Win.UltraWinGrid.UltraGridBand = grdInvoice.DisplayLayout.Bands(0)
-        grdCols = bandIsEC.Columns.Count
+        Dim oBand As Infragistics.Win.UltraWinGrid.UltraGridBand = grdInvoice.DisplayLayout.Bands(0)
+        grdCols = oBand.Columns.Count
 
         For i = 0 To grdCols - 1
-            colname = UCase(bandIsEC.Columns(i).Key)
+            colname = UCase(oBand.Columns(i).Key)
 
             If colname = Me.KEY_DISPLAY_INDCODE Then
-                bandIsEC.Columns(i).Hidden = Not visible
+                oBand.Columns(i).Hidden = Not visible
             End If
 
         Next
 
-        bandIsEC = Nothing
+        oBand = Nothing
 
     End Function
 
