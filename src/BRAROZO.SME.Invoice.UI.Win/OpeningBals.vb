@@ -294,65 +294,65 @@ Public Class OpeningBals
     ''' only when a record exists for the editor's ContactID.
     ''' </summary>
     Private Function RefreshContacts()
-        Dim cContact As cCustomer, cContactList As cCustomerList
+        Dim oCustomer As cCustomer, oCustomerList As cCustomerList
         Dim oExplorerGroups As ExplorerGroups
-        Dim cContact2 As cCustomer
+        Dim oListCustomer As cCustomer
         oExplorerGroups = New ExplorerGroups
-        cContact = New cCustomer(Me.ConnectString)
+        oCustomer = New cCustomer(Me.ConnectString)
 
         ' if on contact entry screen then fire events to refresh both treeview and listview
         If Not m_oForms Is Nothing Then
             If m_oForms.m_CurrentCategory = oExplorerGroups.Customers Then
-                m_Events.FireRefreshContactsListView(cContact)
+                m_Events.FireRefreshContactsListView(oCustomer)
             End If
         End If
 
-        cContact = New cCustomer(ConnectString)
-        cContactList = New cCustomerList
+        oCustomer = New cCustomer(ConnectString)
+        oCustomerList = New cCustomerList
 
         ' Now update the contact screen
         If Not m_SalesBals Is Nothing Then
             If Not m_SalesBals.ContactAccounts1 Is Nothing Then
                 ' Loads the contact selected in the editor; Count is zero when that ID has no
                 ' record, and then nothing is fired.
-                cContactList.Populate(ConnectString, m_SalesBals.ContactAccounts1.ContactID)
-                If cContactList.Count > 0 Then
-                    cContact2 = cContactList.Item(0)
+                oCustomerList.Populate(ConnectString, m_SalesBals.ContactAccounts1.ContactID)
+                If oCustomerList.Count > 0 Then
+                    oListCustomer = oCustomerList.Item(0)
                     ' Marked as unchanged before being sent to the contact screen.
-                    cContact2.HasChanged = False
+                    oListCustomer.HasChanged = False
                     ' update the contact screen with invoice details
-                    If Not cContact2 Is Nothing Then
-                        m_Events.FireRefreshContactScreen(cContact2)
+                    If Not oListCustomer Is Nothing Then
+                        m_Events.FireRefreshContactScreen(oListCustomer)
                     End If
                 End If
             End If
         End If
 
-        Dim cContact_obj As cSupplier = New cSupplier(ConnectString)
+        Dim oSupplier As cSupplier = New cSupplier(ConnectString)
 
         ' if on contact entry screen then fire events to refresh both treeview and listview
         If Not m_oForms Is Nothing Then
             If m_oForms.m_CurrentCategory = oExplorerGroups.Suppliers Then
-                m_Events.FireRefreshContactsListView(cContact_obj)
+                m_Events.FireRefreshContactsListView(oSupplier)
             End If
         End If
 
-        cContact_obj = New cSupplier(ConnectString)
-        Dim cContactList_obj As cSupplierList = New cSupplierList
+        oSupplier = New cSupplier(ConnectString)
+        Dim oSupplierList As cSupplierList = New cSupplierList
 
         ' Now update the contact screen
         If Not m_PurchaseBals Is Nothing Then
             If Not m_PurchaseBals.ContactAccounts1 Is Nothing Then
                 ' Same pattern as the customer block, using the supplier list for the purchase
                 ' editor's contact.
-                cContactList_obj.Populate(ConnectString, _
+                oSupplierList.Populate(ConnectString, _
                                             m_PurchaseBals.ContactAccounts1.ContactID)
-                If cContactList_obj.Count > 0 Then
-                    cContact_obj = cContactList_obj.Item(0)
-                    cContact_obj.HasChanged = False
+                If oSupplierList.Count > 0 Then
+                    oSupplier = oSupplierList.Item(0)
+                    oSupplier.HasChanged = False
                     ' update the contact screen with invoice details
-                    If Not cContact_obj Is Nothing Then
-                        m_Events.FireRefreshContactScreen(cContact_obj)
+                    If Not oSupplier Is Nothing Then
+                        m_Events.FireRefreshContactScreen(oSupplier)
                     End If
                 End If
             End If
