@@ -245,30 +245,30 @@ Module Invoicing
     Friend Sub LoadInvLineDetails(ByVal Invoice As Object, ByVal bLoadBinDetails As Boolean)
         'Load all attributes of the list that the SME doesn't populate for us
         '-----------------------------------------------------------------------------
-        Dim v As Object
+        Dim oLine As Object
         Dim oServiceInvoice As BRAROZO.SME.Invoice.cServiceInvoice
-        Dim oTradingservInvoice As BRAROZO.SME.Invoice.cTradingInvoice
+        Dim oTradingInvoice As BRAROZO.SME.Invoice.cTradingInvoice
 
-        oTradingservInvoice = New BRAROZO.SME.Invoice.cTradingInvoice(g_AppIFin.ConnectionBroker)
+        oTradingInvoice = New BRAROZO.SME.Invoice.cTradingInvoice(g_AppIFin.ConnectionBroker)
         oServiceInvoice = New BRAROZO.SME.Invoice.cServiceInvoice(g_AppIFin.ConnectionBroker)
 
-        For Each v In Invoice.Lines
+        For Each oLine In Invoice.Lines
             ' Each line must already hold NominalAccount and VATCode objects carrying at least
             ' their ID and code. These are swapped for the full records from the engine.
-            v.NominalAccount = g_AppIFin.GetNominalAccount(v.NominalAccount.AccountID)
-            v.VATCode = g_AppIFin.GetVatCode(v.VATCode.Code)
+            oLine.NominalAccount = g_AppIFin.GetNominalAccount(oLine.NominalAccount.AccountID)
+            oLine.VATCode = g_AppIFin.GetVatCode(oLine.VATCode.Code)
 
             ' The comparison uses exact types, so a subclass of either invoice class gets no
             ' back-reference. The two instances exist only to supply those types.
-            If Invoice.GetType Is oTradingservInvoice.GetType Or Invoice.GetType Is oServiceInvoice.GetType Then
-                v.Invoice = Invoice
+            If Invoice.GetType Is oTradingInvoice.GetType Or Invoice.GetType Is oServiceInvoice.GetType Then
+                oLine.Invoice = Invoice
             End If
 
             If bLoadBinDetails = True Then
                 'Need to also load the bin for each of the lines
-                v.Bin = g_AppIFin.GetBin(v.Bin.BinID)
+                oLine.Bin = g_AppIFin.GetBin(oLine.Bin.BinID)
             End If
-        Next v
+        Next oLine
     End Sub
 
     ''' -----------------------------------------------------------------------------
@@ -367,9 +367,9 @@ Module Invoicing
 
     ''' -----------------------------------------------------------------------------
     ''' Function:   RefreshLists 
-    ''' <param name="m_Invoice"></param>
-    ''' <param name="m_oForms"></param>
-    Friend Sub RefreshLists(ByVal m_Invoice As Object, ByVal m_oForms As BRAROZO.SME.Financials.Win.WinManager.finWindowsManager)
+    ''' <param name="Invoice"></param>
+    ''' <param name="oForms"></param>
+    Friend Sub RefreshLists(ByVal Invoice As Object, ByVal oForms As BRAROZO.SME.Financials.Win.WinManager.finWindowsManager)
         '-----------------------------------------------------------------------------
         Dim contGroups As New ExplorerGroups
         Dim oCust As cCustomer
@@ -380,39 +380,39 @@ Module Invoicing
 
         ' A contact is treated as a customer by its flag or by its exact type. A contact that
         ' is both customer and supplier can refresh both lists.
-        If (m_Invoice.Contact.IsCustomer) Or ((m_Invoice.Contact).GetType Is GetType(BRAROZO.SME.Contact.cCustomer)) Then
+        If (Invoice.Contact.IsCustomer) Or ((Invoice.Contact).GetType Is GetType(BRAROZO.SME.Contact.cCustomer)) Then
             ' The cached entry is replaced only while the explorer is showing the matching
             ' category.
-            If (m_oForms.m_CurrentCategory = contGroups.Customers) Then
+            If (oForms.m_CurrentCategory = contGroups.Customers) Then
                 oCust = New BRAROZO.SME.Contact.cCustomer(g_AppIFin.ConnectionBroker)
                 ' The position is found by the contact's code, then the record is reloaded by
                 ' ContactID and stored back at that same position.
-                index = g_AppIFin.CustomerMasterList.IndexOf(g_AppIFin.CustomerMasterList.Item(m_Invoice.Contact.Code))
-                oCust.ContactID = CInt(m_Invoice.Contact.ContactID)
+                index = g_AppIFin.CustomerMasterList.IndexOf(g_AppIFin.CustomerMasterList.Item(Invoice.Contact.Code))
+                oCust.ContactID = CInt(Invoice.Contact.ContactID)
 
                 oCust.Refresh()
                 g_AppIFin.CustomerMasterList.Item(index) = oCust
 
             End If
         End If
-        If (m_Invoice.Contact.IsSupplier) Or ((m_Invoice.Contact).GetType Is GetType(BRAROZO.SME.Contact.cSupplier)) Then
-            If m_oForms.m_CurrentCategory = contGroups.Suppliers Then
+        If (Invoice.Contact.IsSupplier) Or ((Invoice.Contact).GetType Is GetType(BRAROZO.SME.Contact.cSupplier)) Then
+            If oForms.m_CurrentCategory = contGroups.Suppliers Then
                 oSupp = New BRAROZO.SME.Contact.cSupplier(g_AppIFin.ConnectionBroker)
-                index = g_AppIFin.SupplierMasterList.IndexOf(g_AppIFin.SupplierMasterList.Item(m_Invoice.Contact.Code))
-                oSupp.ContactID = CInt(m_Invoice.Contact.ContactID)
+                index = g_AppIFin.SupplierMasterList.IndexOf(g_AppIFin.SupplierMasterList.Item(Invoice.Contact.Code))
+                oSupp.ContactID = CInt(Invoice.Contact.ContactID)
 
                 oSupp.Refresh()
                 g_AppIFin.SupplierMasterList.Item(index) = oSupp
             End If
         End If
 
-        If (m_Invoice.Contact.IsBank) Then
+        If (Invoice.Contact.IsBank) Then
             ' Bank records are refreshed when the explorer shows banks or when the contact is
             ' a cBank, but only if IsBank is set.
-            If m_oForms.m_CurrentCategory = contGroups.Banks Or m_Invoice.Contact.GetType Is GetType(BRAROZO.SME.Contact.cBank) Then ' the bank name can be changed from anywhere ..
+            If oForms.m_CurrentCategory = contGroups.Banks Or Invoice.Contact.GetType Is GetType(BRAROZO.SME.Contact.cBank) Then ' the bank name can be changed from anywhere ..
                 oBank = New BRAROZO.SME.Contact.cBank(g_AppIFin.ConnectionBroker)
-                indexBank = g_AppIFin.BankMasterList.IndexOf(g_AppIFin.BankMasterList.Item(m_Invoice.Contact.Code))
-                oBank.ContactID = CInt(m_Invoice.Contact.ContactID)
+                indexBank = g_AppIFin.BankMasterList.IndexOf(g_AppIFin.BankMasterList.Item(Invoice.Contact.Code))
+                oBank.ContactID = CInt(Invoice.Contact.ContactID)
                 oBank.Refresh()
                 g_AppIFin.BankMasterList.Item(indexBank) = oBank
             End If
