@@ -23,7 +23,7 @@ Partial Public Class TradingInvoice
     ''' </summary>
     Private Sub grdInvoice_InitializeRow(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinGrid.InitializeRowEventArgs) Handles grdInvoice.InitializeRow
         Dim grd As UltraGrid
-        Dim StockCode As String
+        Dim sCellValue As String
 
         grd = CType(sender, UltraGrid)
 
@@ -34,42 +34,42 @@ Partial Public Class TradingInvoice
         If InvoiceFormat = eInvoiceFormat.invoiceTrading Then
             ' Trading rows need a cGoodsLineList data source, otherwise this cast throws. Stock,
             ' Bin, NominalAccount, VATCode and Units are read without a Nothing check.
-            StockCode = CStr(CType(CType(grd.DataSource, cGoodsLineList)(e.Row.Index), cGoodsLine).Stock.Code)
-            e.Row.Cells(KEY_STOCKCODE).Value = StockCode
+            sCellValue = CStr(CType(CType(grd.DataSource, cGoodsLineList)(e.Row.Index), cGoodsLine).Stock.Code)
+            e.Row.Cells(KEY_STOCKCODE).Value = sCellValue
 
-            StockCode = CStr(CType(CType(grd.DataSource, cGoodsLineList)(e.Row.Index), cGoodsLine).Description)
-            e.Row.Cells(KEY_STOCKDESC).Value = StockCode
+            sCellValue = CStr(CType(CType(grd.DataSource, cGoodsLineList)(e.Row.Index), cGoodsLine).Description)
+            e.Row.Cells(KEY_STOCKDESC).Value = sCellValue
 
-            StockCode = CStr(CType(CType(grd.DataSource, cGoodsLineList)(e.Row.Index), cGoodsLine).Bin.Description)
-            e.Row.Cells(KEY_BINDESC).Value = StockCode
+            sCellValue = CStr(CType(CType(grd.DataSource, cGoodsLineList)(e.Row.Index), cGoodsLine).Bin.Description)
+            e.Row.Cells(KEY_BINDESC).Value = sCellValue
 
-            StockCode = CStr(CType(CType(grd.DataSource, cGoodsLineList)(e.Row.Index), cTransactionLine).NominalAccount.AnalysisCode)
-            e.Row.Cells(KEY_NOMCODE).Value = StockCode
+            sCellValue = CStr(CType(CType(grd.DataSource, cGoodsLineList)(e.Row.Index), cTransactionLine).NominalAccount.AnalysisCode)
+            e.Row.Cells(KEY_NOMCODE).Value = sCellValue
 
-            StockCode = CStr(CType(CType(grd.DataSource, cGoodsLineList)(e.Row.Index), cTransactionLine).VATCode.Code)
-            e.Row.Cells(KEY_VATCODE).Value = StockCode
+            sCellValue = CStr(CType(CType(grd.DataSource, cGoodsLineList)(e.Row.Index), cTransactionLine).VATCode.Code)
+            e.Row.Cells(KEY_VATCODE).Value = sCellValue
 
-            StockCode = CStr(CType(CType(grd.DataSource, cGoodsLineList)(e.Row.Index), cGoodsLine).Units.Unit)
-            e.Row.Cells(KEY_UNITCODE).Value = StockCode
+            sCellValue = CStr(CType(CType(grd.DataSource, cGoodsLineList)(e.Row.Index), cGoodsLine).Units.Unit)
+            e.Row.Cells(KEY_UNITCODE).Value = sCellValue
         Else
             ' Service rows need a cServiceLineList data source. Only Bin is checked for Nothing.
-            StockCode = CStr(CType(CType(grd.DataSource, cServiceLineList)(e.Row.Index), cServiceLine).Stock.Code)
-            e.Row.Cells(KEY_STOCKCODE).Value = StockCode
+            sCellValue = CStr(CType(CType(grd.DataSource, cServiceLineList)(e.Row.Index), cServiceLine).Stock.Code)
+            e.Row.Cells(KEY_STOCKCODE).Value = sCellValue
 
-            StockCode = CStr(CType(CType(grd.DataSource, cServiceLineList)(e.Row.Index), cServiceLine).Stock.Description)
-            e.Row.Cells(KEY_STOCKDESC).Value = StockCode
+            sCellValue = CStr(CType(CType(grd.DataSource, cServiceLineList)(e.Row.Index), cServiceLine).Stock.Description)
+            e.Row.Cells(KEY_STOCKDESC).Value = sCellValue
 
             'For service lines, only set the stock bin if it exists. Otherwise, leave it alone.
             If (Not CType(CType(grd.DataSource, cServiceLineList)(e.Row.Index), cServiceLine).Bin Is Nothing) Then
-                StockCode = CType(CType(grd.DataSource, cServiceLineList)(e.Row.Index), cServiceLine).Bin.Description
-                e.Row.Cells(KEY_BINDESC).Value = StockCode
+                sCellValue = CType(CType(grd.DataSource, cServiceLineList)(e.Row.Index), cServiceLine).Bin.Description
+                e.Row.Cells(KEY_BINDESC).Value = sCellValue
             End If
 
-            StockCode = CStr(CType(CType(grd.DataSource, cServiceLineList)(e.Row.Index), cTransactionLine).NominalAccount.AnalysisCode)
-            e.Row.Cells(KEY_NOMCODE).Value = StockCode
+            sCellValue = CStr(CType(CType(grd.DataSource, cServiceLineList)(e.Row.Index), cTransactionLine).NominalAccount.AnalysisCode)
+            e.Row.Cells(KEY_NOMCODE).Value = sCellValue
 
-            StockCode = CStr(CType(CType(grd.DataSource, cServiceLineList)(e.Row.Index), cTransactionLine).VATCode.Code)
-            e.Row.Cells(KEY_VATCODE).Value = StockCode
+            sCellValue = CStr(CType(CType(grd.DataSource, cServiceLineList)(e.Row.Index), cTransactionLine).VATCode.Code)
+            e.Row.Cells(KEY_VATCODE).Value = sCellValue
         End If
 
         'Allow users to add invoice line with no Stock code.

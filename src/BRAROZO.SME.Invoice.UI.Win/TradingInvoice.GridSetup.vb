@@ -275,21 +275,21 @@ Partial Public Class TradingInvoice
     End Sub
 
     Private Sub SetInvoiceTypeCombo()
-        Dim aValue
+        Dim invSubType
 
-        aValue = m_Invoice.SubType
+        invSubType = m_Invoice.SubType
 
-        If aValue = InvoiceSubType.Credit Then
+        If invSubType = InvoiceSubType.Credit Then
             ' Row indices follow the combo's row order: 0 Invoice, 1 Receipt, 2 Credit, 3
             ' Recurring, 4 ProForma. Any other subtype leaves the selection as it was.
             Me.InvoiceTypeCombo.cmbInvType.SelectedRow = Me.InvoiceTypeCombo.cmbInvType.Rows(2) 'CreditNote
-        ElseIf aValue = InvoiceSubType.Recurring Then
+        ElseIf invSubType = InvoiceSubType.Recurring Then
             Me.InvoiceTypeCombo.cmbInvType.SelectedRow = Me.InvoiceTypeCombo.cmbInvType.Rows(3)
-        ElseIf aValue = InvoiceSubType.Invoice Then
+        ElseIf invSubType = InvoiceSubType.Invoice Then
             Me.InvoiceTypeCombo.cmbInvType.SelectedRow = Me.InvoiceTypeCombo.cmbInvType.Rows(0) 'Invoice
-        ElseIf aValue = InvoiceSubType.Pro_forma Then
+        ElseIf invSubType = InvoiceSubType.Pro_forma Then
             Me.InvoiceTypeCombo.cmbInvType.SelectedRow = Me.InvoiceTypeCombo.cmbInvType.Rows(4) 'ProForma
-        ElseIf aValue = InvoiceSubType.Receipt Then
+        ElseIf invSubType = InvoiceSubType.Receipt Then
             Me.InvoiceTypeCombo.cmbInvType.SelectedRow = Me.InvoiceTypeCombo.cmbInvType.Rows(1) 'Receipt
         End If
     End Sub
@@ -297,7 +297,7 @@ Partial Public Class TradingInvoice
     Private Sub populateBinList(ByVal stock As cStock)
         Dim oBinList As New cBinList
         Dim oBin As New cBin
-        Dim tmp
+        Dim oLine
         Dim oStockLevel As New cStockLevel
         Dim stockLevels As New cStockLevelList
 
@@ -318,15 +318,15 @@ Partial Public Class TradingInvoice
             oStockLevel = stockLevels(0)
             'update the current bin(this one will be the blank one)
             If InvoiceFormat = eInvoiceFormat.invoiceTrading Then
-                tmp = New cGoodsLine
+                oLine = New cGoodsLine
             Else
-                tmp = New cServiceLine
+                oLine = New cServiceLine
             End If
             ' Needs an active grid row. ListIndex is that row's position in m_Invoice.Lines,
             ' so the line is read and written back at the same index.
-            tmp = m_Invoice.Lines.Item(Me.grdInvoice.ActiveRow.ListIndex)
-            tmp.Bin = oStockLevel.Bin
-            m_Invoice.Lines(Me.grdInvoice.ActiveRow.ListIndex) = tmp
+            oLine = m_Invoice.Lines.Item(Me.grdInvoice.ActiveRow.ListIndex)
+            oLine.Bin = oStockLevel.Bin
+            m_Invoice.Lines(Me.grdInvoice.ActiveRow.ListIndex) = oLine
         End If
 
         'update the bin dropdown

@@ -196,13 +196,13 @@ Partial Public Class TradingInvoice
                 If g_AppIFin.LookupCodes.Counters.InvoiceNo = 0 Then
                     'If there are no invoices then enable the text box for selecting the user input
                     txtInvoiceNo.Enabled = True
-                    Dim sii As New StartingInvoiceNumber
+                    Dim startNumberDialog As New StartingInvoiceNumber
                     ' The dialog starts at 1. Writing its result into txtInvoiceNo raises
                     ' TextChanged, which sets m_nInvoiceNo.
-                    sii.StartInvoiceNumber.Text = "1"
-                    sii.ShowDialog(Me)
-                    Me.txtInvoiceNo.Text = sii.StartingInvNumber
-                    sii.Dispose()
+                    startNumberDialog.StartInvoiceNumber.Text = "1"
+                    startNumberDialog.ShowDialog(Me)
+                    Me.txtInvoiceNo.Text = startNumberDialog.StartingInvNumber
+                    startNumberDialog.Dispose()
                     txtInvoiceNo.Focus()
                 Else
                     txtInvoiceNo.Enabled = False

@@ -364,7 +364,7 @@ Partial Public Class TradingInvoice
 #Region " SetAsActiveWindow"
 
     Private Sub SetAsActiveWindow(ByVal ActiveForm As Form)
-        Dim c As New CommonInvoiceFuncs(g_AppIFin, Me.ParentForm)
+        Dim oFuncs As New CommonInvoiceFuncs(g_AppIFin, Me.ParentForm)
 
         If ActiveForm Is Me.ParentForm Then
 
@@ -372,12 +372,12 @@ Partial Public Class TradingInvoice
             ' here, which keeps this screen's set even if another screen reloads the shared
             ' fields.
             If bLocalToolbarCreated = False Then
-                c.LoadGoodsOrServiceInvoiceToolbar(Toolbar, ToolbarManager, Mode)
+                oFuncs.LoadGoodsOrServiceInvoiceToolbar(Toolbar, ToolbarManager, Mode)
                 gToolsToInsertColl = CommonInvoiceFuncs.gToolsToInsertColl
                 gNewPopupButtonsColl = CommonInvoiceFuncs.gNewPopupButtonsColl
                 bLocalToolbarCreated = True
             Else
-                c.CreateSpecificToolbar(gToolsToInsertColl, Nothing, gNewPopupButtonsColl, Toolbar, ToolbarManager)
+                oFuncs.CreateSpecificToolbar(gToolsToInsertColl, Nothing, gNewPopupButtonsColl, Toolbar, ToolbarManager)
             End If
         End If
     End Sub

@@ -34,26 +34,26 @@ Partial Public Class TradingInvoice
 #Region "Product Code Logic"
 
     Private Sub DisplayStockItem()
-        Dim NewLine As Object
+        Dim oLine As Object
         Dim UnitCode As New cStockUnit
 
         If _
             Me.InvoiceFormat = eInvoiceFormat.invoiceService _
             Then
-            NewLine = _
+            oLine = _
                 New cServiceLine(g_AppIFin.ConnectionBroker, _
                     VatLedger.Sales)
 
         Else
-            NewLine = _
+            oLine = _
                 New cGoodsLine(g_AppIFin.ConnectionBroker, _
                     VatLedger.Sales)
         End If
         ' The line being edited is the invoice's existing line at the active grid row's index.
         ' Grid rows and Lines must stay in the same order.
-        NewLine = m_Invoice.Lines.Item(Me.grdInvoice.ActiveRow.Index)
+        oLine = m_Invoice.Lines.Item(Me.grdInvoice.ActiveRow.Index)
 
-        With NewLine
+        With oLine
             .Price = m_itemSelected.SalePrice
             ' Only trading lines reset quantity to 1. Service lines keep their quantity.
             If Me.InvoiceFormat = eInvoiceFormat.invoiceTrading Then
@@ -74,7 +74,7 @@ Partial Public Class TradingInvoice
             ' have a nominal code that doesn't exist yet in the nominal codes table.  Due to this,
             ' the combo box won't let you select anything and you cannot populate it manually.
             ' Best bet is to default to sales revenue.
-            If NewLine.NominalAccount Is Nothing Then
+            If oLine.NominalAccount Is Nothing Then
                 ' A blank account stands in for a missing one, so the AccountID checks below
                 ' never meet Nothing.
                 Dim defaultnom As New cNominalAccount(g_AppIFin.ConnectionBroker)
@@ -139,11 +139,11 @@ Partial Public Class TradingInvoice
             .BaseGross = .BaseNet + .BaseVAT
         End With
         ' Stores the updated line before the grid and totals read from it.
-        m_Invoice.Lines.Item(Me.grdInvoice.ActiveRow.Index) = NewLine
+        m_Invoice.Lines.Item(Me.grdInvoice.ActiveRow.Index) = oLine
 
         Me.grdInvoice.ActiveRow.Cells(Me.KEY_STOCKCODE).Value = m_itemSelected.Code
         Me.grdInvoice.ActiveRow.Cells(Me.KEY_STOCKDESC).Value = m_itemSelected.Description
-        Me.grdInvoice.ActiveRow.Cells(Me.KEY_BINDESC).Value = NewLine.Bin.Description
+        Me.grdInvoice.ActiveRow.Cells(Me.KEY_BINDESC).Value = oLine.Bin.Description
         If Me.InvoiceFormat = eInvoiceFormat.invoiceTrading Then
             ' A unit code of 0 is shown as "Each". This sets the unit on the selected stock
             ' item itself.
@@ -156,8 +156,8 @@ Partial Public Class TradingInvoice
             Me.grdInvoice.ActiveRow.Cells(Me.KEY_UNITCODE).Value = m_itemSelected.UnitCode.Unit
         End If
 
-        Me.grdInvoice.ActiveRow.Cells(Me.KEY_NOMCODE).Value = NewLine.NominalAccount.AnalysisCode
-        Me.grdInvoice.ActiveRow.Cells(Me.KEY_VATCODE).Value = NewLine.VatCode.Code
+        Me.grdInvoice.ActiveRow.Cells(Me.KEY_NOMCODE).Value = oLine.NominalAccount.AnalysisCode
+        Me.grdInvoice.ActiveRow.Cells(Me.KEY_VATCODE).Value = oLine.VatCode.Code
 
         ' Items with StockID -1 take their DP quantity and price from the stock_discontinued
         ' defaults instead of from the item.
