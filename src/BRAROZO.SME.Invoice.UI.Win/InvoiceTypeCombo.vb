@@ -175,11 +175,11 @@ Public Class InvoiceTypeCombo
     ''' match is made against the whole list, including rows hidden by filters.
     ''' </summary>
     Private Sub cmbInvType_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles cmbInvType.Validating
-        Dim temp As String = cmbInvType.Text.Trim
+        Dim typedText As String = cmbInvType.Text.Trim
         Dim exists As Boolean = False
 
         For Each s As String In invType
-            If s.Trim = temp Then
+            If s.Trim = typedText Then
                 exists = True
             End If
         Next
