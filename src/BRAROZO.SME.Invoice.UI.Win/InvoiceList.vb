@@ -1354,8 +1354,8 @@ Partial Public Class InvoiceList
 
     Private Sub PreviewInvoiceListReport()
         If Not Me.AppEngine Is Nothing Then
-            Dim RptType As Reports.UI.Win.ReportViewer
-            RptType = New Reports.UI.Win.ReportViewer
+            Dim rptViewer As Reports.UI.Win.ReportViewer
+            rptViewer = New Reports.UI.Win.ReportViewer
 
             ' The windows manager is created here from the MDI parent when it has not been set
             ' or made yet.
@@ -1363,17 +1363,17 @@ Partial Public Class InvoiceList
                 m_oForms = New BRAROZO.SME.Financials.Win.WinManager.finWindowsManager(m_MDIParent)
             End If
 
-            RptType.nReportType = ReportViewer.eReportType.InvoiceListDetailed
-            RptType.setAppEngine = Me.AppEngine
+            rptViewer.nReportType = ReportViewer.eReportType.InvoiceListDetailed
+            rptViewer.setAppEngine = Me.AppEngine
 
-            RptType.Dock = DockStyle.Fill
-            RptType.WindowsManager = m_oForms
+            rptViewer.Dock = DockStyle.Fill
+            rptViewer.WindowsManager = m_oForms
 
             ' The report is built from the grid's current contents.
-            RptType.ReportDataSet = GetDataSet(Me.grdInvoiceList)
+            rptViewer.ReportDataSet = GetDataSet(Me.grdInvoiceList)
 
 
-            m_oForms.CreateForm(RptType, "Generic", "Invoice List Report", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", BRAROZO.SME.DuplicateFormTypes.NoDuplicates)
+            m_oForms.CreateForm(rptViewer, "Generic", "Invoice List Report", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", BRAROZO.SME.DuplicateFormTypes.NoDuplicates)
         End If
 
     End Sub
@@ -1381,25 +1381,25 @@ Partial Public Class InvoiceList
     Friend WithEvents CrystalReportViewer As New CrystalDecisions.Windows.Forms.CrystalReportViewer
     Private Sub PrintInvoiceListReport()
         Dim oReportDocument As CRReports.ReportDocument
-        Dim RptType As ReportViewer
+        Dim rptViewer As ReportViewer
 
         oReportDocument = New CRReports.ReportDocument
-        RptType = New ReportViewer
+        rptViewer = New ReportViewer
         If m_oForms Is Nothing Then
             m_oForms = New BRAROZO.SME.Financials.Win.WinManager.finWindowsManager(Me.MDIParent)
         End If
 
-        RptType.nReportType = ReportViewer.eReportType.InvoiceListDetailed
-        RptType.setAppEngine = Me.AppEngine
+        rptViewer.nReportType = ReportViewer.eReportType.InvoiceListDetailed
+        rptViewer.setAppEngine = Me.AppEngine
 
-        RptType.Dock = DockStyle.Fill
-        RptType.WindowsManager = m_oForms
+        rptViewer.Dock = DockStyle.Fill
+        rptViewer.WindowsManager = m_oForms
 
-        RptType.ReportDataSet = GetDataSet(Me.grdInvoiceList)
-        RptType.oReport = oReportDocument
+        rptViewer.ReportDataSet = GetDataSet(Me.grdInvoiceList)
+        rptViewer.oReport = oReportDocument
         Try
-            If RptType.OpenReport() = True Then
-                RptType.ReportConnect()
+            If rptViewer.OpenReport() = True Then
+                rptViewer.ReportConnect()
                 Me.CrystalReportViewer.ReportSource = oReportDocument
                 ' One copy, collated, with start and end page 0, which Crystal treats as all pages.
                 ' This runs only when the report opened.
