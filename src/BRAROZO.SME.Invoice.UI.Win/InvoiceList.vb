@@ -379,10 +379,10 @@ Partial Public Class InvoiceList
             ' A positive value gets a trailing space and a negative one a trailing minus, so
             ' digits line up. For example, 1234.5 shows as "1,234.50 " and -1234.5 as
             ' "1,234.50-".
-            .Columns(KEY_BaseInvoiceNet).Format = "#,##0.00 ;#,##0.00-"
-            .Columns(KEY_BaseVATTotal).Format = "#,##0.00 ;#,##0.00-"
-            .Columns(KEY_BaseInvoiceTotal).Format = "#,##0.00 ;#,##0.00-"
-            .Columns(KEY_BasePaid).Format = "#,##0.00 ;#,##0.00-"
+            .Columns(KEY_BaseInvoiceNet).Format = INV_VALUE_FORMAT
+            .Columns(KEY_BaseVATTotal).Format = INV_VALUE_FORMAT
+            .Columns(KEY_BaseInvoiceTotal).Format = INV_VALUE_FORMAT
+            .Columns(KEY_BasePaid).Format = INV_VALUE_FORMAT
 
 
             .Columns(KEY_ContactCode).Header.VisiblePosition = 0
@@ -560,7 +560,7 @@ Partial Public Class InvoiceList
 
     Private Sub CancelInvoice()
         Dim CancelledInvoice As Object
-        Dim nSalesPeriod As Integer
+        Dim nCurrentPeriod As Integer
         Dim MsgBtnPressed As MsgBoxResult
         Dim sBatchRef As String
         Dim selectedInvoice As Object
@@ -576,25 +576,25 @@ Partial Public Class InvoiceList
                     Exit Sub
                 End If
 
-                Dim bTradingorService As Boolean
-                Dim bSalesPeriod As Boolean
+                Dim bSalesInvoice As Boolean
+                Dim bClosedPeriod As Boolean
                 ' The four sales types, opening balance sales included, are checked against
                 ' the current sales period; every other type is checked against the current
                 ' purchase period.
-                bTradingorService = m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).Type = BRAROZO.SME.InvoiceType.SalesTrading
-                bTradingorService = bTradingorService Or m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).Type = BRAROZO.SME.InvoiceType.SalesService
-                bTradingorService = bTradingorService Or m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).Type = BRAROZO.SME.InvoiceType.SalesManual
-                bTradingorService = bTradingorService Or m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).Type = BRAROZO.SME.InvoiceType.OpeningBalanceSales
+                bSalesInvoice = m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).Type = BRAROZO.SME.InvoiceType.SalesTrading
+                bSalesInvoice = bSalesInvoice Or m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).Type = BRAROZO.SME.InvoiceType.SalesService
+                bSalesInvoice = bSalesInvoice Or m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).Type = BRAROZO.SME.InvoiceType.SalesManual
+                bSalesInvoice = bSalesInvoice Or m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).Type = BRAROZO.SME.InvoiceType.OpeningBalanceSales
 
-                If bTradingorService Then
-                    nSalesPeriod = g_AppIFin.CurrentSalesPeriodID
+                If bSalesInvoice Then
+                    nCurrentPeriod = g_AppIFin.CurrentSalesPeriodID
                 Else
-                    nSalesPeriod = g_AppIFin.CurrentPurchasePeriodID
+                    nCurrentPeriod = g_AppIFin.CurrentPurchasePeriodID
                 End If
                 'Only invoices from the current sales/purchase periods can be cancelled
-                bSalesPeriod = m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).PeriodID <> 0
-                bSalesPeriod = bSalesPeriod And m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).PeriodID < nSalesPeriod
-                If bSalesPeriod Then
+                bClosedPeriod = m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).PeriodID <> 0
+                bClosedPeriod = bClosedPeriod And m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).PeriodID < nCurrentPeriod
+                If bClosedPeriod Then
                     MessageBox.Show("An invoice from a closed period cannot be cancelled.", "Closed Period", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Exit Sub
                 End If
@@ -818,22 +818,22 @@ Partial Public Class InvoiceList
 
                     ' An invoice with any non-zero BasePaid cannot be modified.
                     If (m_InvoiceList).Item(Me.grdInvoiceList.ActiveRow.ListIndex).BasePaid = 0 Then
-                        Dim bTradingorService As Boolean
-                        Dim bSalesPeriod As Boolean
-                        bTradingorService = m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).Type = BRAROZO.SME.InvoiceType.SalesTrading
-                        bTradingorService = bTradingorService Or m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).Type = BRAROZO.SME.InvoiceType.SalesService
-                        bTradingorService = bTradingorService Or m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).Type = BRAROZO.SME.InvoiceType.SalesManual
-                        bTradingorService = bTradingorService Or m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).Type = BRAROZO.SME.InvoiceType.OpeningBalanceSales
+                        Dim bSalesInvoice As Boolean
+                        Dim bClosedPeriod As Boolean
+                        bSalesInvoice = m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).Type = BRAROZO.SME.InvoiceType.SalesTrading
+                        bSalesInvoice = bSalesInvoice Or m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).Type = BRAROZO.SME.InvoiceType.SalesService
+                        bSalesInvoice = bSalesInvoice Or m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).Type = BRAROZO.SME.InvoiceType.SalesManual
+                        bSalesInvoice = bSalesInvoice Or m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).Type = BRAROZO.SME.InvoiceType.OpeningBalanceSales
 
-                        If bTradingorService Then
+                        If bSalesInvoice Then
                             nPeriodId = g_AppIFin.CurrentSalesPeriodID
                         Else
                             nPeriodId = g_AppIFin.CurrentPurchasePeriodID
                         End If
 
                         'Only invoices from the current sales/purchase periods can be modified
-                        bSalesPeriod = m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).PeriodID < nPeriodId
-                        If bSalesPeriod Then
+                        bClosedPeriod = m_InvoiceList.Item(Me.grdInvoiceList.ActiveRow.ListIndex).PeriodID < nPeriodId
+                        If bClosedPeriod Then
                             MessageBox.Show("An invoice from a closed period cannot be modified.", "Closed Period", MessageBoxButtons.OK, MessageBoxIcon.Error)
                             Exit Sub
                         End If
@@ -1131,7 +1131,7 @@ Partial Public Class InvoiceList
             currPeriod = g_AppIFin.CurrentPurchasePeriodID
         End If
 
-        SelectInvoices(1, currPeriod, 0, 0, Nothing, Nothing) '1 is the value of the enumarator for current selection
+        SelectInvoices(Invoice.DateRangeChoice.CurrentPeriod, currPeriod, 0, 0, Nothing, Nothing)
     End Sub
 
     ''' <summary>
@@ -1139,16 +1139,16 @@ Partial Public Class InvoiceList
     ''' </summary>
     Private Function IsInvoiceListGrouped() As Boolean
         Dim index As Integer
-        Dim break As Boolean
+        Dim bGrouped As Boolean
         For index = 0 To Me.grdInvoiceList.DisplayLayout.Bands(0).Columns.Count - 1
             If Me.grdInvoiceList.DisplayLayout.Bands(0).Columns(index).IsGroupByColumn = True Then
                 'If the user decides to not reset the grouping
                 ' the export to Excel feature cannot be executed
-                break = True
+                bGrouped = True
                 Exit For
             End If
         Next
-        Return break
+        Return bGrouped
     End Function
 
 #End Region
@@ -1354,8 +1354,8 @@ Partial Public Class InvoiceList
 
     Private Sub PreviewInvoiceListReport()
         If Not Me.AppEngine Is Nothing Then
-            Dim RptType As Reports.UI.Win.ReportViewer
-            RptType = New Reports.UI.Win.ReportViewer
+            Dim rptViewer As Reports.UI.Win.ReportViewer
+            rptViewer = New Reports.UI.Win.ReportViewer
 
             ' The windows manager is created here from the MDI parent when it has not been set
             ' or made yet.
@@ -1363,17 +1363,17 @@ Partial Public Class InvoiceList
                 m_oForms = New BRAROZO.SME.Financials.Win.WinManager.finWindowsManager(m_MDIParent)
             End If
 
-            RptType.nReportType = ReportViewer.eReportType.InvoiceListDetailed
-            RptType.setAppEngine = Me.AppEngine
+            rptViewer.nReportType = ReportViewer.eReportType.InvoiceListDetailed
+            rptViewer.setAppEngine = Me.AppEngine
 
-            RptType.Dock = DockStyle.Fill
-            RptType.WindowsManager = m_oForms
+            rptViewer.Dock = DockStyle.Fill
+            rptViewer.WindowsManager = m_oForms
 
             ' The report is built from the grid's current contents.
-            RptType.ReportDataSet = GetDataSet(Me.grdInvoiceList)
+            rptViewer.ReportDataSet = GetDataSet(Me.grdInvoiceList)
 
 
-            m_oForms.CreateForm(RptType, "Generic", "Invoice List Report", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", BRAROZO.SME.DuplicateFormTypes.NoDuplicates)
+            m_oForms.CreateForm(rptViewer, "Generic", "Invoice List Report", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", BRAROZO.SME.DuplicateFormTypes.NoDuplicates)
         End If
 
     End Sub
@@ -1381,25 +1381,25 @@ Partial Public Class InvoiceList
     Friend WithEvents CrystalReportViewer As New CrystalDecisions.Windows.Forms.CrystalReportViewer
     Private Sub PrintInvoiceListReport()
         Dim oReportDocument As CRReports.ReportDocument
-        Dim RptType As ReportViewer
+        Dim rptViewer As ReportViewer
 
         oReportDocument = New CRReports.ReportDocument
-        RptType = New ReportViewer
+        rptViewer = New ReportViewer
         If m_oForms Is Nothing Then
             m_oForms = New BRAROZO.SME.Financials.Win.WinManager.finWindowsManager(Me.MDIParent)
         End If
 
-        RptType.nReportType = ReportViewer.eReportType.InvoiceListDetailed
-        RptType.setAppEngine = Me.AppEngine
+        rptViewer.nReportType = ReportViewer.eReportType.InvoiceListDetailed
+        rptViewer.setAppEngine = Me.AppEngine
 
-        RptType.Dock = DockStyle.Fill
-        RptType.WindowsManager = m_oForms
+        rptViewer.Dock = DockStyle.Fill
+        rptViewer.WindowsManager = m_oForms
 
-        RptType.ReportDataSet = GetDataSet(Me.grdInvoiceList)
-        RptType.oReport = oReportDocument
+        rptViewer.ReportDataSet = GetDataSet(Me.grdInvoiceList)
+        rptViewer.oReport = oReportDocument
         Try
-            If RptType.OpenReport() = True Then
-                RptType.ReportConnect()
+            If rptViewer.OpenReport() = True Then
+                rptViewer.ReportConnect()
                 Me.CrystalReportViewer.ReportSource = oReportDocument
                 ' One copy, collated, with start and end page 0, which Crystal treats as all pages.
                 ' This runs only when the report opened.

@@ -61,13 +61,13 @@ Partial Public Class ManualInvoice
             If Not IsNumeric(grdInvoice.ActiveCell.Text) Then
                 MsgBox("You have entered an invalid value. Please try again.", MsgBoxStyle.Information, "Invalid Value")
 
-            ElseIf (CDbl(grdInvoice.ActiveCell.Text) <= 0) Or (CDbl(grdInvoice.ActiveCell.Text) >= 10000000) Then
+            ElseIf (CDbl(grdInvoice.ActiveCell.Text) <= INV_MINVALUE) Or (CDbl(grdInvoice.ActiveCell.Text) >= INV_MAXVALUE) Then
 
                 Dim sMessage As New StringBuilder
                 sMessage.Append("Please enter a value between ")
-                sMessage.Append(0.ToString)
+                sMessage.Append(INV_MINVALUE.ToString)
                 sMessage.Append(" and ")
-                sMessage.Append(CDbl(10000000).ToString)
+                sMessage.Append(INV_MAXVALUE.ToString)
                 sMessage.Append(".")
 
                 MsgBox(sMessage.ToString, MsgBoxStyle.Information, "Invalid Value")
@@ -148,9 +148,9 @@ Partial Public Class ManualInvoice
 
         ' Positive values get a trailing space and negatives a trailing minus, so 0 shows as "0.00
         ' ".
-        Me.txtNetTotal.Text = Format(0, "#,##0.00 ;#,##0.00-")
-        Me.txtVATTotal.Text = Format(0, "#,##0.00 ;#,##0.00-")
-        Me.txtInvTotal.Text = Format(0, "#,##0.00 ;#,##0.00-")
+        Me.txtNetTotal.Text = Format(0, INV_VALUE_FORMAT)
+        Me.txtVATTotal.Text = Format(0, INV_VALUE_FORMAT)
+        Me.txtInvTotal.Text = Format(0, INV_VALUE_FORMAT)
         ' The reset lines are not user edits, so the form starts unchanged.
         m_bChangesMade = False
         m_Invoice.TransDate = dtpInvDate.Value
@@ -424,19 +424,19 @@ Partial Public Class ManualInvoice
         Dim grdCols As Integer = 0
         Dim i As Integer = 0
         Dim colname As String
-        Dim bandIsEC As Infragistics.Win.UltraWinGrid.UltraGridBand = grdInvoice.DisplayLayout.Bands(0)
-        grdCols = bandIsEC.Columns.Count
+        Dim oBand As Infragistics.Win.UltraWinGrid.UltraGridBand = grdInvoice.DisplayLayout.Bands(0)
+        grdCols = oBand.Columns.Count
 
         For i = 0 To grdCols - 1
-            colname = UCase(bandIsEC.Columns(i).Key)
+            colname = UCase(oBand.Columns(i).Key)
 
             If colname = Me.KEY_DISPLAY_INDCODE Then
-                bandIsEC.Columns(i).Hidden = Not visible
+                oBand.Columns(i).Hidden = Not visible
             End If
 
         Next
 
-        bandIsEC = Nothing
+        oBand = Nothing
 
     End Function
 
@@ -470,7 +470,7 @@ Partial Public Class ManualInvoice
 
         For Each Row As Infragistics.Win.UltraWinGrid.UltraGridRow In grdInvoice.Rows()
             For Each Cell As Infragistics.Win.UltraWinGrid.UltraGridCell In Row.Cells
-                If CBool(Cell.Column.Key = Me.KEY_DISPLAY_INDCODE) Then
+                If Cell.Column.Key = Me.KEY_DISPLAY_INDCODE Then
                     Cell.Value = indStr
                 End If
             Next

@@ -57,7 +57,7 @@ Partial Public Class ManualInvoice
             'hide the columns not required in the managed view
             With Me.grdInvoice.DisplayLayout.Bands(0)
                 nColumnCount = .Columns.Count
-                For nColumnNumber = 0 To CInt(nColumnCount - 1)
+                For nColumnNumber = 0 To nColumnCount - 1
                     ' Keys are upper-cased before the Select Case, so the visible-column
                     ' constants below must be upper-case to match.
                     sColumnKey = UCase(.Columns.Item(nColumnNumber).Key)
@@ -132,19 +132,19 @@ Partial Public Class ManualInvoice
 
             ' Positive values get a trailing space and negatives a trailing minus, so digits
             ' line up. For example, 1234.5 shows as "1,234.50 " and -1234.5 as "1,234.50-".
-            .DisplayLayout.Bands(0).Columns(KEY_BASENET).Format = "#,##0.00 ;#,##0.00-"
+            .DisplayLayout.Bands(0).Columns(KEY_BASENET).Format = INV_VALUE_FORMAT
             ' Each amount cell accepts 0 to 10,000,000, so negative lines cannot be typed in.
             ' Credits depend on the invoice sub type, not on the sign.
-            .DisplayLayout.Bands(0).Columns(KEY_BASENET).MinValue = 0
-            .DisplayLayout.Bands(0).Columns(KEY_BASENET).MaxValue = 10000000.0
+            .DisplayLayout.Bands(0).Columns(KEY_BASENET).MinValue = INV_MINVALUE
+            .DisplayLayout.Bands(0).Columns(KEY_BASENET).MaxValue = INV_MAXVALUE
 
-            .DisplayLayout.Bands(0).Columns(KEY_BASEVAT).Format = "#,##0.00 ;#,##0.00-"
-            .DisplayLayout.Bands(0).Columns(KEY_BASEVAT).MinValue = 0
-            .DisplayLayout.Bands(0).Columns(KEY_BASEVAT).MaxValue = 10000000.0
+            .DisplayLayout.Bands(0).Columns(KEY_BASEVAT).Format = INV_VALUE_FORMAT
+            .DisplayLayout.Bands(0).Columns(KEY_BASEVAT).MinValue = INV_MINVALUE
+            .DisplayLayout.Bands(0).Columns(KEY_BASEVAT).MaxValue = INV_MAXVALUE
 
-            .DisplayLayout.Bands(0).Columns(KEY_BASEGROSS).Format = "#,##0.00 ;#,##0.00-"
-            .DisplayLayout.Bands(0).Columns(KEY_BASEGROSS).MinValue = 0
-            .DisplayLayout.Bands(0).Columns(KEY_BASEGROSS).MaxValue = 10000000.0
+            .DisplayLayout.Bands(0).Columns(KEY_BASEGROSS).Format = INV_VALUE_FORMAT
+            .DisplayLayout.Bands(0).Columns(KEY_BASEGROSS).MinValue = INV_MINVALUE
+            .DisplayLayout.Bands(0).Columns(KEY_BASEGROSS).MaxValue = INV_MAXVALUE
 
             With .DisplayLayout.Bands(0)
 
