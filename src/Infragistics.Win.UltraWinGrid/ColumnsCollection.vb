@@ -262,8 +262,6 @@ Public Class ColumnsCollection
 
 		Dim column As New UltraGridColumn(Me._band)
 
-		AddHandler column.SubObjectPropChanged, Me.SubObjectPropChangeHandler
-
 		Me.InternalAdd(column)
 
 		Me.NotifyPropChange(PropertyIds.Add)
@@ -318,8 +316,6 @@ Public Class ColumnsCollection
 
 		Dim column As New UltraGridColumn(Me._band, key)
 
-		AddHandler column.SubObjectPropChanged, Me.SubObjectPropChangeHandler
-
 		Me.InternalAdd(column)
 
 		Me.NotifyPropChange(PropertyIds.Add)
@@ -341,7 +337,6 @@ Public Class ColumnsCollection
 		Else
 			col = New UltraGridColumn(Me._band, key)
 		End If
-		AddHandler col.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
 		Me.InternalInsert(index, col)
 			
@@ -380,8 +375,6 @@ Public Class ColumnsCollection
 
 		Dim column As New UltraGridColumn(Me._band, key)
 		column.Header.Caption = caption
-
-		AddHandler column.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
 		Me.InternalAdd(column)
 
@@ -720,8 +713,6 @@ Public Class ColumnsCollection
 		Dim column As New UltraGridColumn(Me._band, source.Key)
 
 		column.InitializeFrom(source, categories)
-
-		AddHandler column.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
 		Me.InternalAdd(column)
 	End Sub
