@@ -2439,14 +2439,11 @@ namespace Infragistics.Win.UltraWinExplorerBar
 		}
 
 		/// <summary>
-		/// Clearing happens before the source listbar is read and before the orientation prompt, so
-		/// declining the prompt still leaves the groups cleared when the clear option is chosen.
+		/// Clearing happens after the orientation prompt, so declining the prompt, or having no
+		/// source listbar, leaves the groups as they were when the clear option is chosen.
 		/// </summary>
 		private void cmdStartImport_Click( object sender, System.EventArgs e )
 		{
-			if ( this.opClearGroups.Checked == true )
-				this.explorerBar.Groups.Clear();
-
 			object listbar						=	this.GetSelectedListbar();
 
 			if ( listbar != null )
@@ -2462,6 +2459,9 @@ namespace Infragistics.Win.UltraWinExplorerBar
 						return;
 					}
 				}
+
+				if ( this.opClearGroups.Checked == true )
+					this.explorerBar.Groups.Clear();
 
 				int numLargeGroups = 0;
 				int numSmallGroups = 0;
