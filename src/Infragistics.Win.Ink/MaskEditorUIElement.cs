@@ -50,21 +50,22 @@ namespace Infragistics.Win.Ink
 			// check to see if the scrollBar element needs to be positioned
 			// 
 			ScrollBarUIElement scrollBarElement = UIElement.ExtractExistingElement( this.ChildElements, typeof( ScrollBarUIElement ), false ) as ScrollBarUIElement;
-			// The scroll bar is positioned only when first created; later layout passes keep the
-			// rect it was given then.
+			// The scroll bar is created once but repositioned on every pass, so it follows the
+			// element's current bottom edge.
 			if ( scrollBarElement == null )
 			{
 				scrollBarElement = new ScrollBarUIElement( this, this.MaskEditor.ScrollBar );
 
-				childRect = allChildrenRect;
-				// Pins the scroll bar to the bottom edge at the system height for a horizontal
-				// scroll bar.
-				childRect.Y = childRect.Bottom - SystemInformation.HorizontalScrollBarHeight;
-				childRect.Height = SystemInformation.HorizontalScrollBarHeight;
-
-				scrollBarElement.Rect = childRect;
 				this.ChildElements.Add( scrollBarElement );
 			}
+
+			childRect = allChildrenRect;
+			// Pins the scroll bar to the bottom edge at the system height for a horizontal
+			// scroll bar.
+			childRect.Y = childRect.Bottom - SystemInformation.HorizontalScrollBarHeight;
+			childRect.Height = SystemInformation.HorizontalScrollBarHeight;
+
+			scrollBarElement.Rect = childRect;
 
 
 			// check to see if the characterAreaElement element needs to be positioned
@@ -77,7 +78,7 @@ namespace Infragistics.Win.Ink
 				this.ChildElements.Add( characterAreaElement );
 			}
 
-			// Unlike the scroll bar, the character area is repositioned on every pass because
+			// Like the scroll bar, the character area is repositioned on every pass because
 			// scrolling and text length change it.
 			childRect = allChildrenRect;
 			// Shifts left by whole cells, so with ScrollPosition 3 and cells 12 pixels wide the
