@@ -114,12 +114,11 @@ namespace Infragistics.Win.UltraWinSchedule.DayView
 
 			for (int i = 0; i < this.DayView.TotalVisibleTimeSlotDescriptors + extraDescriptors; i++)
 			{
-				// The index wraps to the first slot of the day, and i is reset as well, which
-				// restarts the first-descriptor handling at that point.
+				// The index wraps to the first slot of the day; i keeps counting, so the loop still
+				// ends and only the first pass gets the first-descriptor handling.
 				if (index >= this.DayView.TimeSlots.Count)
 				{
 					index = 0;
-					i = 0;
 				}
 
 				end = index;
