@@ -214,14 +214,7 @@ namespace Infragistics.Win.UltraWinSchedule
         /// <returns>Boolean denoting whether event can be fired.</returns>
         public bool CanFireEvent(CalendarLookEventIds eventid)
         {
-            // CalendarLookChanged always fires, whatever its enabled setting, so disabling it has
-            // no effect here.
-            if (eventid == CalendarLookEventIds.CalendarLookChanged)
-            {
-                return true;
-            }
-
-            // Every other id follows its enabled flag.
+            // Every id, CalendarLookChanged included, follows its enabled flag.
             return this.IsEnabled(eventid);
         }
         #endregion CanFireEvent
