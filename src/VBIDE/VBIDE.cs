@@ -424,7 +424,7 @@ namespace VBIDE
     /// </summary>
     [System.Runtime.InteropServices.ComImport]
     [System.Runtime.InteropServices.ClassInterface(((short)0))]
-    [System.Runtime.InteropServices.Guid("0002E145-0000-0000-C000-000000000049")]
+    [System.Runtime.InteropServices.Guid("0002E145-0000-0000-C000-000000000046")]
     [System.Runtime.InteropServices.TypeLibType(((short)2))]
     public class VBComponentClass : _VBComponent, VBComponent
     {
