@@ -187,8 +187,9 @@ namespace CRVIEWERLib {
   }
   
   /// <summary>
-  /// Extends ICRViewer, so its vtable begins with every ICRViewer member in declared order; adding
-  /// or reordering members in either interface shifts the slots below.
+  /// Extends ICRViewer. COM interop does not carry inherited members into this vtable, so every
+  /// ICRViewer member is declared again first, in ICRViewer's order; adding or reordering members
+  /// in either interface shifts the slots below.
   /// </summary>
   [System.Runtime.InteropServices.ComImportAttribute()]
   [System.Reflection.DefaultMemberAttribute("ReportName")]
@@ -196,6 +197,35 @@ namespace CRVIEWERLib {
   [System.Runtime.InteropServices.InterfaceTypeAttribute(System.Runtime.InteropServices.ComInterfaceType.InterfaceIsDual)]
   [System.Runtime.InteropServices.TypeLibTypeAttribute(((short)(4176)))]
   public interface ICRViewer2 : ICRViewer {
+    [System.Runtime.InteropServices.DispIdAttribute(0)]
+    new string ReportName { [System.Runtime.InteropServices.DispIdAttribute(0)] [return: System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.BStr)] get; [System.Runtime.InteropServices.DispIdAttribute(0)] [param: System.Runtime.InteropServices.InAttribute()] [param: System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.BStr)] set; }
+    [System.Runtime.InteropServices.DispIdAttribute(1)]
+    new int ShowGroupTree { [System.Runtime.InteropServices.DispIdAttribute(1)] get; [System.Runtime.InteropServices.DispIdAttribute(1)] [param: System.Runtime.InteropServices.InAttribute()] set; }
+    [System.Runtime.InteropServices.DispIdAttribute(2)]
+    new int ShowToolbar { [System.Runtime.InteropServices.DispIdAttribute(2)] get; [System.Runtime.InteropServices.DispIdAttribute(2)] [param: System.Runtime.InteropServices.InAttribute()] set; }
+    [System.Runtime.InteropServices.DispIdAttribute(3)]
+    new int HasGroupTree { [System.Runtime.InteropServices.DispIdAttribute(3)] get; [System.Runtime.InteropServices.DispIdAttribute(3)] [param: System.Runtime.InteropServices.InAttribute()] set; }
+    [System.Runtime.InteropServices.DispIdAttribute(4)]
+    new int HasNavigationControls { [System.Runtime.InteropServices.DispIdAttribute(4)] get; [System.Runtime.InteropServices.DispIdAttribute(4)] [param: System.Runtime.InteropServices.InAttribute()] set; }
+    [System.Runtime.InteropServices.DispIdAttribute(5)]
+    new int HasStopButton { [System.Runtime.InteropServices.DispIdAttribute(5)] get; [System.Runtime.InteropServices.DispIdAttribute(5)] [param: System.Runtime.InteropServices.InAttribute()] set; }
+    [System.Runtime.InteropServices.DispIdAttribute(6)]
+    new int HasPrintButton { [System.Runtime.InteropServices.DispIdAttribute(6)] get; [System.Runtime.InteropServices.DispIdAttribute(6)] [param: System.Runtime.InteropServices.InAttribute()] set; }
+    [System.Runtime.InteropServices.DispIdAttribute(7)]
+    new int HasZoomControl { [System.Runtime.InteropServices.DispIdAttribute(7)] get; [System.Runtime.InteropServices.DispIdAttribute(7)] [param: System.Runtime.InteropServices.InAttribute()] set; }
+    [System.Runtime.InteropServices.DispIdAttribute(8)]
+    new int HasCloseButton { [System.Runtime.InteropServices.DispIdAttribute(8)] get; [System.Runtime.InteropServices.DispIdAttribute(8)] [param: System.Runtime.InteropServices.InAttribute()] set; }
+    [System.Runtime.InteropServices.DispIdAttribute(9)]
+    new int HasProgressControl { [System.Runtime.InteropServices.DispIdAttribute(9)] get; [System.Runtime.InteropServices.DispIdAttribute(9)] [param: System.Runtime.InteropServices.InAttribute()] set; }
+    [System.Runtime.InteropServices.DispIdAttribute(10)]
+    new int HasSearchControl { [System.Runtime.InteropServices.DispIdAttribute(10)] get; [System.Runtime.InteropServices.DispIdAttribute(10)] [param: System.Runtime.InteropServices.InAttribute()] set; }
+    [System.Runtime.InteropServices.DispIdAttribute(11)]
+    new int HasRefreshButton { [System.Runtime.InteropServices.DispIdAttribute(11)] get; [System.Runtime.InteropServices.DispIdAttribute(11)] [param: System.Runtime.InteropServices.InAttribute()] set; }
+    [System.Runtime.InteropServices.DispIdAttribute(12)]
+    new int CanDrillDown { [System.Runtime.InteropServices.DispIdAttribute(12)] get; [System.Runtime.InteropServices.DispIdAttribute(12)] [param: System.Runtime.InteropServices.InAttribute()] set; }
+    [System.Runtime.InteropServices.DispIdAttribute(13)]
+    new int HasAnimationCtrl { [System.Runtime.InteropServices.DispIdAttribute(13)] get; [System.Runtime.InteropServices.DispIdAttribute(13)] [param: System.Runtime.InteropServices.InAttribute()] set; }
+    
     /// <summary>
     /// The two int arguments are passed by value and are not interpreted on the managed side.
     /// </summary>
