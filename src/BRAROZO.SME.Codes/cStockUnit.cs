@@ -91,8 +91,8 @@ namespace BRAROZO.SME.Codes
 		}
 
 		/// <summary>
-		/// IsNew ends false even when no row matches nCode or the query throws. In that case the
-		/// fields keep their previous values.
+		/// IsNew is cleared only when a row matches nCode. With no row, or when the query throws,
+		/// IsNew and the fields keep their previous values.
 		/// </summary>
 		public virtual int Refresh()
 		{
@@ -115,8 +115,6 @@ namespace BRAROZO.SME.Codes
 				e.Source = DateTime.Now.ToShortDateString() + " " + DateTime.Now.ToShortTimeString() + " : " + "BRAROZO.SME.Codes.cStockUnit.Refresh()";
 				AddMessage (e);
 			}
-
-			IsNew = false;
 
 			return -1;
 		}

@@ -84,5 +84,23 @@ namespace FinApp.Tests
             Assert.Equal(1, read.PurchCount);
             Assert.Equal(new DateTime(2026, 3, 31), read.ReviewDate);
         }
+
+        [Fact]
+        public void NewStockUnitWithNoRowIsStillInsertedAfterRefresh()
+        {
+            string company = CompanyFile.New();
+            cStockUnit unit = new cStockUnit(company);
+            unit.Code = 999;
+            unit.Unit = "Crate";
+            unit.Refresh();
+            unit.Save();
+
+            cStockUnitList read = new cStockUnitList();
+            read.Populate(company);
+            bool inserted = false;
+            foreach (cStockUnit u in read)
+                inserted |= u.Unit == "Crate";
+            Assert.True(inserted);
+        }
     }
 }
