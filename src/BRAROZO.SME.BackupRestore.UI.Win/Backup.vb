@@ -178,11 +178,10 @@ Public Class Backup
             If File.Exists(Me.txtDestination.Text) Then
                 If MsgBox("This backup file already exists. It is recommended that you use a different filename" & vbCrLf & "or copy the database to a different location." & vbCrLf & vbCrLf & "Do you want to continue and overwrite the existing backup?", MsgBoxStyle.YesNo Or MsgBoxStyle.Critical, "File Already Exists") = MsgBoxResult.Yes Then
 
-                    ' And evaluates both sides, which is safe here because "-1" converts to -1 and
-                    ' never exceeds a file size. A "-1" means the free-space lookup failed and
-                    ' already warned the user, so neither branch backs up or shows a second
-                    ' message.
-                    If Not (freeDiskSpace = "-1") And Convert.ToInt64(freeDiskSpace) > fileSize Then
+                    ' Or evaluates both sides, which is safe here because "-1" converts to -1. A
+                    ' "-1" means the free-space lookup failed and already warned the user to check
+                    ' the space before continuing, so the backup goes ahead.
+                    If freeDiskSpace = "-1" Or Convert.ToInt64(freeDiskSpace) > fileSize Then
                         ' Takes both the licence database connection and the company connection.
                         backup.PerformBackup(m_AppEngine.Licence.ConnectionString, m_ConnectionString, txtDestination.Text, backupDets)
                         DialogResult() = Windows.Forms.DialogResult.OK
@@ -206,7 +205,7 @@ Public Class Backup
                     txtDestination.SelectAll()
                 End If
             Else
-                If (Not (freeDiskSpace = "-1") And Convert.ToInt64(freeDiskSpace) > fileSize) Then
+                If (freeDiskSpace = "-1" Or Convert.ToInt64(freeDiskSpace) > fileSize) Then
                     backup.PerformBackup(m_AppEngine.Licence.ConnectionString, m_ConnectionString, txtDestination.Text, backupDets)
                     DialogResult() = Windows.Forms.DialogResult.OK
 

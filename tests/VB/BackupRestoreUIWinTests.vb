@@ -78,6 +78,17 @@ Public Class BackupRestoreUIWinTests
                 Assert.Equal(2, rows.Items.Count)
                 Assert.NotEqual("0", rows.Items(0).SubItems(4).Text)
                 Assert.Equal("0", rows.Items(1).SubItems(4).Text)
+
+                ' A destination whose free space cannot be looked up (a relative path, as a network share on Windows) is
+                ' backed up once the warning to check the space is answered.
+                Dim cwd As String = Environment.CurrentDirectory
+                Environment.CurrentDirectory = dir
+                destination.Text = "..\" & Path.GetFileName(dir.TrimEnd("/"c)) & "\Backup\Share.FBF"
+                closer.Start()
+                CType(screen.Controls.Find("btnBackup", True)(0), Button).PerformClick()
+                closer.Stop()
+                Environment.CurrentDirectory = cwd
+                Assert.True(IO.File.Exists(dir & "Backup/Share.FBF"))
             End Using
         Finally
             If savedPreferences Is Nothing Then IO.File.Delete(preferences) Else IO.File.WriteAllText(preferences, savedPreferences)
