@@ -876,7 +876,11 @@ Partial Public Class BankAccounts
                     ' bank accounts; after a delete it is offered again.
                     Me.NominalCodes.ExcludeNominalCode(Me.NominalCodes.ucmbNominalCodes.Text, True)
                 Else
+                    ' The rebuild selects the code again, and its change handler would switch the
+                    ' delete to save mode.
+                    SaveModeOverride = True
                     Me.NominalCodes.IncludeNominalCode(Me.NominalCodes.ucmbNominalCodes.Text)
+                    SaveModeOverride = False
                 End If
             End If
 

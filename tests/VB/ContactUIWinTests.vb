@@ -11,7 +11,8 @@ Imports BRAROZO.SME.Financials.Win.WinManager
 ''' standard chart, after a customer is saved; LoadedCompanyDetails on a company made with the wizard's numbers;
 ''' the new-customer screen saving a customer with the EC code a fresh company's defaults give, and with the categories
 ''' chosen after its EC code was cleared, and opened on a company whose default EC code is blank;
-''' the bank screen saving a bank with one account on a chart bank nominal, and the Banks list.
+''' the bank screen saving a bank with one account on a chart bank nominal, and the Banks list;
+''' on the bank screen, an account of a saved bank deleted on its screen.
 ''' </summary>
 Public Class ContactUIWinTests
 
@@ -231,6 +232,52 @@ Public Class ContactUIWinTests
             Dim view As ListView = CType(list.Controls("lvCustList"), ListView)
             Assert.Equal("HSBC", Assert.Single(view.Items.Cast(Of ListViewItem)).Text)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub AccountOfASavedBankIsDeleted()
+        Dim engine As appEngine = GridCompany.NewEngine("Bank Test Ltd")
+        OnBankScreen(engine, Nothing, Sub(screen) SaveNewBankWithAnAccount(screen, "0"))
+        Dim banks As New cBankList
+        banks.Populate(engine.ConnectionBroker, "HSBC")
+        OnBankScreen(engine, CType(banks(0), cBank), Sub(screen) screen.BankAccounts1.btnSaveDelete.PerformClick())
+        Assert.Equal(0, CInt(GridCompany.Scalar(engine, "SELECT COUNT(*) FROM tblBankAccount WHERE Deleted = 0")))
+    End Sub
+
+    ''' <summary>The bank screen on its Bank Accounts tab for the bank (a new one when Nothing), given the edit; message boxes answered Yes.</summary>
+    Private Shared Sub OnBankScreen(ByVal engine As appEngine, ByVal bank As cBank, ByVal edit As Action(Of pContactDetails))
+        Dim answer As Timer = GridCompany.AnswerOK(New List(Of String), DialogResult.Yes)
+        Using main As New Form With {.IsMdiContainer = True}
+            main.Show()
+            OneWindowsManager.StartAfresh()
+            Dim manager As New finWindowsManager(main)
+            ToolbarMaster.m_ToolbarManager = New Infragistics.Win.UltraWinToolbars.UltraToolbarsManager
+            ToolbarMaster.m_ToolbarManager.DockWithinContainer = main
+            ToolbarMaster.m_Toolbar = ToolbarMaster.m_ToolbarManager.Toolbars.AddToolbar("Toolbar")
+            Try
+                Dim screen As New pContactDetails With {.WindowsManager = manager, .AppEngine = engine, .NewContact = bank Is Nothing}
+                screen.BusinessObject = If(bank, New cBank(engine.ConnectionBroker))
+                manager.CreateForm(screen, "Banks", "Bank", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.None)
+                screen.tcContactInfo.SelectedTab = screen.TabPage2
+                edit(screen)
+            Finally
+                answer.Stop()
+                manager.Dispose()
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>On a new bank's screen: an account on 6400 with the balance given, stored with its own Save button; the bank saved as HSBC.</summary>
+    Private Shared Sub SaveNewBankWithAnAccount(ByVal screen As pContactDetails, ByVal balance As String)
+        screen.BankAccounts1.txtAccountNumber.Text = "12345678"
+        Dim codes As BRAROZO.SME.Ledger.UI.Win.NominalCodes = CType(screen.BankAccounts1.Controls("NominalCodes"), BRAROZO.SME.Ledger.UI.Win.NominalCodes)
+        codes.ucmbNominalCodes.Text = "6400"
+        codes.txtDescription.Text = "Bank current account"
+        screen.BankAccounts1.Controls.Find("mbCurrentBalance2", True)(0).Text = balance
+        screen.BankAccounts1.btnSaveDelete.PerformClick()
+        screen.Controls.Find("GroupBox1", True)(0).Controls.OfType(Of TextBox)().Single(Function(t) t.MaxLength = 10).Text = "HSBC"
+        screen.Contact1.txtName.Text = "High Street Bank"
+        Assert.Equal(SaveReturnEnum.Succeeded, screen.SaveData(False))
     End Sub
 
 End Class
