@@ -873,8 +873,12 @@ Partial Public Class BankAccounts
             If Not Me.NominalCodes Is Nothing Then
                 If m_SaveMode = True Then
                     ' In save mode, the chosen code is excluded from the nominal list of other
-                    ' bank accounts; after a delete it is offered again.
+                    ' bank accounts; after a delete it is offered again. The rebuild selects the
+                    ' code again, and its balance handler would put the nominal's balance over
+                    ' the one typed.
+                    Dim sBalance As String = Me.mbCurrentBalance2.Text
                     Me.NominalCodes.ExcludeNominalCode(Me.NominalCodes.ucmbNominalCodes.Text, True)
+                    Me.mbCurrentBalance2.Text = sBalance
                 Else
                     ' The rebuild selects the code again, and its change handler would switch the
                     ' delete to save mode.

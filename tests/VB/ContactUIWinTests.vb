@@ -12,7 +12,8 @@ Imports BRAROZO.SME.Financials.Win.WinManager
 ''' the new-customer screen saving a customer with the EC code a fresh company's defaults give, and with the categories
 ''' chosen after its EC code was cleared, and opened on a company whose default EC code is blank;
 ''' the bank screen saving a bank with one account on a chart bank nominal, and the Banks list;
-''' on the bank screen, an account of a saved bank deleted on its screen.
+''' on the bank screen, a new bank's account keeping the opening balance typed, an account of a saved bank deleted
+''' on its screen.
 ''' </summary>
 Public Class ContactUIWinTests
 
@@ -232,6 +233,14 @@ Public Class ContactUIWinTests
             Dim view As ListView = CType(list.Controls("lvCustList"), ListView)
             Assert.Equal("HSBC", Assert.Single(view.Items.Cast(Of ListViewItem)).Text)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub OpeningBalanceOfANewBanksAccountIsKeptAndPosted()
+        Dim engine As appEngine = GridCompany.NewEngine("Bank Test Ltd")
+        OnBankScreen(engine, Nothing, Sub(screen) SaveNewBankWithAnAccount(screen, "500"))
+        Assert.Equal(500.0, CDbl(GridCompany.Scalar(engine, "SELECT CurBal FROM tblBankAccount")))
+        Assert.Equal(2, CInt(GridCompany.Scalar(engine, "SELECT COUNT(*) FROM tblNominalLedger")))
     End Sub
 
     <Fact>
