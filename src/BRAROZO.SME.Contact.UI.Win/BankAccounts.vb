@@ -355,6 +355,9 @@ Partial Public Class BankAccounts
                     Dim bReturn As Boolean = SetNominalAccountAsAssigned()
 
                     oNewBankAccount.Save()
+                    ' The stored row is found by this nominal from now on, as for the accounts
+                    ' PopulateFields loads.
+                    oNewBankAccount.OldNominalAccount = oNewBankAccount.NominalAccount
 
                     m_Events.FireSaveBankAccountEvent(bReturn)
 
@@ -486,6 +489,7 @@ Partial Public Class BankAccounts
                             Else
                                 oNewBankAccount.Save()
                             End If
+                            oNewBankAccount.OldNominalAccount = oNewBankAccount.NominalAccount
 
                             ' A fresh scratch object is used so later edits in the text boxes
                             ' are not written into the account just saved.

@@ -12,8 +12,8 @@ Imports BRAROZO.SME.Financials.Win.WinManager
 ''' the new-customer screen saving a customer with the EC code a fresh company's defaults give, and with the categories
 ''' chosen after its EC code was cleared, and opened on a company whose default EC code is blank;
 ''' the bank screen saving a bank with one account on a chart bank nominal, and the Banks list;
-''' on the bank screen, a new bank's account keeping the opening balance typed, an account of a saved bank deleted
-''' on its screen.
+''' on the bank screen, a new bank's account keeping the opening balance typed, an account edited after the new
+''' bank's save, an account of a saved bank deleted on its screen.
 ''' </summary>
 Public Class ContactUIWinTests
 
@@ -241,6 +241,17 @@ Public Class ContactUIWinTests
         OnBankScreen(engine, Nothing, Sub(screen) SaveNewBankWithAnAccount(screen, "500"))
         Assert.Equal(500.0, CDbl(GridCompany.Scalar(engine, "SELECT CurBal FROM tblBankAccount")))
         Assert.Equal(2, CInt(GridCompany.Scalar(engine, "SELECT COUNT(*) FROM tblNominalLedger")))
+    End Sub
+
+    <Fact>
+    Public Sub AccountEditedAfterTheNewBankIsSavedIsSavedToo()
+        Dim engine As appEngine = GridCompany.NewEngine("Bank Test Ltd")
+        OnBankScreen(engine, Nothing, Sub(screen)
+                                          SaveNewBankWithAnAccount(screen, "0")
+                                          screen.BankAccounts1.txtRollNumber.Text = "987"
+                                          Assert.Equal(SaveReturnEnum.Succeeded, screen.SaveData(False))
+                                      End Sub)
+        Assert.Equal("987", GridCompany.Scalar(engine, "SELECT RollNo FROM tblBankAccount"))
     End Sub
 
     <Fact>
