@@ -1076,9 +1076,11 @@ Partial Public Class BankAccounts
     End Sub
 
     Protected Sub HaveContactID(ByVal pContactID As Integer)
-        ' Only pending batch accounts are stored when a contact ID arrives.
+        ' Only pending batch accounts are stored when a contact ID arrives, and only once: after
+        ' that they are stored accounts of this contact.
         If m_bIsBatchSave Then
             SaveBatchAccounts(pContactID)
+            m_bIsBatchSave = False
         End If
 
     End Sub

@@ -13,7 +13,7 @@ Imports BRAROZO.SME.Financials.Win.WinManager
 ''' chosen after its EC code was cleared, and opened on a company whose default EC code is blank;
 ''' the bank screen saving a bank with one account on a chart bank nominal, and the Banks list;
 ''' on the bank screen, a new bank's account keeping the opening balance typed, an account edited after the new
-''' bank's save, an account of a saved bank deleted on its screen.
+''' bank's save, an account deleted after the new bank's save, an account of a saved bank deleted on its screen.
 ''' </summary>
 Public Class ContactUIWinTests
 
@@ -252,6 +252,16 @@ Public Class ContactUIWinTests
                                           Assert.Equal(SaveReturnEnum.Succeeded, screen.SaveData(False))
                                       End Sub)
         Assert.Equal("987", GridCompany.Scalar(engine, "SELECT RollNo FROM tblBankAccount"))
+    End Sub
+
+    <Fact>
+    Public Sub AccountDeletedAfterTheNewBankIsSavedIsDeleted()
+        Dim engine As appEngine = GridCompany.NewEngine("Bank Test Ltd")
+        OnBankScreen(engine, Nothing, Sub(screen)
+                                          SaveNewBankWithAnAccount(screen, "0")
+                                          screen.BankAccounts1.btnSaveDelete.PerformClick()
+                                      End Sub)
+        Assert.Equal(0, CInt(GridCompany.Scalar(engine, "SELECT COUNT(*) FROM tblBankAccount WHERE Deleted = 0")))
     End Sub
 
     <Fact>
