@@ -540,7 +540,7 @@ Partial Public Class pContactDetails
     ''' <summary>
     ''' Returns the analysis code of the given account when it is unassigned. Otherwise it returns
     ''' the first unassigned account in the combo's list. Returns Nothing when there is no engine,
-    ''' the value is blank, or the account is not found.
+    ''' the value is blank, the account is not found, or every account in the list is assigned.
     ''' </summary>
     Private Function SetDefaultNominalAccount(ByVal sNominalValue As String) As String
         Dim bFound As Boolean
@@ -556,8 +556,9 @@ Partial Public Class pContactDetails
                     If oAccount.Assigned = True Then
                         If DefaultNominalCodes.ucmbNominalCodes.DataSource Is Nothing = False Then
                             ' The search starts at index 0 on every call and stops at the first
-                            ' unassigned entry. Items in DataSource are read as cNominalAccount.
-                            Do While bFound = False
+                            ' unassigned entry or the end of the list. Items in DataSource are read
+                            ' as cNominalAccount.
+                            Do While bFound = False And i < DefaultNominalCodes.ucmbNominalCodes.DataSource.Count
                                 'get the previous control, if assigned get, if not assigned, make this the control to derive the values from.
                                 oPrevCodes = DefaultNominalCodes.ucmbNominalCodes.DataSource(i)
                                 If Not oPrevCodes Is Nothing Then
