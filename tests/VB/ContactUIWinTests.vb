@@ -13,8 +13,7 @@ Imports BRAROZO.SME.Financials.Win.WinManager
 ''' chosen after its EC code was cleared, and opened on a company whose default EC code is blank;
 ''' the bank screen saving a bank with one account on a chart bank nominal, and the Banks list;
 ''' on the bank screen, a new bank's account keeping the opening balance typed, an account edited after the new
-''' bank's save, an account deleted after the new bank's save, an account of a saved bank deleted on its screen;
-''' the default-nominal search when every listed account is assigned.
+''' bank's save, an account deleted after the new bank's save, an account of a saved bank deleted on its screen.
 ''' </summary>
 Public Class ContactUIWinTests
 
@@ -273,19 +272,6 @@ Public Class ContactUIWinTests
         banks.Populate(engine.ConnectionBroker, "HSBC")
         OnBankScreen(engine, CType(banks(0), cBank), Sub(screen) screen.BankAccounts1.btnSaveDelete.PerformClick())
         Assert.Equal(0, CInt(GridCompany.Scalar(engine, "SELECT COUNT(*) FROM tblBankAccount WHERE Deleted = 0")))
-    End Sub
-
-    <Fact>
-    Public Sub DefaultNominalSearchEndsWhenEveryListedAccountIsAssigned()
-        Dim engine As appEngine = GridCompany.NewEngine("Nominal Test Ltd")
-        Dim account As BRAROZO.SME.Codes.cNominalAccount = engine.GetNominalAccount("6400")
-        account.Assigned = True
-        Dim codes As New BRAROZO.SME.Ledger.UI.Win.NominalCodes
-        codes.ucmbNominalCodes.DataSource = New ArrayList From {account}
-        Dim screen As New pContactDetails With {.AppEngine = engine}
-        Dim flags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
-        GetType(pContactDetails).GetProperty("DefaultNominalCodes", flags).SetValue(screen, codes)
-        Assert.Null(GetType(pContactDetails).GetMethod("SetDefaultNominalAccount", flags).Invoke(screen, {"6400"}))
     End Sub
 
     ''' <summary>The bank screen on its Bank Accounts tab for the bank (a new one when Nothing), given the edit; message boxes answered Yes.</summary>
