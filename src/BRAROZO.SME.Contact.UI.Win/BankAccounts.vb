@@ -355,6 +355,9 @@ Partial Public Class BankAccounts
                     Dim bReturn As Boolean = SetNominalAccountAsAssigned()
 
                     oNewBankAccount.Save()
+                    ' The stored row is found by this nominal from now on, as for the accounts
+                    ' PopulateFields loads.
+                    oNewBankAccount.OldNominalAccount = oNewBankAccount.NominalAccount
 
                     m_Events.FireSaveBankAccountEvent(bReturn)
 
@@ -486,6 +489,7 @@ Partial Public Class BankAccounts
                             Else
                                 oNewBankAccount.Save()
                             End If
+                            oNewBankAccount.OldNominalAccount = oNewBankAccount.NominalAccount
 
                             ' A fresh scratch object is used so later edits in the text boxes
                             ' are not written into the account just saved.
@@ -873,10 +877,18 @@ Partial Public Class BankAccounts
             If Not Me.NominalCodes Is Nothing Then
                 If m_SaveMode = True Then
                     ' In save mode, the chosen code is excluded from the nominal list of other
-                    ' bank accounts; after a delete it is offered again.
+                    ' bank accounts; after a delete it is offered again. The rebuild selects the
+                    ' code again, and its balance handler would put the nominal's balance over
+                    ' the one typed.
+                    Dim sBalance As String = Me.mbCurrentBalance2.Text
                     Me.NominalCodes.ExcludeNominalCode(Me.NominalCodes.ucmbNominalCodes.Text, True)
+                    Me.mbCurrentBalance2.Text = sBalance
                 Else
+                    ' The rebuild selects the code again, and its change handler would switch the
+                    ' delete to save mode.
+                    SaveModeOverride = True
                     Me.NominalCodes.IncludeNominalCode(Me.NominalCodes.ucmbNominalCodes.Text)
+                    SaveModeOverride = False
                 End If
             End If
 
@@ -1064,9 +1076,11 @@ Partial Public Class BankAccounts
     End Sub
 
     Protected Sub HaveContactID(ByVal pContactID As Integer)
-        ' Only pending batch accounts are stored when a contact ID arrives.
+        ' Only pending batch accounts are stored when a contact ID arrives, and only once: after
+        ' that they are stored accounts of this contact.
         If m_bIsBatchSave Then
             SaveBatchAccounts(pContactID)
+            m_bIsBatchSave = False
         End If
 
     End Sub
