@@ -141,25 +141,13 @@ Public Class ContactUIWinTests
 
     ''' <summary>The new-customer screen on the company, given the edit, saved as ACME; the customer read back.</summary>
     Private Shared Function SavedNewCustomer(ByVal connect As String, ByVal edit As Action(Of pContactDetails)) As cCustomer
-        Using main As New Form With {.IsMdiContainer = True}
-            main.Show()
-            OneWindowsManager.StartAfresh()
-            Dim manager As New finWindowsManager(main)
-            ToolbarMaster.m_ToolbarManager = New Infragistics.Win.UltraWinToolbars.UltraToolbarsManager
-            ToolbarMaster.m_ToolbarManager.DockWithinContainer = main
-            ToolbarMaster.m_Toolbar = ToolbarMaster.m_ToolbarManager.Toolbars.AddToolbar("Toolbar")
-            Try
-                Dim screen As New pContactDetails With {.WindowsManager = manager, .AppEngine = New appEngine(connect, True), .NewContact = True}
-                screen.BusinessObject = New cCustomer(connect)
-                manager.CreateForm(screen, "Customers", "Customer", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.None)
-                edit(screen)
-                screen.Controls.Find("GroupBox1", True)(0).Controls.OfType(Of TextBox)().Single(Function(t) t.MaxLength = 10).Text = "ACME"
-                screen.Contact1.txtName.Text = "Acme Ltd"
-                Assert.Equal(SaveReturnEnum.Succeeded, screen.SaveData(False))
-            Finally
-                manager.Dispose()
-            End Try
-        End Using
+        OnContactScreen(New appEngine(connect, True), New cCustomer(connect), True, "Customers", "Customer",
+                        Sub(screen)
+                            edit(screen)
+                            screen.Controls.Find("GroupBox1", True)(0).Controls.OfType(Of TextBox)().Single(Function(t) t.MaxLength = 10).Text = "ACME"
+                            screen.Contact1.txtName.Text = "Acme Ltd"
+                            Assert.Equal(SaveReturnEnum.Succeeded, screen.SaveData(False))
+                        End Sub)
         Dim saved As New cCustomerList
         saved.Populate(connect, "ACME")
         Return CType(Assert.Single(saved), cCustomer)
@@ -274,8 +262,17 @@ Public Class ContactUIWinTests
         Assert.Equal(0, CInt(GridCompany.Scalar(engine, "SELECT COUNT(*) FROM tblBankAccount WHERE Deleted = 0")))
     End Sub
 
-    ''' <summary>The bank screen on its Bank Accounts tab for the bank (a new one when Nothing), given the edit; message boxes answered Yes.</summary>
+    ''' <summary>The bank screen on its Bank Accounts tab for the bank (a new one when Nothing), given the edit.</summary>
     Private Shared Sub OnBankScreen(ByVal engine As appEngine, ByVal bank As cBank, ByVal edit As Action(Of pContactDetails))
+        OnContactScreen(engine, If(bank, New cBank(engine.ConnectionBroker)), bank Is Nothing, "Banks", "Bank",
+                        Sub(screen)
+                            screen.tcContactInfo.SelectedTab = screen.TabPage2
+                            edit(screen)
+                        End Sub)
+    End Sub
+
+    ''' <summary>The contact's screen opened in the list's window as the program opens it, given the edit; message boxes answered Yes.</summary>
+    Private Shared Sub OnContactScreen(ByVal engine As appEngine, ByVal contact As Object, ByVal isNew As Boolean, ByVal list As String, ByVal kind As String, ByVal edit As Action(Of pContactDetails))
         Dim answer As Timer = GridCompany.AnswerOK(New List(Of String), DialogResult.Yes)
         Using main As New Form With {.IsMdiContainer = True}
             main.Show()
@@ -285,10 +282,9 @@ Public Class ContactUIWinTests
             ToolbarMaster.m_ToolbarManager.DockWithinContainer = main
             ToolbarMaster.m_Toolbar = ToolbarMaster.m_ToolbarManager.Toolbars.AddToolbar("Toolbar")
             Try
-                Dim screen As New pContactDetails With {.WindowsManager = manager, .AppEngine = engine, .NewContact = bank Is Nothing}
-                screen.BusinessObject = If(bank, New cBank(engine.ConnectionBroker))
-                manager.CreateForm(screen, "Banks", "Bank", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.None)
-                screen.tcContactInfo.SelectedTab = screen.TabPage2
+                Dim screen As New pContactDetails With {.WindowsManager = manager, .AppEngine = engine, .NewContact = isNew}
+                screen.BusinessObject = contact
+                manager.CreateForm(screen, list, kind, GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.None)
                 edit(screen)
             Finally
                 answer.Stop()
