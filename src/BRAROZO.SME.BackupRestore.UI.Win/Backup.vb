@@ -196,7 +196,7 @@ Public Class Backup
                             Me.m_BringBackToFocus.BringToFront()
                         End If
 
-                    ElseIf freeDiskSpace <> "-1" Then
+                    Else
                         MsgBox("The Destination does not have enough free disk space for your backup", MsgBoxStyle.Information, "BRAROZO Bookkeeping")
                     End If
 
@@ -217,7 +217,7 @@ Public Class Backup
                         Me.m_BringBackToFocus.BringToFront()
                     End If
 
-                ElseIf freeDiskSpace <> "-1" Then
+                Else
                     MsgBox("The Destination does not have enough free disk space for your backup", MsgBoxStyle.Information, "BRAROZO Bookkeeping")
                 End If
 
