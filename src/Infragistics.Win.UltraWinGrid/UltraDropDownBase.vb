@@ -1756,10 +1756,11 @@ Public MustInherit Class UltraDropDownBase
 #Region "StripMember"
     ''' <summary>
     ''' Keeps the segment after the last dot: "Authors.au_lname" becomes "au_lname". Text
-    ''' without a dot is returned unchanged. Split is called directly, so text must not be
-    ''' Nothing.
+    ''' without a dot is returned unchanged. Nothing clears the member to String.Empty, as
+    ''' the Reset methods do.
     ''' </summary>
     Private Function StripMember(ByVal text As String) As String
+        If text Is Nothing Then Return String.Empty
         Dim textCopy As String = text
         Dim textArray As String() = textCopy.Split(New Char() {"."c})
 
