@@ -900,7 +900,7 @@ Partial Public Class UltraGridLayout
                     If spanBands Then
                         ' look for first child if row is expanded
                         ' 
-                        If spanParents AndAlso row.IsExpanded Then
+                        If row.IsExpanded Then
                             relatedRow = row.GetChild(ChildRow.First, Nothing, IncludeRowTypes.TemplateAddRow)
                         End If
                     End If
