@@ -324,7 +324,7 @@ Partial Public Class UltraGridLayout
     ''' <seealso cref="Load(String, PropertyCategories)"/>
     ''' <seealso cref="Load(UltraGridLayout, PropertyCategories)"/>
     Public Sub Save(ByVal filename As String)
-        Dim fileStream As New FileStream(filename, IO.FileMode.OpenOrCreate, IO.FileAccess.Write)
+        Dim fileStream As New FileStream(filename, IO.FileMode.Create, IO.FileAccess.Write)
         Try
             Me.Save(fileStream)
 
@@ -374,7 +374,7 @@ Partial Public Class UltraGridLayout
     ''' <seealso cref="Load(UltraGridLayout, PropertyCategories)"/>
     ''' <seealso cref="PropertyCategories"/>
     Public Sub Save(ByVal filename As String, ByVal propertyCategories As PropertyCategories)
-        Dim fileStream As New FileStream(filename, IO.FileMode.OpenOrCreate, IO.FileAccess.Write)
+        Dim fileStream As New FileStream(filename, IO.FileMode.Create, IO.FileAccess.Write)
         Try
             Me.Save(fileStream, propertyCategories)
 
