@@ -720,6 +720,7 @@ Public Class ColumnsCollection
 
 	Friend Sub InternalRemoveColumn(ByVal column As UltraGridColumn)
 		' Unlike Remove, no bound check is made here.
+		RemoveHandler column.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 		Me.InternalRemove(column)
 		Me.BumpColumnsVersion()
 		Me.NotifyPropChange(PropertyIds.Remove)
