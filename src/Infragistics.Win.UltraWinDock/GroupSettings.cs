@@ -451,8 +451,6 @@ namespace Infragistics.Win.UltraWinDock
 				if ( this.tabAreaAppearanceHolder == null )
 				{
 					this.tabAreaAppearanceHolder = new AppearanceHolder();
-					// The handler is attached even without a manager, which differs from the
-					// setter below that attaches it only when a manager is set.
 					this.tabAreaAppearanceHolder.SubObjectPropChanged += this.SubObjectPropChangeHandler;
 				}
 				// Rebinds to the manager's Appearances collection on every read, so a manager
@@ -475,8 +473,7 @@ namespace Infragistics.Win.UltraWinDock
 					{
 						this.tabAreaAppearanceHolder = new AppearanceHolder();
 						
-						if ( this.manager != null )
-							this.tabAreaAppearanceHolder.SubObjectPropChanged += this.SubObjectPropChangeHandler;
+						this.tabAreaAppearanceHolder.SubObjectPropChanged += this.SubObjectPropChangeHandler;
 					}
 					if ( this.manager != null )
 						this.tabAreaAppearanceHolder.Collection = this.manager.Appearances;
