@@ -859,7 +859,11 @@ namespace Infragistics.Win.UltraWinSchedule
                     if (value == null)
                         throw new ArgumentNullException(SR.GetString("LER_Exception_NullCalendarInfo"));
 					
-					if (this.CalendarInfo.ReparentAppointment(this, value) )
+					// An appointment made with the public constructor has no calendar yet: it is
+					// added to the new one's appointments rather than reparented.
+					if (this.CalendarInfo == null)
+						value.Appointments.Add(this);
+					else if (this.CalendarInfo.ReparentAppointment(this, value) )
 						NotifyPropChange(PropertyIds.CalendarInfo);
 				}
 			}
