@@ -409,9 +409,9 @@ namespace Infragistics.Win.UltraWinTabbedMdi {
 
 					int newIndex;
 					if ( tabToRepositionIndex < relativeTabIndex )
-						newIndex = relativeTabIndex + 1;
-					else
 						newIndex = relativeTabIndex;
+					else
+						newIndex = relativeTabIndex + 1;
 
 					this.MoveTab( tabToReposition, relativeTab.TabGroup, newIndex, true );
 					return;
