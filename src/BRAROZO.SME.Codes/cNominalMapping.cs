@@ -13,7 +13,7 @@ namespace BRAROZO.SME.Codes
 	/// 
 	
 	[TypedCollection(typeof(cNominalAccount))] 
-	public class cNominalMapping
+	public class cNominalMapping : IEditableObject
 	{
 		public virtual event AfterCodeSaveEvent AfterSave;
 		public virtual event BeforeCodeDeleteEvent BeforeDelete;
@@ -219,6 +219,11 @@ namespace BRAROZO.SME.Codes
 
 			return  QueryLibCodes.DeleteNominalMapping(ConnectionBroker, mappingID);
 		}
+
+		// AfterSave and BeforeDelete hand the mapping on as an IEditableObject; it keeps no edit state.
+		public void EndEdit() {}
+		public void CancelEdit() {}
+		public void BeginEdit() {}
 		
 	}
 }

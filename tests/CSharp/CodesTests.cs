@@ -102,5 +102,24 @@ namespace FinApp.Tests
                 inserted |= u.Unit == "Crate";
             Assert.True(inserted);
         }
+
+        [Fact]
+        public void NominalMappingSaveTellsAfterSaveHandlersAndWritesTheRow()
+        {
+            string company = CompanyFile.New();
+            cNominalMapping mapping = new cNominalMapping(company);
+            mapping.TAFCode = "T100";
+            mapping.BKNominalCode = "4000";
+            mapping.BKNominalID = 12;
+            mapping.BKNominalCodeDesc = "Sales";
+            object saved = null;
+            mapping.AfterSave += delegate(System.ComponentModel.IEditableObject code) { saved = code; };
+            mapping.Save();
+            Assert.Same(mapping, saved);
+
+            cNominalMappingList read = new cNominalMappingList();
+            read.Populate(company);
+            Assert.Equal("4000", read["T100"].BKNominalCode);
+        }
     }
 }
