@@ -198,9 +198,9 @@ namespace BRAROZO.SME.Contact
 				//Run the Bank Reconciliation Report
 				crBankRecRemittances.Load(sReportFile);
 
-				// This loads the same BankRec.rpt as the summary report, but binds one table to
-				// the main report instead of the two subreports.
-				crBankRecRemittances.SetDataSource(tblBankReconciliationRemittances);
+				// This loads the same BankRec.rpt as the summary report, whose remittances are read
+				// by its Remittances subreport, so the table is bound there.
+				crBankRecRemittances.OpenSubreport("Remittances").SetDataSource(tblBankReconciliationRemittances);
 			}
 		}
 	}

@@ -99,5 +99,40 @@ namespace FinApp.Tests
             Assert.Equal("Leeds", address.Town);
             Assert.Equal("1 High Street", address.Address1);
         }
+
+        [Fact]
+        public void DetailRemittancesReportShowsTheRemittancesInItsRemittancesSubreport()
+        {
+            string connection = CompanyFile.NewCompany("Remit Ltd");
+            BRAROZO.SME.Financials.BusinessLogic.appEngine engine = new BRAROZO.SME.Financials.BusinessLogic.appEngine(connection, true);
+            int bank = engine.GetNominalAccount("6400").AccountID;
+            BRAROZO.SME.Ledger.cJournalList receipts = new BRAROZO.SME.Ledger.cJournalList();
+            BRAROZO.SME.Ledger.cJournalItem receipt = new BRAROZO.SME.Ledger.cJournalItem(connection);
+            receipt.TransDate = new DateTime(2026, 3, 31);
+            receipt.NominalAccount = engine.GetNominalAccount("4000");
+            receipt.VATCode = engine.GetVatCode(1);
+            receipt.BaseAmount = 120;
+            receipt.BaseVATAmount = 20;
+            receipts.Add(receipt);
+            Assert.Equal(-1, engine.PostBankTransaction(false, receipts, bank, engine.LookupCodes.Counters.BankCount, true));
+
+            // BankRec.rpt, the layout that ships, reads the remittances in its Remittances subreport.
+            cContactReports.BankReconciliationReportRemittances report =
+                new cContactReports.BankReconciliationReportRemittances(connection, CompanyFile.Bin, bank);
+            System.Data.DataTable remittances = report.dTable;
+            Assert.Equal(1, remittances.Rows.Count);
+            CrystalDecisions.Windows.Forms.CrystalReportViewer viewer = new CrystalDecisions.Windows.Forms.CrystalReportViewer();
+            viewer.ReportSource = report.Report;
+            System.Windows.Forms.TabPage page = null;
+            foreach (System.Windows.Forms.Control control in viewer.Controls)
+                if (control is System.Windows.Forms.TabControl)
+                    foreach (System.Windows.Forms.TabPage each in ((System.Windows.Forms.TabControl)control).TabPages)
+                        if (each.Text == "Remittances: qrySelectBankRecsRemittances")
+                            page = each;
+            Assert.NotNull(page);
+            System.Data.DataView rows = (System.Data.DataView)((System.Windows.Forms.DataGridView)page.Controls[0]).DataSource;
+            Assert.Equal(1, rows.Count);
+            Assert.Equal(remittances.Rows[0]["LedgerID"].ToString(), rows[0]["LedgerID"].ToString());
+        }
     }
 }
