@@ -749,8 +749,7 @@ namespace BRAROZO.SME.Invoice
 
 		/// <summary>
 		/// Only saved records in pessimistic mode are checked. A fresh copy is loaded, and the save
-		/// is refused when its stored LastChange is later than the local clock. A mere difference
-		/// from this instance's LastChange does not count.
+		/// is refused when its stored LastChange is later than this instance's LastChange.
 		/// </summary>
 		private void CheckForNewer()
 		{
@@ -762,7 +761,7 @@ namespace BRAROZO.SME.Invoice
 				// The fresh copy is given no connection or transaction, only the connection
 				// string.
 				rem.Refresh();
-				if (rem.LastChange.CompareTo(DateTime.Now) > 0)
+				if (rem.LastChange.CompareTo(this.LastChange) > 0)
 					throw new Exception("A newer version of this remittance exists in database");
 			}
 		}

@@ -119,5 +119,51 @@ namespace FinApp.Tests
             Assert.Equal(1, Count(connection, "SELECT COUNT(*) FROM tblRemittance WHERE InvoiceID = " + raised.InvoiceID));
             Assert.Equal(1, Count(connection, "SELECT COUNT(*) FROM tblInvoice WHERE BasePaid = 120 AND InvoiceID = " + raised.InvoiceID));
         }
+
+        [Fact]
+        public void PessimisticSaveOfARemittanceChangedSinceItWasReadIsRefused()
+        {
+            string connection = CompanyFile.NewCompany("Receipts Test Ltd");
+            cSupplier supplier = new cSupplier(connection);
+            supplier.Code = "SUPP";
+            supplier.Name = "Supplies Ltd";
+            supplier.Save();
+            appEngine engine = new appEngine(connection, true);
+            cRemittance payment = new cRemittance(connection);
+            payment.Supplier = supplier;
+            payment.CurrencyCode = engine.GetCurrencyCode("GBP");
+            payment.BankAccount.NominalAccount.AccountID = engine.GetNominalAccount("6400").AccountID;
+            payment.ConvRate = 1;
+            payment.TransDate = Day;
+            payment.BaseValue = 120;
+            payment.Reference = "FIRST";
+            int id = payment.Save();
+
+            // Two users read the payment; the second changes it a second later.
+            cRemittance mine = new cRemittance(connection);
+            mine.RemittanceID = id;
+            mine.Refresh();
+            cRemittance theirs = new cRemittance(connection);
+            theirs.RemittanceID = id;
+            theirs.Refresh();
+            System.Threading.Thread.Sleep(1100);
+            theirs.Reference = "THEIRS";
+            theirs.Save();
+
+            mine.Pessimistic = true;
+            mine.Reference = "MINE";
+            mine.Save();
+            Assert.Equal("A newer version of this remittance exists in database", mine.Message);
+            Assert.Equal(1, Count(connection, "SELECT COUNT(*) FROM tblRemittance WHERE Reference = 'THEIRS' AND RemittanceID = " + id));
+
+            // A copy read after that change saves.
+            cRemittance fresh = new cRemittance(connection);
+            fresh.RemittanceID = id;
+            fresh.Refresh();
+            fresh.Pessimistic = true;
+            fresh.Reference = "FRESH";
+            fresh.Save();
+            Assert.Equal(1, Count(connection, "SELECT COUNT(*) FROM tblRemittance WHERE Reference = 'FRESH' AND RemittanceID = " + id));
+        }
     }
 }
