@@ -146,7 +146,7 @@ namespace BRAROZO.SME.Invoice
         private void PopulateDetails(string connectBroker, OleDbDataReader objReader)
         {
             // Builds one cSalesInvoice per row; a row that fails to parse is written to the
-            // console and skipped, so the list may hold fewer items than the query returned.
+            // console and its error thrown out of Populate, with the rows before it in the list.
             cSalesInvoice objTrans;
             ArrayList arrCheckObject = new ArrayList();
             cNote objNote = null;
@@ -207,6 +207,7 @@ namespace BRAROZO.SME.Invoice
                     catch (Exception e)
                     {
                         Console.WriteLine(e.Message);
+                        throw;
                     }
                 }
             if (objReader != null)

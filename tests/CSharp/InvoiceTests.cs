@@ -94,5 +94,32 @@ namespace FinApp.Tests
             Assert.Equal(100, ((cTransactionLine)read.Lines[0]).BaseNet, 2);
             Assert.Equal(100, read.BaseInvoiceNet, 2);
         }
+
+        [Fact]
+        public void SalesInvoiceListReportsARowItCannotRead()
+        {
+            string company = CompanyFile.New();
+            int id = 0;
+            for (int i = 0; i < 2; i++)
+            {
+                cSalesInvoice invoice = new cSalesInvoice(company);
+                invoice.TransDate = new DateTime(2026, 3, 31);
+                invoice.Type = (int)InvoiceType.TradingInvoice;
+                invoice.ConvRate = 1;
+                invoice.CurrCode.CurrencyCode = "GBP";
+                invoice.Lines.Add(Line(company, 4000, 100, 20));
+                invoice.TotalInvoice();
+                id = invoice.Save();
+            }
+            using (System.Data.OleDb.OleDbConnection conn = new System.Data.OleDb.OleDbConnection(company))
+            {
+                conn.Open();
+                new System.Data.OleDb.OleDbCommand("UPDATE tblInvoice SET BasePaid = NULL WHERE InvoiceID = " + id, conn).ExecuteNonQuery();
+            }
+
+            // As the sales invoice list screen fills its grid.
+            cSalesInvoiceList list = new cSalesInvoiceList();
+            Assert.Throws<FormatException>(() => list.Populate(company));
+        }
     }
 }
