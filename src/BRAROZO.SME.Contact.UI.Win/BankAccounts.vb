@@ -249,6 +249,8 @@ Partial Public Class BankAccounts
 
                     SetEnabledState(False, True, False)
                 Else
+                    ' A contact without accounts shows none, not those of the contact shown before.
+                    ClearObjects()
                 End If
 
                 If oBankAccs IsNot Nothing Then

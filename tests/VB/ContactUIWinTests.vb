@@ -13,7 +13,8 @@ Imports BRAROZO.SME.Financials.Win.WinManager
 ''' chosen after its EC code was cleared, and opened on a company whose default EC code is blank;
 ''' the bank screen saving a bank with one account on a chart bank nominal, and the Banks list;
 ''' on the bank screen, a new bank's account keeping the opening balance typed, an account edited after the new
-''' bank's save, an account deleted after the new bank's save, an account of a saved bank deleted on its screen.
+''' bank's save, an account deleted after the new bank's save, an account of a saved bank deleted on its screen, no
+''' account shown once a bank without accounts is picked on a second bank's screen.
 ''' </summary>
 Public Class ContactUIWinTests
 
@@ -260,6 +261,31 @@ Public Class ContactUIWinTests
         banks.Populate(engine.ConnectionBroker, "HSBC")
         OnBankScreen(engine, CType(banks(0), cBank), Sub(screen) screen.BankAccounts1.btnSaveDelete.PerformClick())
         Assert.Equal(0, CInt(GridCompany.Scalar(engine, "SELECT COUNT(*) FROM tblBankAccount WHERE Deleted = 0")))
+    End Sub
+
+    <Fact>
+    Public Sub BankScreenShowsNoAccountOfAnotherBankPickedWithNone()
+        Dim engine As appEngine = GridCompany.NewEngine("Bank Test Ltd")
+        OnBankScreen(engine, Nothing, Sub(screen) SaveNewBankWithAnAccount(screen, "0"))
+        Dim empty As New cBank(engine.ConnectionBroker) With {.Code = "CASH", .Name = "Cash Box"}
+        empty.Addresses.Add(New cAddress(engine.ConnectionBroker))
+        empty.Save()
+        Dim banks As New cBankList
+        banks.Populate(engine.ConnectionBroker, "CASH")
+        empty = CType(banks(0), cBank)
+        banks = New cBankList
+        banks.Populate(engine.ConnectionBroker, "HSBC")
+        OnBankScreen(engine, CType(banks(0), cBank),
+                     Sub(screen)
+                         Assert.Equal("12345678", screen.BankAccounts1.txtAccountNumber.Text)
+                         ' A second bank's screen over it, where the bank without accounts is picked, as the Banks list does.
+                         Dim other As New pContactDetails With {.WindowsManager = screen.WindowsManager, .AppEngine = engine, .NewContact = False}
+                         other.BusinessObject = empty
+                         screen.WindowsManager.CreateForm(other, "Banks", "Bank: Cash Box", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.None)
+                         Call New BRAROZO.SME.Financials.Win.Events.Events().FireContactSelectionChanged(empty)
+                         Assert.Equal("", screen.BankAccounts1.txtAccountNumber.Text)
+                         Assert.Empty(screen.BankAccounts1.BankAccountList)
+                     End Sub)
     End Sub
 
     ''' <summary>The bank screen on its Bank Accounts tab for the bank (a new one when Nothing), given the edit.</summary>
