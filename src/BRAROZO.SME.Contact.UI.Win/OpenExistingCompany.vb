@@ -249,14 +249,17 @@ Public Class OpenExistingCompany
             Dim filename As String
             filename = System.IO.Path.GetFileName(path)
             ' LIKE with % on both sides matches any stored FilePath that contains the file name,
-            ' so "Shop.ACC" also matches "D:\Old\MyShop.ACC".
+            ' so "Shop.ACC" also matches "D:\Old\MyShop.ACC"; only a row whose file is named
+            ' "Shop.ACC" is taken below.
             objCommand.CommandText = "Select * from CompanyDetails where FilePath like ?"
             objCommand.Parameters.AddWithValue("@FilePath", "%" & filename & "%")
             objConnection.Open()
             reader = objCommand.ExecuteReader()
             ' When several rows match, the CompanyName of the last row read is the one updated.
             While reader.Read()
-                sExistingCompanyName = Convert.ToString(reader("CompanyName"))
+                If String.Compare(System.IO.Path.GetFileName(Convert.ToString(reader("FilePath"))), filename, True) = 0 Then
+                    sExistingCompanyName = Convert.ToString(reader("CompanyName"))
+                End If
             End While
 
             objConnection.Close()

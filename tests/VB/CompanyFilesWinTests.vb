@@ -11,7 +11,8 @@ Imports BRAROZO.SME.Licensing
 ''' <summary>
 ''' The company and licence files as the company list, Options and the locate dialog handle them: bk.dat's
 ''' folder kept in Common.XML (written where License looks, and put back afterwards), company files named by
-''' the / paths Mono's file dialogs return, and a company file opened from the Open dialog.
+''' the / paths Mono's file dialogs return, and a company file opened from the Open dialog, leaving the register
+''' entry of another file whose name ends the same.
 ''' </summary>
 Public Class CompanyFilesWinTests
 
@@ -91,6 +92,42 @@ Public Class CompanyFilesWinTests
             licence.GetLicence(1)
             Dim entry As Company = licence.FindCompany(engine.CompanyGuid)
             AppDomain.CurrentDomain.SetData("reopened", If(entry Is Nothing, "", entry.CompanyName))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Opening checks the file's version against Application.ProductVersion: a domain of its own, as above.
+    ''' </summary>
+    <Fact>
+    Public Sub OpeningACompanyFileLeavesTheRegisterEntryOfAnotherWhoseFileNameEndsTheSame()
+        Dim found As Object() = InOwnDomain(AddressOf OpenAFileNamedAsTheEndOfAnother, "shop", "register")
+        Assert.Contains(CStr(found(0)).ToUpper(), CType(found(1), String()))
+    End Sub
+
+    Private Shared Sub OpenAFileNamedAsTheEndOfAnother()
+        Dim dir As String = FolderWithLicenceFile()
+        Dim otherDir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) & "/"
+        Directory.CreateDirectory(otherDir)
+        Using New CommonFile(dir)
+            ' Other Ltd on Books.ACC, then Shop Ltd on MyBooks.ACC, each removed from the company list in turn
+            ' (Delete Company): the register keeps their entries, marked deleted.
+            For Each company As String() In {New String() {otherDir, "Other Ltd", "Books.ACC"}, New String() {dir, "Shop Ltd", "MyBooks.ACC"}}
+                Dim engine As appEngine = RegisteredCompany(company(0), company(1), company(2))
+                engine.CurrentCompany.CurrentMode = EditingMode.Normal
+                engine.dispose()
+                Dim licence As New License
+                licence.GetLicence(1)
+                licence.GiveLicense(licence.FindCompany(engine.CompanyGuid))
+            Next
+
+            ' File > Open An Existing Company, Other Ltd's Books.ACC picked.
+            Using dialog As New OpenExistingCompany, answer As Timer = GridCompany.AnswerOK(New List(Of String))
+                dialog.Show()
+                dialog.Controls.Find("txtPathFilename", True)(0).Text = otherDir & "Books.ACC"
+                CType(dialog.Controls.Find("btnOK", True)(0), Button).PerformClick()
+            End Using
+            AppDomain.CurrentDomain.SetData("shop", dir & "MyBooks.ACC")
+            AppDomain.CurrentDomain.SetData("register", Catalogue.GetFileList(dir).Cast(Of String)().ToArray())
         End Using
     End Sub
 
@@ -191,12 +228,12 @@ Public Class CompanyFilesWinTests
     End Sub
 
     ''' <summary>
-    ''' A company file made and registered in dir's bk.dat (Common.XML already pointing there), with the session
-    ''' settings the wizard's last steps save.
+    ''' A company file in dir (Books.ACC unless named) made and registered in the bk.dat Common.XML already points
+    ''' to, with the session settings the wizard's last steps save.
     ''' </summary>
-    Private Shared Function RegisteredCompany(ByVal dir As String, ByVal name As String) As appEngine
+    Private Shared Function RegisteredCompany(ByVal dir As String, ByVal name As String, Optional ByVal fileName As String = "Books.ACC") As appEngine
         Call New License().UpdateCentralDatabase()
-        Dim file As String = dir & "Books.ACC"
+        Dim file As String = dir & fileName
         Dim company As New cCompany
         company.Name = name
         company = appEngine.NewCompany(company, file, "", "", True, ChartType.Standard, NominalFormat.Limited, Nothing)
