@@ -152,10 +152,10 @@ Public Class CustSuppActivity
         mTransactionDataSet.Tables.Add(tableDrillDown)
 
 
-        ' The relation links each invoice row to its postings in band 1 through TransNo. By
-        ' default it also adds a unique constraint on the invoice TransNo, so two invoices
-        ' with the same number cannot both be added.
-        Dim LinkCol As Data.DataRelation = New DataRelation("BatchRefLink", ColTransNo, colTransactionNo)
+        ' The relation links each invoice row to its postings in band 1 through TransNo. It adds
+        ' no unique constraint on the invoice TransNo: unposted invoices, such as quotes, all
+        ' carry TransNo 0.
+        Dim LinkCol As Data.DataRelation = New DataRelation("BatchRefLink", ColTransNo, colTransactionNo, False)
         mTransactionDataSet.Relations.Add(LinkCol)
 
 
@@ -177,11 +177,6 @@ Public Class CustSuppActivity
         Dim functions As New BRAROZO.SME.Functions.Functions
         Dim Notes As New cNote
 
-
-        ' Any failing statement here is skipped and execution carries on with the next one. A
-        ' row can therefore be added with some cells left DBNull, or an invoice can be missing
-        ' from the list without any error reaching the caller.
-        On Error Resume Next
 
         ' This is an exact type test. Only an object whose runtime type is cCustomer loads
         ' sales invoices. Any other type, including a class derived from cCustomer, loads

@@ -5,6 +5,7 @@ Imports BRAROZO.SME.Contact
 Imports BRAROZO.SME.Contact.UI.Win
 Imports BRAROZO.SME.Financials.BusinessLogic
 Imports BRAROZO.SME.Financials.Win.WinManager
+Imports BRAROZO.SME.Invoice
 
 ''' <summary>
 ''' BRAROZO.SME.Contact.UI.Win ContactsListView: the customer list on a company file made by appEngine.NewCompany with the
@@ -14,7 +15,8 @@ Imports BRAROZO.SME.Financials.Win.WinManager
 ''' the bank screen saving a bank with one account on a chart bank nominal, and the Banks list;
 ''' on the bank screen, a new bank's account keeping the opening balance typed, an account edited after the new
 ''' bank's save, an account deleted after the new bank's save, an account of a saved bank deleted on its screen, no
-''' account shown once a bank without accounts is picked on a second bank's screen.
+''' account shown once a bank without accounts is picked on a second bank's screen;
+''' a customer's Activity tab listing each of its quotes.
 ''' </summary>
 Public Class ContactUIWinTests
 
@@ -139,6 +141,52 @@ Public Class ContactUIWinTests
         End Using
         Assert.Equal("", SavedNewCustomer(connect, Sub(screen) Assert.Equal("", screen.ucmbEECCode.Text)).EECCode.Code)
     End Sub
+
+    <Fact>
+    Public Sub ActivityOfACustomerListsEachOfItsQuotes()
+        Dim engine As appEngine = GridCompany.NewEngine("Activity Test Ltd")
+        Dim customer As cCustomer = CustomerWithAnInvoice(engine)
+        ' Quotes are saved, not posted, so neither has a transaction number yet.
+        NewSalesInvoice(engine, customer.ContactID, InvoiceSubType.Quote).Save()
+        NewSalesInvoice(engine, customer.ContactID, InvoiceSubType.Quote).Save()
+        OnContactScreen(engine, customer, False, "Customers", "Customer",
+                        Sub(screen)
+                            screen.tcContactInfo.SelectedTab = screen.tabActivity
+                            Assert.Equal(3, GridCompany.Grid(screen.CustSuppActivity1, "grdActivity").Rows.Count)
+                        End Sub)
+    End Sub
+
+    ''' <summary>A customer, ACME, with a sales invoice of 120 posted by the engine as the manual invoice screen posts it.</summary>
+    Private Shared Function CustomerWithAnInvoice(ByVal engine As appEngine) As cCustomer
+        Dim customer As New cCustomer(engine.ConnectionBroker) With {.Code = "ACME", .Name = "Acme Ltd"}
+        customer.Addresses.Add(New cAddress(engine.ConnectionBroker))
+        customer.Save()
+        Dim saved As New cCustomerList
+        saved.Populate(engine.ConnectionBroker, "ACME")
+        customer = CType(Assert.Single(saved), cCustomer)
+        Assert.Equal(-1, engine.PostManualSalesInvoice(NewSalesInvoice(engine, customer.ContactID, InvoiceSubType.Regular), False))
+        customer.Refresh()
+        Return customer
+    End Function
+
+    ''' <summary>A sales invoice of 100 net and 20 VAT on 4000 for the customer, raised by the engine.</summary>
+    Private Shared Function NewSalesInvoice(ByVal engine As appEngine, ByVal contactId As Integer, ByVal subType As InvoiceSubType) As cSalesInvoice
+        Dim invoice As cSalesInvoice = CType(engine.RaiseManualInvoice(subType), cSalesInvoice)
+        invoice.Contact.ContactID = contactId
+        invoice.TransDate = Date.Today
+        invoice.CurrCode = engine.GetCurrencyCode("GBP")
+        invoice.ConvRate = 1
+        invoice.Reference = "INV1"
+        Dim line As New cTransactionLine(engine.ConnectionBroker, VatLedger.Sales)
+        line.NominalAccount = engine.GetNominalAccount("4000")
+        line.VATCode = engine.GetVatCode(1)
+        line.BaseNet = 100
+        line.BaseVat = 20
+        line.BaseGross = 120
+        invoice.Lines.Add(line)
+        invoice.TotalInvoice()
+        Return invoice
+    End Function
 
     ''' <summary>The new-customer screen on the company, given the edit, saved as ACME; the customer read back.</summary>
     Private Shared Function SavedNewCustomer(ByVal connect As String, ByVal edit As Action(Of pContactDetails)) As cCustomer
