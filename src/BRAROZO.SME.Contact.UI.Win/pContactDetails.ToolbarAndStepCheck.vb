@@ -105,21 +105,22 @@ Partial Public Class pContactDetails
 		Dim oCustomer As New cCustomer(m_ConnectionString)
 		Dim oSupplier As New cSupplier(m_ConnectionString)
 
-		If m_BObject IsNot Nothing Then
-			' BalNow from the panel object is set on a freshly loaded record of the same type. The
-			' text box always shows m_BObject.BalNow.
+		' A contact not saved yet has no stored balance, and keeps the one it shows.
+		If m_BObject IsNot Nothing AndAlso m_BObject.ContactID <> 0 Then
+			' BalNow is taken from a freshly loaded record of the same type onto the panel object,
+			' whose BalNow the text box then shows.
 			If m_BObject.GetType Is oBank.GetType Then
 				oBank.ContactID = m_BObject.ContactID
 				oBank.Refresh()
-				oBank.BalNow = m_BObject.BalNow
+				m_BObject.BalNow = oBank.BalNow
 			ElseIf m_BObject.GetType Is oCustomer.GetType Then
 				oCustomer.ContactID = m_BObject.ContactID
 				oCustomer.Refresh()
-				oCustomer.BalNow = m_BObject.BalNow
+				m_BObject.BalNow = oCustomer.BalNow
 			ElseIf m_BObject.GetType Is oSupplier.GetType Then
 				oSupplier.ContactID = m_BObject.ContactID
 				oSupplier.Refresh()
-				oSupplier.BalNow = m_BObject.BalNow
+				m_BObject.BalNow = oSupplier.BalNow
 			End If
 			txtBalNow.Text = m_BObject.BalNow
 		End If

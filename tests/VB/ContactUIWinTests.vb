@@ -16,7 +16,8 @@ Imports BRAROZO.SME.Invoice
 ''' on the bank screen, a new bank's account keeping the opening balance typed, an account edited after the new
 ''' bank's save, an account deleted after the new bank's save, an account of a saved bank deleted on its screen, no
 ''' account shown once a bank without accounts is picked on a second bank's screen;
-''' a customer's Activity tab listing each of its quotes.
+''' a customer's Activity tab listing each of its quotes;
+''' a customer's screen showing the balance an invoice posted elsewhere leaves.
 ''' </summary>
 Public Class ContactUIWinTests
 
@@ -153,6 +154,21 @@ Public Class ContactUIWinTests
                         Sub(screen)
                             screen.tcContactInfo.SelectedTab = screen.tabActivity
                             Assert.Equal(3, GridCompany.Grid(screen.CustSuppActivity1, "grdActivity").Rows.Count)
+                        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub CustomerScreenShowsTheBalanceAnInvoicePostedElsewhereLeaves()
+        Dim engine As appEngine = GridCompany.NewEngine("Balance Test Ltd")
+        Dim customer As cCustomer = CustomerWithAnInvoice(engine)
+        OnContactScreen(engine, customer, False, "Customers", "Customer",
+                        Sub(screen)
+                            Dim balance As Control = screen.Controls.Find("txtBalNow", True)(0)
+                            Assert.Equal(120.0, CDbl(balance.Text))
+                            Assert.Equal(-1, engine.PostManualSalesInvoice(NewSalesInvoice(engine, customer.ContactID, InvoiceSubType.Regular), False))
+                            ' As the screens that post raise it once they are done.
+                            Call New BRAROZO.SME.Financials.Win.Events.Events().FireUpdateBalanceNow()
+                            Assert.Equal(240.0, CDbl(balance.Text))
                         End Sub)
     End Sub
 
