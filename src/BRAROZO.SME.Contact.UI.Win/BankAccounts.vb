@@ -1042,9 +1042,10 @@ Partial Public Class BankAccounts
 
         If Me.ParentForm IsNot Nothing Then
             ' The nominal-ID event is shared by all windows, so only the control on the active
-            ' window takes it.
+            ' window takes it, and only the ID its own nominal list chose: a window opening over
+            ' it sends its list's ID while this one is still the active window.
             If (m_oFuncs.checkIfActive _
-                    (Me.ParentForm, Me.ParentForm.ParentForm, m_oForms) = True) Then
+                    (Me.ParentForm, Me.ParentForm.ParentForm, m_oForms) = True) AndAlso pNewNominalAccountID = Me.NominalCodes.NominalAccountID Then
 
                 b_ChangesMade = True
 

@@ -15,7 +15,8 @@ Imports BRAROZO.SME.Invoice
 ''' the bank screen saving a bank with one account on a chart bank nominal, and the Banks list;
 ''' on the bank screen, a new bank's account keeping the opening balance typed, an account edited after the new
 ''' bank's save, an account deleted after the new bank's save, an account of a saved bank deleted on its screen, no
-''' account shown once a bank without accounts is picked on a second bank's screen;
+''' account shown once a bank without accounts is picked on a second bank's screen, the Sales nominal keeping its code
+''' when a new customer opened over a new bank's screen is saved;
 ''' a customer's Activity tab listing each of its quotes;
 ''' a customer's screen showing the balance an invoice posted elsewhere leaves.
 ''' </summary>
@@ -350,6 +351,24 @@ Public Class ContactUIWinTests
                          Assert.Equal("", screen.BankAccounts1.txtAccountNumber.Text)
                          Assert.Empty(screen.BankAccounts1.BankAccountList)
                      End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub NewCustomerSavedOverANewBanksScreenLeavesTheSalesNominalItsCode()
+        Dim engine As appEngine = GridCompany.NewEngine("Bank Test Ltd")
+        OnBankScreen(engine, Nothing,
+                     Sub(screen)
+                         SaveNewBankWithAnAccount(screen, "0")
+                         ' Customer > Create New Customer, opened over the bank's screen and saved.
+                         Dim customer As New pContactDetails With {.WindowsManager = screen.WindowsManager, .AppEngine = engine, .NewContact = True}
+                         customer.BusinessObject = New cCustomer(engine.ConnectionBroker)
+                         screen.WindowsManager.CreateForm(customer, "Customers", "Customer", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.None)
+                         customer.Controls.Find("GroupBox1", True)(0).Controls.OfType(Of TextBox)().Single(Function(t) t.MaxLength = 10).Text = "ACME"
+                         customer.Contact1.txtName.Text = "Acme Ltd"
+                         Assert.Equal(SaveReturnEnum.Succeeded, customer.SaveData(False))
+                     End Sub)
+        Assert.Equal("Sales", GridCompany.Scalar(engine, "SELECT Description FROM tblNominalList WHERE AnalysisCode1 = '4000'"))
+        Assert.Equal("6400", GridCompany.Scalar(engine, "SELECT n.AnalysisCode1 FROM tblBankAccount AS b INNER JOIN tblNominalList AS n ON n.NominalID = b.NominalID"))
     End Sub
 
     ''' <summary>The bank screen on its Bank Accounts tab for the bank (a new one when Nothing), given the edit.</summary>
