@@ -5,6 +5,7 @@ Imports BRAROZO.SME.Contact
 Imports BRAROZO.SME.Contact.UI.Win
 Imports BRAROZO.SME.Financials.BusinessLogic
 Imports BRAROZO.SME.Financials.Win.WinManager
+Imports BRAROZO.SME.Invoice
 
 ''' <summary>
 ''' BRAROZO.SME.Contact.UI.Win ContactsListView: the customer list on a company file made by appEngine.NewCompany with the
@@ -13,7 +14,11 @@ Imports BRAROZO.SME.Financials.Win.WinManager
 ''' chosen after its EC code was cleared, and opened on a company whose default EC code is blank;
 ''' the bank screen saving a bank with one account on a chart bank nominal, and the Banks list;
 ''' on the bank screen, a new bank's account keeping the opening balance typed, an account edited after the new
-''' bank's save, an account deleted after the new bank's save, an account of a saved bank deleted on its screen.
+''' bank's save, an account deleted after the new bank's save, an account of a saved bank deleted on its screen, no
+''' account shown once a bank without accounts is picked on a second bank's screen, the Sales nominal keeping its code
+''' when a new customer opened over a new bank's screen is saved;
+''' a customer's Activity tab listing each of its quotes;
+''' a customer's screen showing the balance an invoice posted elsewhere leaves.
 ''' </summary>
 Public Class ContactUIWinTests
 
@@ -139,6 +144,67 @@ Public Class ContactUIWinTests
         Assert.Equal("", SavedNewCustomer(connect, Sub(screen) Assert.Equal("", screen.ucmbEECCode.Text)).EECCode.Code)
     End Sub
 
+    <Fact>
+    Public Sub ActivityOfACustomerListsEachOfItsQuotes()
+        Dim engine As appEngine = GridCompany.NewEngine("Activity Test Ltd")
+        Dim customer As cCustomer = CustomerWithAnInvoice(engine)
+        ' Quotes are saved, not posted, so neither has a transaction number yet.
+        NewSalesInvoice(engine, customer.ContactID, InvoiceSubType.Quote).Save()
+        NewSalesInvoice(engine, customer.ContactID, InvoiceSubType.Quote).Save()
+        OnContactScreen(engine, customer, False, "Customers", "Customer",
+                        Sub(screen)
+                            screen.tcContactInfo.SelectedTab = screen.tabActivity
+                            Assert.Equal(3, GridCompany.Grid(screen.CustSuppActivity1, "grdActivity").Rows.Count)
+                        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub CustomerScreenShowsTheBalanceAnInvoicePostedElsewhereLeaves()
+        Dim engine As appEngine = GridCompany.NewEngine("Balance Test Ltd")
+        Dim customer As cCustomer = CustomerWithAnInvoice(engine)
+        OnContactScreen(engine, customer, False, "Customers", "Customer",
+                        Sub(screen)
+                            Dim balance As Control = screen.Controls.Find("txtBalNow", True)(0)
+                            Assert.Equal(120.0, CDbl(balance.Text))
+                            Assert.Equal(-1, engine.PostManualSalesInvoice(NewSalesInvoice(engine, customer.ContactID, InvoiceSubType.Regular), False))
+                            ' As the screens that post raise it once they are done.
+                            Call New BRAROZO.SME.Financials.Win.Events.Events().FireUpdateBalanceNow()
+                            Assert.Equal(240.0, CDbl(balance.Text))
+                        End Sub)
+    End Sub
+
+    ''' <summary>A customer, ACME, with a sales invoice of 120 posted by the engine as the manual invoice screen posts it.</summary>
+    Private Shared Function CustomerWithAnInvoice(ByVal engine As appEngine) As cCustomer
+        Dim customer As New cCustomer(engine.ConnectionBroker) With {.Code = "ACME", .Name = "Acme Ltd"}
+        customer.Addresses.Add(New cAddress(engine.ConnectionBroker))
+        customer.Save()
+        Dim saved As New cCustomerList
+        saved.Populate(engine.ConnectionBroker, "ACME")
+        customer = CType(Assert.Single(saved), cCustomer)
+        Assert.Equal(-1, engine.PostManualSalesInvoice(NewSalesInvoice(engine, customer.ContactID, InvoiceSubType.Regular), False))
+        customer.Refresh()
+        Return customer
+    End Function
+
+    ''' <summary>A sales invoice of 100 net and 20 VAT on 4000 for the customer, raised by the engine.</summary>
+    Private Shared Function NewSalesInvoice(ByVal engine As appEngine, ByVal contactId As Integer, ByVal subType As InvoiceSubType) As cSalesInvoice
+        Dim invoice As cSalesInvoice = CType(engine.RaiseManualInvoice(subType), cSalesInvoice)
+        invoice.Contact.ContactID = contactId
+        invoice.TransDate = Date.Today
+        invoice.CurrCode = engine.GetCurrencyCode("GBP")
+        invoice.ConvRate = 1
+        invoice.Reference = "INV1"
+        Dim line As New cTransactionLine(engine.ConnectionBroker, VatLedger.Sales)
+        line.NominalAccount = engine.GetNominalAccount("4000")
+        line.VATCode = engine.GetVatCode(1)
+        line.BaseNet = 100
+        line.BaseVat = 20
+        line.BaseGross = 120
+        invoice.Lines.Add(line)
+        invoice.TotalInvoice()
+        Return invoice
+    End Function
+
     ''' <summary>The new-customer screen on the company, given the edit, saved as ACME; the customer read back.</summary>
     Private Shared Function SavedNewCustomer(ByVal connect As String, ByVal edit As Action(Of pContactDetails)) As cCustomer
         OnContactScreen(New appEngine(connect, True), New cCustomer(connect), True, "Customers", "Customer",
@@ -260,6 +326,49 @@ Public Class ContactUIWinTests
         banks.Populate(engine.ConnectionBroker, "HSBC")
         OnBankScreen(engine, CType(banks(0), cBank), Sub(screen) screen.BankAccounts1.btnSaveDelete.PerformClick())
         Assert.Equal(0, CInt(GridCompany.Scalar(engine, "SELECT COUNT(*) FROM tblBankAccount WHERE Deleted = 0")))
+    End Sub
+
+    <Fact>
+    Public Sub BankScreenShowsNoAccountOfAnotherBankPickedWithNone()
+        Dim engine As appEngine = GridCompany.NewEngine("Bank Test Ltd")
+        OnBankScreen(engine, Nothing, Sub(screen) SaveNewBankWithAnAccount(screen, "0"))
+        Dim empty As New cBank(engine.ConnectionBroker) With {.Code = "CASH", .Name = "Cash Box"}
+        empty.Addresses.Add(New cAddress(engine.ConnectionBroker))
+        empty.Save()
+        Dim banks As New cBankList
+        banks.Populate(engine.ConnectionBroker, "CASH")
+        empty = CType(banks(0), cBank)
+        banks = New cBankList
+        banks.Populate(engine.ConnectionBroker, "HSBC")
+        OnBankScreen(engine, CType(banks(0), cBank),
+                     Sub(screen)
+                         Assert.Equal("12345678", screen.BankAccounts1.txtAccountNumber.Text)
+                         ' A second bank's screen over it, where the bank without accounts is picked, as the Banks list does.
+                         Dim other As New pContactDetails With {.WindowsManager = screen.WindowsManager, .AppEngine = engine, .NewContact = False}
+                         other.BusinessObject = empty
+                         screen.WindowsManager.CreateForm(other, "Banks", "Bank: Cash Box", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.None)
+                         Call New BRAROZO.SME.Financials.Win.Events.Events().FireContactSelectionChanged(empty)
+                         Assert.Equal("", screen.BankAccounts1.txtAccountNumber.Text)
+                         Assert.Empty(screen.BankAccounts1.BankAccountList)
+                     End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub NewCustomerSavedOverANewBanksScreenLeavesTheSalesNominalItsCode()
+        Dim engine As appEngine = GridCompany.NewEngine("Bank Test Ltd")
+        OnBankScreen(engine, Nothing,
+                     Sub(screen)
+                         SaveNewBankWithAnAccount(screen, "0")
+                         ' Customer > Create New Customer, opened over the bank's screen and saved.
+                         Dim customer As New pContactDetails With {.WindowsManager = screen.WindowsManager, .AppEngine = engine, .NewContact = True}
+                         customer.BusinessObject = New cCustomer(engine.ConnectionBroker)
+                         screen.WindowsManager.CreateForm(customer, "Customers", "Customer", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.None)
+                         customer.Controls.Find("GroupBox1", True)(0).Controls.OfType(Of TextBox)().Single(Function(t) t.MaxLength = 10).Text = "ACME"
+                         customer.Contact1.txtName.Text = "Acme Ltd"
+                         Assert.Equal(SaveReturnEnum.Succeeded, customer.SaveData(False))
+                     End Sub)
+        Assert.Equal("Sales", GridCompany.Scalar(engine, "SELECT Description FROM tblNominalList WHERE AnalysisCode1 = '4000'"))
+        Assert.Equal("6400", GridCompany.Scalar(engine, "SELECT n.AnalysisCode1 FROM tblBankAccount AS b INNER JOIN tblNominalList AS n ON n.NominalID = b.NominalID"))
     End Sub
 
     ''' <summary>The bank screen on its Bank Accounts tab for the bank (a new one when Nothing), given the edit.</summary>
