@@ -35,8 +35,6 @@ namespace RenameOleDb
 			}
 			try
 			{
-				if (File.Exists(destination))
-					File.Delete(destination);
 				File.Move(temporary, destination);
 			}
 			catch (IOException)
