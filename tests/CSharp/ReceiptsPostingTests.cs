@@ -140,12 +140,15 @@ namespace FinApp.Tests
             int id = payment.Save();
 
             // Two users read the payment; the second changes it a second later.
-            cRemittance mine = new cRemittance(connection);
-            mine.RemittanceID = id;
-            mine.Refresh();
-            cRemittance theirs = new cRemittance(connection);
-            theirs.RemittanceID = id;
-            theirs.Refresh();
+            Func<cRemittance> read = () =>
+            {
+                cRemittance copy = new cRemittance(connection);
+                copy.RemittanceID = id;
+                copy.Refresh();
+                return copy;
+            };
+            cRemittance mine = read();
+            cRemittance theirs = read();
             System.Threading.Thread.Sleep(1100);
             theirs.Reference = "THEIRS";
             theirs.Save();
@@ -157,9 +160,7 @@ namespace FinApp.Tests
             Assert.Equal(1, Count(connection, "SELECT COUNT(*) FROM tblRemittance WHERE Reference = 'THEIRS' AND RemittanceID = " + id));
 
             // A copy read after that change saves.
-            cRemittance fresh = new cRemittance(connection);
-            fresh.RemittanceID = id;
-            fresh.Refresh();
+            cRemittance fresh = read();
             fresh.Pessimistic = true;
             fresh.Reference = "FRESH";
             fresh.Save();

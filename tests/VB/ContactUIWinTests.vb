@@ -322,9 +322,7 @@ Public Class ContactUIWinTests
     Public Sub AccountOfASavedBankIsDeleted()
         Dim engine As appEngine = GridCompany.NewEngine("Bank Test Ltd")
         OnBankScreen(engine, Nothing, Sub(screen) SaveNewBankWithAnAccount(screen, "0"))
-        Dim banks As New cBankList
-        banks.Populate(engine.ConnectionBroker, "HSBC")
-        OnBankScreen(engine, CType(banks(0), cBank), Sub(screen) screen.BankAccounts1.btnSaveDelete.PerformClick())
+        OnBankScreen(engine, StoredBank(engine, "HSBC"), Sub(screen) screen.BankAccounts1.btnSaveDelete.PerformClick())
         Assert.Equal(0, CInt(GridCompany.Scalar(engine, "SELECT COUNT(*) FROM tblBankAccount WHERE Deleted = 0")))
     End Sub
 
@@ -335,18 +333,12 @@ Public Class ContactUIWinTests
         Dim empty As New cBank(engine.ConnectionBroker) With {.Code = "CASH", .Name = "Cash Box"}
         empty.Addresses.Add(New cAddress(engine.ConnectionBroker))
         empty.Save()
-        Dim banks As New cBankList
-        banks.Populate(engine.ConnectionBroker, "CASH")
-        empty = CType(banks(0), cBank)
-        banks = New cBankList
-        banks.Populate(engine.ConnectionBroker, "HSBC")
-        OnBankScreen(engine, CType(banks(0), cBank),
+        empty = StoredBank(engine, "CASH")
+        OnBankScreen(engine, StoredBank(engine, "HSBC"),
                      Sub(screen)
                          Assert.Equal("12345678", screen.BankAccounts1.txtAccountNumber.Text)
                          ' A second bank's screen over it, where the bank without accounts is picked, as the Banks list does.
-                         Dim other As New pContactDetails With {.WindowsManager = screen.WindowsManager, .AppEngine = engine, .NewContact = False}
-                         other.BusinessObject = empty
-                         screen.WindowsManager.CreateForm(other, "Banks", "Bank: Cash Box", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.None)
+                         OpenScreen(screen.WindowsManager, engine, empty, False, "Banks", "Bank: Cash Box")
                          Call New BRAROZO.SME.Financials.Win.Events.Events().FireContactSelectionChanged(empty)
                          Assert.Equal("", screen.BankAccounts1.txtAccountNumber.Text)
                          Assert.Empty(screen.BankAccounts1.BankAccountList)
@@ -360,9 +352,7 @@ Public Class ContactUIWinTests
                      Sub(screen)
                          SaveNewBankWithAnAccount(screen, "0")
                          ' Customer > Create New Customer, opened over the bank's screen and saved.
-                         Dim customer As New pContactDetails With {.WindowsManager = screen.WindowsManager, .AppEngine = engine, .NewContact = True}
-                         customer.BusinessObject = New cCustomer(engine.ConnectionBroker)
-                         screen.WindowsManager.CreateForm(customer, "Customers", "Customer", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.None)
+                         Dim customer As pContactDetails = OpenScreen(screen.WindowsManager, engine, New cCustomer(engine.ConnectionBroker), True, "Customers", "Customer")
                          customer.Controls.Find("GroupBox1", True)(0).Controls.OfType(Of TextBox)().Single(Function(t) t.MaxLength = 10).Text = "ACME"
                          customer.Contact1.txtName.Text = "Acme Ltd"
                          Assert.Equal(SaveReturnEnum.Succeeded, customer.SaveData(False))
@@ -391,16 +381,28 @@ Public Class ContactUIWinTests
             ToolbarMaster.m_ToolbarManager.DockWithinContainer = main
             ToolbarMaster.m_Toolbar = ToolbarMaster.m_ToolbarManager.Toolbars.AddToolbar("Toolbar")
             Try
-                Dim screen As New pContactDetails With {.WindowsManager = manager, .AppEngine = engine, .NewContact = isNew}
-                screen.BusinessObject = contact
-                manager.CreateForm(screen, list, kind, GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.None)
-                edit(screen)
+                edit(OpenScreen(manager, engine, contact, isNew, list, kind))
             Finally
                 answer.Stop()
                 manager.Dispose()
             End Try
         End Using
     End Sub
+
+    ''' <summary>The contact's screen created in the list's window by the windows manager, as the program creates it.</summary>
+    Private Shared Function OpenScreen(ByVal manager As finWindowsManager, ByVal engine As appEngine, ByVal contact As Object, ByVal isNew As Boolean, ByVal list As String, ByVal kind As String) As pContactDetails
+        Dim screen As New pContactDetails With {.WindowsManager = manager, .AppEngine = engine, .NewContact = isNew}
+        screen.BusinessObject = contact
+        manager.CreateForm(screen, list, kind, GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.None)
+        Return screen
+    End Function
+
+    ''' <summary>The bank stored with the code, read back as the Banks list reads it.</summary>
+    Private Shared Function StoredBank(ByVal engine As appEngine, ByVal code As String) As cBank
+        Dim banks As New cBankList
+        banks.Populate(engine.ConnectionBroker, code)
+        Return CType(banks(0), cBank)
+    End Function
 
     ''' <summary>On a new bank's screen: an account on 6400 with the balance given, stored with its own Save button; the bank saved as HSBC.</summary>
     Private Shared Sub SaveNewBankWithAnAccount(ByVal screen As pContactDetails, ByVal balance As String)
