@@ -114,6 +114,15 @@ namespace BRAROZO.SME.Ledger
 		}
 
 		/// <summary>
+		/// Gets the period ID.
+		/// </summary>
+		/// <remarks>PeriodID</remarks>
+		public static string PeriodID
+		{
+			get { return "PeriodID"; }
+		}
+
+		/// <summary>
 		/// Gets the trans ap.
 		/// </summary>
 		/// <remarks>TransAP</remarks>

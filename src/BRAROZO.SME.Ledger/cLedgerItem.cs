@@ -414,6 +414,7 @@ namespace BRAROZO.SME.Ledger
 						NominalAccount.AccountID= int.Parse(objReader[LocalResources.NominalID].ToString());
 						dtTransDate				= DateTime.Parse(objReader[LocalResources.TransDate].ToString());
 						sLedgerRef				= objReader[LocalResources.LedgerRef].ToString();
+						sBatchRef				= objReader[LocalResources.BatchRef].ToString();
 						dBaseAmount				= double.Parse(objReader[LocalResources.BaseAmount].ToString());
 						CurrencyCode.CurrencyCode	= objReader[LocalResources.CurrCode].ToString();
 						dConvRate 				= double.Parse(objReader[LocalResources.ConvRate].ToString());
@@ -422,6 +423,7 @@ namespace BRAROZO.SME.Ledger
 						sUserRef				= objReader[LocalResources.UserRef].ToString();
 						dAmount					= double.Parse(objReader[LocalResources.Amount].ToString());
 						nPeriod					= int.Parse(objReader[LocalResources.Period].ToString());
+						nPeriodID				= int.Parse(objReader[LocalResources.PeriodID].ToString());
 						bTransAP				= bool.Parse(objReader[LocalResources.TransAP].ToString());
 						nCountTrans				= int.Parse(objReader[LocalResources.CountTrans].ToString());
 						// If Created is null it stays unchanged. If it cannot be parsed, the
@@ -431,6 +433,8 @@ namespace BRAROZO.SME.Ledger
 							_created				= DateTime.Parse(objReader[LocalResources.Created].ToString());
 						}
 						catch(Exception){ _created = this.dtTransDate;}
+						if(objReader[LocalResources.VatCodeID] != System.DBNull.Value)
+							nVatCodeID			= int.Parse(objReader[LocalResources.VatCodeID].ToString());
 					}
 					if(objReader!=null && !objReader.IsClosed){objReader.Close();}
 				}

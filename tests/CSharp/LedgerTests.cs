@@ -46,6 +46,34 @@ namespace FinApp.Tests
             Assert.Equal(3, read.Period);
         }
 
+        [Fact]
+        public void RefreshedPostingKeepsItsBatchPeriodAndVatCodeWhenSaved()
+        {
+            string company = CompanyFile.New();
+            cLedgerItem item = new cLedgerItem(company);
+            item.NominalAccount.AccountID = 12;
+            item.BatchRef = "B17";
+            item.Period = 3;
+            item.PeriodID = 4;
+            item.VatCodeID = 2;
+            int id = item.Save();
+
+            cLedgerItem edit = new cLedgerItem(company);
+            edit.LedgerID = id;
+            edit.Refresh();
+            edit.UserReference = "edited";
+            Assert.Equal(id, edit.Save());
+            Assert.Equal("", edit.Message);
+
+            cLedger ledger = new cLedger();
+            ledger.Populate(company, 12, false);
+            cLedgerItem read = ledger[0];
+            Assert.Equal("edited", read.UserReference);
+            Assert.Equal("B17", read.BatchRef);
+            Assert.Equal(4, read.PeriodID);
+            Assert.Equal(2, read.VatCodeID);
+        }
+
         static void PayVat(string company, int ledger, double vat, double net)
         {
             cVatTrans trans = new cVatTrans(company);
