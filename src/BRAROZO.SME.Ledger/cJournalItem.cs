@@ -5,8 +5,9 @@ using LocalResources = BRAROZO.SME.Ledger.Resource;
 namespace BRAROZO.SME.Ledger
 {
 	/// <summary>
-	/// A ledger item that also holds a VAT amount and a bank nominal id. Its exception queue and
-	/// events are separate from the base class ones used by the inherited Save and Refresh.
+	/// A ledger item that also holds a VAT amount and a bank nominal id. Its exception queue is
+	/// separate from the base class one used by the inherited Save and Refresh; its events are the
+	/// base class ones, which the inherited Save raises.
 	/// </summary>
 	[TypedCollection(typeof(cJournalItem))]
 	public class cJournalItem : cLedgerItem
@@ -26,13 +27,13 @@ namespace BRAROZO.SME.Ledger
 
 		public event AfterSaveEventHandler AfterSave
 		{
-			add{afterSaveEvent += value;}
-			remove{afterSaveEvent -= value;}
+			add{base.AfterSave += value;}
+			remove{base.AfterSave -= value;}
 		}
 		public event BeforeDeleteEventHandler BeforeDelete
 		{
-			add{beforeDeleteEvent += value;}
-			remove{beforeDeleteEvent -= value;}
+			add{base.BeforeDelete += value;}
+			remove{base.BeforeDelete -= value;}
 		}
 		#endregion
 

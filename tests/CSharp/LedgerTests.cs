@@ -74,6 +74,17 @@ namespace FinApp.Tests
             Assert.Equal(2, read.VatCodeID);
         }
 
+        [Fact]
+        public void SavingAJournalItemRaisesItsAfterSave()
+        {
+            cJournalItem item = new cJournalItem(CompanyFile.New());
+            item.NominalAccount.AccountID = 12;
+            int saved = 0;
+            item.AfterSave += delegate { saved++; };
+            Assert.True(item.Save() > 0);
+            Assert.Equal(1, saved);
+        }
+
         static void PayVat(string company, int ledger, double vat, double net)
         {
             cVatTrans trans = new cVatTrans(company);
