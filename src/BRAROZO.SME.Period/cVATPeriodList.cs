@@ -60,13 +60,11 @@ namespace BRAROZO.SME.Period
 						// left to the step after the loop.
 						if(DateTime.Parse(objReader[Resource.VATPeriodEndDate].ToString()) != vatTransPeriod.DefaultPeriodMaxDate)
 						{
-							// The counter goes up for every row read, even a repeated end date, so
-							// period numbers can skip when end dates repeat.
-							nPeriodNo++;
 							// Rows are expected to arrive in end-date order; a repeated end date
-							// reuses the last item instead of building a new one.
+							// is skipped, so it neither adds a period nor moves the counter.
 							if(dtEndDate != DateTime.Parse(objReader[Resource.VATPeriodEndDate].ToString()))
 							{
+								nPeriodNo++;
 								objItem = new cVATPeriod(connectBroker);
 								objItem.PeriodNo = nPeriodNo;
 								// The first period has no earlier end date, so its start is shown
@@ -78,11 +76,8 @@ namespace BRAROZO.SME.Period
 								
 								objItem.PeriodEndDate = DateTime.Parse(objReader[Resource.VATPeriodEndDate].ToString());
 								dtEndDate = objItem.PeriodEndDate;
+								this.Add(objItem);
 							}
-			
-							// This runs for repeated end dates too, so the same object can be
-							// added to the list more than once.
-							this.Add(objItem);
 						}
 					}				
 				}
