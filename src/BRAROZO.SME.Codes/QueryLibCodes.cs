@@ -1415,11 +1415,10 @@ namespace BRAROZO.SME.Codes
             OleDbDataReader objResult;
             OleDbCommand objCommand = new OleDbCommand();
             objCommand.CommandType = CommandType.StoredProcedure;
-            // Only the group is passed to a procedure that also takes a subgroup. The missing
-            // value is left to the procedure.
+            // Only the group is passed, to the procedure that takes the group alone.
             objCommand.Parameters.Add("psGroup", sGroup);
 
-            objCommand.CommandText = Nominal.SelectNominalListByGroupAndBySubGroup;
+            objCommand.CommandText = Nominal.SelectNominalListByGroup;
 
 
             objResult = dataLayer.ExecuteOLEReader(connectBroker, objCommand);

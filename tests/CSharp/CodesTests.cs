@@ -121,5 +121,26 @@ namespace FinApp.Tests
             read.Populate(company);
             Assert.Equal("4000", read["T100"].BKNominalCode);
         }
+
+        [Fact]
+        public void NominalListByGroupOnlyListsTheGroupsAccounts()
+        {
+            string company = CompanyFile.New();
+            foreach (string sub in new[] { "A", "B" })
+            {
+                cNominalAccount account = new cNominalAccount(company);
+                account.AnalysisCode = "49" + sub;
+                account.Description = "Sales " + sub;
+                account.Group = "T";
+                account.SubGroup = sub;
+                account.NominalSet = 1;
+                account.Save();
+            }
+
+            // As when a nominal group header is deleted: the group's accounts of every sub-group.
+            cNominalList list = new cNominalList();
+            list.Populate(company, "T");
+            Assert.Equal(2, list.Count);
+        }
     }
 }
