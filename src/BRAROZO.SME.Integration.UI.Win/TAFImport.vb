@@ -1021,7 +1021,7 @@ Public Class TAFImport
         If e.KeyCode = Keys.Delete Then
             If Not GridView.Selected Is Nothing Then
                 selectedRow = GridView.Selected
-                If selectedRow Is Nothing Then
+                If selectedRow Is Nothing OrElse selectedRow.Rows.Count = 0 Then
                 Else
                     ' must be careful here people object could be blank
                     myNominalMapping = CType(selectedRow.Rows(0).ListObject, cNominalMapping)
