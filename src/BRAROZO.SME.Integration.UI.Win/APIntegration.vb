@@ -316,7 +316,7 @@ Public Class APIntegration
                             DateCode = row1.Cells(grdAPExport.DisplayLayout.Bands(0).Columns("DATE")).Value.ToString
                             ReferenceCode = row1.Cells(grdAPExport.DisplayLayout.Bands(0).Columns("REFERENCE")).Value.ToString
 
-                            csvLine = AmountCode + "," + NominalCode + "," + NominalDescription + "," + DateCode + "," + ReferenceCode
+                            csvLine = CsvField(AmountCode) + "," + CsvField(NominalCode) + "," + CsvField(NominalDescription) + "," + CsvField(DateCode) + "," + CsvField(ReferenceCode)
                             ' A trailing comma left by an empty reference is dropped, so
                             ' "5,A,B,D," becomes "5,A,B,D".
                             writer.WriteLine(csvLine.TrimEnd(","))
@@ -348,6 +348,15 @@ Public Class APIntegration
             End If
         End If
     End Sub
+
+    ''' <summary>
+    ''' A value holding a comma, a quote or a line break is written in quotes, with its quotes
+    ''' doubled, so that a CSV reader reads it back as one field. Other values stay as they are.
+    ''' </summary>
+    Private Shared Function CsvField(ByVal value As String) As String
+        If value Is Nothing OrElse value.IndexOfAny(New Char() {","c, """"c, ControlChars.Cr, ControlChars.Lf}) = -1 Then Return value
+        Return """" + value.Replace("""", """""") + """"
+    End Function
 
     Private Sub rbAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rbAll.Click
         ' The builders return the instance the grid is already bound to. Clearing the source first

@@ -32,7 +32,7 @@ Public Class IntegrationUIWinTests
                                             If c.GetType() Is GetType(ComboBox) AndAlso Not c.Text.Contains("*") Then c.Text = file
                                         Next
                                         For Each c As Control In open.Controls
-                                            If TypeOf c Is Button AndAlso (c.Text = "Open" OrElse c.Text = "OK") Then CType(c, Button).PerformClick() : Exit For
+                                            If TypeOf c Is Button AndAlso (c.Text = "Open" OrElse c.Text = "OK" OrElse c.Text = "Save") Then CType(c, Button).PerformClick() : Exit For
                                         Next
                                         Exit For
                                     Next
@@ -115,6 +115,58 @@ Public Class IntegrationUIWinTests
         ' (a debit).
         Assert.Contains("4100 100", posted)
         Assert.Contains("6400 -120", posted)
+    End Sub
+
+    <Fact>
+    Public Sub TAFMappingDeleteWithNoRowSelectedDoesNotThrow()
+        Dim engine As appEngine = NewEngine("TAF Mapping Ltd")
+        Dim screen As New TAFImport
+        screen.ConnectBroker = engine.ConnectionBroker
+        screen.AppEngine = engine
+        Using form As Form = Show(screen)
+            Dim tabs As UltraTabControl = Find(Of UltraTabControl)(screen, "TabControl")
+            tabs.SelectedTab = tabs.Tabs(5)
+            Dim mapping As UltraGrid = Find(Of UltraGrid)(screen, "grdNominalCodeSetup")
+            ' Delete pressed while a mapping cell is active and no row is selected.
+            mapping.ActiveCell = mapping.Rows(0).Cells("TAFCODE")
+            Assert.Equal(0, mapping.Selected.Rows.Count)
+            GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(mapping, New Object() {New KeyEventArgs(Keys.Delete)})
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub APExportQuotesAReferenceThatHasAComma()
+        Dim engine As appEngine = NewEngine("AP Export Ltd")
+        Dim journals As New cJournalList
+        For Each line As KeyValuePair(Of String, Double) In New Dictionary(Of String, Double) From {{"7600", 25}, {"6400", -25}}
+            Dim journal As New cJournalItem(engine.ConnectionBroker)
+            journal.NominalAccount = engine.GetNominalAccount(line.Key)
+            journal.TransDate = #1/15/2026#
+            journal.BaseAmount = line.Value
+            journal.BatchRef = "J1, adj"
+            journals.Add(journal)
+        Next
+        Assert.Equal(-1, engine.PostJournalEntries(journals, False))
+        Dim file As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".csv")
+
+        Using form As Form = Show(New APIntegration With {.setAppEngine = engine})
+            ' The warning is answered OK, the file named and saved, the closing message answered OK.
+            Click(form, Find(Of Button)(form, "Button1"), file)
+        End Using
+
+        ' Read as a standard CSV, as the program's own import (TAFImport) reads one.
+        Using parser As New Microsoft.VisualBasic.FileIO.TextFieldParser(file)
+            parser.SetDelimiters(",")
+            parser.HasFieldsEnclosedInQuotes = True
+            Dim lines As Integer = 0
+            Do While Not parser.EndOfData
+                Dim fields() As String = parser.ReadFields()
+                Assert.Equal(5, fields.Length)
+                Assert.EndsWith("J1, adj", fields(4))
+                lines += 1
+            Loop
+            Assert.Equal(2, lines)
+        End Using
     End Sub
 
 End Class
