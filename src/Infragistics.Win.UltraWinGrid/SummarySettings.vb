@@ -656,11 +656,11 @@ Public Class SummarySettings
 		Return Me.m_lines <> 1
 	End Function
 	''' <summary>
-	''' This uses the Hidden getter, so a summary hidden only by its position column is saved as
-	''' hidden too.
+	''' This uses the summary's own hidden flag, so a summary hidden only by its position column is
+	''' not saved as hidden.
 	''' </summary>
 	Public Function ShouldSerializeHidden() As Boolean
-		Return Me.Hidden
+		Return Me.m_hidden
 	End Function
 	Public Function ShouldSerializeAppearance() As Boolean
 		Return Me.HasAppearance AndAlso Me.Appearance.ShouldSerialize()
