@@ -1965,7 +1965,7 @@ namespace BRAROZO.SME.Invoice
             dataRead = dataLayer.ExecuteOLEReader(connectBroker, dataCommand);
             if (dataRead != null)
             {
-                if (dataRead.Read())
+                if (dataRead.HasRows)
                     return dataRead;
                 else
                 {
@@ -1993,7 +1993,7 @@ namespace BRAROZO.SME.Invoice
             dataRead = dataLayer.ExecuteOLEReader(connectBroker, dataCommand);
             if (dataRead != null)
             {
-                if (dataRead.Read())
+                if (dataRead.HasRows)
                     return dataRead;
                 else
                 {
@@ -2023,7 +2023,7 @@ namespace BRAROZO.SME.Invoice
             dataRead = dataLayer.ExecuteOLEReader(connectBroker, dataCommand);
             if (dataRead != null)
             {
-                if (dataRead.Read())
+                if (dataRead.HasRows)
                     return dataRead;
                 else
                 {
@@ -2055,7 +2055,7 @@ namespace BRAROZO.SME.Invoice
             dataRead = dataLayer.ExecuteOLEReader(connectBroker, dataCommand);
             if (dataRead != null)
             {
-                // Tested with HasRows, so the reader is returned before the first row, unlike
+                // Tested with HasRows, so the reader is returned before the first row, as in
                 // SelectQuote.
                 if (!dataRead.HasRows)
                 {

@@ -495,9 +495,7 @@ namespace BRAROZO.SME.Invoice
 						TransDate = DateTime.Parse(dataReader[Resource.TransDate].ToString());
 						Status = int.Parse(dataReader[Resource.Status].ToString());
 						CurrCode.CurrencyCode = dataReader[Resource.CurrCode].ToString();
-						// Contact is reloaded through its own Refresh, whatever its type.
 						Contact.ContactID = int.Parse(dataReader[Resource.ContactID].ToString());
-						Contact.Refresh();
 						Reference = dataReader[Resource.Reference].ToString();
 						Type = dataReader[Resource.Type].ToString();
 						SubType = int.Parse(dataReader[Resource.SubType].ToString());
@@ -515,10 +513,14 @@ namespace BRAROZO.SME.Invoice
 						discDays= int.Parse(dataReader[Resource.DiscountDays].ToString());
 						discAmount = double.Parse(dataReader[Resource.DiscountAmount].ToString());
 						DeliveryAddress.AddressID = int.Parse(dataReader[Resource.DeliveryAddressID].ToString());
+						ledgTransNo = int.Parse(dataReader[Resource.LedgerTransNum].ToString());
+						// The reader is closed first: the reloads below share its pooled connection.
+						dataReader.Close();
+						// Contact is reloaded through its own Refresh, whatever its type.
+						Contact.Refresh();
 						// The delivery address is always created and reloaded, even when the
 						// stored ID is 0.
 						DeliveryAddress.Refresh();
-						ledgTransNo = int.Parse(dataReader[Resource.LedgerTransNum].ToString());
 						// Lines are loaded last, using the ID read back from the row.
 						objLines.Populate(ConnectionBroker, QuoteID);
           }

@@ -40,7 +40,9 @@ namespace BRAROZO.SME.Invoice
     /// </summary>
     private void PopulateDetails(string connectBroker, OleDbDataReader objReader)
     {
-      // Each row becomes a new cQuote, and its lines are fetched with a separate query per quote.
+      // Each row becomes a new cQuote, and its lines are fetched with a separate query per quote,
+      // once this reader is closed: each of those queries closes the pooled connection it shares.
+      int first = Count;
       if (objReader!=null)
       {
         cQuote objDetails;
@@ -67,13 +69,14 @@ namespace BRAROZO.SME.Invoice
           objDetails.UserRef = objReader[Resource.UserRef].ToString();
           objDetails.Type = objReader[Resource.Type].ToString();
           objDetails.SubType = int.Parse(objReader[Resource.SubType].ToString());
-          objDetails.Lines.Populate(connectBroker, objDetails.QuoteID);
           Add(objDetails);
         }
       }
       // The reader is closed here; the callers check IsClosed, so they skip a second Close.
       if (objReader != null && objReader.IsClosed == false)
         objReader.Close();
+      for (int i = first; i < Count; i++)
+        ((cQuote)this[i]).Lines.Populate(connectBroker, ((cQuote)this[i]).QuoteID);
     }
 		/// <summary>
 		/// Find a quote by contact code, net value and transaction date

@@ -121,5 +121,32 @@ namespace FinApp.Tests
             cSalesInvoiceList list = new cSalesInvoiceList();
             Assert.Throws<FormatException>(() => list.Populate(company));
         }
+
+        [Fact]
+        public void QuoteIsReadBackByItsRefreshAndByTheQuoteList()
+        {
+            string company = CompanyFile.New();
+            cCustomer customer = new cCustomer(company);
+            customer.Code = "ACME";
+            customer.Name = "Acme Ltd";
+            cQuote quote = new cQuote(company);
+            quote.Contact.ContactID = customer.Save();
+            quote.TransDate = new DateTime(2026, 3, 31);
+            quote.Type = cQuote.Quote;
+            quote.ConvRate = 1;
+            quote.CurrCode.CurrencyCode = "GBP";
+            quote.Reference = "Q0001";
+            int id = quote.Save();
+
+            cQuote read = new cQuote(company);
+            read.QuoteID = id;
+            read.Refresh();
+            Assert.Equal("", read.Message);
+            Assert.Equal("Q0001", read.Reference);
+            Assert.Equal("ACME", read.Contact.Code);
+            cQuoteList list = new cQuoteList();
+            list.Populate(company);
+            Assert.Equal(1, list.Count);
+        }
     }
 }
