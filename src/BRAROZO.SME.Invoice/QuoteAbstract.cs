@@ -514,6 +514,8 @@ namespace BRAROZO.SME.Invoice
 						discAmount = double.Parse(dataReader[Resource.DiscountAmount].ToString());
 						DeliveryAddress.AddressID = int.Parse(dataReader[Resource.DeliveryAddressID].ToString());
 						ledgTransNo = int.Parse(dataReader[Resource.LedgerTransNum].ToString());
+						if (dataReader[Resource.LastChange] != DBNull.Value)
+							LastChange = DateTime.Parse(dataReader[Resource.LastChange].ToString());
 						// The reader is closed first: the reloads below share its pooled connection.
 						dataReader.Close();
 						// Contact is reloaded through its own Refresh, whatever its type.
@@ -557,7 +559,7 @@ namespace BRAROZO.SME.Invoice
         objInv.QuoteID = QuoteID;
         objInv.ConnectionBroker = this.ConnectionBroker;
         objInv.Refresh();
-        if (objInv.LastChange.CompareTo(DateTime.Now)>0)
+        if (objInv.LastChange.CompareTo(this.LastChange)>0)
           throw new Exception("A newer version of this quote exists in database");
       }
     }

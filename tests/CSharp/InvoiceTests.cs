@@ -148,5 +148,45 @@ namespace FinApp.Tests
             list.Populate(company);
             Assert.Equal(1, list.Count);
         }
+
+        [Fact]
+        public void PessimisticSaveOfAQuoteChangedSinceItWasReadIsRefused()
+        {
+            string company = CompanyFile.New();
+            cQuote quote = new cQuote(company);
+            quote.TransDate = new DateTime(2026, 3, 31);
+            quote.Type = cQuote.Quote;
+            quote.ConvRate = 1;
+            quote.CurrCode.CurrencyCode = "GBP";
+            quote.Reference = "FIRST";
+            int id = quote.Save();
+
+            // Two users read the quote; the second changes it a second later.
+            Func<cQuote> read = () =>
+            {
+                cQuote copy = new cQuote(company);
+                copy.QuoteID = id;
+                copy.Refresh();
+                return copy;
+            };
+            cQuote mine = read();
+            cQuote theirs = read();
+            System.Threading.Thread.Sleep(1100);
+            theirs.Reference = "THEIRS";
+            theirs.Save();
+
+            mine.Pessimistic = true;
+            mine.Reference = "MINE";
+            mine.Save();
+            Assert.Equal("A newer version of this quote exists in database", mine.Message);
+            Assert.Equal("THEIRS", read().Reference);
+
+            // A copy read after that change saves.
+            cQuote fresh = read();
+            fresh.Pessimistic = true;
+            fresh.Reference = "FRESH";
+            fresh.Save();
+            Assert.Equal("FRESH", read().Reference);
+        }
     }
 }
