@@ -686,6 +686,7 @@ namespace BRAROZO.SME.Invoice
 					dDiscountValue = double.Parse(reader[Resource.DiscountValue].ToString());
 					nLedgerTransNum = int.Parse(reader[Resource.LedgTransNo].ToString());
 					nType = int.Parse(reader[Resource.Type].ToString());
+					nRemittanceNo = int.Parse(reader[Resource.RemittanceNo].ToString());
 					// A missing or unparsable LastChange or Printed is ignored, and the field
 					// keeps its previous value. Both share one try, so a failure on LastChange
 					// also skips Printed.

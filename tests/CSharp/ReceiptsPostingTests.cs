@@ -166,5 +166,33 @@ namespace FinApp.Tests
             fresh.Save();
             Assert.Equal(1, Count(connection, "SELECT COUNT(*) FROM tblRemittance WHERE Reference = 'FRESH' AND RemittanceID = " + id));
         }
+
+        [Fact]
+        public void RemittanceReadAndSavedAgainKeepsItsNumber()
+        {
+            string connection = CompanyFile.NewCompany("Receipts Test Ltd");
+            cSupplier supplier = new cSupplier(connection);
+            supplier.Code = "SUPP";
+            supplier.Name = "Supplies Ltd";
+            supplier.Save();
+            appEngine engine = new appEngine(connection, true);
+            cRemittance payment = new cRemittance(connection);
+            payment.Supplier = supplier;
+            payment.CurrencyCode = engine.GetCurrencyCode("GBP");
+            payment.BankAccount.NominalAccount.AccountID = engine.GetNominalAccount("6400").AccountID;
+            payment.ConvRate = 1;
+            payment.TransDate = Day;
+            payment.BaseValue = 120;
+            payment.RemittanceNumber = 7;
+            int id = payment.Save();
+
+            cRemittance read = new cRemittance(connection);
+            read.RemittanceID = id;
+            read.Refresh();
+            Assert.Equal(7, read.RemittanceNumber);
+            read.Reference = "CHANGED";
+            read.Save();
+            Assert.Equal(1, Count(connection, "SELECT COUNT(*) FROM tblRemittance WHERE RemittanceNo = 7 AND RemittanceID = " + id));
+        }
     }
 }
