@@ -673,7 +673,7 @@ namespace BRAROZO.SME.Contact
 
 		/// <summary>
 		/// Rows sharing a ContactID (one per address) are expected to be adjacent; repeats are
-		/// dropped. A row that fails to parse stops the load.
+		/// dropped. A row that fails to parse stops the load and its error is thrown on.
 		/// </summary>
 		private void PopulateDetails(string connectBroker, OleDbDataAdapter objAdapter)
 		{
@@ -741,7 +741,7 @@ namespace BRAROZO.SME.Contact
 				catch(Exception e)
 				{
 					Console.Write(e.Message);
-					return;
+					throw;
 				}
 				if (objCustomer != null)
 					this.Add(objCustomer);

@@ -747,9 +747,9 @@ namespace BRAROZO.SME.Contact
 				catch(Exception e)
 				{
 					// A row that fails to parse stops the whole load: suppliers already added stay
-					// in the list and later rows are skipped.
+					// in the list, later rows are skipped and the error is thrown on to the caller.
 					Console.Write(e.Message);
-					return;
+					throw;
 				}
 				if (objSupplier != null)
 					this.Add(objSupplier);

@@ -87,6 +87,32 @@ namespace FinApp.Tests
         }
 
         [Fact]
+        public void SupplierAndCustomerListsReportARowTheyCannotRead()
+        {
+            string company = CompanyFile.New();
+            foreach (string code in new string[] { "AAA", "BBB" })
+            {
+                cSupplier supplier = new cSupplier(company);
+                supplier.Code = code;
+                supplier.Name = code + " Ltd";
+                supplier.Save();
+                cCustomer customer = new cCustomer(company);
+                customer.Code = "C" + code;
+                customer.Name = code + " plc";
+                customer.Save();
+            }
+            using (System.Data.OleDb.OleDbConnection conn = new System.Data.OleDb.OleDbConnection(company))
+            {
+                conn.Open();
+                new System.Data.OleDb.OleDbCommand("UPDATE tblBalances SET BalNow = NULL", conn).ExecuteNonQuery();
+            }
+
+            // As the engine fills its master lists when a company is opened.
+            Assert.Throws<FormatException>(() => new cSupplierList().Populate(company));
+            Assert.Throws<FormatException>(() => new cCustomerList().Populate(company));
+        }
+
+        [Fact]
         public void CancelledAddressEditPutsTheOldValuesBack()
         {
             cAddress address = Address("", "Leeds");
