@@ -54,8 +54,8 @@ namespace BRAROZO.SME.Contact
 				try
 				{
 					item = new cBank(connectBroker);
-					// Any parse failure below is written to the console and the row is
-					// skipped.
+					// Any parse failure below is written to the console and thrown on to the
+					// caller, with the banks before it in the list.
 					item.ContactID = int.Parse(r[Resource.ContactID].ToString());
 					// Rows for the same contact are expected to arrive next to each other; only
 					// the first row of each run becomes a bank, so the same ContactID appearing
@@ -114,7 +114,7 @@ namespace BRAROZO.SME.Contact
 				catch (System.Exception e)
 				{
 					Console.Write(e.Message);
-					item = null;
+					throw;
 				}
 				if (item != null)
 					Add(item);

@@ -113,6 +113,27 @@ namespace FinApp.Tests
         }
 
         [Fact]
+        public void BankListReportsARowItCannotRead()
+        {
+            string company = CompanyFile.New();
+            foreach (string code in new string[] { "AAA", "BBB" })
+            {
+                cBank bank = new cBank(company);
+                bank.Code = code;
+                bank.Name = code + " Bank";
+                bank.Save();
+            }
+            using (System.Data.OleDb.OleDbConnection conn = new System.Data.OleDb.OleDbConnection(company))
+            {
+                conn.Open();
+                new System.Data.OleDb.OleDbCommand("UPDATE tblBalances SET BalNow = NULL WHERE ContactID = (SELECT ContactID FROM tblContact WHERE ContactCode = 'AAA')", conn).ExecuteNonQuery();
+            }
+
+            // As the Banks list fills itself.
+            Assert.Throws<FormatException>(() => new cBankList().Populate(company));
+        }
+
+        [Fact]
         public void CancelledAddressEditPutsTheOldValuesBack()
         {
             cAddress address = Address("", "Leeds");
