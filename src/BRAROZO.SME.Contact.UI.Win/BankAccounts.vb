@@ -257,6 +257,7 @@ Partial Public Class BankAccounts
                     If oBankAccs.Length > 0 Then
 
                         m_iCurrentBankAcc = 0
+                        m_NewBankAcc = False
 
                         txtAccountNumber.Text = oBankAccs(m_iCurrentBankAcc).AccountNumber
 
@@ -562,6 +563,7 @@ Partial Public Class BankAccounts
 
         If bFormInvalid = False Then
             ShowSaveMode(False)
+            m_NewBankAcc = False
         End If
 
         Return Not bFormInvalid
@@ -774,13 +776,15 @@ Partial Public Class BankAccounts
             AddNewBankAccount()
 
         Else ' get the old data, 
-            ' Cancel: shrinks the array to end just before the current slot, which drops the
-            ' account appended by New. Back then shows the one before. For example, with three
+            ' Cancel: when New appended the current slot, shrinks the array to end just before it,
+            ' which drops that account. Back then shows the one before. For example, with three
             ' accounts, New adds index 3; Cancel keeps indices 0 to 2, and Back moves to index
-            ' 2.
-            ReDim Preserve oBankAccs(m_iCurrentBankAcc - 1)
+            ' 2. An account that was there before the edit stays, and so do the ones after it.
+            If m_NewBankAcc Then
+                ReDim Preserve oBankAccs(m_iCurrentBankAcc - 1)
 
-            btnBack_Click(Nothing, Nothing)
+                btnBack_Click(Nothing, Nothing)
+            End If
 
             ShowSaveMode(False)
             btnBack.Enabled = True
@@ -1124,6 +1128,7 @@ Partial Public Class BankAccounts
 
         oBankAccs = Nothing
         m_iCurrentBankAcc = 0
+        m_NewBankAcc = False
     End Sub
 
 

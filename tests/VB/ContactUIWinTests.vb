@@ -15,7 +15,8 @@ Imports BRAROZO.SME.Invoice
 ''' the bank screen saving a bank with one account on a chart bank nominal, and the Banks list;
 ''' on the bank screen, a new bank's account keeping the opening balance typed, an account edited after the new
 ''' bank's save, an account deleted after the new bank's save, an account of a saved bank deleted on its screen, no
-''' account shown once a bank without accounts is picked on a second bank's screen, the Sales nominal keeping its code
+''' account shown once a bank without accounts is picked on a second bank's screen, an account of a saved bank kept
+''' when its edit is cancelled, the Sales nominal keeping its code
 ''' when a new customer opened over a new bank's screen is saved;
 ''' a customer's Activity tab listing each of its quotes;
 ''' a customer's screen showing the balance an invoice posted elsewhere leaves.
@@ -324,6 +325,19 @@ Public Class ContactUIWinTests
         OnBankScreen(engine, Nothing, Sub(screen) SaveNewBankWithAnAccount(screen, "0"))
         OnBankScreen(engine, StoredBank(engine, "HSBC"), Sub(screen) screen.BankAccounts1.btnSaveDelete.PerformClick())
         Assert.Equal(0, CInt(GridCompany.Scalar(engine, "SELECT COUNT(*) FROM tblBankAccount WHERE Deleted = 0")))
+    End Sub
+
+    <Fact>
+    Public Sub AccountOfASavedBankEditedAndCancelledIsKept()
+        Dim engine As appEngine = GridCompany.NewEngine("Bank Test Ltd")
+        OnBankScreen(engine, Nothing, Sub(screen) SaveNewBankWithAnAccount(screen, "0"))
+        OnBankScreen(engine, StoredBank(engine, "HSBC"),
+                     Sub(screen)
+                         ' An edit turns New into Cancel.
+                         screen.BankAccounts1.txtRollNumber.Text = "987"
+                         screen.BankAccounts1.btnNew.PerformClick()
+                         Assert.Equal("12345678", Assert.Single(screen.BankAccounts1.BankAccountList.Cast(Of cBankAccount)).AccountNumber)
+                     End Sub)
     End Sub
 
     <Fact>
