@@ -115,11 +115,11 @@ Public Class SelectedCompanyDetails
                 End If
 
                 Web.Text = clCompany.Web
-                Telephone.Text = clCompany.Telephone
-                Fax.Text = clCompany.Fax
-                Email.Text = clCompany.Email
 
             End If
+            Telephone.Text = clCompany.Telephone
+            Fax.Text = clCompany.Fax
+            Email.Text = clCompany.Email
             CompName.Text = clCompany.Name
             PrimaryContact.Text = clCompany.PrimaryContact
 

@@ -12,7 +12,7 @@ Imports BRAROZO.SME.Licensing
 ''' The company and licence files as the company list, Options and the locate dialog handle them: bk.dat's
 ''' folder kept in Common.XML (written where License looks, and put back afterwards), company files named by
 ''' the / paths Mono's file dialogs return, and a company file opened from the Open dialog, leaving the register
-''' entry of another file whose name ends the same.
+''' entry of another file whose name ends the same; the company list's details of a company without an address.
 ''' </summary>
 Public Class CompanyFilesWinTests
 
@@ -56,6 +56,27 @@ Public Class CompanyFilesWinTests
             form.Show()
             details.SelectionChanged(entry)
             Assert.Equal("~/" & Path.GetFileName(dir) & "/Renamed.ACC", details.Controls.Find("DataPath", True)(0).Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TheSelectedCompanyWithNoAddressShowsItsOwnTelephone()
+        Using form As New Form
+            Dim details As New SelectedCompanyDetails
+            form.Controls.Add(details)
+            form.Show()
+            ' The company list shows one company with an address, then one without.
+            For Each phone As String In {"0113 111", "0207 222"}
+                Dim file As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) & ".ACC"
+                Dim company As New cCompany With {.Name = "Phone Ltd", .Telephone = phone, .Fax = phone, .Email = phone & "@test"}
+                If phone = "0113 111" Then company.Addresses.Add(New cAddress("") With {.Address1 = "1 High Street"})
+                appEngine.NewCompany(company, file, "", "", True, ChartType.Standard, NominalFormat.Limited, Nothing)
+                details.SelectionChanged(New Company With {.CompanyName = "Phone Ltd", .DataPath = file})
+            Next
+            For Each box As String In {"Telephone", "Fax"}
+                Assert.Equal("0207 222", details.Controls.Find(box, True)(0).Text)
+            Next
+            Assert.Equal("0207 222@test", details.Controls.Find("Email", True)(0).Text)
         End Using
     End Sub
 
