@@ -282,8 +282,8 @@ Public Class OpenExistingCompany
 
         Catch ex As Exception
             ' Any failure while updating the register is swallowed, so opening the company carries
-            ' on regardless.
-            objConnection.Close()
+            ' on regardless. A failure before the connection is made leaves none to close.
+            If objConnection IsNot Nothing Then objConnection.Close()
         End Try
 
     End Sub

@@ -12,7 +12,8 @@ Imports BRAROZO.SME.Licensing
 ''' The company and licence files as the company list, Options and the locate dialog handle them: bk.dat's
 ''' folder kept in Common.XML (written where License looks, and put back afterwards), company files named by
 ''' the / paths Mono's file dialogs return, and a company file opened from the Open dialog, leaving the register
-''' entry of another file whose name ends the same; the company list's details of a company without an address.
+''' entry of another file whose name ends the same, or going on to its file check when Common.XML has lost its entry;
+''' the company list's details of a company without an address.
 ''' </summary>
 Public Class CompanyFilesWinTests
 
@@ -150,6 +151,26 @@ Public Class CompanyFilesWinTests
             AppDomain.CurrentDomain.SetData("shop", dir & "MyBooks.ACC")
             AppDomain.CurrentDomain.SetData("register", Catalogue.GetFileList(dir).Cast(Of String)().ToArray())
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub OpeningAFileWhenTheCommonFileHasBecomeUnreadableGoesOnToTheFileCheck()
+        Dim seen As New List(Of String)
+        Dim file As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) & ".ACC"
+        IO.File.WriteAllText(file, "not a company file")
+        Dim dir As String = FolderWithLicenceFile()
+        Using New CommonFile(dir)
+            Call New License().UpdateCentralDatabase()
+            ' File > Open An Existing Company; Common.XML loses its entry while the dialog is open; a file that is
+            ' no company file picked.
+            Using dialog As New OpenExistingCompany, answer As Timer = GridCompany.AnswerOK(seen)
+                dialog.Show()
+                IO.File.WriteAllText(New License().ConfigFilePath.Replace("\"c, "/"c), "<configuration/>")
+                dialog.Controls.Find("txtPathFilename", True)(0).Text = file
+                CType(dialog.Controls.Find("btnOK", True)(0), Button).PerformClick()
+            End Using
+        End Using
+        Assert.Contains(seen, Function(m) m.Contains("cannot be identified as a valid"))
     End Sub
 
     ''' <summary>
