@@ -87,6 +87,53 @@ namespace FinApp.Tests
         }
 
         [Fact]
+        public void SupplierAndCustomerListsReportARowTheyCannotRead()
+        {
+            string company = CompanyFile.New();
+            foreach (string code in new string[] { "AAA", "BBB" })
+            {
+                cSupplier supplier = new cSupplier(company);
+                supplier.Code = code;
+                supplier.Name = code + " Ltd";
+                supplier.Save();
+                cCustomer customer = new cCustomer(company);
+                customer.Code = "C" + code;
+                customer.Name = code + " plc";
+                customer.Save();
+            }
+            using (System.Data.OleDb.OleDbConnection conn = new System.Data.OleDb.OleDbConnection(company))
+            {
+                conn.Open();
+                new System.Data.OleDb.OleDbCommand("UPDATE tblBalances SET BalNow = NULL", conn).ExecuteNonQuery();
+            }
+
+            // As the engine fills its master lists when a company is opened.
+            Assert.Throws<FormatException>(() => new cSupplierList().Populate(company));
+            Assert.Throws<FormatException>(() => new cCustomerList().Populate(company));
+        }
+
+        [Fact]
+        public void BankListReportsARowItCannotRead()
+        {
+            string company = CompanyFile.New();
+            foreach (string code in new string[] { "AAA", "BBB" })
+            {
+                cBank bank = new cBank(company);
+                bank.Code = code;
+                bank.Name = code + " Bank";
+                bank.Save();
+            }
+            using (System.Data.OleDb.OleDbConnection conn = new System.Data.OleDb.OleDbConnection(company))
+            {
+                conn.Open();
+                new System.Data.OleDb.OleDbCommand("UPDATE tblBalances SET BalNow = NULL WHERE ContactID = (SELECT ContactID FROM tblContact WHERE ContactCode = 'AAA')", conn).ExecuteNonQuery();
+            }
+
+            // As the Banks list fills itself.
+            Assert.Throws<FormatException>(() => new cBankList().Populate(company));
+        }
+
+        [Fact]
         public void CancelledAddressEditPutsTheOldValuesBack()
         {
             cAddress address = Address("", "Leeds");
