@@ -101,10 +101,19 @@ namespace FinApp.Tests
                 customer.Name = code + " plc";
                 customer.Save();
             }
+            // A customer saved without balances, as the accountant's import saves a new one, is listed.
+            cCustomer imported = new cCustomer(company);
+            imported.Code = "CIMP";
+            imported.Name = "Imported plc";
+            imported.isNotSaveBalances = true;
+            imported.Save();
+            cCustomerList customers = new cCustomerList();
+            customers.Populate(company);
+            Assert.Equal(3, customers.Count);
             using (System.Data.OleDb.OleDbConnection conn = new System.Data.OleDb.OleDbConnection(company))
             {
                 conn.Open();
-                new System.Data.OleDb.OleDbCommand("UPDATE tblBalances SET BalNow = NULL", conn).ExecuteNonQuery();
+                new System.Data.OleDb.OleDbCommand("UPDATE tblBusinessRules SET PurchCreditLimit = NULL", conn).ExecuteNonQuery();
             }
 
             // As the engine fills its master lists when a company is opened.
@@ -126,7 +135,7 @@ namespace FinApp.Tests
             using (System.Data.OleDb.OleDbConnection conn = new System.Data.OleDb.OleDbConnection(company))
             {
                 conn.Open();
-                new System.Data.OleDb.OleDbCommand("UPDATE tblBalances SET BalNow = NULL WHERE ContactID = (SELECT ContactID FROM tblContact WHERE ContactCode = 'AAA')", conn).ExecuteNonQuery();
+                new System.Data.OleDb.OleDbCommand("UPDATE tblBusinessRules SET PurchCreditLimit = NULL WHERE ContactID = (SELECT ContactID FROM tblContact WHERE ContactCode = 'AAA')", conn).ExecuteNonQuery();
             }
 
             // As the Banks list fills itself.
