@@ -363,6 +363,14 @@ Partial Public Class ManualInvoice
                                         bNewBatchNo = True
                                     End If
                                 ElseIf m_OriginalInvoice.InvoiceID = Me.InvoiceID Then
+                                    ' The reversal posts under the original's date. Once a period end
+                                    ' has closed its period, posting refuses it, after the original has
+                                    ' been marked paid.
+                                    If m_OriginalInvoice.PeriodID <> 0 And m_OriginalInvoice.PeriodID < IIf(InvoiceLedger = eInvoiceLedger.invoiceSales, g_AppIFin.CurrentSalesPeriodID, g_AppIFin.CurrentPurchasePeriodID) Then
+                                        System.Windows.Forms.MessageBox.Show("An invoice from a closed period cannot be modified.", "Closed Period", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                                        m_ErrorOccurred = True
+                                        Exit Sub
+                                    End If
                                     'Get the batch number of the original invoice
                                     sRef = g_AppIFin.GetInvoiceBatchRef(m_OriginalInvoice.InvoiceID)
                                     m_nBatchNo = GetBatchNoFromRef(sRef)

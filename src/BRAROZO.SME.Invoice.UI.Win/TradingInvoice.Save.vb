@@ -122,6 +122,14 @@ Partial Public Class TradingInvoice
                                                         ' original invoice's batch number, so m_nBatchNo
                                                         ' must be set before ReverseOutOriginalInvoice runs.
                                                         If m_OriginalInvoice.InvoiceID = Me.InvoiceID Then
+                                                            ' The reversal posts under the original's date. Once a
+                                                            ' period end has closed its period, posting refuses it,
+                                                            ' after the original has been marked paid.
+                                                            If m_OriginalInvoice.PeriodID <> 0 And m_OriginalInvoice.PeriodID < g_AppIFin.CurrentSalesPeriodID Then
+                                                                MessageBox.Show("An invoice from a closed period cannot be modified.", "Closed Period", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                                                                m_ErrorOccurred = True
+                                                                Exit Function
+                                                            End If
                                                             sInvBatch = g_AppIFin.GetInvoiceBatchRef(m_OriginalInvoice.InvoiceID)
                                                             m_nBatchNo = Invoicing.GetBatchNoFromRef(sInvBatch)
                                                             Call ReverseOutOriginalInvoice()

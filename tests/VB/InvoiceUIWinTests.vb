@@ -85,4 +85,55 @@ Public Class InvoiceUIWinTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub TradingInvoiceAmendedAfterItsPeriodClosedIsLeftAsItWas()
+        Dim connect As String = GridCompany.NewEngine("Amend Trading Ltd").ConnectionBroker
+        Dim customer As New cCustomer(connect)
+        customer.Code = "ACME"
+        customer.Name = "Acme Ltd"
+        customer.EECCode = New cECCode(connect)
+        customer.EECCode.Code = "GB"
+        customer.Addresses.Add(New cAddress(connect))
+        customer.Save()
+        ' The invoice posted in January, the first period.
+        TradingInvoiceTests.EnterAndPost(connect, eInvoiceFormat.invoiceTrading,
+            Sub(grid)
+                Find(Of Infragistics.Win.UltraWinEditors.UltraDateTimeEditor)(grid.FindForm(), "dtEdInvDate").DateTime = #1/20/2026#
+                TradingInvoiceTests.Pick(grid, 0, "*")
+                TradingInvoiceTests.Press(grid, Keys.Tab)
+                grid.Rows(0).Cells("STOCKDESC").Value = "Consulting"
+                grid.Rows(0).Cells("BASENET").Value = 100
+            End Sub)
+        Dim engine As New appEngine(connect, True)
+        engine.LookupCodes.Counters.InvoiceNo = 1
+        engine.RunDate = Date.Today
+        engine.PrintInvoicesBatch = True
+        Dim seen As New List(Of String)
+        Using main As New Form
+            main.IsMdiContainer = True
+            main.Show()
+            OneWindowsManager.StartAfresh()
+            Dim manager As New finWindowsManager(main)
+            Dim toolbars As New UltraToolbarsManager
+            toolbars.DockWithinContainer = main
+            Try
+                Dim amend As New TradingInvoice(connect) With {
+                    .WindowsManager = manager, .ConnectString = connect, .AppEngine = engine, .InvoiceFormat = eInvoiceFormat.invoiceTrading,
+                    .Toolbar = toolbars.Toolbars.AddToolbar("Toolbar"), .ToolbarManager = toolbars, .Editable = True, .Mode = eMode.Mode_Modify, .InvoiceID = 1}
+                manager.CreateForm(amend, "Generic", "Trading Invoice: 1", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.NoDuplicates)
+                ' January's sales period is ended while the invoice is open to amend; the amend is dated in February.
+                Assert.True(engine.SalesPeriodEnd(False))
+                Find(Of Infragistics.Win.UltraWinEditors.UltraDateTimeEditor)(amend, "dtEdInvDate").DateTime = #2/10/2026#
+                Using answer As Timer = AnswerOK(seen)
+                    amend.SaveData(False)
+                End Using
+            Finally
+                manager.Dispose()
+            End Try
+        End Using
+        Assert.Equal(120.0, TradingInvoiceTests.Scalar(connect, "SELECT BalNow FROM tblBalances"), 2)
+        Assert.Equal(0.0, TradingInvoiceTests.Scalar(connect, "SELECT BasePaid FROM tblInvoice WHERE InvoiceID = 1"), 2)
+        Assert.Contains(seen, Function(s) s.Contains("closed period"))
+    End Sub
+
 End Class

@@ -67,4 +67,30 @@ Public Class SalesManualInvoiceTests
         Assert.Equal(1L, CLng(Scalar(engine, "SELECT COUNT(*) FROM tblInvoice WHERE SubType = 4")))
     End Sub
 
+    <Fact>
+    Public Sub AmendAfterTheInvoicesPeriodClosedLeavesTheInvoiceAsItWas()
+        Dim seen As New List(Of String)
+        Dim engine As appEngine = InvoiceGridTests.Enter("Amend Closed Ltd", True,
+            Sub(screen, grid)
+                ' The invoice posted in January, the first period.
+                CType(screen.Controls.Find("dtpInvDate", True)(0), Infragistics.Win.UltraWinEditors.UltraDateTimeEditor).DateTime = #1/20/2026#
+                InvoiceGridTests.Type(grid, grid.Rows(0).Cells("BASENET"), "100")
+                screen.SaveData(False)
+                Dim closing As New appEngine(screen.ConnectString, True) With {.RunDate = Date.Today}
+                Dim amend As New ManualInvoice(screen.ConnectString, eInvoiceLedger.invoiceSales) With {
+                    .ConnectString = screen.ConnectString, .AppEngine = closing, .WindowsManager = screen.WindowsManager, .Toolbar = screen.Toolbar,
+                    .ToolbarManager = screen.ToolbarManager, .Editable = True, .Mode = eMode.Mode_Modify, .InvoiceID = 1}
+                screen.WindowsManager.CreateForm(amend, "Customers", "Manual Invoice: 1", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, "NO GUID", DuplicateFormTypes.NoDuplicates)
+                ' January's sales period is ended while the invoice is open to amend; the amend is dated in February.
+                Assert.True(closing.SalesPeriodEnd(False))
+                CType(amend.Controls.Find("dtpInvDate", True)(0), Infragistics.Win.UltraWinEditors.UltraDateTimeEditor).DateTime = #2/10/2026#
+                Using answer As Timer = AnswerOK(seen)
+                    amend.SaveData(False)
+                End Using
+            End Sub)
+        Assert.Equal(120.0, CDbl(Scalar(engine, "SELECT BalNow FROM tblBalances")))
+        Assert.Equal(0.0, CDbl(Scalar(engine, "SELECT BasePaid FROM tblInvoice WHERE InvoiceID = 1")))
+        Assert.Contains(seen, Function(s) s.Contains("closed period"))
+    End Sub
+
 End Class
