@@ -514,10 +514,11 @@ Public Class finWindowsManager
                         End If
                         If mytasks = True Then
                             Dim mySaveReturnFromUserControl As SaveReturnEnum
+                            Err.Clear()
                             mySaveReturnFromUserControl = Sender.UserControl.SaveData(False)
                             ' The second call, SaveData(False), does the actual save. A return
-                            ' of 3 cancels the close.
-                            If mySaveReturnFromUserControl = 3 Then
+                            ' of 3, or an error raised by the save, cancels the close.
+                            If mySaveReturnFromUserControl = 3 Or Err.Number <> 0 Then
                                 e.Cancel = True
                                 Exit Sub
                             End If
