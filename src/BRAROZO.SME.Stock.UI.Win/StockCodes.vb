@@ -679,8 +679,14 @@ Public Class StockCodes
         End If
         formLoading = False
         ' Writes the remaining categories back, unsaved edits included, before the shared lookup
-        ' is refreshed.
-        listCategories.Update()
+        ' is refreshed, when they pass the row and duplicate checks that SaveData makes.
+        Dim Duplicate As Boolean
+        If checkRowValid(gridType.Category) Then
+            For Each row As UltraGridRow In grdCategory.Rows
+                If Not Duplicate Then Duplicate = checkForDuplicates(row.Cells.Item(KEY_CATCODE).Text.Trim, gridType.Category)
+            Next
+            If Not Duplicate Then listCategories.Update()
+        End If
 
         Call reloadStockCatLookupList()
 

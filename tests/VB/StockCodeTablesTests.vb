@@ -91,4 +91,36 @@ Partial Public Class FinAppTests
             End Sub)
     End Sub
 
+    <Fact>
+    Public Sub StockCodeTablesDeleteRowLeavesACategoryThatRepeatsACodeUnsaved()
+        OnLastCompany("Code Repeats Ltd",
+            Sub(main, connect)
+                For Each code As String In New String() {"HW", "SW"}
+                    Dim category As New BRAROZO.SME.Codes.cStockCategory(connect)
+                    category.Code = code
+                    category.Category = code & " goods"
+                    category.Save()
+                Next
+                Dim menuItem As Object = main.GetType().GetField("_StockMenuStockTables", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(main)
+                menuItem.GetType().GetMethod("PerformClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(menuItem, Nothing)
+                Application.DoEvents()
+                Dim codes As BRAROZO.SME.Stock.UI.Win.StockCodes = CType(CType(Assert.Single(main.MdiChildren.Where(Function(f) f.Text = "View Stock Codes")), BRAROZO.SME.Financials.Win.WinManager.GenericForm).UserControl, BRAROZO.SME.Stock.UI.Win.StockCodes)
+                Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = GridCompany.Grid(codes, "grdCategory")
+                ' The blank row takes "hw", which Save refuses as a repeat of HW; then SW is deleted, answered Yes.
+                grid.Rows(2).Cells("CODE").Value = "hw"
+                grid.Rows(2).Cells("CATEGORY").Value = "Hardware again"
+                grid.ActiveRow = grid.Rows(1)
+                Dim seen As New List(Of String)
+                Using answer As Timer = AnswerOK(seen, DialogResult.Yes)
+                    main.Controls.Cast(Of Control)().SelectMany(Function(area) area.Controls.OfType(Of ToolStrip)()).SelectMany(Function(strip) strip.Items.Cast(Of ToolStripItem)()).Single(Function(i) i.Text = "Delete Row").PerformClick()
+                End Using
+                Using conn As New System.Data.OleDb.OleDbConnection(connect)
+                    conn.Open()
+                    Assert.Equal("HW", New System.Data.OleDb.OleDbCommand("SELECT Code FROM refStockCats", conn).ExecuteScalar())
+                    Assert.Equal(1, CInt(New System.Data.OleDb.OleDbCommand("SELECT COUNT(*) FROM refStockCats", conn).ExecuteScalar()))
+                End Using
+                Assert.Contains(seen, Function(s) s.Contains("Category Code: 'HW' has been entered"))
+            End Sub)
+    End Sub
+
 End Class
