@@ -137,6 +137,7 @@ namespace FinApp.Tests
             payment.TransDate = Day;
             payment.BaseValue = 120;
             payment.Reference = "FIRST";
+            payment.RemittanceNumber = 7;
             int id = payment.Save();
 
             // Two users read the payment; the second changes it a second later.
@@ -159,40 +160,12 @@ namespace FinApp.Tests
             Assert.Equal("A newer version of this remittance exists in database", mine.Message);
             Assert.Equal(1, Count(connection, "SELECT COUNT(*) FROM tblRemittance WHERE Reference = 'THEIRS' AND RemittanceID = " + id));
 
-            // A copy read after that change saves.
+            // A copy read after that change saves, keeping the stored number.
             cRemittance fresh = read();
             fresh.Pessimistic = true;
             fresh.Reference = "FRESH";
             fresh.Save();
-            Assert.Equal(1, Count(connection, "SELECT COUNT(*) FROM tblRemittance WHERE Reference = 'FRESH' AND RemittanceID = " + id));
-        }
-
-        [Fact]
-        public void RemittanceReadAndSavedAgainKeepsItsNumber()
-        {
-            string connection = CompanyFile.NewCompany("Receipts Test Ltd");
-            cSupplier supplier = new cSupplier(connection);
-            supplier.Code = "SUPP";
-            supplier.Name = "Supplies Ltd";
-            supplier.Save();
-            appEngine engine = new appEngine(connection, true);
-            cRemittance payment = new cRemittance(connection);
-            payment.Supplier = supplier;
-            payment.CurrencyCode = engine.GetCurrencyCode("GBP");
-            payment.BankAccount.NominalAccount.AccountID = engine.GetNominalAccount("6400").AccountID;
-            payment.ConvRate = 1;
-            payment.TransDate = Day;
-            payment.BaseValue = 120;
-            payment.RemittanceNumber = 7;
-            int id = payment.Save();
-
-            cRemittance read = new cRemittance(connection);
-            read.RemittanceID = id;
-            read.Refresh();
-            Assert.Equal(7, read.RemittanceNumber);
-            read.Reference = "CHANGED";
-            read.Save();
-            Assert.Equal(1, Count(connection, "SELECT COUNT(*) FROM tblRemittance WHERE RemittanceNo = 7 AND RemittanceID = " + id));
+            Assert.Equal(1, Count(connection, "SELECT COUNT(*) FROM tblRemittance WHERE Reference = 'FRESH' AND RemittanceNo = 7 AND RemittanceID = " + id));
         }
     }
 }
