@@ -13,9 +13,6 @@ namespace BRAROZO.SME.Ledger
 	public class cJournalItem : cLedgerItem
 	{
 		#region Declarations
-		private AfterSaveEventHandler		afterSaveEvent;
-		private BeforeDeleteEventHandler	beforeDeleteEvent;
-
 		private ExceptionQueue				exQueue					= new ExceptionQueue();
 
 
