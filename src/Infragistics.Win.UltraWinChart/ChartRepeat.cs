@@ -46,6 +46,7 @@ namespace Infragistics.Win.UltraWinChart
 		/// Held as a plain Delegate, so the type is not checked when the value is set.
 		/// </summary>
 		Delegate Function { get; set; }
+		object[] Parameters { get; set; }
 		ICalculateDelay DelayClass { get; set; }
 	}
 

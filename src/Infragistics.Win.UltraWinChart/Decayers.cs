@@ -4,19 +4,6 @@ using System.Drawing;
 namespace Infragistics.Win.UltraWinChart
 {
 	/// <summary>
-	/// Defines a class that can calculate the delay for animation
-	/// </summary>
-	public interface ICalculateDelay
-	{
-		/// <summary>
-		/// Computes the delay for animation based on how long the chart has been animating
-		/// </summary>
-		/// <param name="milisecondsElapsed">How long the chart has been animating in miliseconds</param>
-		/// <returns>A recommended delay time in miliseconds</returns>
-		int GetDelay(double milisecondsElapsed);
-	}
-
-	/// <summary>
 	/// Decay that controls timing of events along a line between a start and an end point
 	/// </summary>
 	public class LinearDecay : ICalculateDelay

@@ -3,33 +3,6 @@ using System.Windows.Forms;
 
 namespace Infragistics.Win.UltraWinChart
 {
-	public interface IRepeat
-	{
-		bool Repeating
-		{
-			get;
-			set;
-		}
-
-		Delegate Function
-		{
-			get;
-			set;
-		}
-
-		object[] Parameters
-		{
-			get;
-			set;
-		}
-
-		ICalculateDelay DelayClass
-		{
-			get;
-			set;
-		}
-	}
-
 	public class Repeater : IRepeat, IDisposable
 	{
 		private Timer timer;
