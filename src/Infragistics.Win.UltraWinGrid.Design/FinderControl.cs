@@ -2,7 +2,7 @@ using System;
 using System.Drawing.Design;
 using System.Windows.Forms;
 
-namespace Infragistics.Win.UltraWinGrid.Design
+namespace Infragistics.Win.UltraWinGrid.Design.Finder
 {
     /// <summary>
     /// Event arguments for the finder control.
