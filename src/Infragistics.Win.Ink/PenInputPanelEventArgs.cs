@@ -15,6 +15,10 @@ namespace Infragistics.Win.Ink
 	public delegate void PenInputPanelClosedUpEventHandler(object sender, PenInputPanelClosedUpEventArgs e);
 
 	#endregion // Delegates
+}
+
+namespace Infragistics.Win.Ink.PenInput
+{
 
 	#region PenInputPanelDroppingDownEventArgs
 
