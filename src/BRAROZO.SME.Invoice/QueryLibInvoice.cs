@@ -2217,7 +2217,7 @@ namespace BRAROZO.SME.Invoice
             dataCommand.CommandType = CommandType.StoredProcedure;
             if (newLine)
             {
-                dataCommand.CommandText = Resource.InsertInvoiceLine;
+                dataCommand.CommandText = Resource.InsertQuoteLine;
                 dataCommand.Parameters.Add(Resource.paramQuoteID, QuoteID);
                 dataCommand.Parameters.Add(Resource.paramQuoteLine, QuoteLine);
             }
@@ -2231,7 +2231,7 @@ namespace BRAROZO.SME.Invoice
             dataCommand.Parameters.Add(Resource.paramIndCodeID, (int)indicatorCode);
             if (!newLine)
             {
-                dataCommand.CommandText = Resource.UpdateInvoiceLine;
+                dataCommand.CommandText = Resource.UpdateQuoteLine;
                 dataCommand.Parameters.Add(Resource.paramQuoteID, QuoteID.ToString());
                 dataCommand.Parameters.Add(Resource.paramQuoteLine, QuoteLine.ToString());
             }

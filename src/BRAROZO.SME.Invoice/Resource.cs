@@ -1104,6 +1104,10 @@ namespace BRAROZO.SME.Invoice
         /// <summary>
         /// Store properties to be called on by the stored procedures in the database
         /// </summary>
+        public static string UpdateQuoteLine { get { return "qryUpdateQuoteLine"; } }
+        /// <summary>
+        /// Store properties to be called on by the stored procedures in the database
+        /// </summary>
         public static string InsertQuoteDetail { get { return "qryInsertQuoteDetail"; } }
 
         /// <summary>

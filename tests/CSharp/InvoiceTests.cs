@@ -150,6 +150,51 @@ namespace FinApp.Tests
         }
 
         [Fact]
+        public void QuoteLineIsSavedWithItsQuoteAndLeavesTheInvoiceLinesAlone()
+        {
+            string company = CompanyFile.New();
+            cSalesInvoice invoice = new cSalesInvoice(company);
+            invoice.TransDate = new DateTime(2026, 3, 31);
+            invoice.Type = (int)InvoiceType.TradingInvoice;
+            invoice.ConvRate = 1;
+            invoice.CurrCode.CurrencyCode = "GBP";
+            invoice.Lines.Add(Line(company, 4000, 100, 20));
+            invoice.TotalInvoice();
+            int invoiceId = invoice.Save();
+
+            cQuote quote = new cQuote(company);
+            quote.TransDate = new DateTime(2026, 3, 31);
+            quote.Type = cQuote.Quote;
+            quote.ConvRate = 1;
+            quote.CurrCode.CurrencyCode = "GBP";
+            cQuoteLine line = new cQuoteLine(company, VatLedger.SL);
+            line.NominalAccount.AccountID = 4010;
+            line.VATCode.Code = "1";
+            line.CurrCode.CurrencyCode = "GBP";
+            line.BaseNet = 50;
+            line.BaseVat = 10;
+            line.BaseGross = 60;
+            quote.Lines.Add(line);
+            int quoteId = quote.Save();
+            // Saved again after an edit, as a stored quote line is.
+            line.BaseNet = 40;
+            quote.Save();
+            Assert.Equal("", line.Message);
+
+            cQuote read = new cQuote(company);
+            read.QuoteID = quoteId;
+            read.Refresh();
+            Assert.Equal(1, read.Lines.Count);
+            Assert.Equal(40, ((cQuoteLine)read.Lines[0]).BaseNet, 2);
+            Assert.Equal(4010, ((cQuoteLine)read.Lines[0]).NominalAccount.AccountID);
+            cSalesInvoice stored = new cSalesInvoice(company);
+            stored.InvoiceID = invoiceId;
+            stored.Refresh();
+            Assert.Equal(1, stored.Lines.Count);
+            Assert.Equal(100, ((cTransactionLine)stored.Lines[0]).BaseNet, 2);
+        }
+
+        [Fact]
         public void PessimisticSaveOfAQuoteChangedSinceItWasReadIsRefused()
         {
             string company = CompanyFile.New();
