@@ -364,11 +364,13 @@ namespace BRAROZO.SME.Invoice
 			}
 			catch(Exception ex)
 			{
-				// Failures are queued, not rethrown, so callers must check Message. AfterSave
-				// still fires afterwards and the flags are still cleared.
+				// Failures are queued, not rethrown, so callers must check Message. The return
+				// skips AfterSave and leaves the flags set, so cReceiptList.Update saves the
+				// receipt again.
 				ex.Source = DateTime.Now.ToShortDateString() + " " + DateTime.Now.ToShortTimeString() + 
 					" : BRAROZO.SME.Invoice.cReceipt.Save()";
 				AddMessage(ex);
+				return nReceiptID;
 			}
 			if( afterSaveHandler != null) afterSaveHandler(this);
 			this.IsNew = false;

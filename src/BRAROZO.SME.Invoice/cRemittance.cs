@@ -508,14 +508,16 @@ namespace BRAROZO.SME.Invoice
 			catch(Exception ex)
 			{
 				// Not rethrown here. The error is stamped with the time and method and queued, so
-				// callers must check Message or MessageQueue to learn that the save failed.
+				// callers must check Message or MessageQueue to learn that the save failed. The
+				// return skips AfterSave and leaves the flags set, so cRemittanceList.Update saves
+				// the remittance again. nRemittanceID is returned as it stands.
 				ex.Source = System.DateTime.Now.ToShortDateString() + " " + System.DateTime.Now.ToShortTimeString() + " : BRAROZO.SME.Invoice.cRemittance.Save()";
 				this.AddMessage(ex);			
+				return nRemittanceID;
 			}
 
 
-			// Runs whether or not the save succeeded, and the flags below are cleared either way.
-			// On failure the returned ID is whatever nRemittanceID already held.
+			// Runs only when the save succeeded.
 			if( afterSave!= null )
 			{
 				afterSave(this);

@@ -155,9 +155,14 @@ namespace FinApp.Tests
             theirs.Save();
 
             mine.Pessimistic = true;
+            // Edited as in a grid row, which marks it changed.
+            mine.BeginEdit();
             mine.Reference = "MINE";
+            mine.EndEdit();
             mine.Save();
             Assert.Equal("A newer version of this remittance exists in database", mine.Message);
+            // Refused, it stays marked changed, so the payment list's Update tries it again.
+            Assert.True(mine.HasChanged);
             Assert.Equal(1, Count(connection, "SELECT COUNT(*) FROM tblRemittance WHERE Reference = 'THEIRS' AND RemittanceID = " + id));
 
             // A copy read after that change saves, keeping the stored number.
@@ -166,6 +171,39 @@ namespace FinApp.Tests
             fresh.Reference = "FRESH";
             fresh.Save();
             Assert.Equal(1, Count(connection, "SELECT COUNT(*) FROM tblRemittance WHERE Reference = 'FRESH' AND RemittanceNo = 7 AND RemittanceID = " + id));
+        }
+
+        [Fact]
+        public void PessimisticSaveOfAReceiptChangedSinceItWasReadIsRefusedAndStaysChanged()
+        {
+            string connection = CompanyFile.New();
+            cReceipt receipt = new cReceipt(connection);
+            receipt.ConvRate = 1;
+            receipt.TransDate = Day;
+            receipt.BaseValue = 120;
+            int id = receipt.Save();
+
+            Func<cReceipt> read = () =>
+            {
+                cReceipt copy = new cReceipt(connection);
+                copy.ReceiptID = id;
+                copy.Refresh();
+                return copy;
+            };
+            cReceipt mine = read();
+            cReceipt theirs = read();
+            System.Threading.Thread.Sleep(1100);
+            theirs.Reference = "THEIRS";
+            theirs.Save();
+
+            mine.Pessimistic = true;
+            mine.BeginEdit();
+            mine.Reference = "MINE";
+            mine.EndEdit();
+            mine.Save();
+            Assert.Equal("A newer version of this receipt exists in database", mine.Message);
+            // Refused, it stays marked changed, so the receipt list's Update tries it again.
+            Assert.True(mine.HasChanged);
         }
     }
 }
