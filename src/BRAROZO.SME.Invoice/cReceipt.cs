@@ -638,6 +638,9 @@ namespace BRAROZO.SME.Invoice
 				this.PaymentNo = oldItem.PaymentNo;
 				this.Reference = oldItem.Reference;
 				this.TransDate = oldItem.TransDate;
+				this.PaySlipIntNo = oldItem.PaySlipIntNo;
+				this.PaySlipNo = oldItem.PaySlipNo;
+				this.VatCodeID = oldItem.VatCodeID;
 				IsEditing = false;
 				oldItem = null;
 			}

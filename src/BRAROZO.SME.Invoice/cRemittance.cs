@@ -819,9 +819,9 @@ namespace BRAROZO.SME.Invoice
             // Only acts after BeginEdit, which holds the snapshot in oldItem.
             if (IsEditing == true)
             {
-                // Only the values listed here are restored. RemittanceNumber, Printed, VatCodeID,
-                // AllocationRef, InvoiceRef, InvoiceStatus, ReverseUC and Narrative keep their
-                // edited values, and HasChanged stays true.
+                // Only the values listed here are restored. AllocationRef, InvoiceRef,
+                // InvoiceStatus, ReverseUC and Narrative keep their edited values, and HasChanged
+                // stays true.
                 this.BankAccount = oldItem.BankAccount;
                 this.Supplier = oldItem.Supplier;
                 this.Invoice = oldItem.Invoice;
@@ -836,6 +836,9 @@ namespace BRAROZO.SME.Invoice
                 this.Outstanding = oldItem.Outstanding;
                 this.Remaining = oldItem.Remaining;
                 this.Type = oldItem.Type;
+                this.RemittanceNumber = oldItem.RemittanceNumber;
+                this.Printed = oldItem.Printed;
+                this.VatCodeID = oldItem.VatCodeID;
                 IsEditing = false;
                 oldItem = null;
             }

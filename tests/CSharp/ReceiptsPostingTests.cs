@@ -174,6 +174,44 @@ namespace FinApp.Tests
         }
 
         [Fact]
+        public void PaymentAndReceiptEditsCancelledBeforeSavingAreNotSaved()
+        {
+            string connection = CompanyFile.New();
+            cRemittance payment = new cRemittance(connection);
+            payment.ConvRate = 1;
+            payment.TransDate = Day;
+            payment.RemittanceNumber = 7;
+            payment.VatCodeID = 1;
+            int id = payment.Save();
+            // Edited as in a grid row, then left with Escape.
+            payment.BeginEdit();
+            payment.RemittanceNumber = 8;
+            payment.Printed = true;
+            payment.VatCodeID = 2;
+            payment.CancelEdit();
+            cRemittanceList payments = new cRemittanceList();
+            payments.Add(payment);
+            payments.Update();
+            Assert.Equal(1, Count(connection, "SELECT COUNT(*) FROM tblRemittance WHERE RemittanceNo = 7 AND VatCodeID = 1 AND Printed = 0 AND RemittanceID = " + id));
+
+            cReceipt receipt = new cReceipt(connection);
+            receipt.ConvRate = 1;
+            receipt.TransDate = Day;
+            receipt.PaySlipNo = "P1";
+            receipt.VatCodeID = 1;
+            id = receipt.Save();
+            receipt.BeginEdit();
+            receipt.PaySlipNo = "P2";
+            receipt.PaySlipIntNo = 5;
+            receipt.VatCodeID = 2;
+            receipt.CancelEdit();
+            cReceiptList receipts = new cReceiptList();
+            receipts.Add(receipt);
+            receipts.Update();
+            Assert.Equal(1, Count(connection, "SELECT COUNT(*) FROM tblReceipts WHERE PaySlipNo = 'P1' AND PaySlipIntNo = 0 AND VatCodeID = 1 AND ReceiptID = " + id));
+        }
+
+        [Fact]
         public void PessimisticSaveOfAReceiptChangedSinceItWasReadIsRefusedAndStaysChanged()
         {
             string connection = CompanyFile.New();
