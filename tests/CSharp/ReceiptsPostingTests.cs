@@ -155,9 +155,14 @@ namespace FinApp.Tests
             theirs.Save();
 
             mine.Pessimistic = true;
+            // Edited as in a grid row, which marks it changed.
+            mine.BeginEdit();
             mine.Reference = "MINE";
+            mine.EndEdit();
             mine.Save();
             Assert.Equal("A newer version of this remittance exists in database", mine.Message);
+            // Refused, it stays marked changed, so the payment list's Update tries it again.
+            Assert.True(mine.HasChanged);
             Assert.Equal(1, Count(connection, "SELECT COUNT(*) FROM tblRemittance WHERE Reference = 'THEIRS' AND RemittanceID = " + id));
 
             // A copy read after that change saves, keeping the stored number.
@@ -166,6 +171,77 @@ namespace FinApp.Tests
             fresh.Reference = "FRESH";
             fresh.Save();
             Assert.Equal(1, Count(connection, "SELECT COUNT(*) FROM tblRemittance WHERE Reference = 'FRESH' AND RemittanceNo = 7 AND RemittanceID = " + id));
+        }
+
+        [Fact]
+        public void PaymentAndReceiptEditsCancelledBeforeSavingAreNotSaved()
+        {
+            string connection = CompanyFile.New();
+            cRemittance payment = new cRemittance(connection);
+            payment.ConvRate = 1;
+            payment.TransDate = Day;
+            payment.RemittanceNumber = 7;
+            payment.VatCodeID = 1;
+            int id = payment.Save();
+            // Edited as in a grid row, then left with Escape.
+            payment.BeginEdit();
+            payment.RemittanceNumber = 8;
+            payment.Printed = true;
+            payment.VatCodeID = 2;
+            payment.CancelEdit();
+            cRemittanceList payments = new cRemittanceList();
+            payments.Add(payment);
+            payments.Update();
+            Assert.Equal(1, Count(connection, "SELECT COUNT(*) FROM tblRemittance WHERE RemittanceNo = 7 AND VatCodeID = 1 AND Printed = 0 AND RemittanceID = " + id));
+
+            cReceipt receipt = new cReceipt(connection);
+            receipt.ConvRate = 1;
+            receipt.TransDate = Day;
+            receipt.PaySlipNo = "P1";
+            receipt.VatCodeID = 1;
+            id = receipt.Save();
+            receipt.BeginEdit();
+            receipt.PaySlipNo = "P2";
+            receipt.PaySlipIntNo = 5;
+            receipt.VatCodeID = 2;
+            receipt.CancelEdit();
+            cReceiptList receipts = new cReceiptList();
+            receipts.Add(receipt);
+            receipts.Update();
+            Assert.Equal(1, Count(connection, "SELECT COUNT(*) FROM tblReceipts WHERE PaySlipNo = 'P1' AND PaySlipIntNo = 0 AND VatCodeID = 1 AND ReceiptID = " + id));
+        }
+
+        [Fact]
+        public void PessimisticSaveOfAReceiptChangedSinceItWasReadIsRefusedAndStaysChanged()
+        {
+            string connection = CompanyFile.New();
+            cReceipt receipt = new cReceipt(connection);
+            receipt.ConvRate = 1;
+            receipt.TransDate = Day;
+            receipt.BaseValue = 120;
+            int id = receipt.Save();
+
+            Func<cReceipt> read = () =>
+            {
+                cReceipt copy = new cReceipt(connection);
+                copy.ReceiptID = id;
+                copy.Refresh();
+                return copy;
+            };
+            cReceipt mine = read();
+            cReceipt theirs = read();
+            System.Threading.Thread.Sleep(1100);
+            theirs.Reference = "THEIRS";
+            theirs.Save();
+
+            mine.Pessimistic = true;
+            mine.BeginEdit();
+            mine.Reference = "MINE";
+            mine.EndEdit();
+            mine.Save();
+            Assert.Equal("A newer version of this receipt exists in database", mine.Message);
+            // Refused, it stays marked changed, so the receipt list's Update tries it again.
+            Assert.True(mine.HasChanged);
         }
     }
 }
