@@ -1062,10 +1062,10 @@ Public Class TAFImport
 
             End If
 
-        ElseIf e.KeyCode = Keys.F8 Then
+        ElseIf e.KeyCode = Keys.F8 And Not GridView.ActiveCell Is Nothing Then
 
-            ' F8 toggles the drop-down between codes and descriptions. It needs an active cell, or
-            ' this line throws.
+            ' F8 toggles the drop-down between codes and descriptions. With no active cell it
+            ' falls to the branch below, which does nothing without one.
             Dim ColName As String = GridView.ActiveCell.Column.Key
 
             If ColName = KEY_BK_NOMINALCODE Then
@@ -1221,6 +1221,8 @@ Public Class TAFImport
 
     End Sub
     Private Sub grdNominalcodeSetup_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles grdNominalCodeSetup.KeyPress
+        ' With no active cell there is no column to test.
+        If CType(sender, UltraGrid).ActiveCell Is Nothing Then Exit Sub
         Dim currentColumn As String = UCase(CType(sender, UltraGrid).ActiveCell.Column.Key)
 
         If currentColumn = KEY_TAFCODE Then

@@ -135,6 +135,24 @@ Public Class IntegrationUIWinTests
     End Sub
 
     <Fact>
+    Public Sub TAFMappingKeysWithNoActiveCellDoNotThrow()
+        Dim engine As appEngine = NewEngine("TAF Keys Ltd")
+        Dim screen As New TAFImport
+        screen.ConnectBroker = engine.ConnectionBroker
+        screen.AppEngine = engine
+        Using form As Form = Show(screen)
+            Dim tabs As UltraTabControl = Find(Of UltraTabControl)(screen, "TabControl")
+            tabs.SelectedTab = tabs.Tabs(5)
+            Dim mapping As UltraGrid = Find(Of UltraGrid)(screen, "grdNominalCodeSetup")
+            ' A letter and F8 typed while the mapping grid has focus and no cell is active.
+            mapping.Focus()
+            mapping.ActiveCell = Nothing
+            GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(mapping, New Object() {New KeyPressEventArgs("a"c)})
+            GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(mapping, New Object() {New KeyEventArgs(Keys.F8)})
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub APExportQuotesAReferenceThatHasAComma()
         Dim engine As appEngine = NewEngine("AP Export Ltd")
         Dim journals As New cJournalList
