@@ -747,6 +747,8 @@ Public Class StockMovements
 
             Dim stock As New cStock
             Dim bin As New cBin
+            ' The rows posted so far, counted from the top, for the Catch below.
+            Dim postedRows As Integer
 
             ' Have to reset this to false
 
@@ -789,6 +791,7 @@ Public Class StockMovements
 
                             With grdStockMoves
                                 appBookkeeping.ReceiveGoods(stock, bin, CType(.ActiveRow.Cells("Quantity").Value, Double), CDate(.ActiveRow.Cells("Date").Text), .ActiveRow.Cells("Reference").Text, "IN", appBookkeeping.CurrentStockPeriodID, movenum)
+                                postedRows = .ActiveRow.Index + 1
                                 ' Now append all the rest of the transactions in. They should all be in'
 
                                 While .ActiveRow.HasNextSibling
@@ -806,6 +809,7 @@ Public Class StockMovements
                                         bin.Refresh()
 
                                         appBookkeeping.ReceiveGoods(CType(.ActiveRow.Cells("Stock ID").Value, cStock), CType(.ActiveRow.Cells("Bin ID").Value, cBin), CType(.ActiveRow.Cells("Quantity").Value, Double), CDate(.ActiveRow.Cells("Date").Text), .ActiveRow.Cells("Reference").Text, "IN", appBookkeeping.CurrentStockPeriodID, movenum)
+                                        postedRows = .ActiveRow.Index + 1
                                     End If
 
                                     ' Goods in raises the change event once for each row after the
@@ -835,6 +839,7 @@ Public Class StockMovements
                                 ' quantity, e.g. 2.50 x 4 = 10.0. chkAdjStock is passed on only
                                 ' for dispatches.
                                 appBookkeeping.ShipGoods(stock, bin, CType(.ActiveRow.Cells("Quantity").Value, Double), CDate(.ActiveRow.Cells("Date").Text), .ActiveRow.Cells("Reference").Text, "OUT", appBookkeeping.CurrentStockPeriodID, chkAdjStock.Checked, CType(stock.SalePrice * .ActiveRow.Cells("Quantity").Value, Double), movenum)
+                                postedRows = .ActiveRow.Index + 1
                                 ' Now append all the rest of the transactions in. They should all be in'
                                 While .ActiveRow.HasNextSibling
                                     ' Cycle throught the rows.
@@ -848,6 +853,7 @@ Public Class StockMovements
                                         bin = CType(grdStockMoves.ActiveRow.Cells("Bin ID").Value, cBin)
                                         bin.Refresh()
                                         appBookkeeping.ShipGoods(CType(.ActiveRow.Cells("Stock ID").Value, cStock), CType(.ActiveRow.Cells("Bin ID").Value, cBin), CType(.ActiveRow.Cells("Quantity").Value, Double), CDate(.ActiveRow.Cells("Date").Text), .ActiveRow.Cells("Reference").Text, "OUT", appBookkeeping.CurrentStockPeriodID, chkAdjStock.Checked, CType(stock.SalePrice * .ActiveRow.Cells("Quantity").Value, Double), movenum)
+                                        postedRows = .ActiveRow.Index + 1
                                     End If
 
                                 End While
@@ -860,14 +866,23 @@ Public Class StockMovements
 
                             End With
                         End If
-                        ' The grid is cleared only after every row has posted. A throw skips this
-                        ' and leaves the rows in place for correction.
+                        ' The grid is cleared only after every row has posted. A throw skips this,
+                        ' and the Catch takes out the rows already posted and leaves the rest for
+                        ' correction.
                         clearGrid()
 
                         appBookkeeping.LookupCodes.Counters.Save()
                         ChangesMade = False
 
                     Catch ex As System.Exception
+                        ' The rows posted before the throw leave the grid, so that saving again
+                        ' after the correction does not post them a second time.
+                        hideMessage = True
+                        For rowCtr As Integer = 1 To postedRows
+                            grdStockMoves.Rows(0).Delete()
+                        Next rowCtr
+                        hideMessage = False
+                        If grdStockMoves.Rows.Count = 0 Then grdStockMoves.DisplayLayout.Bands(0).AddNew()
                         ' errorSaving stops SaveAndNew's post-save reset, and ChangesMade stays
                         ' True.
                         System.Windows.Forms.MessageBox.Show("The Stock Transactions have not been posted." & vbCrLf & "Message Received: " & ex.Message, "Stock Error", MessageBoxButtons.OK, MessageBoxIcon.Error)

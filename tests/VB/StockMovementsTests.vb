@@ -92,6 +92,58 @@ Public Class StockMovementsTests
     End Sub
 
     <Fact>
+    Public Sub ReceiveGoodsSavedAgainAfterALaterRowFailedPostsTheEarlierRowOnce()
+        Dim engine As appEngine = EngineWithAShelf()
+        Dim connect As String = engine.ConnectionBroker
+        For Each code As String In {"BOLT", "NUT"}
+            Dim item As New cStock(connect)
+            item.Code = code
+            item.Description = code
+            item.Save()
+            For Each name As String In {"Default bin", "Back shelf"}
+                Dim level As New cStockLevel(connect)
+                level.Bin = engine.GetBin(name)
+                level.StockID = item.StockID
+                level.Save()
+            Next
+        Next
+
+        Dim seen As New List(Of String)
+        Using main As Form = StockMovementsTests.Main(engine), answer As Timer = AnswerOK(seen)
+            Dim manager As New finWindowsManager(main)
+            Try
+                Dim screen As New StockMovements
+                screen.setAppEngine = engine
+                screen.setFormType = "IN"
+                screen.WindowsManager = manager
+                Dim grid As UltraGrid = Open(manager, screen, "Receive Goods")
+                For Each line As String() In {New String() {"BOLT", "8"}, New String() {"NUT", "3"}}
+                    If grid.Rows(grid.Rows.Count - 1).Cells("Code").Text.Length > 0 Then grid.DisplayLayout.Bands(0).AddNew()
+                    Dim row As UltraGridRow = grid.Rows(grid.Rows.Count - 1)
+                    GridScreensTests.Type(grid, row.Cells("Code"), line(0))
+                    GridScreensTests.Type(grid, row.Cells("Quantity"), line(1))
+                    GridScreensTests.Type(grid, row.Cells("Bin"), "Back shelf")
+                Next
+                ' The NUT row shows its bin but holds no bin object, so its posting throws.
+                grid.Rows(1).Cells("Bin ID").Value = DBNull.Value
+                screen.SaveData(False)
+                Assert.True(screen.errorSaving)
+                ' The bin is picked again on the NUT row, and the goods saved again.
+                Dim nut As UltraGridRow = grid.Rows.Cast(Of UltraGridRow)().Single(Function(r) r.Cells("Code").Text = "NUT")
+                GridScreensTests.Type(grid, nut.Cells("Bin"), "Default bin")
+                screen.SaveData(False)
+                Assert.False(screen.errorSaving)
+            Finally
+                manager.Dispose()
+            End Try
+        End Using
+        Assert.Single(seen)
+        Assert.Equal(1, CInt(Scalar(engine, "SELECT COUNT(*) FROM tblStockTrans WHERE Code = 'BOLT'")))
+        Assert.Equal(8.0, CDbl(Scalar(engine, "SELECT SUM(CurrentLevel) FROM tblBinStock WHERE StockID = (SELECT StockID FROM tblStock WHERE StockCode = 'BOLT')")))
+        Assert.Equal(3.0, CDbl(Scalar(engine, "SELECT SUM(CurrentLevel) FROM tblBinStock WHERE StockID = (SELECT StockID FROM tblStock WHERE StockCode = 'NUT')")))
+    End Sub
+
+    <Fact>
     Public Sub ReceivedAndDispatchedFractionsStayInTheBinLevelAndTurnover()
         Dim engine As appEngine = NewEngine("Stock Fractions Ltd")
         Dim item As New cStock(engine.ConnectionBroker)
