@@ -1250,10 +1250,20 @@ Public Class StockDetailsExisting
         StockUnitsCombo1.Populate()
     End Sub
     Protected Sub UpdateTurnover()
-        ' This has no stock or active-form check, so every open instance reloads its levels and
-        ' turnover.
-        mStockLevelBObject.Clear()
-        mStockLevelBObject.PopulateByItem(connectionString, mStockBObject.StockID)
+        ' This has no stock or active-form check, so every open instance reads its levels again.
+        ' Only the stored current level and turnover, which goods out and invoices move, are taken
+        ' into the levels shown, so unsaved edits of the other fields and unsaved rows stay.
+        Dim storedLevels As New cStockLevelList
+        storedLevels.PopulateByItem(connectionString, mStockBObject.StockID)
+        For Each stored As cStockLevel In storedLevels
+            For Each shown As cStockLevel In mStockLevelBObject
+                If shown.Bin.BinID = stored.Bin.BinID Then
+                    shown.CurrentLevel = stored.CurrentLevel
+                    shown.QtyTP = stored.QtyTP : shown.QtyTY = stored.QtyTY : shown.QtyLY = stored.QtyLY : shown.QtyAT = stored.QtyAT
+                    shown.ToTP = stored.ToTP : shown.ToTY = stored.ToTY : shown.ToLY = stored.ToLY : shown.ToAT = stored.ToAT
+                End If
+            Next
+        Next
 
         PopulateTurnoverGrid()
 
