@@ -452,8 +452,16 @@ Partial Public Class StockDetailsPerBin
     ''' No active form check, so every open instance reloads its level object and rebuilds the grid.
     ''' </summary>
     Protected Sub UpdateTurnover()
-        'load the new object
-        mStockLevelBObject.Refresh()
+        ' The stored level is read into an object of its own, and only its current level and
+        ' turnover, which goods out and invoices move, are taken into the level shown, so unsaved
+        ' edits of the other fields stay.
+        Dim stored As New cStockLevel(connectionString)
+        stored.Bin = mStockLevelBObject.Bin
+        stored.StockID = mStockLevelBObject.StockID
+        stored.Refresh()
+        mStockLevelBObject.CurrentLevel = stored.CurrentLevel
+        mStockLevelBObject.QtyTP = stored.QtyTP : mStockLevelBObject.QtyTY = stored.QtyTY : mStockLevelBObject.QtyLY = stored.QtyLY : mStockLevelBObject.QtyAT = stored.QtyAT
+        mStockLevelBObject.ToTP = stored.ToTP : mStockLevelBObject.ToTY = stored.ToTY : mStockLevelBObject.ToLY = stored.ToLY : mStockLevelBObject.ToAT = stored.ToAT
 
         'fill turnover grid with new object
         PopulateTurnoverGrid()

@@ -199,6 +199,59 @@ Public Class StockMovementsTests
     End Sub
 
     <Fact>
+    Public Sub DispatchKeepsAnOpenStockBinScreensUnsavedReorderLevel()
+        Dim engine As appEngine = EngineWithAShelf()
+        Dim connect As String = engine.ConnectionBroker
+        Dim item As New cStock(connect)
+        item.Code = "BOLT"
+        item.Description = "Bolt"
+        item.Save()
+        Dim level As New cStockLevel(connect)
+        level.Bin = engine.GetBin("Default bin")
+        level.StockID = item.StockID
+        level.Save()
+        engine.ReceiveGoods(item, engine.GetBin("Default bin"), 10, Date.Today, "GRN1", "IN", 0, 1)
+
+        Dim seen As New List(Of String)
+        Using main As Form = StockMovementsTests.Main(engine), answer As Timer = AnswerOK(seen)
+            Dim manager As New finWindowsManager(main)
+            Try
+                ' The item's bin is opened, as a double-click on its bin row opens it, and its reorder level typed, not saved.
+                Dim levels As New cStockLevelList
+                levels.PopulateByItem(connect, item.StockID)
+                Dim perBin As New StockDetailsPerBin(connect)
+                perBin.WindowsManager = manager
+                perBin.setAppEngine = engine
+                perBin.setStockBO = item
+                perBin.setStockLevelBO = levels(0)
+                manager.CreateForm(perBin, "Stock", "Stock Item: BOLT Bin: Default bin", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, item.StockID & "/" & level.Bin.BinID, DuplicateFormTypes.Normal)
+                Application.DoEvents()
+                perBin.StockLevels1.Controls.Find("txtReorderLevel", True)(0).Text = "4"
+
+                Dim dispatch As New StockMovements
+                dispatch.setAppEngine = engine
+                dispatch.setFormType = "OUT"
+                dispatch.WindowsManager = manager
+                Dim moves As UltraGrid = Open(manager, dispatch, "Dispatch Goods")
+                GridScreensTests.Type(moves, moves.Rows(0).Cells("Code"), "BOLT")
+                GridScreensTests.Type(moves, moves.Rows(0).Cells("Quantity"), "3")
+                dispatch.SaveData(False)
+                Assert.False(dispatch.errorSaving)
+                dispatch.ParentForm.Close()
+
+                perBin.ParentForm.Activate()
+                perBin.SaveData(False)
+                Assert.False(perBin.errorSaving)
+            Finally
+                manager.Dispose()
+            End Try
+        End Using
+        Assert.Empty(seen)
+        Assert.Equal(4.0, CDbl(Scalar(engine, "SELECT ReorderLevel FROM tblBinStock WHERE StockID = " & item.StockID)))
+        Assert.Equal(7.0, CDbl(Scalar(engine, "SELECT CurrentLevel FROM tblBinStock WHERE StockID = " & item.StockID)))
+    End Sub
+
+    <Fact>
     Public Sub ReceivedAndDispatchedFractionsStayInTheBinLevelAndTurnover()
         Dim engine As appEngine = NewEngine("Stock Fractions Ltd")
         Dim item As New cStock(engine.ConnectionBroker)
