@@ -1251,8 +1251,9 @@ Public Class StockDetailsExisting
     End Sub
     Protected Sub UpdateTurnover()
         ' This has no stock or active-form check, so every open instance reads its levels again.
-        ' Only the stored current level and turnover, which goods out and invoices move, are taken
-        ' into the levels shown, so unsaved edits of the other fields and unsaved rows stay.
+        ' Only the stored current level and turnover, which goods in and out and invoices move,
+        ' are taken into the levels shown, so unsaved edits of the other fields and unsaved rows
+        ' stay.
         Dim storedLevels As New cStockLevelList
         storedLevels.PopulateByItem(connectionString, mStockBObject.StockID)
         For Each stored As cStockLevel In storedLevels

@@ -453,8 +453,8 @@ Partial Public Class StockDetailsPerBin
     ''' </summary>
     Protected Sub UpdateTurnover()
         ' The stored level is read into an object of its own, and only its current level and
-        ' turnover, which goods out and invoices move, are taken into the level shown, so unsaved
-        ' edits of the other fields stay.
+        ' turnover, which goods in and out and invoices move, are taken into the level shown, so
+        ' unsaved edits of the other fields stay.
         Dim stored As New cStockLevel(connectionString)
         stored.Bin = mStockLevelBObject.Bin
         stored.StockID = mStockLevelBObject.StockID

@@ -819,6 +819,10 @@ Public Class StockMovements
 
                                 End While
 
+                                ' As after goods out, the open stock item and bin screens take in
+                                ' the new levels, so that saving them does not write the old ones.
+                                m_Events.FireStockTurnoverChangeEvent()
+
                                 ' PurchCount, like SalesCount below, rises by one per save, not
                                 ' per row.
                                 appBookkeeping.LookupCodes.Counters.PurchCount += 1

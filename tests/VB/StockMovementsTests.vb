@@ -143,8 +143,10 @@ Public Class StockMovementsTests
         Assert.Equal(3.0, CDbl(Scalar(engine, "SELECT SUM(CurrentLevel) FROM tblBinStock WHERE StockID = (SELECT StockID FROM tblStock WHERE StockCode = 'NUT')")))
     End Sub
 
-    <Fact>
-    Public Sub DispatchKeepsAnOpenStockItemsUnsavedBinLevelEditAndShowsTheNewLevel()
+    <Theory>
+    <InlineData("OUT", 7.0)>
+    <InlineData("IN", 13.0)>
+    Public Sub GoodsMovedKeepAnOpenStockItemsUnsavedBinLevelEditAndShowTheNewLevel(ByVal move As String, ByVal newLevel As Double)
         Dim engine As appEngine = EngineWithAShelf()
         Dim connect As String = engine.ConnectionBroker
         Dim item As New cStock(connect)
@@ -172,12 +174,12 @@ Public Class StockMovementsTests
                 Dim binLevels As UltraGrid = Open(manager, details, "Stock Item: BOLT")
                 GridScreensTests.Type(binLevels, binLevels.Rows(0).Cells("ReorderLevel"), "4")
 
-                ' Three of the item are dispatched from the Dispatch Goods screen.
+                ' Three of the item are dispatched in Dispatch Goods, or received in Receive Goods.
                 Dim dispatch As New StockMovements
                 dispatch.setAppEngine = engine
-                dispatch.setFormType = "OUT"
+                dispatch.setFormType = move
                 dispatch.WindowsManager = manager
-                Dim moves As UltraGrid = Open(manager, dispatch, "Dispatch Goods")
+                Dim moves As UltraGrid = Open(manager, dispatch, If(move = "IN", "Receive Goods", "Dispatch Goods"))
                 GridScreensTests.Type(moves, moves.Rows(0).Cells("Code"), "BOLT")
                 GridScreensTests.Type(moves, moves.Rows(0).Cells("Quantity"), "3")
                 dispatch.SaveData(False)
@@ -185,7 +187,7 @@ Public Class StockMovementsTests
                 dispatch.ParentForm.Close()
 
                 Assert.Equal(4.0, CDbl(binLevels.Rows(0).Cells("ReorderLevel").Value))
-                Assert.Equal(7.0, CDbl(binLevels.Rows(0).Cells("CurrentLevel").Value))
+                Assert.Equal(newLevel, CDbl(binLevels.Rows(0).Cells("CurrentLevel").Value))
                 details.ParentForm.Activate()
                 details.SaveData(False)
                 Assert.False(details.errorSaving)
@@ -195,7 +197,7 @@ Public Class StockMovementsTests
         End Using
         Assert.Empty(seen)
         Assert.Equal(4.0, CDbl(Scalar(engine, "SELECT ReorderLevel FROM tblBinStock WHERE StockID = " & item.StockID)))
-        Assert.Equal(7.0, CDbl(Scalar(engine, "SELECT CurrentLevel FROM tblBinStock WHERE StockID = " & item.StockID)))
+        Assert.Equal(newLevel, CDbl(Scalar(engine, "SELECT CurrentLevel FROM tblBinStock WHERE StockID = " & item.StockID)))
     End Sub
 
     <Fact>
