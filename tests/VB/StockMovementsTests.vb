@@ -92,6 +92,168 @@ Public Class StockMovementsTests
     End Sub
 
     <Fact>
+    Public Sub ReceiveGoodsSavedAgainAfterALaterRowFailedPostsTheEarlierRowOnce()
+        Dim engine As appEngine = EngineWithAShelf()
+        Dim connect As String = engine.ConnectionBroker
+        For Each code As String In {"BOLT", "NUT"}
+            Dim item As New cStock(connect)
+            item.Code = code
+            item.Description = code
+            item.Save()
+            For Each name As String In {"Default bin", "Back shelf"}
+                Dim level As New cStockLevel(connect)
+                level.Bin = engine.GetBin(name)
+                level.StockID = item.StockID
+                level.Save()
+            Next
+        Next
+
+        Dim seen As New List(Of String)
+        Using main As Form = StockMovementsTests.Main(engine), answer As Timer = AnswerOK(seen)
+            Dim manager As New finWindowsManager(main)
+            Try
+                Dim screen As New StockMovements
+                screen.setAppEngine = engine
+                screen.setFormType = "IN"
+                screen.WindowsManager = manager
+                Dim grid As UltraGrid = Open(manager, screen, "Receive Goods")
+                For Each line As String() In {New String() {"BOLT", "8"}, New String() {"NUT", "3"}}
+                    If grid.Rows(grid.Rows.Count - 1).Cells("Code").Text.Length > 0 Then grid.DisplayLayout.Bands(0).AddNew()
+                    Dim row As UltraGridRow = grid.Rows(grid.Rows.Count - 1)
+                    GridScreensTests.Type(grid, row.Cells("Code"), line(0))
+                    GridScreensTests.Type(grid, row.Cells("Quantity"), line(1))
+                    GridScreensTests.Type(grid, row.Cells("Bin"), "Back shelf")
+                Next
+                ' The NUT row shows its bin but holds no bin object, so its posting throws.
+                grid.Rows(1).Cells("Bin ID").Value = DBNull.Value
+                screen.SaveData(False)
+                Assert.True(screen.errorSaving)
+                ' The bin is picked again on the NUT row, and the goods saved again.
+                Dim nut As UltraGridRow = grid.Rows.Cast(Of UltraGridRow)().Single(Function(r) r.Cells("Code").Text = "NUT")
+                GridScreensTests.Type(grid, nut.Cells("Bin"), "Default bin")
+                screen.SaveData(False)
+                Assert.False(screen.errorSaving)
+            Finally
+                manager.Dispose()
+            End Try
+        End Using
+        Assert.Single(seen)
+        Assert.Equal(1, CInt(Scalar(engine, "SELECT COUNT(*) FROM tblStockTrans WHERE Code = 'BOLT'")))
+        Assert.Equal(8.0, CDbl(Scalar(engine, "SELECT SUM(CurrentLevel) FROM tblBinStock WHERE StockID = (SELECT StockID FROM tblStock WHERE StockCode = 'BOLT')")))
+        Assert.Equal(3.0, CDbl(Scalar(engine, "SELECT SUM(CurrentLevel) FROM tblBinStock WHERE StockID = (SELECT StockID FROM tblStock WHERE StockCode = 'NUT')")))
+    End Sub
+
+    <Theory>
+    <InlineData("OUT", 7.0)>
+    <InlineData("IN", 13.0)>
+    Public Sub GoodsMovedKeepAnOpenStockItemsUnsavedBinLevelEditAndShowTheNewLevel(ByVal move As String, ByVal newLevel As Double)
+        Dim engine As appEngine = EngineWithAShelf()
+        Dim connect As String = engine.ConnectionBroker
+        Dim item As New cStock(connect)
+        item.Code = "BOLT"
+        item.Description = "Bolt"
+        item.Save()
+        Dim level As New cStockLevel(connect)
+        level.Bin = engine.GetBin("Default bin")
+        level.StockID = item.StockID
+        level.Save()
+        engine.ReceiveGoods(item, engine.GetBin("Default bin"), 10, Date.Today, "GRN1", "IN", 0, 1)
+
+        Dim seen As New List(Of String)
+        Using main As Form = StockMovementsTests.Main(engine), answer As Timer = AnswerOK(seen)
+            Dim manager As New finWindowsManager(main)
+            Try
+                ' The item is opened, as the stock list opens it, and its reorder level typed, not saved.
+                Dim levels As New cStockLevelList
+                levels.PopulateByItem(connect, item.StockID)
+                Dim details As New StockDetailsExisting
+                details.WindowsManager = manager
+                details.setAppEngine = engine
+                details.setStockBO = item
+                details.setStockLevelBO = levels
+                Dim binLevels As UltraGrid = Open(manager, details, "Stock Item: BOLT")
+                GridScreensTests.Type(binLevels, binLevels.Rows(0).Cells("ReorderLevel"), "4")
+
+                ' Three of the item are dispatched in Dispatch Goods, or received in Receive Goods.
+                Dim dispatch As New StockMovements
+                dispatch.setAppEngine = engine
+                dispatch.setFormType = move
+                dispatch.WindowsManager = manager
+                Dim moves As UltraGrid = Open(manager, dispatch, If(move = "IN", "Receive Goods", "Dispatch Goods"))
+                GridScreensTests.Type(moves, moves.Rows(0).Cells("Code"), "BOLT")
+                GridScreensTests.Type(moves, moves.Rows(0).Cells("Quantity"), "3")
+                dispatch.SaveData(False)
+                Assert.False(dispatch.errorSaving)
+                dispatch.ParentForm.Close()
+
+                Assert.Equal(4.0, CDbl(binLevels.Rows(0).Cells("ReorderLevel").Value))
+                Assert.Equal(newLevel, CDbl(binLevels.Rows(0).Cells("CurrentLevel").Value))
+                details.ParentForm.Activate()
+                details.SaveData(False)
+                Assert.False(details.errorSaving)
+            Finally
+                manager.Dispose()
+            End Try
+        End Using
+        Assert.Empty(seen)
+        Assert.Equal(4.0, CDbl(Scalar(engine, "SELECT ReorderLevel FROM tblBinStock WHERE StockID = " & item.StockID)))
+        Assert.Equal(newLevel, CDbl(Scalar(engine, "SELECT CurrentLevel FROM tblBinStock WHERE StockID = " & item.StockID)))
+    End Sub
+
+    <Fact>
+    Public Sub DispatchKeepsAnOpenStockBinScreensUnsavedReorderLevel()
+        Dim engine As appEngine = EngineWithAShelf()
+        Dim connect As String = engine.ConnectionBroker
+        Dim item As New cStock(connect)
+        item.Code = "BOLT"
+        item.Description = "Bolt"
+        item.Save()
+        Dim level As New cStockLevel(connect)
+        level.Bin = engine.GetBin("Default bin")
+        level.StockID = item.StockID
+        level.Save()
+        engine.ReceiveGoods(item, engine.GetBin("Default bin"), 10, Date.Today, "GRN1", "IN", 0, 1)
+
+        Dim seen As New List(Of String)
+        Using main As Form = StockMovementsTests.Main(engine), answer As Timer = AnswerOK(seen)
+            Dim manager As New finWindowsManager(main)
+            Try
+                ' The item's bin is opened, as a double-click on its bin row opens it, and its reorder level typed, not saved.
+                Dim levels As New cStockLevelList
+                levels.PopulateByItem(connect, item.StockID)
+                Dim perBin As New StockDetailsPerBin(connect)
+                perBin.WindowsManager = manager
+                perBin.setAppEngine = engine
+                perBin.setStockBO = item
+                perBin.setStockLevelBO = levels(0)
+                manager.CreateForm(perBin, "Stock", "Stock Item: BOLT Bin: Default bin", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, item.StockID & "/" & level.Bin.BinID, DuplicateFormTypes.Normal)
+                Application.DoEvents()
+                perBin.StockLevels1.Controls.Find("txtReorderLevel", True)(0).Text = "4"
+
+                Dim dispatch As New StockMovements
+                dispatch.setAppEngine = engine
+                dispatch.setFormType = "OUT"
+                dispatch.WindowsManager = manager
+                Dim moves As UltraGrid = Open(manager, dispatch, "Dispatch Goods")
+                GridScreensTests.Type(moves, moves.Rows(0).Cells("Code"), "BOLT")
+                GridScreensTests.Type(moves, moves.Rows(0).Cells("Quantity"), "3")
+                dispatch.SaveData(False)
+                Assert.False(dispatch.errorSaving)
+                dispatch.ParentForm.Close()
+
+                perBin.ParentForm.Activate()
+                perBin.SaveData(False)
+                Assert.False(perBin.errorSaving)
+            Finally
+                manager.Dispose()
+            End Try
+        End Using
+        Assert.Empty(seen)
+        Assert.Equal(4.0, CDbl(Scalar(engine, "SELECT ReorderLevel FROM tblBinStock WHERE StockID = " & item.StockID)))
+        Assert.Equal(7.0, CDbl(Scalar(engine, "SELECT CurrentLevel FROM tblBinStock WHERE StockID = " & item.StockID)))
+    End Sub
+
+    <Fact>
     Public Sub ReceivedAndDispatchedFractionsStayInTheBinLevelAndTurnover()
         Dim engine As appEngine = NewEngine("Stock Fractions Ltd")
         Dim item As New cStock(engine.ConnectionBroker)
