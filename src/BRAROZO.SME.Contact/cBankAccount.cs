@@ -255,6 +255,7 @@ namespace BRAROZO.SME.Contact
                 {
                     note.Title = objReader[cNarrative.Title].ToString();
                     note.Narrative = objReader[cNarrative.Narrative].ToString();
+                    note.IsNew = false;
                     thisNarrative.Add(note);
                     note = new cNote();
                 }
@@ -272,22 +273,29 @@ namespace BRAROZO.SME.Contact
 			thisNarrative.Add(note);
 		}
 		/// <summary>
-		/// Only notes flagged IsNew are written, so notes already stored are not written again.
-		/// Notes are keyed by NominalAccount.AccountID, which must be set first.
+		/// Only notes flagged IsNew are written, and the flag is cleared once written, so notes
+		/// already stored are not written again. Notes are keyed by NominalAccount.AccountID,
+		/// which must be set first.
 		/// </summary>
 		public void SaveNarratives()
 		{
 			int narID=0;
 			for(int i = 0; i < thisNarrative.Count; i++)
 				if(((cNote)thisNarrative[i]).IsNew)
+				{
                     narID = QueryLibContact.SaveAccountNote(ConnectionBroker, nominalAccount.AccountID, ((cNote)thisNarrative[i]).Title, ((cNote)thisNarrative[i]).Narrative);
+					((cNote)thisNarrative[i]).IsNew = false;
+				}
 		}
 		public void SaveNarratives(OleDbConnection oleConnection, OleDbTransaction oleTransaction)
 		{
 			int narID=0;
 			for(int i = 0; i < thisNarrative.Count; i++)
 				if(((cNote)thisNarrative[i]).IsNew)
+				{
                     narID = QueryLibContact.SaveAccountNote(oleConnection, oleTransaction, ConnectionBroker, nominalAccount.AccountID, ((cNote)thisNarrative[i]).Title, ((cNote)thisNarrative[i]).Narrative);
+					((cNote)thisNarrative[i]).IsNew = false;
+				}
 		}
 		/// <summary>
 		/// Runs inside the caller's transaction. A failure is queued and rethrown, so the

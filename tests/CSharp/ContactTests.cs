@@ -8,7 +8,8 @@ namespace FinApp.Tests
 {
     /// <summary>
     /// Contact (BRAROZO.SME.Contact): a customer and a supplier saved and read back through their own classes,
-    /// on a company file made by dataLayer.CreateNewDatabase.
+    /// on a company file made by dataLayer.CreateNewDatabase; a bank account's note stored once when saved again
+    /// or read back and saved.
     /// </summary>
     public class ContactTests
     {
@@ -140,6 +141,39 @@ namespace FinApp.Tests
 
             // As the Banks list fills itself.
             Assert.Throws<FormatException>(() => new cBankList().Populate(company));
+        }
+
+        static int Count(string company, string sql)
+        {
+            using (System.Data.OleDb.OleDbConnection conn = new System.Data.OleDb.OleDbConnection(company))
+            {
+                conn.Open();
+                return Convert.ToInt32(new System.Data.OleDb.OleDbCommand(sql, conn).ExecuteScalar());
+            }
+        }
+
+        [Fact]
+        public void BankAccountNoteIsStoredOnce()
+        {
+            string company = CompanyFile.NewCompany("Bank Notes Ltd");
+            cBank bank = new cBank(company);
+            bank.Code = "HSBC";
+            bank.Name = "High Street Bank";
+            cBankAccount account = new cBankAccount(company);
+            account.ContactID = bank.Save();
+            account.NominalAccount = new BRAROZO.SME.Financials.BusinessLogic.appEngine(company, true).GetNominalAccount("6400");
+            account.AccountNumber = "12345678";
+            account.AddNarrative("Opened", "Branch account");
+            account.Save();
+            account.Save();
+            Assert.Equal(1, Count(company, "SELECT COUNT(*) FROM tblAccountNarrative"));
+            // Read back and saved again, as an account is after it is loaded.
+            cBankAccount read = new cBankAccount(company);
+            read.ContactID = account.ContactID;
+            read.NominalAccount = account.NominalAccount;
+            read.GetNarratives();
+            read.Save();
+            Assert.Equal(1, Count(company, "SELECT COUNT(*) FROM tblAccountNarrative"));
         }
 
         [Fact]
