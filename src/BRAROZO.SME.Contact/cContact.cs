@@ -511,6 +511,7 @@ namespace BRAROZO.SME.Contact
 				{
 					theNote.Title = theReader[cNarrative.Title].ToString();
 					theNote.Narrative = theReader[cNarrative.Narrative].ToString();
+					theNote.IsNew = false;
 					this.thisNarrative.Add(theNote);
 					// A fresh note per row, so each list entry is a separate object.
 					theNote = new cNote();
@@ -556,6 +557,7 @@ namespace BRAROZO.SME.Contact
 				if (((cNote)this.thisNarrative[i]).IsNew)
 				{
 					nID = QueryLibContact.SaveNote(oleConnection, oleTransaction, this.nContactID, ((cNote)this.thisNarrative[i]).Title, ((cNote)this.thisNarrative[i]).Narrative);
+					((cNote)this.thisNarrative[i]).IsNew = false;
 				}
 			}
 		}

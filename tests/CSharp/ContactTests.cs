@@ -8,8 +8,8 @@ namespace FinApp.Tests
 {
     /// <summary>
     /// Contact (BRAROZO.SME.Contact): a customer and a supplier saved and read back through their own classes,
-    /// on a company file made by dataLayer.CreateNewDatabase; a bank account's note stored once when saved again
-    /// or read back and saved.
+    /// on a company file made by dataLayer.CreateNewDatabase; a bank account's and a contact's note stored once
+    /// when saved again or read back and saved.
     /// </summary>
     public class ContactTests
     {
@@ -174,6 +174,31 @@ namespace FinApp.Tests
             read.GetNarratives();
             read.Save();
             Assert.Equal(1, Count(company, "SELECT COUNT(*) FROM tblAccountNarrative"));
+        }
+
+        [Fact]
+        public void ContactNoteIsStoredOnce()
+        {
+            string company = CompanyFile.New();
+            cCustomer customer = new cCustomer(company);
+            customer.Code = "ACME";
+            customer.Name = "Acme Ltd";
+            customer.AddNarrative("Met", "At the show");
+            using (System.Data.OleDb.OleDbConnection conn = new System.Data.OleDb.OleDbConnection(company))
+            {
+                conn.Open();
+                System.Data.OleDb.OleDbTransaction transaction = conn.BeginTransaction();
+                customer.Save(conn, transaction);
+                customer.Save(conn, transaction);
+                transaction.Commit();
+            }
+            Assert.Equal(1, Count(company, "SELECT COUNT(*) FROM tblContactNarrative"));
+            cCustomer read = new cCustomer(company);
+            read.ContactID = customer.ContactID;
+            read.Refresh();
+            read.GetNarratives();
+            read.Save();
+            Assert.Equal(1, Count(company, "SELECT COUNT(*) FROM tblContactNarrative"));
         }
 
         [Fact]
