@@ -738,7 +738,7 @@ Partial Public Class BankAccounts
     Private Function AddNewBankAccount()
 
         Dim oBankAcc As New cBankAccount(m_connectionstring)
-        Dim iArraySize As Integer = Me.oBankAccs.Length
+        Dim iArraySize As Integer = If(oBankAccs Is Nothing, 0, Me.oBankAccs.Length)
 
         If oBankAccs Is Nothing Then
             ReDim Preserve oBankAccs(0)

@@ -17,7 +17,8 @@ Imports BRAROZO.SME.Invoice
 ''' bank's save, an account deleted after the new bank's save, an account of a saved bank deleted on its screen, no
 ''' account shown once a bank without accounts is picked on a second bank's screen, an account of a saved bank kept
 ''' when its edit is cancelled, the Sales nominal keeping its code
-''' when a new customer opened over a new bank's screen is saved;
+''' when a new customer opened over a new bank's screen is saved, New on the accounts part once its accounts are
+''' cleared;
 ''' a customer's Activity tab listing each of its quotes;
 ''' a customer's screen showing the balance an invoice posted elsewhere leaves.
 ''' </summary>
@@ -357,6 +358,17 @@ Public Class ContactUIWinTests
                          Assert.Equal("", screen.BankAccounts1.txtAccountNumber.Text)
                          Assert.Empty(screen.BankAccounts1.BankAccountList)
                      End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub NewOnTheAccountsPartAfterItsAccountsAreClearedStartsAnAccount()
+        Dim engine As appEngine = GridCompany.NewEngine("Bank Test Ltd")
+        OnBankScreen(engine, Nothing, Sub(screen)
+                                          ' ClearObjects, which the contact screen's Save and New calls, leaves no accounts array.
+                                          screen.BankAccounts1.ClearObjects()
+                                          screen.BankAccounts1.btnNew.PerformClick()
+                                          Assert.Equal("Cancel", screen.BankAccounts1.btnNew.Text)
+                                      End Sub)
     End Sub
 
     <Fact>
