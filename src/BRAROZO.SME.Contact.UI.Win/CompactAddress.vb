@@ -26,6 +26,11 @@ Public Class CompactAddress
     Private m_AppEngine As appEngine
     Private m_BatchAddresses() As cAddress
     Private m_bIsBatchSave As Boolean
+    ''' <summary>
+    ''' The address ticked as default while in batch mode. It has no ID until SaveBatchAddresses
+    ''' stores it, which then records it as the default.
+    ''' </summary>
+    Private m_BatchDefaultAddress As cAddress
     Shared m_InstancesOfMe As Integer
     Private m_Events As BRAROZO.SME.Financials.Win.Events.Events
     ''' <summary>
@@ -374,7 +379,11 @@ Public Class CompactAddress
             cmbDescription.SelectedItem = frmAddress.Address
             If frmAddress.chkDefault.Checked = True Then
                 ' The new address is the last element, because AddNewAddress appended it.
-                UpdateDefaultAddress(oAddresses(oAddresses.Length - 1).AddressID.ToString, bOriginalDefaultAddress)
+                If m_bIsBatchSave Then
+                    m_BatchDefaultAddress = oAddresses(oAddresses.Length - 1)
+                Else
+                    UpdateDefaultAddress(oAddresses(oAddresses.Length - 1).AddressID.ToString, bOriginalDefaultAddress)
+                End If
             End If
         End If
         frmAddress.Dispose()
@@ -563,7 +572,8 @@ Public Class CompactAddress
     End Sub
     ''' <summary>
     ''' Runs once the contact has its ID. A Nothing slot is skipped. AddressID 0 decides insert
-    ''' against update for each address, as in SaveAddress.
+    ''' against update for each address, as in SaveAddress. The address ticked as default in
+    ''' batch mode becomes the default once stored.
     ''' </summary>
     Private Function SaveBatchAddresses(ByVal pContactID As Integer)
 
@@ -597,6 +607,10 @@ Public Class CompactAddress
                     End If
 
                     oNewAddress.Save()
+
+                    If oNewAddress Is m_BatchDefaultAddress Then
+                        UpdateDefaultAddress(CStr(oNewAddress.AddressID), GetDefaultAddress())
+                    End If
 
                     oNewAddress = Nothing
                     oNewAddress = New cAddress(m_ConnectionString)
@@ -1297,7 +1311,11 @@ Public Class CompactAddress
         If frmAddress.ShowDialog = Windows.Forms.DialogResult.OK Then
 
             If frmAddress.chkDefault.Checked = True Then
-                UpdateDefaultAddress(CStr(oAddresses(m_iCurrentAddress).AddressID), bOriginalDefaultAddress)
+                If m_bIsBatchSave Then
+                    m_BatchDefaultAddress = oAddresses(m_iCurrentAddress)
+                Else
+                    UpdateDefaultAddress(CStr(oAddresses(m_iCurrentAddress).AddressID), bOriginalDefaultAddress)
+                End If
             End If
 
             oAddresses(m_iCurrentAddress).Description = frmAddress.Description.Text

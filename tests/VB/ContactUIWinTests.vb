@@ -19,6 +19,7 @@ Imports BRAROZO.SME.Invoice
 ''' when its edit is cancelled, the Sales nominal keeping its code
 ''' when a new customer opened over a new bank's screen is saved, New on the accounts part once its accounts are
 ''' cleared;
+''' the company address part keeping as default the address ticked before the company is saved;
 ''' a customer's Activity tab listing each of its quotes;
 ''' a customer's screen showing the balance an invoice posted elsewhere leaves.
 ''' </summary>
@@ -369,6 +370,36 @@ Public Class ContactUIWinTests
                                           screen.BankAccounts1.btnNew.PerformClick()
                                           Assert.Equal("Cancel", screen.BankAccounts1.btnNew.Text)
                                       End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DefaultAddressAddedBeforeTheCompanyIsSavedIsTheStoredAddress()
+        Dim engine As appEngine = GridCompany.NewEngine("Address Test Ltd")
+        ' The address editor is filled in, its Default address ticked, and OK pressed.
+        Dim answer As New Timer With {.Interval = 200}
+        AddHandler answer.Tick, Sub()
+                                    For Each f As Form In Application.OpenForms
+                                        If TypeOf f Is ContactAddressEditor AndAlso f.Visible Then
+                                            f.Controls.Find("Description", True)(0).Text = "Head office"
+                                            CType(f.Controls.Find("chkDefault", True)(0), CheckBox).Checked = True
+                                            CType(f.Controls.Find("OK", True)(0), Button).PerformClick()
+                                            Exit For
+                                        End If
+                                    Next
+                                End Sub
+        Using form As New Form
+            ' A company not saved yet has no ID, so its addresses wait for it.
+            Dim address As New CompactAddress With {.AppEngine = engine, .BusinessObject = New cCompany(engine.ConnectionBroker)}
+            form.Controls.Add(address)
+            form.Show()
+            answer.Start()
+            address.btnNew.PerformClick()
+            answer.Stop()
+            ' The company is saved and its ID sent, as the company wizard sends it.
+            Call New BRAROZO.SME.Financials.Win.Events.Events().FireSendContactID(CInt(GridCompany.Scalar(engine, "SELECT MIN(ContactID) FROM tblContact")))
+        End Using
+        Assert.Equal(GridCompany.Scalar(engine, "SELECT AddressID FROM tblAddress WHERE Description = 'Head office'").ToString(),
+                     GridCompany.Scalar(engine, "SELECT Value FROM tblDefaults WHERE Type = 5 AND SubType = 17").ToString())
     End Sub
 
     <Fact>
