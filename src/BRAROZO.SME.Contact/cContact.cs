@@ -545,7 +545,8 @@ namespace BRAROZO.SME.Contact
 		}
 
 		/// <summary>
-		/// Writes inside the given transaction. Save uses the connection-string overload instead.
+		/// Writes inside the given transaction. Save uses it for a contact constructed with a
+		/// connection and transaction, and the connection-string overload otherwise.
 		/// </summary>
 		public void SaveNarratives(OleDbConnection oleConnection, OleDbTransaction oleTransaction)
 		{
@@ -581,8 +582,12 @@ namespace BRAROZO.SME.Contact
 				// Stamped before the write so the stored LastChange matches this object's own.
 				// CheckForNewer compares against it on the next Save.
 				this.LastChange = System.DateTime.Now;
-				// Save the contact.
-				this.nContactID = QueryLibContact.SaveContact(this.connectString, this.nContactID, this.bCompany, this.sCode, this.sName, this.sPrimaryContact, this.sTelephone, this.sFax, this.sEmail, this.sWeb, 1, this.LastChange);
+				// Save the contact, inside the connection and transaction given to the constructor
+				// when there are some.
+				if (this.oleConnection == null)
+					this.nContactID = QueryLibContact.SaveContact(this.connectString, this.nContactID, this.bCompany, this.sCode, this.sName, this.sPrimaryContact, this.sTelephone, this.sFax, this.sEmail, this.sWeb, 1, this.LastChange);
+				else
+					this.nContactID = QueryLibContact.SaveContact(this.oleConnection, this.oleTransaction, this.nContactID, this.bCompany, this.sCode, this.sName, this.sPrimaryContact, this.sTelephone, this.sFax, this.sEmail, this.sWeb, 1, this.LastChange);
 				
 				// Check that the contact saved.
 				if (this.nContactID == 0)
@@ -594,7 +599,10 @@ namespace BRAROZO.SME.Contact
 					// a new contact this links its addresses to the new record.
 					theAddress = (cAddress)this.Addresses[i];
 					theAddress.ContactID = this.ContactID;
-					theAddress.Save();
+					if (this.oleConnection == null)
+						theAddress.Save();
+					else
+						theAddress.Save(this.oleConnection, this.oleTransaction);
 				}
 			}
 
@@ -611,7 +619,10 @@ namespace BRAROZO.SME.Contact
 			this.afterSave((IObject)this);
 
 			// Save any loaded narrative notes.
-			this.SaveNarratives();
+			if (this.oleConnection == null)
+				this.SaveNarratives();
+			else
+				this.SaveNarratives(this.oleConnection, this.oleTransaction);
 
 			// Zero when the contact write returned no ID. If the failure came earlier, the ID is
 			// unchanged.

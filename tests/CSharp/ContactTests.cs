@@ -9,7 +9,7 @@ namespace FinApp.Tests
     /// <summary>
     /// Contact (BRAROZO.SME.Contact): a customer and a supplier saved and read back through their own classes,
     /// on a company file made by dataLayer.CreateNewDatabase; a bank account's and a contact's note stored once
-    /// when saved again or read back and saved.
+    /// when saved again or read back and saved; a contact saved in a transaction going with its rollback.
     /// </summary>
     public class ContactTests
     {
@@ -199,6 +199,25 @@ namespace FinApp.Tests
             read.GetNarratives();
             read.Save();
             Assert.Equal(1, Count(company, "SELECT COUNT(*) FROM tblContactNarrative"));
+        }
+
+        [Fact]
+        public void ContactSavedInATransactionGoesWithItsRollback()
+        {
+            string company = CompanyFile.New();
+            using (System.Data.OleDb.OleDbConnection conn = new System.Data.OleDb.OleDbConnection(company))
+            {
+                conn.Open();
+                System.Data.OleDb.OleDbTransaction transaction = conn.BeginTransaction();
+                cContact contact = new cContact(conn, transaction);
+                contact.Code = "ACME";
+                contact.Name = "Acme Ltd";
+                contact.Addresses.Add(Address(company, "Leeds"));
+                Assert.True(contact.Save() > 0);
+                transaction.Rollback();
+            }
+            Assert.Equal(0, Count(company, "SELECT COUNT(*) FROM tblContact WHERE ContactCode = 'ACME'"));
+            Assert.Equal(0, Count(company, "SELECT COUNT(*) FROM tblAddress"));
         }
 
         [Fact]
