@@ -8,7 +8,8 @@ namespace FinApp.Tests
 {
     /// <summary>
     /// Contact (BRAROZO.SME.Contact): a customer and a supplier saved and read back through their own classes,
-    /// on a company file made by dataLayer.CreateNewDatabase.
+    /// on a company file made by dataLayer.CreateNewDatabase; a bank account's and a contact's note stored once
+    /// when saved again or read back and saved; a contact saved in a transaction going with its rollback.
     /// </summary>
     public class ContactTests
     {
@@ -140,6 +141,83 @@ namespace FinApp.Tests
 
             // As the Banks list fills itself.
             Assert.Throws<FormatException>(() => new cBankList().Populate(company));
+        }
+
+        static int Count(string company, string sql)
+        {
+            using (System.Data.OleDb.OleDbConnection conn = new System.Data.OleDb.OleDbConnection(company))
+            {
+                conn.Open();
+                return Convert.ToInt32(new System.Data.OleDb.OleDbCommand(sql, conn).ExecuteScalar());
+            }
+        }
+
+        [Fact]
+        public void BankAccountNoteIsStoredOnce()
+        {
+            string company = CompanyFile.NewCompany("Bank Notes Ltd");
+            cBank bank = new cBank(company);
+            bank.Code = "HSBC";
+            bank.Name = "High Street Bank";
+            cBankAccount account = new cBankAccount(company);
+            account.ContactID = bank.Save();
+            account.NominalAccount = new BRAROZO.SME.Financials.BusinessLogic.appEngine(company, true).GetNominalAccount("6400");
+            account.AccountNumber = "12345678";
+            account.AddNarrative("Opened", "Branch account");
+            account.Save();
+            account.Save();
+            Assert.Equal(1, Count(company, "SELECT COUNT(*) FROM tblAccountNarrative"));
+            // Read back and saved again, as an account is after it is loaded.
+            cBankAccount read = new cBankAccount(company);
+            read.ContactID = account.ContactID;
+            read.NominalAccount = account.NominalAccount;
+            read.GetNarratives();
+            read.Save();
+            Assert.Equal(1, Count(company, "SELECT COUNT(*) FROM tblAccountNarrative"));
+        }
+
+        [Fact]
+        public void ContactNoteIsStoredOnce()
+        {
+            string company = CompanyFile.New();
+            cCustomer customer = new cCustomer(company);
+            customer.Code = "ACME";
+            customer.Name = "Acme Ltd";
+            customer.AddNarrative("Met", "At the show");
+            using (System.Data.OleDb.OleDbConnection conn = new System.Data.OleDb.OleDbConnection(company))
+            {
+                conn.Open();
+                System.Data.OleDb.OleDbTransaction transaction = conn.BeginTransaction();
+                customer.Save(conn, transaction);
+                customer.Save(conn, transaction);
+                transaction.Commit();
+            }
+            Assert.Equal(1, Count(company, "SELECT COUNT(*) FROM tblContactNarrative"));
+            cCustomer read = new cCustomer(company);
+            read.ContactID = customer.ContactID;
+            read.Refresh();
+            read.GetNarratives();
+            read.Save();
+            Assert.Equal(1, Count(company, "SELECT COUNT(*) FROM tblContactNarrative"));
+        }
+
+        [Fact]
+        public void ContactSavedInATransactionGoesWithItsRollback()
+        {
+            string company = CompanyFile.New();
+            using (System.Data.OleDb.OleDbConnection conn = new System.Data.OleDb.OleDbConnection(company))
+            {
+                conn.Open();
+                System.Data.OleDb.OleDbTransaction transaction = conn.BeginTransaction();
+                cContact contact = new cContact(conn, transaction);
+                contact.Code = "ACME";
+                contact.Name = "Acme Ltd";
+                contact.Addresses.Add(Address(company, "Leeds"));
+                Assert.True(contact.Save() > 0);
+                transaction.Rollback();
+            }
+            Assert.Equal(0, Count(company, "SELECT COUNT(*) FROM tblContact WHERE ContactCode = 'ACME'"));
+            Assert.Equal(0, Count(company, "SELECT COUNT(*) FROM tblAddress"));
         }
 
         [Fact]
