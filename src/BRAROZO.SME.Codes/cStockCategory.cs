@@ -132,9 +132,10 @@ namespace BRAROZO.SME.Codes
 			{
 				exc.Source = DateTime.Now.ToShortDateString()+" "+DateTime.Now.ToShortTimeString() + " : BRAROZO.SME.Codes.cStockCategory.Save()";
 				this.AddMessage(exc );
+				return -1;
 			}
-			// Both flags are cleared even after a failed, queued save. The next save updates
-			// rather than inserts.
+			// Both flags are cleared and AfterSave fires only after a save that did not throw, so
+			// a failed insert is tried again as an insert.
 			IsNew = false; 
 			HasChanged = false;
 			if(AfterSave !=null)
