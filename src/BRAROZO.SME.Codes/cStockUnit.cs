@@ -66,8 +66,8 @@ namespace BRAROZO.SME.Codes
 		}
 
 		/// <summary>
-		/// Failures are only recorded through AddMessage. IsNew and HasChanged are still cleared,
-		/// AfterSave still fires, and -1 is always returned.
+		/// A failure is recorded through AddMessage and leaves IsNew and HasChanged as they were,
+		/// without AfterSave, so the next Update saves the unit again. -1 is always returned.
 		/// </summary>
 		public virtual int Save()
 		{
@@ -79,6 +79,7 @@ namespace BRAROZO.SME.Codes
 			{
 				e.Source = DateTime.Now.ToShortDateString() + " " + DateTime.Now.ToShortTimeString() + " : " + "BRAROZO.SME.Codes.cStockUnit.Save()";
 				AddMessage (e);
+				return -1;
 			}
 
 			IsNew = false;
