@@ -264,7 +264,7 @@ namespace BRAROZO.SME.Stock
 		///<summary>
 		///Saves the changes made to a bin
 		///</summary>
-		///<returns>An integer value representing the bin ID</returns>
+		///<returns>An integer value representing the bin ID, or 0 when the save failed</returns>
 		///<exception cref="">None</exception>
 		public int Save()
 		{
@@ -296,9 +296,10 @@ namespace BRAROZO.SME.Stock
 					DateTime.Now.ToShortTimeString() + 
 					" : BRAROZO.SME.Stock.cBin.Save()";
 				AddMessage(ex);
+				return 0;
 			}
-			// AfterSave and the flag reset below run whether or not the save succeeded. A failure
-			// shows only in MessageQueue.
+			// AfterSave and the flag reset below run only after a save that did not throw; a failed
+			// bin stays changed, so the next cBinList.Update saves it again.
 			if (AfterSave != null)
 				AfterSave(this);
 			HasChanged = false;
