@@ -152,16 +152,15 @@ namespace BRAROZO.SME.Financials.BusinessLogic
                     // populated before this loop saved anything. A TransID match marks the
                     // movement as already known, and no goods are received or shipped for it.
                     while ((uniqueKey < TransList.Count) && (found == false)) { if (((stockTrans)TransList[uniqueKey]).TransID == ((stockTrans)_mvmtList[n]).TransID) { found = true; } uniqueKey += 1; }
-                    _stock.StockID = ((stockTrans)_mvmtList[n]).StockID; _bin.BinID = ((stockTrans)_mvmtList[n]).BinID;
+                    _stock = new cStock(_connectString); _stock.StockID = ((stockTrans)_mvmtList[n]).StockID; _stock.Refresh(); _bin.BinID = ((stockTrans)_mvmtList[n]).BinID;
                     // A stock counter value is taken and the counter advanced for every movement,
                     // even when neither ReceiveGoods nor ShipGoods runs. Only the in-memory
                     // counter changes here; it is not saved in this loop.
                     stockBatchRef = _parent.LookupCodes.Counters.StockCount;
                     _parent.LookupCodes.Counters.StockCount += 1;
                     if (((stockTrans)_mvmtList[n]).TransactionType.ToString().ToUpper() == "IN" && found == false) { _parent.ReceiveGoods(_stock, _bin, ((stockTrans)_mvmtList[n]).Quantity, ((stockTrans)_mvmtList[n]).TransDate, ((stockTrans)_mvmtList[n]).Reference, ((stockTrans)_mvmtList[n]).TransactionType, ((stockTrans)_mvmtList[n]).PeriodID, stockBatchRef); }
-                    // Outgoing stock is valued at the stock item's SalePrice times the quantity.
-                    // _stock only has StockID set just above, so this uses whatever SalePrice that
-                    // object currently holds.
+                    // Outgoing stock is valued at the stock item's SalePrice times the quantity,
+                    // as read for this movement's item just above.
                     if (((stockTrans)_mvmtList[n]).TransactionType.ToString().ToUpper() == "OUT" && found == false) { _parent.ShipGoods(_stock, _bin, ((stockTrans)_mvmtList[n]).Quantity, ((stockTrans)_mvmtList[n]).TransDate, ((stockTrans)_mvmtList[n]).Reference, ((stockTrans)_mvmtList[n]).TransactionType, ((stockTrans)_mvmtList[n]).PeriodID, true, _stock.SalePrice * ((stockTrans)_mvmtList[n]).Quantity, stockBatchRef); }
                     
 				}

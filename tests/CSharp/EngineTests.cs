@@ -4,6 +4,7 @@ using BRAROZO.SME;
 using BRAROZO.SME.Contact;
 using BRAROZO.SME.Financials.BusinessLogic;
 using BRAROZO.SME.Licensing;
+using BRAROZO.SME.Stock;
 using Xunit;
 
 namespace FinApp.Tests
@@ -57,6 +58,46 @@ namespace FinApp.Tests
                 if (saved == null) File.Delete(config); else File.WriteAllText(config, saved);
                 if (!hadFolder) Directory.Delete(Path.GetDirectoryName(config));
             }
+        }
+
+        /// <summary>
+        /// An outgoing stock movement brought in by the import is shipped at the item's sale price:
+        /// two of an item selling at 4.75 add 9.50 to its turnover in the bin.
+        /// </summary>
+        [Fact]
+        public void ImportedOutgoingMovementAddsTheItemsSaleValueToTheTurnover()
+        {
+            string connection = CompanyFile.NewCompany("Import Stock Ltd");
+            cBin bin = new cBin(connection);
+            bin.Description = "Shelf A";
+            bin.Save();
+            cStock item = new cStock(connection);
+            item.Code = "WID01";
+            item.SalePrice = 4.75;
+            item.Save();
+            cStockLevel level = new cStockLevel(connection);
+            level.Bin = bin;
+            level.StockID = item.StockID;
+            level.CurrentLevel = 10;
+            level.Save();
+
+            cImportManager import = new cImportManager(new appEngine(connection, true));
+            import.ConnectString = connection;
+            stockTrans movement = new stockTrans(connection);
+            movement.TransDate = new System.DateTime(2026, 3, 31);
+            movement.BinID = bin.BinID;
+            movement.StockID = item.StockID;
+            movement.Code = "WID01";
+            movement.TransactionType = "OUT";
+            movement.Quantity = 2;
+            import.onImportStockTrans(movement, System.EventArgs.Empty);
+            import.onDoImport(null, System.EventArgs.Empty, false, 1);
+
+            cStockLevelList levels = new cStockLevelList();
+            levels.PopulateByItem(connection, item.StockID);
+            cStockLevel shipped = Assert.IsType<cStockLevel>(Assert.Single(levels));
+            Assert.Equal(8.0, shipped.CurrentLevel);
+            Assert.Equal(9.5, shipped.ToAT, 2);
         }
     }
 }
