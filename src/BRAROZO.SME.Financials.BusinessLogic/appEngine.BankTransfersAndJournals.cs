@@ -597,10 +597,12 @@ namespace BRAROZO.SME.Financials.BusinessLogic {
 
                     this.LookupCodes.Counters.LedgerTransNo += 1;
                     // The period is resolved only for the first line. Later lines reuse it, which
-                    // is consistent only because every date is the year-end date. The result of
-                    // SetPeriodID is ignored.
+                    // is consistent only because every date is the year-end date. A date refused by
+                    // SetPeriodID, or in no period (no open year end period was found), stops the
+                    // posting before any line is written.
                     if (tPeriod.PeriodId == 0)
-                        this.SetPeriodID(journal.TransDate, tPeriod, PeriodEndLedger.Nominal, false);
+                        if (this.SetPeriodID(journal.TransDate, tPeriod, PeriodEndLedger.Nominal, false) == false || tPeriod.PeriodId == 0)
+                            throw new Exception("The year end adjustments were not posted: the year end date is not in an open nominal period.");
                     journal.TransactionNumber = LookupCodes.Counters.LedgerTransNo;
                     this.PostSingleLedgerEntry(journal.NominalAccount.AccountID,
                                                 journal.TransDate, journal.LedgerRef, journal.BatchRef, journal.BaseAmount, journal.TransactionNumber,

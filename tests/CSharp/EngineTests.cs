@@ -1,9 +1,12 @@
+using System.Data.OleDb;
 using System.IO;
 using BRAROZO.Core.DataAccess;
 using BRAROZO.SME;
 using BRAROZO.SME.Contact;
 using BRAROZO.SME.Financials.BusinessLogic;
+using BRAROZO.SME.Ledger;
 using BRAROZO.SME.Licensing;
+using BRAROZO.SME.Period;
 using BRAROZO.SME.Stock;
 using Xunit;
 
@@ -98,6 +101,37 @@ namespace FinApp.Tests
             cStockLevel shipped = Assert.IsType<cStockLevel>(Assert.Single(levels));
             Assert.Equal(8.0, shipped.CurrentLevel);
             Assert.Equal(9.5, shipped.ToAT, 2);
+        }
+
+        /// <summary>
+        /// Year end adjustments posted once every nominal period of the year has been closed by the
+        /// period end are refused: with no open year they would go to no period, dated 1801, and
+        /// with the next year's periods made, to that year's end.
+        /// </summary>
+        [Fact]
+        public void YearEndAdjustmentsAreRefusedOnceTheNominalYearIsClosed()
+        {
+            string connection = CompanyFile.NewCompany("Closed Year Ltd");
+            appEngine engine = new appEngine(connection, true);
+            for (int month = 1; month <= 12; month++)
+                Assert.True(engine.NominalPeriodEnd(month == 12));
+            // As Period End leaves it after closing the year end period.
+            engine.CurrentNominalPeriodID = 0;
+            cJournalList journals = new cJournalList();
+            cJournalItem journal = new cJournalItem(connection);
+            journal.NominalAccount = engine.GetNominalAccount("4000");
+            journal.BaseAmount = 100;
+            journals.Add(journal);
+
+            Assert.ThrowsAny<System.Exception>(() => engine.PostNominalYearEndAdjustments(journals, false, TransactionType.Year_End_Adjustment));
+            // The next year's periods made, as the period end makes them.
+            new CalculatePeriodEndDates().Calculate(connection, PeriodEndType.Monthly, new System.DateTime(2027, 1, 31), true, false);
+            Assert.ThrowsAny<System.Exception>(() => engine.PostNominalYearEndAdjustments(journals, false, TransactionType.Year_End_Adjustment));
+            using (OleDbConnection conn = new OleDbConnection(connection))
+            {
+                conn.Open();
+                Assert.Equal(0, System.Convert.ToInt32(new OleDbCommand("SELECT COUNT(*) FROM tblNominalLedger", conn).ExecuteScalar()));
+            }
         }
     }
 }
