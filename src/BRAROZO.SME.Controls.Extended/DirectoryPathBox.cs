@@ -21,7 +21,7 @@ namespace BRAROZO.SME.Controls.Extended
 		public DirectoryPathBox()
 		{
 			InitializeComponent();
-			// The override setter skips empty values, so this assignment writes nothing.
+			// The override setter takes an empty value as clearing the box.
 			Text = "";
 			MaxLength = 255;
 		}
@@ -90,7 +90,7 @@ namespace BRAROZO.SME.Controls.Extended
 				return base.Text;
 			}
 			// Non-empty values are checked with IsValidDirectoryPath and the result is kept in
-			// m_directoryExists; empty values leave the current text untouched.
+			// m_directoryExists; empty values clear the box and reset m_directoryExists.
 			set
 			{							
 				// don't worry if empty
@@ -148,6 +148,11 @@ namespace BRAROZO.SME.Controls.Extended
 							base.Focus();
 						}
 					}
+				}
+				else
+				{
+					m_directoryExists = false;
+					base.Text = value;
 				}
 			}
 		}

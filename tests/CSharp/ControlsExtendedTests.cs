@@ -44,6 +44,17 @@ namespace FinApp.Tests
         }
 
         [Fact]
+        public void DirectoryPathBoxClearsWhenGivenEmptyText()
+        {
+            var box = new DirectoryPathBox();
+            box.Text = System.IO.Path.GetTempPath();
+            Assert.True(box.DirectoryExists);
+            box.Text = "";
+            Assert.Equal("", box.Text);
+            Assert.False(box.DirectoryExists);
+        }
+
+        [Fact]
         public void ContactSaveAcceptsBlankEmailAndRejectsOneWithoutDomain()
         {
             var check = new StringValidation(new Form());
