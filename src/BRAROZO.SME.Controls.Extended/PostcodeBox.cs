@@ -135,8 +135,8 @@ namespace BRAROZO.SME.Controls.Extended
 
         protected override void OnLeave(EventArgs e)
         {
-			// For empty or invalid text base.OnLeave is not called, so Leave handlers run only for
-			// a valid postcode.
+			// Empty text leaves normally. For invalid text base.OnLeave is not called, so Leave
+			// handlers do not run.
 			if (Text != "")
 			{
 				StringValidation v = new StringValidation(this);
@@ -155,6 +155,8 @@ namespace BRAROZO.SME.Controls.Extended
                     base.OnLeave(e);
 				}
 			}
+			else
+				base.OnLeave(e);
         }
         #endregion
 	}

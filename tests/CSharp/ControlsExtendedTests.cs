@@ -55,6 +55,17 @@ namespace FinApp.Tests
         }
 
         [Fact]
+        public void PostcodeBoxLeftEmptyStillRaisesLeave()
+        {
+            var box = new PostcodeBox();
+            int left = 0;
+            box.Leave += (s, e) => left++;
+            typeof(PostcodeBox).GetMethod("OnLeave", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic)
+                .Invoke(box, new object[] { System.EventArgs.Empty });
+            Assert.Equal(1, left);
+        }
+
+        [Fact]
         public void ContactSaveAcceptsBlankEmailAndRejectsOneWithoutDomain()
         {
             var check = new StringValidation(new Form());
