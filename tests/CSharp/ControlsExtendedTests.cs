@@ -44,6 +44,28 @@ namespace FinApp.Tests
         }
 
         [Fact]
+        public void DirectoryPathBoxClearsWhenGivenEmptyText()
+        {
+            var box = new DirectoryPathBox();
+            box.Text = System.IO.Path.GetTempPath();
+            Assert.True(box.DirectoryExists);
+            box.Text = "";
+            Assert.Equal("", box.Text);
+            Assert.False(box.DirectoryExists);
+        }
+
+        [Fact]
+        public void PostcodeBoxLeftEmptyStillRaisesLeave()
+        {
+            var box = new PostcodeBox();
+            int left = 0;
+            box.Leave += (s, e) => left++;
+            typeof(PostcodeBox).GetMethod("OnLeave", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic)
+                .Invoke(box, new object[] { System.EventArgs.Empty });
+            Assert.Equal(1, left);
+        }
+
+        [Fact]
         public void ContactSaveAcceptsBlankEmailAndRejectsOneWithoutDomain()
         {
             var check = new StringValidation(new Form());
