@@ -143,21 +143,41 @@ Public Class StockMovementsTests
         Assert.Equal(3.0, CDbl(Scalar(engine, "SELECT SUM(CurrentLevel) FROM tblBinStock WHERE StockID = (SELECT StockID FROM tblStock WHERE StockCode = 'NUT')")))
     End Sub
 
+    ''' <summary>A stock item BOLT with 10 received into the default bin.</summary>
+    Private Shared Function BoltWithTen(ByVal engine As appEngine) As cStock
+        Dim item As New cStock(engine.ConnectionBroker)
+        item.Code = "BOLT"
+        item.Description = "Bolt"
+        item.Save()
+        Dim level As New cStockLevel(engine.ConnectionBroker)
+        level.Bin = engine.GetBin("Default bin")
+        level.StockID = item.StockID
+        level.Save()
+        engine.ReceiveGoods(item, engine.GetBin("Default bin"), 10, Date.Today, "GRN1", "IN", 0, 1)
+        Return item
+    End Function
+
+    ''' <summary>Three BOLT received in Receive Goods (IN) or dispatched in Dispatch Goods (OUT), and saved.</summary>
+    Private Shared Sub MoveThreeBolts(ByVal manager As finWindowsManager, ByVal engine As appEngine, ByVal move As String)
+        Dim screen As New StockMovements
+        screen.setAppEngine = engine
+        screen.setFormType = move
+        screen.WindowsManager = manager
+        Dim moves As UltraGrid = Open(manager, screen, If(move = "IN", "Receive Goods", "Dispatch Goods"))
+        GridScreensTests.Type(moves, moves.Rows(0).Cells("Code"), "BOLT")
+        GridScreensTests.Type(moves, moves.Rows(0).Cells("Quantity"), "3")
+        screen.SaveData(False)
+        Assert.False(screen.errorSaving)
+        screen.ParentForm.Close()
+    End Sub
+
     <Theory>
     <InlineData("OUT", 7.0)>
     <InlineData("IN", 13.0)>
     Public Sub GoodsMovedKeepAnOpenStockItemsUnsavedBinLevelEditAndShowTheNewLevel(ByVal move As String, ByVal newLevel As Double)
         Dim engine As appEngine = EngineWithAShelf()
         Dim connect As String = engine.ConnectionBroker
-        Dim item As New cStock(connect)
-        item.Code = "BOLT"
-        item.Description = "Bolt"
-        item.Save()
-        Dim level As New cStockLevel(connect)
-        level.Bin = engine.GetBin("Default bin")
-        level.StockID = item.StockID
-        level.Save()
-        engine.ReceiveGoods(item, engine.GetBin("Default bin"), 10, Date.Today, "GRN1", "IN", 0, 1)
+        Dim item As cStock = BoltWithTen(engine)
 
         Dim seen As New List(Of String)
         Using main As Form = StockMovementsTests.Main(engine), answer As Timer = AnswerOK(seen)
@@ -175,16 +195,7 @@ Public Class StockMovementsTests
                 GridScreensTests.Type(binLevels, binLevels.Rows(0).Cells("ReorderLevel"), "4")
 
                 ' Three of the item are dispatched in Dispatch Goods, or received in Receive Goods.
-                Dim dispatch As New StockMovements
-                dispatch.setAppEngine = engine
-                dispatch.setFormType = move
-                dispatch.WindowsManager = manager
-                Dim moves As UltraGrid = Open(manager, dispatch, If(move = "IN", "Receive Goods", "Dispatch Goods"))
-                GridScreensTests.Type(moves, moves.Rows(0).Cells("Code"), "BOLT")
-                GridScreensTests.Type(moves, moves.Rows(0).Cells("Quantity"), "3")
-                dispatch.SaveData(False)
-                Assert.False(dispatch.errorSaving)
-                dispatch.ParentForm.Close()
+                MoveThreeBolts(manager, engine, move)
 
                 Assert.Equal(4.0, CDbl(binLevels.Rows(0).Cells("ReorderLevel").Value))
                 Assert.Equal(newLevel, CDbl(binLevels.Rows(0).Cells("CurrentLevel").Value))
@@ -204,15 +215,7 @@ Public Class StockMovementsTests
     Public Sub DispatchKeepsAnOpenStockBinScreensUnsavedReorderLevel()
         Dim engine As appEngine = EngineWithAShelf()
         Dim connect As String = engine.ConnectionBroker
-        Dim item As New cStock(connect)
-        item.Code = "BOLT"
-        item.Description = "Bolt"
-        item.Save()
-        Dim level As New cStockLevel(connect)
-        level.Bin = engine.GetBin("Default bin")
-        level.StockID = item.StockID
-        level.Save()
-        engine.ReceiveGoods(item, engine.GetBin("Default bin"), 10, Date.Today, "GRN1", "IN", 0, 1)
+        Dim item As cStock = BoltWithTen(engine)
 
         Dim seen As New List(Of String)
         Using main As Form = StockMovementsTests.Main(engine), answer As Timer = AnswerOK(seen)
@@ -226,20 +229,11 @@ Public Class StockMovementsTests
                 perBin.setAppEngine = engine
                 perBin.setStockBO = item
                 perBin.setStockLevelBO = levels(0)
-                manager.CreateForm(perBin, "Stock", "Stock Item: BOLT Bin: Default bin", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, item.StockID & "/" & level.Bin.BinID, DuplicateFormTypes.Normal)
+                manager.CreateForm(perBin, "Stock", "Stock Item: BOLT Bin: Default bin", GenericForm.genTabs.Introduction, GenericForm.genTabs.ShowAllTabs, item.StockID & "/" & engine.GetBin("Default bin").BinID, DuplicateFormTypes.Normal)
                 Application.DoEvents()
                 perBin.StockLevels1.Controls.Find("txtReorderLevel", True)(0).Text = "4"
 
-                Dim dispatch As New StockMovements
-                dispatch.setAppEngine = engine
-                dispatch.setFormType = "OUT"
-                dispatch.WindowsManager = manager
-                Dim moves As UltraGrid = Open(manager, dispatch, "Dispatch Goods")
-                GridScreensTests.Type(moves, moves.Rows(0).Cells("Code"), "BOLT")
-                GridScreensTests.Type(moves, moves.Rows(0).Cells("Quantity"), "3")
-                dispatch.SaveData(False)
-                Assert.False(dispatch.errorSaving)
-                dispatch.ParentForm.Close()
+                MoveThreeBolts(manager, engine, "OUT")
 
                 perBin.ParentForm.Activate()
                 perBin.SaveData(False)
