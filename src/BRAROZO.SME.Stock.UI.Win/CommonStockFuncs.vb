@@ -201,4 +201,14 @@ Public Class CommonStockFuncs
     Public Function ResetToolbar(ByVal pBObject) As Object
         LoadStockToolbar(stockToolbar, stockToolbarManager, FormType.ListView)
     End Function
+
+    ''' <summary>
+    ''' Takes a stored level's current level and turnover, which goods in and out and invoices
+    ''' move, into the level a screen shows; its other fields keep the screen's unsaved edits.
+    ''' </summary>
+    Public Shared Sub TakePostedFigures(ByVal shown As cStockLevel, ByVal stored As cStockLevel)
+        shown.CurrentLevel = stored.CurrentLevel
+        shown.QtyTP = stored.QtyTP : shown.QtyTY = stored.QtyTY : shown.QtyLY = stored.QtyLY : shown.QtyAT = stored.QtyAT
+        shown.ToTP = stored.ToTP : shown.ToTY = stored.ToTY : shown.ToLY = stored.ToLY : shown.ToAT = stored.ToAT
+    End Sub
 End Class

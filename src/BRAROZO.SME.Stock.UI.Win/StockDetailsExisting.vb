@@ -1259,9 +1259,7 @@ Public Class StockDetailsExisting
         For Each stored As cStockLevel In storedLevels
             For Each shown As cStockLevel In mStockLevelBObject
                 If shown.Bin.BinID = stored.Bin.BinID Then
-                    shown.CurrentLevel = stored.CurrentLevel
-                    shown.QtyTP = stored.QtyTP : shown.QtyTY = stored.QtyTY : shown.QtyLY = stored.QtyLY : shown.QtyAT = stored.QtyAT
-                    shown.ToTP = stored.ToTP : shown.ToTY = stored.ToTY : shown.ToLY = stored.ToLY : shown.ToAT = stored.ToAT
+                    CommonStockFuncs.TakePostedFigures(shown, stored)
                 End If
             Next
         Next

@@ -459,9 +459,7 @@ Partial Public Class StockDetailsPerBin
         stored.Bin = mStockLevelBObject.Bin
         stored.StockID = mStockLevelBObject.StockID
         stored.Refresh()
-        mStockLevelBObject.CurrentLevel = stored.CurrentLevel
-        mStockLevelBObject.QtyTP = stored.QtyTP : mStockLevelBObject.QtyTY = stored.QtyTY : mStockLevelBObject.QtyLY = stored.QtyLY : mStockLevelBObject.QtyAT = stored.QtyAT
-        mStockLevelBObject.ToTP = stored.ToTP : mStockLevelBObject.ToTY = stored.ToTY : mStockLevelBObject.ToLY = stored.ToLY : mStockLevelBObject.ToAT = stored.ToAT
+        CommonStockFuncs.TakePostedFigures(mStockLevelBObject, stored)
 
         'fill turnover grid with new object
         PopulateTurnoverGrid()
